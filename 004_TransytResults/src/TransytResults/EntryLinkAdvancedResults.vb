@@ -26,8 +26,8 @@ Namespace TransytResults
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 
-        Private _Parent As ResultsSection3
-        Public ReadOnly Property Parent() As ResultsSection3
+        Private _Parent As EntryLinkResults
+        Public ReadOnly Property Parent() As EntryLinkResults
             Get
                 Return _Parent
             End Get
@@ -160,10 +160,10 @@ Namespace TransytResults
         End Property
 
 
-        Public Sub New(ByVal parentIn As ResultsSection3)
+        Public Sub New(ByVal parentIn As EntryLinkResults)
             Me.New(parentIn, True)
         End Sub
-        Public Sub New(ByVal parentIn As ResultsSection3, ByVal SetDefaults As Boolean)
+        Public Sub New(ByVal parentIn As EntryLinkResults, ByVal SetDefaults As Boolean)
             _Parent = parentIn
 
             ' Needs a parent whose schema has an "Advanced" child. The schema must be set before
@@ -217,7 +217,7 @@ Namespace TransytResults
         ''' Copies only the schemas of the source, never its values, and applies no defaults. Merge
         ''' fills in the values afterwards through AddChild.
         ''' </summary>
-        Public Sub New(ByVal parentIn As ResultsSection3, ByVal itemToClone As EntryLinkAdvancedResults)
+        Public Sub New(ByVal parentIn As EntryLinkResults, ByVal itemToClone As EntryLinkAdvancedResults)
             _Parent = parentIn
             _Schema = itemToClone.Schema
 
@@ -308,12 +308,12 @@ Namespace TransytResults
 
         ''' <summary>
         ''' Returns a new copy attached to parentIn. This object is not changed. DirectCast throws
-        ''' InvalidCastException if parentIn is not a ResultsSection3.
+        ''' InvalidCastException if parentIn is not a EntryLinkResults.
         ''' </summary>
         Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
             ' The clone constructor shares the schemas, and AddChild then copies the values. Both
             ' steps are needed, because the constructor copies no values.
-            Dim Result As New EntryLinkAdvancedResults(DirectCast(parentIn, ResultsSection3), Me)
+            Dim Result As New EntryLinkAdvancedResults(DirectCast(parentIn, EntryLinkResults), Me)
             Result.AddChild(Me)
             Return Result
         End Function

@@ -20,9 +20,9 @@ Public Class EntryLinkFlowsAndSignals
     ''' <summary>
     ''' Owning results section. It is cleared by Dispose.
     ''' </summary>
-    Private parentPrivate As ResultsSection3
+    Private parentPrivate As EntryLinkResults
 
-    Public ReadOnly Property Parent() As ResultsSection3
+    Public ReadOnly Property Parent() As EntryLinkResults
         Get
             Return parentPrivate
         End Get
@@ -177,14 +177,14 @@ Public Class EntryLinkFlowsAndSignals
     ''' <summary>
     ''' Creates the object with every child set to its schema default.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ResultsSection3)
+    Public Sub New(ByVal parentIn As EntryLinkResults)
         Me.New(parentIn, True)
     End Sub
 
     ''' <summary>
     ''' SetDefaults controls whether each child starts with its schema default.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ResultsSection3, _
+    Public Sub New(ByVal parentIn As EntryLinkResults, _
                    ByVal SetDefaults As Boolean)
         parentPrivate = parentIn
 
@@ -242,7 +242,7 @@ Public Class EntryLinkFlowsAndSignals
     ''' Copy constructor. It copies schema elements only, not values. Callers that need the values
     ''' must follow it with AddChild, as Merge does.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ResultsSection3, _
+    Public Sub New(ByVal parentIn As EntryLinkResults, _
                    ByVal itemToClone As EntryLinkFlowsAndSignals)
         parentPrivate = parentIn
         ' The schema comes from itemToClone and not from parentIn. A clone therefore keeps the
@@ -349,11 +349,11 @@ Public Class EntryLinkFlowsAndSignals
 #Region " Clone, Copy and Serialise "
 
     ''' <summary>
-    ''' Builds a copy of this object under parentIn. parentIn must be a ResultsSection3, otherwise
+    ''' Builds a copy of this object under parentIn. parentIn must be a EntryLinkResults, otherwise
     ''' DirectCast throws InvalidCastException.
     ''' </summary>
     Public Overloads Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim newItem As EntryLinkFlowsAndSignals = New EntryLinkFlowsAndSignals(DirectCast(parentIn, ResultsSection3), Me)
+        Dim newItem As EntryLinkFlowsAndSignals = New EntryLinkFlowsAndSignals(DirectCast(parentIn, EntryLinkResults), Me)
         ' The clone constructor only creates empty children with matching schemas. The values are
         ' filled in by this AddChild call, so it must come after construction.
         newItem.AddChild(Me)

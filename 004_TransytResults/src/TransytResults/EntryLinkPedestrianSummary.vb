@@ -8,13 +8,13 @@ Imports Utilities
 
 Namespace TransytResults
     ''' <summary>
-    ''' Pedestrian summary results under a ResultsSection3: nine result fields, each raising
+    ''' Pedestrian summary results under a EntryLinkResults: nine result fields, each raising
     ''' DataChanged through this object, with cloning, copying, XML reading and XML text output.
     ''' </summary>
     Public Class EntryLinkPedestrianSummary
         Implements IDisposable, IModelObject, TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary
 
-        Private _parent As ResultsSection3
+        Private _parent As EntryLinkResults
         Private ReadOnly _schema As SchemaElement
         Private WithEvents _DegreeOfSaturation As DoubleField
         Private WithEvents _CalculatedFlowEnteringLTS As FlowPcuNode
@@ -29,7 +29,7 @@ Namespace TransytResults
 
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-        Public ReadOnly Property Parent As ResultsSection3
+        Public ReadOnly Property Parent As EntryLinkResults
             Get
                 Return _parent
             End Get
@@ -113,7 +113,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public Sub New(parentIn As ResultsSection3)
+        Public Sub New(parentIn As EntryLinkResults)
             Me.New(parentIn, True)
         End Sub
 
@@ -122,7 +122,7 @@ Namespace TransytResults
         ''' child schema. Pass False for SetDefaults to leave the fields as constructed, for example
         ''' before loading them from XML.
         ''' </summary>
-        Public Sub New(parentIn As ResultsSection3, SetDefaults As Boolean)
+        Public Sub New(parentIn As EntryLinkResults, SetDefaults As Boolean)
             _parent = parentIn
             _schema = _parent.Schema.Children("PedestrianSummary")
             _DegreeOfSaturation = New DoubleField(Me, "DegreeOfSaturation")
@@ -153,7 +153,7 @@ Namespace TransytResults
         ''' and no defaults are applied, so the new fields stay as freshly constructed. Merge calls
         ''' AddChild afterwards to bring the values over.
         ''' </summary>
-        Public Sub New(parentIn As ResultsSection3, itemToClone As EntryLinkPedestrianSummary)
+        Public Sub New(parentIn As EntryLinkResults, itemToClone As EntryLinkPedestrianSummary)
             _parent = parentIn
             _schema = itemToClone.Schema
             _DegreeOfSaturation = New DoubleField(Me, itemToClone._DegreeOfSaturation.Schema)
@@ -214,11 +214,11 @@ Namespace TransytResults
 
         ''' <summary>
         ''' Builds a copy under newParent and then copies this object's values into it; this object
-        ''' is left unchanged. newParent must be a ResultsSection3, or DirectCast throws
+        ''' is left unchanged. newParent must be a EntryLinkResults, or DirectCast throws
         ''' InvalidCastException.
         ''' </summary>
         Public Function Merge(newParent As IModelObject) As IModelObject Implements IModelObject.Merge
-            Dim parentSection As ResultsSection3 = DirectCast(newParent, ResultsSection3)
+            Dim parentSection As EntryLinkResults = DirectCast(newParent, EntryLinkResults)
             Dim copy As New EntryLinkPedestrianSummary(parentSection, Me)
             copy.AddChild(Me)
             Return copy

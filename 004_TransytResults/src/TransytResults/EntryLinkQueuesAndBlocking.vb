@@ -6,7 +6,7 @@ Imports System.Xml
 
 Namespace TransytResults
     ''' <summary>
-    ''' Holds one group of queue and blocking results under a ResultsSection3. There are thirteen
+    ''' Holds one group of queue and blocking results under a EntryLinkResults. There are thirteen
     ''' fields, and every per-field list below (construction, defaults, disposal, copying, reading,
     ''' writing and event handling) names all of them. A field added to one list must be added to
     ''' the others, or it will silently be skipped by that operation.
@@ -23,9 +23,9 @@ Namespace TransytResults
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 #Region "Members, Constructors, Properties, Methods"
-        Private mParent As ResultsSection3
+        Private mParent As EntryLinkResults
 
-        Public ReadOnly Property Parent() As ResultsSection3
+        Public ReadOnly Property Parent() As EntryLinkResults
             Get
                 Return mParent
             End Get
@@ -39,7 +39,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public Sub New(ByVal ParentIn As ResultsSection3)
+        Public Sub New(ByVal ParentIn As EntryLinkResults)
             Me.New(ParentIn, True)
         End Sub
         ''' <summary>
@@ -47,7 +47,7 @@ Namespace TransytResults
         ''' because each field is created against that schema. Pass SetDefaults as False when the
         ''' values will be filled in straight afterwards, for example from XML.
         ''' </summary>
-        Public Sub New(ByVal ParentIn As ResultsSection3, ByVal SetDefaults As Boolean)
+        Public Sub New(ByVal ParentIn As EntryLinkResults, ByVal SetDefaults As Boolean)
             mParent = ParentIn
             Schema = mParent.Schema.Children("QueuesAndBlocking")
             _InitialQueue = New ScalarNode(Me, "InitialQueue")
@@ -86,7 +86,7 @@ Namespace TransytResults
         ''' values. Values are copied separately through AddChild, as Merge does. itemToClone must
         ''' not be disposed, because its fields are Nothing after disposal.
         ''' </summary>
-        Public Sub New(ByVal ParentIn As ResultsSection3, ByVal itemToClone As EntryLinkQueuesAndBlocking)
+        Public Sub New(ByVal ParentIn As EntryLinkResults, ByVal itemToClone As EntryLinkQueuesAndBlocking)
             MyBase.New()
             mParent = ParentIn
             Schema = itemToClone.Schema
@@ -163,10 +163,10 @@ Namespace TransytResults
 #End Region
         ''' <summary>
         ''' Returns a new object owned by parentIn and leaves this object unchanged. parentIn must
-        ''' be a ResultsSection3, or the DirectCast throws InvalidCastException.
+        ''' be a EntryLinkResults, or the DirectCast throws InvalidCastException.
         ''' </summary>
         Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-            Dim parentObject As ResultsSection3 = DirectCast(parentIn, ResultsSection3)
+            Dim parentObject As EntryLinkResults = DirectCast(parentIn, EntryLinkResults)
             ' The clone constructor copies only the schemas. The AddChild call below supplies the
             ' values.
             Dim out As EntryLinkQueuesAndBlocking = New EntryLinkQueuesAndBlocking(parentObject, Me)

@@ -21,13 +21,13 @@ Public Class EntryLinkStopsAndDelays
     ''' </summary>
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-    Public ReadOnly Property Parent As ResultsSection3
+    Public ReadOnly Property Parent As EntryLinkResults
         Get
             Return _Parent
         End Get
     End Property
 
-    Private _Parent As ResultsSection3
+    Private _Parent As EntryLinkResults
 
     ''' <summary>
     ''' This gives the interface the same parent as the typed Parent property. It is Nothing after
@@ -167,7 +167,7 @@ Public Class EntryLinkStopsAndDelays
         End Get
     End Property
 
-    Sub New(ByVal parentIn As ResultsSection3)
+    Sub New(ByVal parentIn As EntryLinkResults)
         ' This constructor always applies the defaults.
         Me.New(parentIn, True)
     End Sub
@@ -176,7 +176,7 @@ Public Class EntryLinkStopsAndDelays
     ''' Pass False when values will be loaded straight afterwards, so defaults are not applied only
     ''' to be overwritten.
     ''' </summary>
-    Public Sub New(parentIn As ResultsSection3, SetDefaults As Boolean)
+    Public Sub New(parentIn As EntryLinkResults, SetDefaults As Boolean)
         _Parent = parentIn
 
         ' parentIn must not be Nothing, and its schema must have a child named StopsAndDelays
@@ -235,7 +235,7 @@ Public Class EntryLinkStopsAndDelays
     ''' parentIn's schema is never read. It copies no values; Merge follows it with AddChild for
     ''' that. itemToClone must not be disposed, because its fields would then be Nothing.
     ''' </summary>
-    Public Sub New(parentIn As ResultsSection3, itemToClone As EntryLinkStopsAndDelays)
+    Public Sub New(parentIn As EntryLinkResults, itemToClone As EntryLinkStopsAndDelays)
         _Parent = parentIn
 
         Schema = itemToClone.Schema
@@ -351,7 +351,7 @@ Public Class EntryLinkStopsAndDelays
 
     ''' <summary>
     ''' The clone constructor copies only schemas, so it must run before AddChild copies the values.
-    ''' parentIn must be a ResultsSection3, otherwise the constructor call fails with
+    ''' parentIn must be a EntryLinkResults, otherwise the constructor call fails with
     ''' InvalidCastException.
     ''' </summary>
     Public Function Merge(parentIn As IModelObject) As IModelObject Implements IModelObject.Merge

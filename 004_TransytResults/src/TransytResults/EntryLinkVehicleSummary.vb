@@ -9,7 +9,7 @@ Namespace TransytResults
     Implements Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary
 
 #Region " IHierarchyNode "
-    Public ReadOnly Property Parent() As ResultsSection3
+    Public ReadOnly Property Parent() As EntryLinkResults
       Get
         Return _Parent
       End Get
@@ -21,7 +21,7 @@ Namespace TransytResults
     End Property
 #End Region 'IHierarchyNode
 
-    Private _Parent As ResultsSection3
+    Private _Parent As EntryLinkResults
 
 #Region " Schema "
     Private ReadOnly _ObjectXmlSchema As SchemaModel.SchemaElement
@@ -49,10 +49,10 @@ Namespace TransytResults
 #End Region 'DataChangedEvent
 
 #Region " New "
-    Public Sub New(ByVal parentIn As ResultsSection3)
+    Public Sub New(ByVal parentIn As EntryLinkResults)
       Me.New(parentIn, True)
     End Sub
-    Public Sub New(ByVal parentIn As ResultsSection3, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As EntryLinkResults, ByVal SetDefaults As Boolean)
       _Parent = parentIn
       ' The parent must be set and its schema must hold a "VehicleSummary" child; a Nothing parent
       ' throws here. Each field name below must match a child name within that schema element.
@@ -94,7 +94,7 @@ Namespace TransytResults
     ''' parentIn is never dereferenced and may be Nothing. Only the structure is built here; values
     ''' are copied by AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ResultsSection3, ByVal itemToClone As EntryLinkVehicleSummary)
+    Public Sub New(ByVal parentIn As EntryLinkResults, ByVal itemToClone As EntryLinkVehicleSummary)
       _Parent = parentIn
       _ObjectXmlSchema = itemToClone.Schema
 
@@ -178,7 +178,7 @@ Namespace TransytResults
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
       ' The new object hangs under parentIn. The DirectCast throws InvalidCastException if
       ' parentIn is some other model object, but Nothing passes through.
-      Dim newVehicleSummary As New EntryLinkVehicleSummary(DirectCast(parentIn, ResultsSection3), Me)
+      Dim newVehicleSummary As New EntryLinkVehicleSummary(DirectCast(parentIn, EntryLinkResults), Me)
       ' Values are copied from this instance into the new one, so the result is an independent
       ' copy with the same values.
       Call newVehicleSummary.AddChild(Me)

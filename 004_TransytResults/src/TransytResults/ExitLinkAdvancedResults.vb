@@ -13,7 +13,7 @@ Public Class ExitLinkAdvancedResults
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
-    Private _Parent As TransytResults2
+    Private _Parent As ExitLinkResults
     Private ReadOnly _Schema As SchemaModel.SchemaElement
 
     Private WithEvents _DegreeOfSaturationPenalty As DataTypes.DoubleField
@@ -33,7 +33,7 @@ Public Class ExitLinkAdvancedResults
     Private WithEvents _UnweightedPerformanceIndex As DataTypes.DoubleField
     Private WithEvents _PerformanceIndex As DataTypes.DoubleField
 
-    Public ReadOnly Property Parent As TransytResults2
+    Public ReadOnly Property Parent As ExitLinkResults
         Get
             Return _Parent
         End Get
@@ -167,7 +167,7 @@ Public Class ExitLinkAdvancedResults
         End Get
     End Property
 
-    Public Sub New(ByVal parentIn As TransytResults2)
+    Public Sub New(ByVal parentIn As ExitLinkResults)
         Me.New(parentIn, True)
     End Sub
 
@@ -176,7 +176,7 @@ Public Class ExitLinkAdvancedResults
     ''' as False when values will be loaded or copied straight afterwards, so defaults are not
     ''' applied first.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TransytResults2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As ExitLinkResults, ByVal SetDefaults As Boolean)
 
         _Parent = parentIn
         ' The same name heads the block that WriteText writes.
@@ -225,7 +225,7 @@ Public Class ExitLinkAdvancedResults
     ''' Builds fields that share the schemas of itemToClone but copies no values; Merge follows this
     ''' with AddChild to do that. The schema here comes from itemToClone, not from parentIn.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TransytResults2, ByVal itemToClone As ExitLinkAdvancedResults)
+    Public Sub New(ByVal parentIn As ExitLinkResults, ByVal itemToClone As ExitLinkAdvancedResults)
 
         _Parent = parentIn
         Me._Schema = itemToClone.Schema
@@ -251,11 +251,11 @@ Public Class ExitLinkAdvancedResults
 
     ''' <summary>
     ''' Makes a copy under a new parent. The clone constructor builds fields with the same schemas,
-    ''' then AddChild copies the values into them. parentIn must be a TransytResults2, or DirectCast
+    ''' then AddChild copies the values into them. parentIn must be a ExitLinkResults, or DirectCast
     ''' throws InvalidCastException. This object is left unchanged.
     ''' </summary>
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim TypedParent As TransytResults2 = DirectCast(parentIn, TransytResults2)
+        Dim TypedParent As ExitLinkResults = DirectCast(parentIn, ExitLinkResults)
         Dim NewClone As ExitLinkAdvancedResults = New ExitLinkAdvancedResults(TypedParent, Me)
         NewClone.AddChild(Me)
         Return NewClone

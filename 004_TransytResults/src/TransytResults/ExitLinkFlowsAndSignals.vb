@@ -12,7 +12,7 @@ Namespace TransytResults
     Public Class ExitLinkFlowsAndSignals
         Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsFlowsAndSignals
 
-        Private _Parent As TransytResults2
+        Private _Parent As ExitLinkResults
         Private ReadOnly _Schema As SchemaModel.SchemaElement
 
         ''' <summary>
@@ -24,7 +24,7 @@ Namespace TransytResults
 
 #Region " Constructors And Destructor "
 
-        Public Sub New(ByVal parentIn As TransytResults2)
+        Public Sub New(ByVal parentIn As ExitLinkResults)
             Me.New(parentIn, True)
         End Sub
 
@@ -32,7 +32,7 @@ Namespace TransytResults
         ''' When SetDefaults is False, InitializeFieldValue is skipped for every child, so each keeps
         ''' whatever state its own constructor gives it.
         ''' </summary>
-        Public Sub New(ByVal parentIn As TransytResults2, ByVal SetDefaults As Boolean)
+        Public Sub New(ByVal parentIn As ExitLinkResults, ByVal SetDefaults As Boolean)
             _Parent = parentIn
             ' parentIn must not be Nothing here, because its Schema is read at once. The clone
             ' constructor below is the one that accepts a Nothing parent.
@@ -82,7 +82,7 @@ Namespace TransytResults
 
         'Note that parentIn may not be the same as itemToClone.Parent, if itemToClone is being copied or cloned from a different parent
         ' it could even be Nothing, if this instance is being created prior to being added to a parent collection.
-        Public Sub New(ByVal parentIn As TransytResults2, ByVal itemToClone As ExitLinkFlowsAndSignals)
+        Public Sub New(ByVal parentIn As ExitLinkResults, ByVal itemToClone As ExitLinkFlowsAndSignals)
             _Parent = parentIn
             ' The schema is taken from itemToClone rather than from parentIn, so this constructor
             ' still works when parentIn is Nothing. itemToClone itself must not be Nothing.
@@ -204,12 +204,12 @@ Namespace TransytResults
 
 #Region " IDuplicatable implementation "
         ''' <summary>
-        ''' parentIn must be a TransytResults2 or Nothing, or CType throws InvalidCastException. A
+        ''' parentIn must be a ExitLinkResults or Nothing, or CType throws InvalidCastException. A
         ''' Nothing parent is passed on to the clone constructor, which accepts it.
         ''' </summary>
         Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
 
-            Dim newParent As TransytResults2 = CType(parentIn, TransytResults2)
+            Dim newParent As ExitLinkResults = CType(parentIn, ExitLinkResults)
             ' The duplicate must be built before AddChild runs, because AddChild copies into
             ' children that the constructor creates.
             Dim duplicate As New ExitLinkFlowsAndSignals(newParent, Me)
@@ -487,7 +487,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Parent As TransytResults2
+        Public ReadOnly Property Parent As ExitLinkResults
             Get
                 Return _Parent
             End Get

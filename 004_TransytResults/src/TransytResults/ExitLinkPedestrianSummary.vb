@@ -2,7 +2,7 @@ Imports System.Xml
 Imports System.IO
 Namespace TransytResults
 ''' <summary>
-''' One pedestrian summary result set under a TransytResults2 owner. Each value lives in its own
+''' One pedestrian summary result set under a ExitLinkResults owner. Each value lives in its own
 ''' field object, and that field's change notices are passed on through DataChangedEvent.
 ''' </summary>
 Public Class ExitLinkPedestrianSummary
@@ -18,8 +18,8 @@ Public Class ExitLinkPedestrianSummary
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
-    Private parentItem As TransytResults2
-    Public ReadOnly Property Parent() As TransytResults2
+    Private parentItem As ExitLinkResults
+    Public ReadOnly Property Parent() As ExitLinkResults
         Get
             Return parentItem
         End Get
@@ -100,10 +100,10 @@ Public Class ExitLinkPedestrianSummary
     ''' <summary>
     ''' Defaults are always applied through this overload.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TransytResults2)
+    Public Sub New(ByVal parentIn As ExitLinkResults)
         Me.New(parentIn, True)
     End Sub
-    Public Sub New(ByVal parentIn As TransytResults2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As ExitLinkResults, ByVal SetDefaults As Boolean)
         parentItem = parentIn
 
 
@@ -148,7 +148,7 @@ Public Class ExitLinkPedestrianSummary
     ''' Copies only the schemas of the source and its fields, not their values. Merge fills in the
     ''' values afterwards through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TransytResults2, ByVal itemToClone As ExitLinkPedestrianSummary)
+    Public Sub New(ByVal parentIn As ExitLinkResults, ByVal itemToClone As ExitLinkPedestrianSummary)
         parentItem = parentIn
         Me.Schema_ = itemToClone.Schema
         Me._DegreeOfSaturation = New DataTypes.DoubleField(Me, itemToClone._DegreeOfSaturation.Schema)
@@ -217,7 +217,7 @@ Public Class ExitLinkPedestrianSummary
 
         ' This is an implicit runtime conversion. A parent of any other type fails here with
         ' InvalidCastException.
-        Dim interfaceParent As TransytResults2 = parentIn
+        Dim interfaceParent As ExitLinkResults = parentIn
 
         Dim returnVal As New ExitLinkPedestrianSummary(interfaceParent, Me)
         ' The order matters. The clone constructor creates empty fields first, and AddChild then

@@ -17,15 +17,15 @@ Namespace TransytResults
 ''' </summary>
 Public Class ExitLinkQueuesAndBlocking
     Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
-    Private Parent_ As TransytResults2
-    Public ReadOnly Property Parent As TransytResults2
+    Private Parent_ As ExitLinkResults
+    Public ReadOnly Property Parent As ExitLinkResults
         Get
             Return Parent_
         End Get
     End Property
     ''' <summary>
     ''' Exposes the parent to IHierarchyNode callers as IModelObject. The public Parent property
-    ''' gives the typed TransytResults2.
+    ''' gives the typed ExitLinkResults.
     ''' </summary>
     Private ReadOnly Property Parent_Interface As IModelObject Implements IHierarchyNode.Parent
         Get
@@ -123,11 +123,11 @@ Public Class ExitLinkQueuesAndBlocking
         End Get
     End Property
 
-    Public Sub New(parentIn As TransytResults2)
+    Public Sub New(parentIn As ExitLinkResults)
         Me.New(parentIn, True)
     End Sub
     ' set up schema values.
-    Public Sub New(parentIn As TransytResults2, SetDefaults As Boolean)
+    Public Sub New(parentIn As ExitLinkResults, SetDefaults As Boolean)
         Parent_ = parentIn
         Schema_ = Parent_.Schema.Children("QueuesAndBlocking")
 
@@ -166,7 +166,7 @@ Public Class ExitLinkQueuesAndBlocking
     ''' applies no defaults, because Merge copies every value in straight afterwards through
     ''' AddChild.
     ''' </summary>
-    Public Sub New(parentIn As TransytResults2, itemToClone As ExitLinkQueuesAndBlocking)
+    Public Sub New(parentIn As ExitLinkResults, itemToClone As ExitLinkQueuesAndBlocking)
         Parent_ = parentIn
         Schema_ = itemToClone.Schema
         _InitialQueue = New ScalarNode(Me, itemToClone._InitialQueue.Schema)
@@ -185,11 +185,11 @@ Public Class ExitLinkQueuesAndBlocking
     End Sub
     ''' <summary>
     ''' Builds a copy of this section under prntThisItem. The clone constructor reuses the schemas
-    ''' and AddChild then copies the values. prntThisItem must be a TransytResults2, or the CType
+    ''' and AddChild then copies the values. prntThisItem must be a ExitLinkResults, or the CType
     ''' throws.
     ''' </summary>
     Public Function Merge(prntThisItem As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim NewSection As New ExitLinkQueuesAndBlocking(CType(prntThisItem, TransytResults2), Me)
+        Dim NewSection As New ExitLinkQueuesAndBlocking(CType(prntThisItem, ExitLinkResults), Me)
         NewSection.AddChild(Me)
         Return NewSection
     End Function

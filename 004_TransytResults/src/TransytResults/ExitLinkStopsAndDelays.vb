@@ -17,7 +17,7 @@ Namespace TransytResults
         Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays
 
 #Region "Private member variables"
-        Private _Parent As TransytResults2
+        Private _Parent As ExitLinkResults
         Private ReadOnly _Schema As SchemaElement
 
         Private WithEvents _MeanCruiseTimePerPCU As DoubleField
@@ -37,11 +37,11 @@ Namespace TransytResults
 #End Region
 
 #Region "Constructor, destructor and Dispose"
-        Public Sub New(parentIn As TransytResults2)
+        Public Sub New(parentIn As ExitLinkResults)
             Me.New(parentIn, True)
         End Sub
 
-        Public Sub New(parentIn As TransytResults2, ByVal SetDefaults As Boolean)
+        Public Sub New(parentIn As ExitLinkResults, ByVal SetDefaults As Boolean)
 
             _Parent = parentIn
             ' The parent's schema must have a child named StopsAndDelays. This is the same element
@@ -86,7 +86,7 @@ Namespace TransytResults
         ''' schema of the matching field in itemToClone rather than looking it up by name again. The
         ''' values only arrive when AddChild is called afterwards, as Merge does.
         ''' </summary>
-        Public Sub New(parentIn As TransytResults2, itemToClone As ExitLinkStopsAndDelays)
+        Public Sub New(parentIn As ExitLinkResults, itemToClone As ExitLinkStopsAndDelays)
 
             _Parent = parentIn
             _Schema = itemToClone.Schema
@@ -170,7 +170,7 @@ Namespace TransytResults
 #End Region
 
 #Region "Data"
-        Public ReadOnly Property Parent As TransytResults2
+        Public ReadOnly Property Parent As ExitLinkResults
             Get
                 Return _Parent
             End Get
@@ -291,10 +291,10 @@ Namespace TransytResults
 #Region "IModelObject Members"
         ''' <summary>
         ''' The result is a new, separate object under parentIn, and Me is left unchanged. parentIn
-        ''' must be a TransytResults2, or the CType below throws InvalidCastException.
+        ''' must be a ExitLinkResults, or the CType below throws InvalidCastException.
         ''' </summary>
         Public Function Merge(parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-            Dim parentResults As TransytResults2 = CType(parentIn, TransytResults2)
+            Dim parentResults As ExitLinkResults = CType(parentIn, ExitLinkResults)
             Dim retVal As ExitLinkStopsAndDelays = New ExitLinkStopsAndDelays(parentResults, Me)
             retVal.AddChild(Me)
 

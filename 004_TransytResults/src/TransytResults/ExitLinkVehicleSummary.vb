@@ -9,11 +9,11 @@ Namespace TransytResults
 Public Class ExitLinkVehicleSummary
   Implements IDisposable, IModelObject, TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary
 
-  Private _Parent As TransytResults2
+  Private _Parent As ExitLinkResults
   Private ReadOnly _Schema As SchemaElement
   Private _IsDisposed As Boolean
 
-  Public ReadOnly Property Parent() As TransytResults2
+  Public ReadOnly Property Parent() As ExitLinkResults
     Get
       Return _Parent
     End Get
@@ -119,12 +119,12 @@ Public Class ExitLinkVehicleSummary
   End Property
 
   Public Sub New(
-      ByVal parentIn As TransytResults2)
+      ByVal parentIn As ExitLinkResults)
     Me.New(parentIn, True)
   End Sub
 
   Public Sub New(
-      ByVal parentIn As TransytResults2,
+      ByVal parentIn As ExitLinkResults,
       ByVal SetDefaults As Boolean)
 
     ' parentIn must not be Nothing, and its schema must have a VehicleSummary child, since the
@@ -169,7 +169,7 @@ Public Class ExitLinkVehicleSummary
   ''' AddChild, as Merge does.
   ''' </summary>
   Public Sub New(
-    ByVal parentIn As TransytResults2,
+    ByVal parentIn As ExitLinkResults,
     ByVal itemToClone As ExitLinkVehicleSummary)
 
     Me._Parent = parentIn
@@ -250,9 +250,9 @@ Public Class ExitLinkVehicleSummary
     As IModelObject _
     Implements IModelObject.Merge
 
-    ' CType throws InvalidCastException if newParent is not a TransytResults2, so this object can
+    ' CType throws InvalidCastException if newParent is not a ExitLinkResults, so this object can
     ' only be merged under that parent type.
-    Dim parentNode As TransytResults2 = CType(newParent, TransytResults2)
+    Dim parentNode As ExitLinkResults = CType(newParent, ExitLinkResults)
     ' The clone constructor shares the schemas but not the values and applies no defaults, so
     ' AddChild below is what gives the copy this object's results.
     Dim copy As ExitLinkVehicleSummary = New ExitLinkVehicleSummary(parentNode, Me)

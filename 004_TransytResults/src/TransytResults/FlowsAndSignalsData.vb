@@ -19,8 +19,8 @@ Public Class FlowsAndSignalsData
 	''' </summary>
 	Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
-	Private m_Parent As ResultsSection2
-	Public ReadOnly Property Parent() As ResultsSection2
+	Private m_Parent As PathSegmentResults
+	Public ReadOnly Property Parent() As PathSegmentResults
 		Get
 			Return m_Parent
 		End Get
@@ -28,7 +28,7 @@ Public Class FlowsAndSignalsData
 
 	''' <summary>
 	''' Exposes the same parent through IHierarchyNode, typed as IModelObject. It is private so that
-	''' the public Parent keeps its ResultsSection2 type.
+	''' the public Parent keeps its PathSegmentResults type.
 	''' </summary>
 	Private Overloads ReadOnly Property Parent1() As Core.IModelObject Implements Core.IHierarchyNode.Parent
 		Get
@@ -171,11 +171,11 @@ Public Class FlowsAndSignalsData
 	''' <summary>
 	''' Creates the children and applies their defaults.
 	''' </summary>
-	Public Sub New(parentIn As ResultsSection2)
+	Public Sub New(parentIn As PathSegmentResults)
 		Me.New(parentIn, True)
 	End Sub
 
-	Public Sub New(parentIn As ResultsSection2, SetDefaults As Boolean)
+	Public Sub New(parentIn As PathSegmentResults, SetDefaults As Boolean)
 		m_Parent = parentIn
 		' parentIn must not be Nothing and its schema must have a "FlowsAndSignals" child, because
 		' both are dereferenced here.
@@ -226,7 +226,7 @@ Public Class FlowsAndSignalsData
 	''' Builds the children from itemToClone's schemas instead of looking them up by name, and
 	''' applies no defaults. Values are not copied here; Merge calls AddChild afterwards to do that.
 	''' </summary>
-	Public Sub New(parentIn As ResultsSection2, itemToClone As FlowsAndSignalsData)
+	Public Sub New(parentIn As PathSegmentResults, itemToClone As FlowsAndSignalsData)
 		m_Parent = parentIn
 		m_Schema = itemToClone.Schema
 
@@ -318,7 +318,7 @@ Public Class FlowsAndSignalsData
 	''' object's values into it. The source object is left unchanged.
 	''' </summary>
 	Public Function Merge(parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-		Dim newItem As FlowsAndSignalsData = New FlowsAndSignalsData(DirectCast(parentIn, ResultsSection2), Me)
+		Dim newItem As FlowsAndSignalsData = New FlowsAndSignalsData(DirectCast(parentIn, PathSegmentResults), Me)
 		newItem.AddChild(Me)
 		Return newItem
 	End Function

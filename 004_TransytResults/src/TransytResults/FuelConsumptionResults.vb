@@ -19,16 +19,16 @@ Namespace TransytResults
         ' Parent
         '--------------------------------------------
 
-        Private parentSection As ResultsSection2
+        Private parentSection As PathSegmentResults
 
-        Public ReadOnly Property Parent() As ResultsSection2
+        Public ReadOnly Property Parent() As PathSegmentResults
             Get
                 Parent = parentSection
             End Get
         End Property
 
         ''' <summary>
-        ''' Implemented privately so that the public Parent can be typed as ResultsSection2 while
+        ''' Implemented privately so that the public Parent can be typed as PathSegmentResults while
         ''' the hierarchy interface still sees an IModelObject.
         ''' </summary>
         Private ReadOnly Property HierarchyParent() As Core.IModelObject Implements Core.IHierarchyNode.Parent
@@ -108,11 +108,11 @@ Namespace TransytResults
         ' New
         '--------------------------------------------
 
-        Public Sub New(ByVal parentIn As ResultsSection2)
+        Public Sub New(ByVal parentIn As PathSegmentResults)
             Me.New(parentIn, True)
         End Sub
 
-        Public Sub New(ByVal parentIn As ResultsSection2, ByVal SetDefaults As Boolean)
+        Public Sub New(ByVal parentIn As PathSegmentResults, ByVal SetDefaults As Boolean)
             parentSection = parentIn
             ' The parent's schema must have a "FuelConsumption" child. Each node below is then
             ' created by its element name under this item.
@@ -145,7 +145,7 @@ Namespace TransytResults
         ' CloneAsChild
         '--------------------------------------------
 
-        Public Sub New(ByVal parentIn As ResultsSection2, ByVal itemToClone As FuelConsumptionResults)
+        Public Sub New(ByVal parentIn As PathSegmentResults, ByVal itemToClone As FuelConsumptionResults)
             ' Builds the eight nodes from the schemas of itemToClone instead of looking them up by
             ' name, and copies no values. Callers such as Merge must call AddChild afterwards.
             parentSection = parentIn
@@ -216,8 +216,8 @@ Namespace TransytResults
         '--------------------------------------------
 
         Public Function Merge(ByVal newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-            ' CType throws InvalidCastException if newParent is not a ResultsSection2.
-            Dim parentItem As ResultsSection2 = CType(newParent, ResultsSection2)
+            ' CType throws InvalidCastException if newParent is not a PathSegmentResults.
+            Dim parentItem As PathSegmentResults = CType(newParent, PathSegmentResults)
             ' The cloning constructor only builds empty nodes that share this item's schemas. It
             ' neither applies defaults nor copies values, so the AddChild call below is what
             ' carries the values over.

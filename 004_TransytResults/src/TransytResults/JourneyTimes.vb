@@ -3,10 +3,10 @@ Imports System.Xml
 
 Namespace TransytResults
     ''' <summary>
-    ''' Holds the five journey-time results under a ResultsSection3. It can load them from XML,
+    ''' Holds the five journey-time results under a EntryLinkResults. It can load them from XML,
     ''' write them as XML text, copy them, and pass on change notices from each field.
     ''' </summary>
-    Public Class JourneyTimesResults5 : Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes
+    Public Class EntryLinkJourneyTimesResults : Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes
 
 #Region "Node-specific code"
 
@@ -15,7 +15,7 @@ Namespace TransytResults
 
 #Region "Routine members"
 
-        Private m_Parent As ResultsSection3
+        Private m_Parent As EntryLinkResults
         Private ReadOnly m_Schema As SchemaModel.SchemaElement
         Private WithEvents _DistanceTravelled As DataTypes.DoubleField
         Private WithEvents _TimeSpent As DataTypes.DoubleField
@@ -23,7 +23,7 @@ Namespace TransytResults
         Private WithEvents _JourneyTimePerPCU As DataTypes.DoubleField
         Private WithEvents _RouteJourneyTime As DataTypes.DoubleField
 
-        Public ReadOnly Property Parent() As ResultsSection3
+        Public ReadOnly Property Parent() As EntryLinkResults
             Get
                 Return Me.m_Parent
             End Get
@@ -76,7 +76,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public Sub New(ByVal parentIn As ResultsSection3)
+        Public Sub New(ByVal parentIn As EntryLinkResults)
             Me.New(parentIn, True)
         End Sub
 
@@ -84,7 +84,7 @@ Namespace TransytResults
         ''' parentIn must not be Nothing, because its schema is read to find the JourneyTimes child.
         ''' When setDefaults is False, each field keeps whatever state its own constructor gives it.
         ''' </summary>
-        Public Sub New(ByVal parentIn As ResultsSection3, ByVal setDefaults As Boolean)
+        Public Sub New(ByVal parentIn As EntryLinkResults, ByVal setDefaults As Boolean)
 
             ' Set the parent.
             Me.m_Parent = parentIn
@@ -112,7 +112,7 @@ Namespace TransytResults
         ''' parent's schema is never read here, so parentIn may be Nothing. Field values are not
         ''' copied; Merge does that through AddChild.
         ''' </summary>
-        Public Sub New(ByVal parentIn As ResultsSection3, ByVal itemToClone As JourneyTimesResults5)
+        Public Sub New(ByVal parentIn As EntryLinkResults, ByVal itemToClone As EntryLinkJourneyTimesResults)
 
             ' Set the parent.
             Me.m_Parent = parentIn
@@ -176,19 +176,19 @@ Namespace TransytResults
         Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
             ' Order matters here. The clone constructor only builds empty fields from the source's
             ' schemas and copies no values. AddChild must run afterwards to fill them. A Nothing
-            ' parent gets through DirectCast, but any other type that is not ResultsSection3
+            ' parent gets through DirectCast, but any other type that is not EntryLinkResults
             ' throws InvalidCastException.
-            Dim copy As New JourneyTimesResults5(DirectCast(parentIn, ResultsSection3), Me)
+            Dim copy As New EntryLinkJourneyTimesResults(DirectCast(parentIn, EntryLinkResults), Me)
             copy.AddChild(Me)
             Return copy
         End Function
 
         ' Copy the data of the argument to this.
         Public Sub AddChild(ByVal copyFrom As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-            ' Throws InvalidCastException unless the argument is a JourneyTimesResults5. Despite
+            ' Throws InvalidCastException unless the argument is a EntryLinkJourneyTimesResults. Despite
             ' the name, no child is added: the five field values are copied over this object's own
             ' fields.
-            Dim source As JourneyTimesResults5 = DirectCast(copyFrom, JourneyTimesResults5)
+            Dim source As EntryLinkJourneyTimesResults = DirectCast(copyFrom, EntryLinkJourneyTimesResults)
             Me._DistanceTravelled.CopyFrom(source._DistanceTravelled)
             Me._TimeSpent.CopyFrom(source._TimeSpent)
             Me._MeanJourneySpeed.CopyFrom(source._MeanJourneySpeed)
@@ -306,10 +306,10 @@ End Namespace
 
 Namespace TransytResults
     ''' <summary>
-    ''' Holds the six flare results under a ResultsSection3. Loading, text output, copying and
-    ''' change forwarding follow the same rules as JourneyTimesResults5.
+    ''' Holds the six flare results under a EntryLinkResults. Loading, text output, copying and
+    ''' change forwarding follow the same rules as EntryLinkJourneyTimesResults.
     ''' </summary>
-    Public Class FlareResults7 : Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsFlare
+    Public Class EntryLinkFlareResults : Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsFlare
 
 #Region "Node-specific code"
 
@@ -318,7 +318,7 @@ Namespace TransytResults
 
 #Region "Routine members"
 
-        Private m_Parent As ResultsSection3
+        Private m_Parent As EntryLinkResults
         Private ReadOnly m_Schema As SchemaModel.SchemaElement
         Private WithEvents _FlarePresent As DataTypes.BoolDataItem
         Private WithEvents _FlareComponents As Framework.DataModel.Types.MetaString
@@ -327,7 +327,7 @@ Namespace TransytResults
         Private WithEvents _CalculatedCapacity As DataTypes.FlowPcuNode
         Private WithEvents _PracticalReserveCapacity As DataTypes.DoubleField
 
-        Public ReadOnly Property Parent() As ResultsSection3
+        Public ReadOnly Property Parent() As EntryLinkResults
             Get
                 Return Me.m_Parent
             End Get
@@ -387,7 +387,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public Sub New(ByVal parentIn As ResultsSection3)
+        Public Sub New(ByVal parentIn As EntryLinkResults)
             Me.New(parentIn, True)
         End Sub
 
@@ -395,7 +395,7 @@ Namespace TransytResults
         ''' parentIn must not be Nothing, because its schema is read to find the Flare child. With
         ''' setDefaults False, no defaults are applied.
         ''' </summary>
-        Public Sub New(ByVal parentIn As ResultsSection3, ByVal setDefaults As Boolean)
+        Public Sub New(ByVal parentIn As EntryLinkResults, ByVal setDefaults As Boolean)
 
             ' Set the parent.
             Me.m_Parent = parentIn
@@ -424,7 +424,7 @@ Namespace TransytResults
         ''' The schema comes from itemToClone, so parentIn is not read and may be Nothing. Values
         ''' are copied later by AddChild.
         ''' </summary>
-        Public Sub New(ByVal parentIn As ResultsSection3, ByVal itemToClone As FlareResults7)
+        Public Sub New(ByVal parentIn As EntryLinkResults, ByVal itemToClone As EntryLinkFlareResults)
 
             ' Set the parent.
             Me.m_Parent = parentIn
@@ -488,18 +488,18 @@ Namespace TransytResults
         ' Do a deep copy.
         Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
             ' The clone constructor builds empty fields only; AddChild must follow to copy the
-            ' values. A parent that is not a ResultsSection3 throws InvalidCastException, but
+            ' values. A parent that is not a EntryLinkResults throws InvalidCastException, but
             ' Nothing is allowed.
-            Dim copy As New FlareResults7(DirectCast(parentIn, ResultsSection3), Me)
+            Dim copy As New EntryLinkFlareResults(DirectCast(parentIn, EntryLinkResults), Me)
             copy.AddChild(Me)
             Return copy
         End Function
 
         ' Copy the data of the argument to this.
         Public Sub AddChild(ByVal copyFrom As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-            ' Throws InvalidCastException unless the argument is a FlareResults7. The six source
+            ' Throws InvalidCastException unless the argument is a EntryLinkFlareResults. The six source
             ' values overwrite this object's fields.
-            Dim source As FlareResults7 = DirectCast(copyFrom, FlareResults7)
+            Dim source As EntryLinkFlareResults = DirectCast(copyFrom, EntryLinkFlareResults)
             Me._FlarePresent.CopyFrom(source._FlarePresent)
             Me._FlareComponents.CopyFrom(source._FlareComponents)
             Me._DegreeOfSaturation.CopyFrom(source._DegreeOfSaturation)

@@ -78,8 +78,8 @@ Namespace TransytResults
             _StopsAndDelays = New NormalStopsAndDelays(Me, SetDefaults)
             _QueuesAndBlocking = New NormalQueuesAndBlocking(Me, SetDefaults)
             _FuelConsumption = New FuelResults(Me, SetDefaults)
-            _JourneyTimes = New JourneyTimesResults2(Me, SetDefaults)
-            _Flare = New FlareResults3(Me, SetDefaults)
+            _JourneyTimes = New NormalJourneyTimesResults(Me, SetDefaults)
+            _Flare = New NormalFlareResults(Me, SetDefaults)
             _Advanced = New NormalAdvancedResults(Me, SetDefaults)
 
 
@@ -111,8 +111,8 @@ Namespace TransytResults
             _StopsAndDelays = New NormalStopsAndDelays(Me, itemToClone._StopsAndDelays)
             _QueuesAndBlocking = New NormalQueuesAndBlocking(Me, itemToClone._QueuesAndBlocking)
             _FuelConsumption = New FuelResults(Me, itemToClone._FuelConsumption)
-            _JourneyTimes = New JourneyTimesResults2(Me, itemToClone._JourneyTimes)
-            _Flare = New FlareResults3(Me, itemToClone._Flare)
+            _JourneyTimes = New NormalJourneyTimesResults(Me, itemToClone._JourneyTimes)
+            _Flare = New NormalFlareResults(Me, itemToClone._Flare)
             _Advanced = New NormalAdvancedResults(Me, itemToClone._Advanced)
 
         End Sub
@@ -369,24 +369,24 @@ Namespace TransytResults
                 Return _FuelConsumption
             End Get
         End Property
-        Private WithEvents _JourneyTimes As JourneyTimesResults2
+        Private WithEvents _JourneyTimes As NormalJourneyTimesResults
         Private ReadOnly Property ILTSResults_JourneyTimes As IResultsJourneyTimes Implements ILTSResults.JourneyTimes
             Get
                 Return _JourneyTimes
             End Get
         End Property
-        <CollectionItem(True, False)> Public ReadOnly Property JourneyTimes As JourneyTimesResults2
+        <CollectionItem(True, False)> Public ReadOnly Property JourneyTimes As NormalJourneyTimesResults
             Get
                 Return _JourneyTimes
             End Get
         End Property
-        Private WithEvents _Flare As FlareResults3
+        Private WithEvents _Flare As NormalFlareResults
         Private ReadOnly Property ILTSResults_Flare As IResultsFlare Implements ILTSResults.Flare
             Get
                 Return _Flare
             End Get
         End Property
-        <CollectionItem(True, False)> Public ReadOnly Property Flare As FlareResults3
+        <CollectionItem(True, False)> Public ReadOnly Property Flare As NormalFlareResults
             Get
                 Return _Flare
             End Get

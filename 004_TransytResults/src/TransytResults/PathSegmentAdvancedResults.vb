@@ -24,7 +24,7 @@ Public Class PathSegmentAdvancedResults
 #End Region ' Events
 
 #Region " Properties "
-	Public ReadOnly Property Parent As ResultsSection2
+	Public ReadOnly Property Parent As PathSegmentResults
 		Get
 			Return m_ParentResults
 		End Get
@@ -47,18 +47,18 @@ Public Class PathSegmentAdvancedResults
 
 #Region " Member Variables "
 	Private ReadOnly m_Schema As SchemaElement
-	Private m_ParentResults As ResultsSection2
+	Private m_ParentResults As PathSegmentResults
 #End Region ' Member Variables
 
 #Region " Constructors "
 	''' <summary>
 	''' Applies the schema defaults to every field.
 	''' </summary>
-	Public Sub New(ByVal parentIn As ResultsSection2)
+	Public Sub New(ByVal parentIn As PathSegmentResults)
 		Me.New(parentIn, True)
 	End Sub
 
-	Public Sub New(parentIn As ResultsSection2, SetDefaults As Boolean)
+	Public Sub New(parentIn As PathSegmentResults, SetDefaults As Boolean)
 		m_ParentResults = parentIn
 		' The schema must be set before the fields are built, because each field is handed Me
 		' while it is constructed. The "Advanced" name is the same tag that WriteText writes.
@@ -108,7 +108,7 @@ Public Class PathSegmentAdvancedResults
 	''' fields start at whatever their constructors give. Merge fills in the values afterwards
 	''' through AddChild. parentIn need not be the parent of itemToClone.
 	''' </summary>
-	Public Sub New(ByVal parentIn As ResultsSection2, ByVal itemToClone As PathSegmentAdvancedResults)
+	Public Sub New(ByVal parentIn As PathSegmentResults, ByVal itemToClone As PathSegmentAdvancedResults)
 		m_ParentResults = parentIn
 		m_Schema = itemToClone.Schema
 
@@ -218,10 +218,10 @@ Public Class PathSegmentAdvancedResults
 	''' <summary>
 	''' Builds a copy under a new parent: the clone constructor gives it the same schemas, and
 	''' AddChild then copies the values across. This object is not changed. An InvalidCastException
-	''' is thrown if parent is not a ResultsSection2.
+	''' is thrown if parent is not a PathSegmentResults.
 	''' </summary>
 	Public Function Merge(parent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-		Dim parentCast As ResultsSection2 = DirectCast(parent, ResultsSection2)
+		Dim parentCast As PathSegmentResults = DirectCast(parent, PathSegmentResults)
 		Dim newItem As PathSegmentAdvancedResults = New PathSegmentAdvancedResults(parentCast, Me)
 		newItem.AddChild(Me)
 		Return newItem

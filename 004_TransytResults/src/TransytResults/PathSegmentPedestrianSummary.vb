@@ -10,7 +10,7 @@ Namespace TransytResults
 
 
   ''' <summary>
-  ''' Pedestrian summary results under a ResultsSection2. There is one child field per result, and
+  ''' Pedestrian summary results under a PathSegmentResults. There is one child field per result, and
   ''' each is created, defaulted, copied, loaded, written and disposed in the same fixed order.
   ''' </summary>
   Public Class PathSegmentPedestrianSummary
@@ -19,8 +19,8 @@ Namespace TransytResults
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private ReadOnly _schema As SchemaElement
-    Private _parent As ResultsSection2
-    Public ReadOnly Property Parent As ResultsSection2
+    Private _parent As PathSegmentResults
+    Public ReadOnly Property Parent As PathSegmentResults
       Get
         Return _parent
       End Get
@@ -40,13 +40,13 @@ Namespace TransytResults
       End Get
     End Property
 
-    Public Sub New(parentIn As ResultsSection2)
+    Public Sub New(parentIn As PathSegmentResults)
       Me.New(parentIn, True)
     End Sub
     ''' <summary>
     ''' Passing False skips InitializeFieldValue, so the fields keep whatever their constructors set.
     ''' </summary>
-    Public Sub New(parentIn As ResultsSection2, SetDefaults As Boolean)
+    Public Sub New(parentIn As PathSegmentResults, SetDefaults As Boolean)
       MyBase.New()
 
       _parent = parentIn
@@ -82,7 +82,7 @@ Namespace TransytResults
     ''' This builds an empty shell that shares the schema objects of itemToClone. Values are not
     ''' copied and defaults are not applied; Merge copies the values afterwards through AddChild.
     ''' </summary>
-    Public Sub New(parentIn As ResultsSection2, itemToClone As PathSegmentPedestrianSummary)
+    Public Sub New(parentIn As PathSegmentResults, itemToClone As PathSegmentPedestrianSummary)
       MyBase.New()
 
       _parent = parentIn
@@ -219,11 +219,11 @@ Namespace TransytResults
 #End Region
 
     ''' <summary>
-    ''' Parent must be a ResultsSection2, or the conversion fails with an InvalidCastException. The
+    ''' Parent must be a PathSegmentResults, or the conversion fails with an InvalidCastException. The
     ''' returned item holds copies of this item's values, and this item is left unchanged.
     ''' </summary>
     Public Function Merge(Parent As IModelObject) As IModelObject Implements IModelObject.Merge
-      Dim newParent As ResultsSection2 = Parent
+      Dim newParent As PathSegmentResults = Parent
       Dim newItem As PathSegmentPedestrianSummary = New PathSegmentPedestrianSummary(newParent, Me)
       newItem.AddChild(Me)
       Return newItem

@@ -9,7 +9,7 @@ Imports System.Xml
 
 Namespace TransytResults
 ''' <summary>
-''' Holds one set of stop and delay results under a ResultsSection2 and passes any field's change on
+''' Holds one set of stop and delay results under a PathSegmentResults and passes any field's change on
 ''' through its own DataChangedEvent.
 ''' </summary>
 Public Class PathSegmentStopsAndDelays
@@ -17,8 +17,8 @@ Public Class PathSegmentStopsAndDelays
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-    Private mParent As ResultsSection2
-    Public ReadOnly Property Parent() As ResultsSection2
+    Private mParent As PathSegmentResults
+    Public ReadOnly Property Parent() As PathSegmentResults
         Get
             Return Me.mParent
         End Get
@@ -139,14 +139,14 @@ Public Class PathSegmentStopsAndDelays
     End Property
 
 
-    Public Sub New(ByVal parentIn As ResultsSection2)
+    Public Sub New(ByVal parentIn As PathSegmentResults)
         Me.New(parentIn, True)
     End Sub
     ''' <summary>
     ''' parentIn must not be Nothing, because its schema is read on the next line to find this
     ''' object's "StopsAndDelays" schema.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ResultsSection2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As PathSegmentResults, ByVal SetDefaults As Boolean)
         Me.mParent = parentIn
         Me.myschema = Me.mParent.Schema.Children("StopsAndDelays")
 
@@ -166,7 +166,7 @@ Public Class PathSegmentStopsAndDelays
     ''' Each field is rebuilt from the schema of the matching field in itemToClone. Values are not
     ''' copied here and defaults are not applied.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ResultsSection2, ByVal itemToClone As PathSegmentStopsAndDelays)
+    Public Sub New(ByVal parentIn As PathSegmentResults, ByVal itemToClone As PathSegmentStopsAndDelays)
         Me.mParent = parentIn
 
         Me.myschema = itemToClone.Schema
@@ -210,12 +210,12 @@ Public Class PathSegmentStopsAndDelays
 
     ''' <summary>
     ''' The copy constructor copies only schemas, so values come across in a second step through
-    ''' AddChild. parentIn must be a ResultsSection2, or CType throws.
+    ''' AddChild. parentIn must be a PathSegmentResults, or CType throws.
     ''' </summary>
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
         ' The clone hangs under parentIn, not under this object's parent, and no defaults are
         ' applied to it.
-        Dim newClone As New PathSegmentStopsAndDelays(CType(parentIn, ResultsSection2), Me)
+        Dim newClone As New PathSegmentStopsAndDelays(CType(parentIn, PathSegmentResults), Me)
         newClone.AddChild(Me)
         Return newClone
     End Function

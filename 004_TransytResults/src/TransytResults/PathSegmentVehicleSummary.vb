@@ -24,8 +24,8 @@ Public Class PathSegmentVehicleSummary
 #End Region 'Data Change events
 
 #Region "Parent"
-    Private parent_ As ResultsSection2
-    Public ReadOnly Property Parent() As ResultsSection2
+    Private parent_ As PathSegmentResults
+    Public ReadOnly Property Parent() As PathSegmentResults
         Get
             Return parent_
         End Get
@@ -194,13 +194,13 @@ Public Class PathSegmentVehicleSummary
     ''' <summary>
     ''' Convenience form that always applies schema defaults.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ResultsSection2)
+    Public Sub New(ByVal parentIn As PathSegmentResults)
         Me.New(parentIn, True)
     End Sub
 #End Region
 
 #Region "New Standard"
-    Public Sub New(ByVal parentIn As ResultsSection2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As PathSegmentResults, ByVal SetDefaults As Boolean)
 
         ' This must be set before the schema lookup below, which reads through parent_, so
         ' parentIn must not be Nothing.
@@ -253,7 +253,7 @@ Public Class PathSegmentVehicleSummary
     ''' not copied here and no defaults are applied. Merge fills the values afterwards through
     ''' AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ResultsSection2, ByVal itemToClone As PathSegmentVehicleSummary)
+    Public Sub New(ByVal parentIn As PathSegmentResults, ByVal itemToClone As PathSegmentVehicleSummary)
 
         parent_ = parentIn
 
@@ -338,11 +338,11 @@ Public Class PathSegmentVehicleSummary
 #Region "Cloning"
     ''' <summary>
     ''' Returns a new record under parentIn that holds copies of this record's values, and leaves
-    ''' this record unchanged. parentIn must be a ResultsSection2, or the CType throws
+    ''' this record unchanged. parentIn must be a PathSegmentResults, or the CType throws
     ''' InvalidCastException.
     ''' </summary>
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim newData = New PathSegmentVehicleSummary(CType(parentIn, ResultsSection2), Me)
+        Dim newData = New PathSegmentVehicleSummary(CType(parentIn, PathSegmentResults), Me)
         ' This step must follow construction, because the cloning constructor only builds fields
         ' with the source's schemas and no values.
         newData.AddChild(Me)

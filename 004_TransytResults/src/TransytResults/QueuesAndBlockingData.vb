@@ -3,7 +3,7 @@ Imports System.Xml
 
 Namespace TransytResults
     ''' <summary>
-    ''' Holds the queue and blocking results for one ResultsSection2. Thirteen fields are each kept
+    ''' Holds the queue and blocking results for one PathSegmentResults. Thirteen fields are each kept
     ''' in step across construction, defaults, disposal, copying, XML loading, text writing and
     ''' change forwarding, so adding or removing a field means editing each of those places.
     ''' </summary>
@@ -20,7 +20,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Set only by the constructors, and cleared to Nothing by Dispose.
         ''' </summary>
-        Public ReadOnly Property Parent As ResultsSection2
+        Public ReadOnly Property Parent As PathSegmentResults
         ''' <summary>
         ''' Exposes Parent through the hierarchy interface under its broader IModelObject type.
         ''' </summary>
@@ -155,7 +155,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public Sub New(parentIn As ResultsSection2)
+        Public Sub New(parentIn As PathSegmentResults)
             Me.New(parentIn, True)
         End Sub
 
@@ -164,7 +164,7 @@ Namespace TransytResults
         ''' because the schema lookup reads Parent.Schema straight away. When SetDefaults is False,
         ''' every field keeps whatever its constructor gives it.
         ''' </summary>
-        Public Sub New(parentIn As ResultsSection2, ByVal SetDefaults As Boolean)
+        Public Sub New(parentIn As PathSegmentResults, ByVal SetDefaults As Boolean)
             _Parent = parentIn
             ' The schema for this block is the "QueuesAndBlocking" child of the parent's schema,
             ' the same name as the element that WriteText emits.
@@ -209,7 +209,7 @@ Namespace TransytResults
         ''' them up through the parent, and it copies no values and applies no defaults. Callers
         ''' must follow it with AddChild, as Merge does, to carry the data across.
         ''' </summary>
-        Public Sub New(parentIn As ResultsSection2, itemToClone As QueuesAndBlockingData)
+        Public Sub New(parentIn As PathSegmentResults, itemToClone As QueuesAndBlockingData)
             _Parent = parentIn
             _Schema = itemToClone.Schema
 
@@ -299,10 +299,10 @@ Namespace TransytResults
         ''' <summary>
         ''' Builds a copy under a new parent. The clone constructor only creates empty fields that
         ''' share this object's schemas, and AddChild then copies every value across. NewParent must
-        ''' be a ResultsSection2, or the cast throws an InvalidCastException.
+        ''' be a PathSegmentResults, or the cast throws an InvalidCastException.
         ''' </summary>
         Public Function Merge(NewParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-            Dim tParent = CType(NewParent, ResultsSection2)
+            Dim tParent = CType(NewParent, PathSegmentResults)
             Dim newClone As New QueuesAndBlockingData(tParent, Me)
             newClone.AddChild(Me)
             Return newClone

@@ -198,15 +198,15 @@ Friend Class ResultsDictionaryBuilder
             ' as Advanced/CostOfPenalties.
             results.Add("CostOfPenalties", elem.CostOfPenalties)
             Return results
-        ElseIf TypeOf modelObject Is ResultsSection2 Then
-            ' ResultsSection2 and the nine branches after it, through SideResults, add the same
+        ElseIf TypeOf modelObject Is PathSegmentResults Then
+            ' PathSegmentResults and the nine branches after it, through SideResults, add the same
             ' 100 Section/Metric keys, in the same order, as the section part of the
             ' CollectionResults branch. None of them adds the 12 bare network-level keys.
             ' Identical lists are what let one key be looked up on any of these ten types; a
             ' metric added to only one list is missing on the others, and the indexer throws
             ' KeyNotFoundException for it.
             Dim results = New Dictionary(Of String, IXmlTextSerializable)
-            Dim elem = CType(modelObject, ResultsSection2)
+            Dim elem = CType(modelObject, PathSegmentResults)
             results.Add("VehicleSummary/SignalledLoS", elem.VehicleSummary.SignalledLoS)
             results.Add("VehicleSummary/DegreeOfSaturation", elem.VehicleSummary.DegreeOfSaturation)
             results.Add("VehicleSummary/PracticalReserveCapacity", elem.VehicleSummary.PracticalReserveCapacity)
@@ -309,7 +309,7 @@ Friend Class ResultsDictionaryBuilder
             results.Add("Advanced/PerformanceIndex", elem.Advanced.PerformanceIndex)
             Return results
         ElseIf TypeOf modelObject Is ResultsNode Then
-            ' ResultsNode gets the same 100 keys as ResultsSection2. A change to the metric list
+            ' ResultsNode gets the same 100 keys as PathSegmentResults. A change to the metric list
             ' has to be made in all ten lists of this shape.
             Dim results = New Dictionary(Of String, IXmlTextSerializable)
             Dim elem = CType(modelObject, ResultsNode)
@@ -943,10 +943,10 @@ Friend Class ResultsDictionaryBuilder
             results.Add("Advanced/UnweightedPerformanceIndex", elem.Advanced.UnweightedPerformanceIndex)
             results.Add("Advanced/PerformanceIndex", elem.Advanced.PerformanceIndex)
             Return results
-        ElseIf TypeOf modelObject Is ResultsSection3 Then
-            ' ResultsSection3 gets the same key set as ResultsSection2.
+        ElseIf TypeOf modelObject Is EntryLinkResults Then
+            ' EntryLinkResults gets the same key set as PathSegmentResults.
             Dim results = New Dictionary(Of String, IXmlTextSerializable)
-            Dim elem = CType(modelObject, ResultsSection3)
+            Dim elem = CType(modelObject, EntryLinkResults)
             results.Add("VehicleSummary/SignalledLoS", elem.VehicleSummary.SignalledLoS)
             results.Add("VehicleSummary/DegreeOfSaturation", elem.VehicleSummary.DegreeOfSaturation)
             results.Add("VehicleSummary/PracticalReserveCapacity", elem.VehicleSummary.PracticalReserveCapacity)
@@ -1048,10 +1048,10 @@ Friend Class ResultsDictionaryBuilder
             results.Add("Advanced/UnweightedPerformanceIndex", elem.Advanced.UnweightedPerformanceIndex)
             results.Add("Advanced/PerformanceIndex", elem.Advanced.PerformanceIndex)
             Return results
-        ElseIf TypeOf modelObject Is TransytResults2 Then
-            ' TransytResults2 gets the same 100 keys.
+        ElseIf TypeOf modelObject Is ExitLinkResults Then
+            ' ExitLinkResults gets the same 100 keys.
             Dim results = New Dictionary(Of String, IXmlTextSerializable)
-            Dim elem = CType(modelObject, TransytResults2)
+            Dim elem = CType(modelObject, ExitLinkResults)
             results.Add("VehicleSummary/SignalledLoS", elem.VehicleSummary.SignalledLoS)
             results.Add("VehicleSummary/DegreeOfSaturation", elem.VehicleSummary.DegreeOfSaturation)
             results.Add("VehicleSummary/PracticalReserveCapacity", elem.VehicleSummary.PracticalReserveCapacity)

@@ -8,14 +8,14 @@ Imports Utilities
 Namespace TransytResults
 
     ''' <summary>
-    ''' Result record for a flare (short lane) under a ResultsSection2. It has the same structure as
+    ''' Result record for a flare (short lane) under a PathSegmentResults. It has the same structure as
     ''' ResultsJourneyTimes, with a boolean presence flag and a component string in addition to the
     ''' numeric results.
     ''' </summary>
     Public Class ResultsFlare
         Implements IDisposable, IModelObject, TRANSYTDataModel.TRANSYTData.IResultsFlare
 
-        Private _parent As ResultsSection2
+        Private _parent As PathSegmentResults
         Private ReadOnly _schema As SchemaElement
         Private WithEvents _FlarePresent As BoolDataItem
         Private WithEvents _FlareComponents As Framework.DataModel.Types.MetaString
@@ -27,7 +27,7 @@ Namespace TransytResults
 
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-        Public ReadOnly Property Parent As ResultsSection2
+        Public ReadOnly Property Parent As PathSegmentResults
             Get
                 Return _parent
             End Get
@@ -89,7 +89,7 @@ Namespace TransytResults
         End Property
 #End Region
 
-        Public Sub New(parentIn As ResultsSection2)
+        Public Sub New(parentIn As PathSegmentResults)
             Me.New(parentIn, True)
         End Sub
 
@@ -97,7 +97,7 @@ Namespace TransytResults
         ''' SetDefaults False skips the schema defaults, for records that will be filled straight
         ''' away from XML or another record.
         ''' </summary>
-        Public Sub New(parentIn As ResultsSection2, SetDefaults As Boolean)
+        Public Sub New(parentIn As PathSegmentResults, SetDefaults As Boolean)
             _parent = parentIn
             ' Throws if the parent's schema has no Flare child.
             _schema = _parent.Schema.Children("Flare")
@@ -120,7 +120,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Copies the schemas only. The values come from the AddChild call that Merge makes next.
         ''' </summary>
-        Public Sub New(parentIn As ResultsSection2, itemToClone As ResultsFlare)
+        Public Sub New(parentIn As PathSegmentResults, itemToClone As ResultsFlare)
             _parent = parentIn
             _schema = itemToClone.Schema
             _FlarePresent = New BoolDataItem(Me, itemToClone._FlarePresent.Schema)
@@ -169,11 +169,11 @@ Namespace TransytResults
         End Sub
 
         ''' <summary>
-        ''' Throws InvalidCastException unless newParent is a ResultsSection2. The result is a new
+        ''' Throws InvalidCastException unless newParent is a PathSegmentResults. The result is a new
         ''' record carrying this record's values, and this record itself is not moved or changed.
         ''' </summary>
         Public Function Merge(newParent As IModelObject) As IModelObject Implements IModelObject.Merge
-            Dim parentSection As ResultsSection2 = DirectCast(newParent, ResultsSection2)
+            Dim parentSection As PathSegmentResults = DirectCast(newParent, PathSegmentResults)
             Dim clone As New ResultsFlare(parentSection, Me)
             ' This has to come after construction, since the cloning constructor does not copy
             ' values.

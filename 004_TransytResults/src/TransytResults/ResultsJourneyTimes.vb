@@ -8,14 +8,14 @@ Imports Utilities
 Namespace TransytResults
 
     ''' <summary>
-    ''' Result record for one route's journey times, held under a ResultsSection2. Each value is a
+    ''' Result record for one route's journey times, held under a PathSegmentResults. Each value is a
     ''' child field whose DataChanged is passed on unchanged through this record's own DataChanged
     ''' event.
     ''' </summary>
     Public Class ResultsJourneyTimes
         Implements IDisposable, IModelObject, TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes
 
-        Private _parent As ResultsSection2
+        Private _parent As PathSegmentResults
         Private ReadOnly _schema As SchemaElement
         Private WithEvents _DistanceTravelled As DoubleField
         Private WithEvents _TimeSpent As DoubleField
@@ -26,7 +26,7 @@ Namespace TransytResults
 
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-        Public ReadOnly Property Parent As ResultsSection2
+        Public ReadOnly Property Parent As PathSegmentResults
             Get
                 Return _parent
             End Get
@@ -84,7 +84,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Applies schema defaults to every field.
         ''' </summary>
-        Public Sub New(parentIn As ResultsSection2)
+        Public Sub New(parentIn As PathSegmentResults)
             Me.New(parentIn, True)
         End Sub
 
@@ -92,7 +92,7 @@ Namespace TransytResults
         ''' Pass SetDefaults as False when the fields are about to be filled from XML or another
         ''' record, so defaults are not applied only to be overwritten.
         ''' </summary>
-        Public Sub New(parentIn As ResultsSection2, SetDefaults As Boolean)
+        Public Sub New(parentIn As PathSegmentResults, SetDefaults As Boolean)
             _parent = parentIn
             ' Throws if the parent's schema has no JourneyTimes child, so the parent must be built
             ' before its results records.
@@ -115,7 +115,7 @@ Namespace TransytResults
         ''' Copies only the schemas, not the values. Merge calls AddChild right after this to fill
         ''' the values in.
         ''' </summary>
-        Public Sub New(parentIn As ResultsSection2, itemToClone As ResultsJourneyTimes)
+        Public Sub New(parentIn As PathSegmentResults, itemToClone As ResultsJourneyTimes)
             _parent = parentIn
             _schema = itemToClone.Schema
             _DistanceTravelled = New DoubleField(Me, itemToClone._DistanceTravelled.Schema)
@@ -162,11 +162,11 @@ Namespace TransytResults
         End Sub
 
         ''' <summary>
-        ''' Throws InvalidCastException unless newParent is a ResultsSection2. The result is a new
+        ''' Throws InvalidCastException unless newParent is a PathSegmentResults. The result is a new
         ''' record under newParent with this record's values, and this record is left as it is.
         ''' </summary>
         Public Function Merge(newParent As IModelObject) As IModelObject Implements IModelObject.Merge
-            Dim parentSection As ResultsSection2 = DirectCast(newParent, ResultsSection2)
+            Dim parentSection As PathSegmentResults = DirectCast(newParent, PathSegmentResults)
             Dim clone As New ResultsJourneyTimes(parentSection, Me)
             ' This must come after construction, because the cloning constructor leaves the values
             ' unset.

@@ -20,7 +20,7 @@ Namespace TransytResults
         Private WithEvents _QueuesAndBlocking As FeederPathSegmentQueuesAndBlocking
         Private WithEvents _FuelConsumption As FuelMetrics
         Private WithEvents _JourneyTimes As JourneyTimesResults
-        Private WithEvents _Flare As FlareResults2
+        Private WithEvents _Flare As FeederPathSegmentFlareResults
         Private WithEvents _Advanced As FeederPathSegmentAdvancedResults
         Private m_IsDisposed As Boolean
 
@@ -165,7 +165,7 @@ Namespace TransytResults
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property Flare As FlareResults2
+        Public ReadOnly Property Flare As FeederPathSegmentFlareResults
             Get
                 Return _Flare
             End Get
@@ -205,7 +205,7 @@ Namespace TransytResults
             _QueuesAndBlocking = New FeederPathSegmentQueuesAndBlocking(Me, SetDefaults)
             _FuelConsumption = New FuelMetrics(Me, SetDefaults)
             _JourneyTimes = New JourneyTimesResults(Me, SetDefaults)
-            _Flare = New FlareResults2(Me, SetDefaults)
+            _Flare = New FeederPathSegmentFlareResults(Me, SetDefaults)
             _Advanced = New FeederPathSegmentAdvancedResults(Me, SetDefaults)
             ' Only the time segment's defaults are applied here, because each section receives
             ' SetDefaults in its own constructor.
@@ -232,7 +232,7 @@ Namespace TransytResults
             _QueuesAndBlocking = New FeederPathSegmentQueuesAndBlocking(Me, itemToClone._QueuesAndBlocking)
             _FuelConsumption = New FuelMetrics(Me, itemToClone._FuelConsumption)
             _JourneyTimes = New JourneyTimesResults(Me, itemToClone._JourneyTimes)
-            _Flare = New FlareResults2(Me, itemToClone._Flare)
+            _Flare = New FeederPathSegmentFlareResults(Me, itemToClone._Flare)
             _Advanced = New FeederPathSegmentAdvancedResults(Me, itemToClone._Advanced)
         End Sub
 

@@ -9,7 +9,7 @@ Namespace TransytResults
     ''' Class for 'JourneyTimes' from the schema
     ''' </summary>
     ''' <remarks></remarks>
-    Public Class JourneyTimesResults4
+    Public Class TrafficStreamJourneyTimesResults
         Implements IDisposable
         Implements IModelObject
         Implements IResultsJourneyTimes
@@ -92,7 +92,7 @@ Namespace TransytResults
         ''' <param name="parentIn">The parent object</param>
         ''' <param name="itemToClone">The item to clone</param>
         ''' <remarks></remarks>
-        Public Sub New(ByVal parentIn As TrafficStreamResults, ByVal itemToClone As JourneyTimesResults4)
+        Public Sub New(ByVal parentIn As TrafficStreamResults, ByVal itemToClone As TrafficStreamJourneyTimesResults)
             Me.mParent = parentIn
             ' The clone shares the source's schema object instead of looking it up again from
             ' parentIn. No defaults are applied here, so every field stays unset until AddChild
@@ -247,7 +247,7 @@ Namespace TransytResults
             ' source's schema, and AddChild then copies the values across. The new object hangs
             ' under parentIn. The CType throws InvalidCastException unless parentIn is a
             ' TrafficStreamResults.
-            Dim toReturn As New JourneyTimesResults4(CType(parentIn, TrafficStreamResults), Me)
+            Dim toReturn As New TrafficStreamJourneyTimesResults(CType(parentIn, TrafficStreamResults), Me)
 
             'SET THE VALUE OF THE CONTAINER
             Call toReturn.AddChild(Me)
@@ -261,10 +261,10 @@ Namespace TransytResults
         ''' <param name="itemToCloneFrom">The incoming container</param>
         ''' <remarks></remarks>
         Public Sub AddChild(ByVal itemToCloneFrom As IHierarchyNode) Implements IHierarchyNode.AddChild
-            ' The cast throws InvalidCastException for anything other than a JourneyTimesResults4.
+            ' The cast throws InvalidCastException for anything other than a TrafficStreamJourneyTimesResults.
             ' Copying is field by field into the existing field objects, so WithEvents handlers
             ' stay attached and each copy can raise DataChangedEvent through OnDataChanged.
-            Dim toClone As JourneyTimesResults4 = CType(itemToCloneFrom, JourneyTimesResults4)
+            Dim toClone As TrafficStreamJourneyTimesResults = CType(itemToCloneFrom, TrafficStreamJourneyTimesResults)
 
             _DistanceTravelled.CopyFrom(toClone._DistanceTravelled)
             _TimeSpent.CopyFrom(toClone._TimeSpent)
@@ -379,7 +379,7 @@ Namespace TransytResults
     ''' Class for 'Flare' from the schema
     ''' </summary>
     ''' <remarks></remarks>
-    Public Class FlareResults5
+    Public Class TrafficStreamFlareResults
         Implements IDisposable
         Implements IModelObject
         Implements IResultsFlare
@@ -462,7 +462,7 @@ Namespace TransytResults
         ''' <param name="parentIn">The parent object</param>
         ''' <param name="itemToClone">The item to clone</param>
         ''' <remarks></remarks>
-        Public Sub New(ByVal parentIn As TrafficStreamResults, ByVal itemToClone As FlareResults5)
+        Public Sub New(ByVal parentIn As TrafficStreamResults, ByVal itemToClone As TrafficStreamFlareResults)
             Me.mParent = parentIn
             ' As in the journey-time clone, the schema is shared with the source and no defaults
             ' are applied. AddChild fills in the values afterwards.
@@ -623,7 +623,7 @@ Namespace TransytResults
 
             ' Same two-step copy as in the journey-time class. The CType fails unless parentIn is
             ' a TrafficStreamResults.
-            Dim toReturn As New FlareResults5(CType(parentIn, TrafficStreamResults), Me)
+            Dim toReturn As New TrafficStreamFlareResults(CType(parentIn, TrafficStreamResults), Me)
 
             'SET THE VALUE OF THE CONTAINER
             Call toReturn.AddChild(Me)
@@ -637,8 +637,8 @@ Namespace TransytResults
         ''' <param name="itemToCloneFrom">The incoming container</param>
         ''' <remarks></remarks>
         Public Sub AddChild(ByVal itemToCloneFrom As IHierarchyNode) Implements IHierarchyNode.AddChild
-            ' The cast throws InvalidCastException for anything other than a FlareResults5.
-            Dim toClone As FlareResults5 = CType(itemToCloneFrom, FlareResults5)
+            ' The cast throws InvalidCastException for anything other than a TrafficStreamFlareResults.
+            Dim toClone As TrafficStreamFlareResults = CType(itemToCloneFrom, TrafficStreamFlareResults)
 
             Me._FlarePresent.CopyFrom(toClone._FlarePresent)
             _FlareComponents.CopyFrom(toClone._FlareComponents)

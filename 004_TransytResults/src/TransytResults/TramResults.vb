@@ -65,8 +65,8 @@ Public Class TramResults
         _StopsAndDelays = New TramStopsAndDelays(Me, SetDefaults)
         _QueuesAndBlocking = New TramQueuesAndBlocking(Me, SetDefaults)
         _FuelConsumption = New FuelResultsModel(Me, SetDefaults)
-        _JourneyTimes = New JourneyTimesResults3(Me, SetDefaults)
-        _Flare = New FlareResults4(Me, SetDefaults)
+        _JourneyTimes = New TramJourneyTimesResults(Me, SetDefaults)
+        _Flare = New TramFlareResults(Me, SetDefaults)
         _Advanced = New TramAdvancedResults(Me, SetDefaults)
 
         ' Only the time segment receives defaults here. Each section gets SetDefaults and handles
@@ -93,8 +93,8 @@ Public Class TramResults
         _StopsAndDelays = New TramStopsAndDelays(Me, itemToClone._StopsAndDelays)
         _QueuesAndBlocking = New TramQueuesAndBlocking(Me, itemToClone._QueuesAndBlocking)
         _FuelConsumption = New FuelResultsModel(Me, itemToClone._FuelConsumption)
-        _JourneyTimes = New JourneyTimesResults3(Me, itemToClone._JourneyTimes)
-        _Flare = New FlareResults4(Me, itemToClone._Flare)
+        _JourneyTimes = New TramJourneyTimesResults(Me, itemToClone._JourneyTimes)
+        _Flare = New TramFlareResults(Me, itemToClone._Flare)
         _Advanced = New TramAdvancedResults(Me, itemToClone._Advanced)
     End Sub
 
@@ -361,27 +361,27 @@ Public Class TramResults
         End Get
     End Property
 
-    Private WithEvents _JourneyTimes As JourneyTimesResults3
+    Private WithEvents _JourneyTimes As TramJourneyTimesResults
     Private ReadOnly Property ILTSResults_JourneyTimes() As TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes Implements ILTSResults.JourneyTimes
         Get
             Return _JourneyTimes
         End Get
     End Property
     <CollectionItem(True, False)>
-    Public ReadOnly Property JourneyTimes() As JourneyTimesResults3
+    Public ReadOnly Property JourneyTimes() As TramJourneyTimesResults
         Get
             Return _JourneyTimes
         End Get
     End Property
 
-    Private WithEvents _Flare As FlareResults4
+    Private WithEvents _Flare As TramFlareResults
     Private ReadOnly Property ILTSResults_Flare() As TRANSYTDataModel.TRANSYTData.IResultsFlare Implements ILTSResults.Flare
         Get
             Return _Flare
         End Get
     End Property
     <CollectionItem(True, False)>
-    Public ReadOnly Property Flare() As FlareResults4
+    Public ReadOnly Property Flare() As TramFlareResults
         Get
             Return _Flare
         End Get

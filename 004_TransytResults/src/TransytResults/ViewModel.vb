@@ -14,12 +14,12 @@ Namespace TransytResults
 ''' Journey-time results for one parent result set. The five fields are built in the constructor and
 ''' stay set until Dispose sets them to Nothing, so only IsDisposed may be used after disposal.
 ''' </summary>
-Public Class JourneyTimesResults6
+Public Class ExitLinkJourneyTimesResults
     Implements IDisposable, IModelObject, IResultsJourneyTimes
 
 #Region "Privates"
 
-    Private parentNode As TransytResults2
+    Private parentNode As ExitLinkResults
 
     Private ReadOnly schemaInfo As SchemaElement
 
@@ -28,7 +28,7 @@ Public Class JourneyTimesResults6
 #Region "Constructors (including make child list)"
 
     'Create a new object from scratch
-    Public Sub New(parentIn As TransytResults2)
+    Public Sub New(parentIn As ExitLinkResults)
         Me.New(parentIn, True)
     End Sub
 
@@ -36,7 +36,7 @@ Public Class JourneyTimesResults6
     ''' parentIn must not be Nothing, because its schema supplies this record's schema. With
     ''' SetDefaults False the fields are created but no schema defaults are applied to them.
     ''' </summary>
-    Public Sub New(parentIn As TransytResults2, SetDefaults As Boolean)
+    Public Sub New(parentIn As ExitLinkResults, SetDefaults As Boolean)
         'spec the parent
         parentNode = parentIn
         ' The key here and the tag written in WriteText are both "JourneyTimes"; keep the two
@@ -62,7 +62,7 @@ Public Class JourneyTimesResults6
     End Sub
 
     'Create a new object from an existing one
-    Public Sub New(parentIn As TransytResults2, ByVal itemToClone As JourneyTimesResults6)
+    Public Sub New(parentIn As ExitLinkResults, ByVal itemToClone As ExitLinkJourneyTimesResults)
         'spec the parent
         parentNode = parentIn
         'set the schema
@@ -81,20 +81,20 @@ Public Class JourneyTimesResults6
     ''' <summary>
     ''' The clone constructor only creates fields that share the source schemas and gives them no
     ''' values. The values come from AddChild, so the copy must follow construction. parentIn must
-    ''' be a TransytResults2, or DirectCast throws InvalidCastException.
+    ''' be a ExitLinkResults, or DirectCast throws InvalidCastException.
     ''' </summary>
     Public Function Merge(parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim newItem As New JourneyTimesResults6(DirectCast(parentIn, TransytResults2), Me)
+        Dim newItem As New ExitLinkJourneyTimesResults(DirectCast(parentIn, ExitLinkResults), Me)
         newItem.AddChild(Me)
         Return newItem
     End Function
 
     ''' <summary>
     ''' Overwrites every field of this record with the values of ItemToImport. ItemToImport must be
-    ''' a JourneyTimesResults6, or DirectCast throws.
+    ''' a ExitLinkJourneyTimesResults, or DirectCast throws.
     ''' </summary>
     Public Sub AddChild(ByVal ItemToImport As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim newItemToImport As JourneyTimesResults6 = DirectCast(ItemToImport, JourneyTimesResults6)
+        Dim newItemToImport As ExitLinkJourneyTimesResults = DirectCast(ItemToImport, ExitLinkJourneyTimesResults)
         _DistanceTravelled.CopyFrom(newItemToImport._DistanceTravelled)
         _TimeSpent.CopyFrom(newItemToImport._TimeSpent)
         _MeanJourneySpeed.CopyFrom(newItemToImport._MeanJourneySpeed)
@@ -211,7 +211,7 @@ Public Class JourneyTimesResults6
         End Get
     End Property
 
-    Public ReadOnly Property Parent() As TransytResults2
+    Public ReadOnly Property Parent() As ExitLinkResults
         Get
             Return parentNode
         End Get
@@ -276,7 +276,7 @@ Public Class JourneyTimesResults6
 
 #End Region
 
-#Region "JourneyTimes child items used for the collection: JourneyTimesResults6"
+#Region "JourneyTimes child items used for the collection: ExitLinkJourneyTimesResults"
 
     'Allow access to properties
     <CollectionItem(True, False)>
@@ -325,15 +325,15 @@ End Class
 
 
 ''' <summary>
-''' Flare results for a lane, held in six fields. As in JourneyTimesResults6, the fields are Nothing
+''' Flare results for a lane, held in six fields. As in ExitLinkJourneyTimesResults, the fields are Nothing
 ''' after Dispose.
 ''' </summary>
-Public Class FlareResults8
+Public Class ExitLinkFlareResults
     Implements IDisposable, IModelObject, IResultsFlare
 
 #Region "Privates"
 
-    Private parentNode As TransytResults2
+    Private parentNode As ExitLinkResults
 
     Private ReadOnly schemaInfo As SchemaElement
 
@@ -342,7 +342,7 @@ Public Class FlareResults8
 #Region "Constructors (including make child list)"
 
     'Create a new object from scratch
-    Public Sub New(parentIn As TransytResults2)
+    Public Sub New(parentIn As ExitLinkResults)
         Me.New(parentIn, True)
     End Sub
 
@@ -350,7 +350,7 @@ Public Class FlareResults8
     ''' parentIn must not be Nothing, because its schema supplies the "Flare" element. With
     ''' SetDefaults False no defaults are applied.
     ''' </summary>
-    Public Sub New(parentIn As TransytResults2, SetDefaults As Boolean)
+    Public Sub New(parentIn As ExitLinkResults, SetDefaults As Boolean)
         'spec the parent
         parentNode = parentIn
         ' The key here and the tag written in WriteText are both "Flare"; keep the two names in
@@ -377,7 +377,7 @@ Public Class FlareResults8
     End Sub
 
     'Create a new object from an existing one
-    Public Sub New(parentIn As TransytResults2, ByVal itemToClone As FlareResults8)
+    Public Sub New(parentIn As ExitLinkResults, ByVal itemToClone As ExitLinkFlareResults)
         'spec the parent
         parentNode = parentIn
         'set the schema
@@ -396,19 +396,19 @@ Public Class FlareResults8
 
     ''' <summary>
     ''' The copy is built with fields that have no values yet, then filled by AddChild, so the two
-    ''' steps must stay in this order. parentIn must be a TransytResults2, or DirectCast throws.
+    ''' steps must stay in this order. parentIn must be a ExitLinkResults, or DirectCast throws.
     ''' </summary>
     Public Function Merge(parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim newItem As New FlareResults8(DirectCast(parentIn, TransytResults2), Me)
+        Dim newItem As New ExitLinkFlareResults(DirectCast(parentIn, ExitLinkResults), Me)
         newItem.AddChild(Me)
         Return newItem
     End Function
 
     ''' <summary>
-    ''' All six field values are overwritten from ItemToImport, which must be a FlareResults8.
+    ''' All six field values are overwritten from ItemToImport, which must be a ExitLinkFlareResults.
     ''' </summary>
     Public Sub AddChild(ByVal ItemToImport As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim newItemToImport As FlareResults8 = DirectCast(ItemToImport, FlareResults8)
+        Dim newItemToImport As ExitLinkFlareResults = DirectCast(ItemToImport, ExitLinkFlareResults)
         _FlarePresent.CopyFrom(newItemToImport._FlarePresent)
         _FlareComponents.CopyFrom(newItemToImport._FlareComponents)
         _DegreeOfSaturation.CopyFrom(newItemToImport._DegreeOfSaturation)
@@ -538,7 +538,7 @@ Public Class FlareResults8
         End Get
     End Property
 
-    Public ReadOnly Property Parent() As TransytResults2
+    Public ReadOnly Property Parent() As ExitLinkResults
         Get
             Return parentNode
         End Get
@@ -600,7 +600,7 @@ Public Class FlareResults8
 
 #End Region
 
-#Region "Flare child items used for the collection: FlareResults8"
+#Region "Flare child items used for the collection: ExitLinkFlareResults"
 
     'Allow access to properties
     <CollectionItem(True, False)>

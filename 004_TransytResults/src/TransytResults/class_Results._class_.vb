@@ -9,7 +9,7 @@ Namespace TransytResults
     ''' Results for one time segment of a path segment. It owns one instance of each result section,
     ''' disposes them with itself, and forwards their change notifications.
     ''' </summary>
-    Public Class ResultsSection2
+    Public Class PathSegmentResults
         Implements IDisposable, IModelObject, IMembershipItem, ITimeSegmentItem
         Implements ILTSResults
 
@@ -261,7 +261,7 @@ Namespace TransytResults
 
         End Sub
 
-        Public Sub New(ByVal parentIn As PathSegmentsPathSegment, ByVal itemToClone As ResultsSection2)
+        Public Sub New(ByVal parentIn As PathSegmentsPathSegment, ByVal itemToClone As PathSegmentResults)
 
             'set collection reference
             parentValue = parentIn
@@ -356,7 +356,7 @@ Namespace TransytResults
             ' Merge builds a new section under the given parent from this one, then copies this
             ' section's values into it with AddChild. The parent must be a
             ' PathSegmentsPathSegment, or the conversion on the line above throws.
-            Dim newClass As New ResultsSection2(p2, Me)
+            Dim newClass As New PathSegmentResults(p2, Me)
 
             newClass.AddChild(Me)
             Return newClass
@@ -364,9 +364,9 @@ Namespace TransytResults
 
         Public Sub AddChild(ByVal sourceIn As IHierarchyNode) Implements IHierarchyNode.AddChild
 
-            ' sourceIn must be a ResultsSection2. Any other type fails this conversion, and
+            ' sourceIn must be a PathSegmentResults. Any other type fails this conversion, and
             ' Nothing fails on the first member access below.
-            Dim itemToCopy As ResultsSection2 = sourceIn
+            Dim itemToCopy As PathSegmentResults = sourceIn
 
             'Set the Att Values
             _AttTimeSegment.CopyFrom(itemToCopy._AttTimeSegment)

@@ -86,10 +86,10 @@ Namespace App.Results
                     If TypeOf node Is SideVehicleSummary Then
                         Return Nothing
                     End If
-                    If TypeOf node Is JourneyTimesResults7 Then
+                    If TypeOf node Is SideJourneyTimesResults Then
                         Return Nothing
                     End If
-                    If TypeOf node Is FuelResults4 Then
+                    If TypeOf node Is SideFuelResults Then
                         Return Nothing
                     End If
                     Return ltsResults.FlowsAndSignals.CalculatedFlowEnteringLTS

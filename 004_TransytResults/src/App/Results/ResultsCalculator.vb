@@ -500,7 +500,7 @@ Namespace App.Results
                     LinkPrc = LinkResults0.FlowsAndSignals.PracticalReserveCapacity.Value
                 ElseIf TypeOf (item_loopVariable) Is PathSegmentsPathSegment Then
                     Dim Segment As PathSegmentsPathSegment = CType(item_loopVariable, PathSegmentsPathSegment)
-                    Dim LinkResults0 As ResultsSection2 = Segment.GetResult(segIndex)
+                    Dim LinkResults0 As PathSegmentResults = Segment.GetResult(segIndex)
 
                     uniqueid = Segment.UniqueID.Value
                     IsSSiganl = Segment.IsSignalControlled.Value

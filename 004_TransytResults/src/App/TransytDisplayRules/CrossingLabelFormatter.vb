@@ -60,11 +60,11 @@ Namespace App.TransytDisplayRules
                 End Select
             End If
             ' These are hidden in every mode, before the advanced-mode rule below.
-            If TypeOf interface3_0 Is TransytResults.FlareResults9 Or TypeOf interface3_0 Is TransytResults.FuelResults4 Then
+            If TypeOf interface3_0 Is TransytResults.SideFlareResults Or TypeOf interface3_0 Is TransytResults.SideFuelResults Then
                 class695_0.VisibleInReport = False
             End If
             ' Outside advanced mode these result sections are hidden.
-            If TypeOf interface3_0 Is TransytResults.FlowsAndSignalsModel Or TypeOf interface3_0 Is TransytResults.SideStopsAndDelays Or TypeOf interface3_0 Is TransytResults.SideQueuesAndBlocking Or TypeOf interface3_0 Is TransytResults.FlareResults9 Then
+            If TypeOf interface3_0 Is TransytResults.FlowsAndSignalsModel Or TypeOf interface3_0 Is TransytResults.SideStopsAndDelays Or TypeOf interface3_0 Is TransytResults.SideQueuesAndBlocking Or TypeOf interface3_0 Is TransytResults.SideFlareResults Then
                 If Not dataFile_0.Data.Mode.AdvancedMode.Value Then
                     class695_0.VisibleInReport = False
                 End If

@@ -180,7 +180,7 @@ Namespace App.TransytDisplayRules
 
             End If
 
-            If TypeOf interface3_0 Is TransytResults.LinkFlowsAndSignals Or TypeOf interface3_0 Is TransytResults.LinkStopsAndDelays Or TypeOf interface3_0 Is TransytResults.LinkQueuesAndBlocking Or TypeOf interface3_0 Is TransytResults.FlareResults6 Then
+            If TypeOf interface3_0 Is TransytResults.LinkFlowsAndSignals Or TypeOf interface3_0 Is TransytResults.LinkStopsAndDelays Or TypeOf interface3_0 Is TransytResults.LinkQueuesAndBlocking Or TypeOf interface3_0 Is TransytResults.LinkFlareResults Then
 
                 ' Outside advanced mode these results are hidden. The base DataFile is used here,
                 ' so no cast is needed.

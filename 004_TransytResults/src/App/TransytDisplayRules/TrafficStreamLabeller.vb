@@ -161,7 +161,7 @@ Namespace App.TransytDisplayRules
                 section.VisibleInReport = False
             End If
 
-            If TypeOf item Is FlareResults3 Or TypeOf item Is FlareResult Or TypeOf item Is FlareResults4 Then
+            If TypeOf item Is NormalFlareResults Or TypeOf item Is FlareResult Or TypeOf item Is TramFlareResults Then
                 section.VisibleInReport = False
             End If
 
@@ -172,7 +172,7 @@ Namespace App.TransytDisplayRules
                 End If
             End If
 
-            If TypeOf item Is FlowsAndSignalsSet Or TypeOf item Is TrafficStreamStopsAndDelays Or TypeOf item Is TrafficStreamQueuesAndBlocking Or TypeOf item Is FlareResults5 Then
+            If TypeOf item Is FlowsAndSignalsSet Or TypeOf item Is TrafficStreamStopsAndDelays Or TypeOf item Is TrafficStreamQueuesAndBlocking Or TypeOf item Is TrafficStreamFlareResults Then
                 ' These result sets are shown only in advanced mode.
                 If Not dataFile.Data.Mode.AdvancedMode.Value Then
                     section.VisibleInReport = False

@@ -66,7 +66,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' <summary>
         ''' The doubled "s" is part of the member name. In XML, each item is a "Results" element.
         ''' </summary>
-        Private WithEvents _Resultss As TimeSegmentCollection(Of ResultsSection3)
+        Private WithEvents _Resultss As TimeSegmentCollection(Of EntryLinkResults)
         Private WithEvents _AnalysisSetDataGroup As SimpleDataItem
         Private WithEvents _ResultSetDataGroup As ResultSetField
         ''' <summary>
@@ -373,7 +373,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' member.
         ''' </summary>
         <CollectionItem(True, True)>
-        Public ReadOnly Property Resultss() As ITimeSegmentList(Of ResultsSection3)
+        Public ReadOnly Property Resultss() As ITimeSegmentList(Of EntryLinkResults)
             Get
                 Return _Resultss
             End Get
@@ -472,7 +472,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Netcon = New NetconNode(Me, SetDefaults)
             ' The element name "Results" differs from the field name. It must stay in step with
             ' the names used in WriteXml and WriteText.
-            _Resultss = New TimeSegmentCollection(Of ResultsSection3)(Me, "Results")
+            _Resultss = New TimeSegmentCollection(Of EntryLinkResults)(Me, "Results")
             _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
             _ResultSetDataGroup = New ResultSetField(Me, "ResultSetDataGroup")
             ' With SetDefaults True, the link starts with one results section and defaulted simple
@@ -480,7 +480,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' loader relies on this. Composite members receive the flag through their constructors
             ' instead of through InitializeFieldValue.
             If SetDefaults Then
-                _Resultss.Add(New ResultsSection3(Me, SetDefaults))
+                _Resultss.Add(New EntryLinkResults(Me, SetDefaults))
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
@@ -543,7 +543,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Flares = New FlareContainer(Me, itemToClone._Flares)
             _Lanes = New LaneList(Me, itemToClone._Lanes)
             _Netcon = New NetconNode(Me, itemToClone._Netcon)
-            _Resultss = New TimeSegmentCollection(Of ResultsSection3)(Me, itemToClone._Resultss.Schema)
+            _Resultss = New TimeSegmentCollection(Of EntryLinkResults)(Me, itemToClone._Resultss.Schema)
             _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
             _ResultSetDataGroup = New ResultSetField(Me, itemToClone._ResultSetDataGroup.Schema)
         End Sub
@@ -617,7 +617,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                     _Netcon = Nothing
                     ' Each section is disposed before Clear, because once the collection is
                     ' cleared the loop could no longer reach them.
-                    For Each result As ResultsSection3 In _Resultss
+                    For Each result As EntryLinkResults In _Resultss
                         result.Dispose()
                     Next
                     _Resultss.Clear()
@@ -694,8 +694,8 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' Existing results are discarded first, so repeated calls do not accumulate sections.
             ' Each incoming section is merged under this link so that it belongs to this link.
             _Resultss.Clear()
-            For Each result As ResultsSection3 In other._Resultss
-                _Resultss.Add(DirectCast(result.Merge(Me), ResultsSection3))
+            For Each result As EntryLinkResults In other._Resultss
+                _Resultss.Add(DirectCast(result.Merge(Me), EntryLinkResults))
             Next
             _AnalysisSetDataGroup.AddChild(other._AnalysisSetDataGroup)
             _ResultSetDataGroup.AddChild(other._ResultSetDataGroup)
@@ -833,7 +833,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             For Each resultNode As XmlNode In node.SelectNodes("Results")
                 ' Built with SetDefaults False so defaults are not applied only to be overwritten
                 ' by the XML that follows.
-                Dim newResult As New ResultsSection3(Me, False)
+                Dim newResult As New EntryLinkResults(Me, False)
                 newResult.WriteXml(resultNode)
                 _Resultss.Add(newResult)
             Next
@@ -989,7 +989,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 _Netcon.WriteText(writer)
                 ' Each time segment writes a separate element. This matches the
                 ' SelectNodes("Results") loop in WriteXml.
-                For Each result As ResultsSection3 In _Resultss
+                For Each result As EntryLinkResults In _Resultss
                     result.WriteText(writer)
                 Next
                 text = _AnalysisSetDataGroup.GetXmlText()
@@ -1032,7 +1032,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' A shortcut for Resultss(index). After a load, positions follow the order of the
         ''' "Results" elements in the XML.
         ''' </summary>
-        Public Function GetResult(ByVal index As Integer) As ResultsSection3
+        Public Function GetResult(ByVal index As Integer) As EntryLinkResults
             Return Resultss(index)
         End Function
 

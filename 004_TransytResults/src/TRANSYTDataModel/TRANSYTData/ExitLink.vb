@@ -60,7 +60,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' <summary>
         ''' Each entry is one result set. The list is written as repeated Results elements.
         ''' </summary>
-        Private WithEvents _Resultss As TimeSegmentCollection(Of TransytResults2)
+        Private WithEvents _Resultss As TimeSegmentCollection(Of ExitLinkResults)
         Private WithEvents _AnalysisSetDataGroup As SimpleDataItem
         Private WithEvents _ResultSetDataGroup As ResultSetField
         Private _disposed As Boolean
@@ -352,7 +352,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         <CollectionItem(True, True)>
-        Public ReadOnly Property Resultss As ITimeSegmentList(Of TransytResults2)
+        Public ReadOnly Property Resultss As ITimeSegmentList(Of ExitLinkResults)
             Get
                 Return _Resultss
             End Get
@@ -417,13 +417,13 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Netcon = New Netcon9(Me, SetDefaults)
             ' The element name is "Results", which is what WriteXml selects and WriteText writes
             ' per entry.
-            _Resultss = New TimeSegmentCollection(Of TransytResults2)(Me, "Results")
+            _Resultss = New TimeSegmentCollection(Of ExitLinkResults)(Me, "Results")
             _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
             _ResultSetDataGroup = New ResultSetField(Me, "ResultSetDataGroup")
             If SetDefaults Then
                 ' Only a defaulted link starts with one result entry. With SetDefaults False the
                 ' list stays empty until it is loaded or merged.
-                _Resultss.Add(New TransytResults2(Me, SetDefaults))
+                _Resultss.Add(New ExitLinkResults(Me, SetDefaults))
                 ' Defaults are applied after every child exists. The order otherwise matches the
                 ' declaration order.
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
@@ -485,7 +485,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Lanes = New ExitLinkLanes(Me, itemToClone._Lanes)
             _Netcon = New Netcon9(Me, itemToClone._Netcon)
             ' Starts empty. AddChild fills it from the source.
-            _Resultss = New TimeSegmentCollection(Of TransytResults2)(Me, itemToClone._Resultss.Schema)
+            _Resultss = New TimeSegmentCollection(Of ExitLinkResults)(Me, itemToClone._Resultss.Schema)
             _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
             _ResultSetDataGroup = New ResultSetField(Me, itemToClone._ResultSetDataGroup.Schema)
         End Sub
@@ -563,7 +563,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                     _Netcon = Nothing
                     ' Each result is disposed before the list is cleared. Clear only removes the
                     ' entries.
-                    For Each result As TransytResults2 In _Resultss
+                    For Each result As ExitLinkResults In _Resultss
                         result.Dispose()
                     Next
                     _Resultss.Clear()
@@ -643,11 +643,11 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' Clearing first means existing results are replaced, not added to. Calling this twice
             ' does not double the list.
             _Resultss.Clear()
-            For Each result As TransytResults2 In other._Resultss
+            For Each result As ExitLinkResults In other._Resultss
                 ' Each result is merged with this link as its parent, so the copies belong here
-                ' and not to the source. The result of Merge must be a TransytResults2, or the
+                ' and not to the source. The result of Merge must be a ExitLinkResults, or the
                 ' cast throws.
-                _Resultss.Add(DirectCast(result.Merge(Me), TransytResults2))
+                _Resultss.Add(DirectCast(result.Merge(Me), ExitLinkResults))
             Next
             _AnalysisSetDataGroup.AddChild(other._AnalysisSetDataGroup)
             _ResultSetDataGroup.AddChild(other._ResultSetDataGroup)
@@ -783,7 +783,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             For Each resultNode As XmlNode In node.SelectNodes("Results")
                 ' Built with SetDefaults False, so it carries no defaults before the element's
                 ' content is loaded into it.
-                Dim result As New TransytResults2(Me, False)
+                Dim result As New ExitLinkResults(Me, False)
                 result.WriteXml(resultNode)
                 _Resultss.Add(result)
             Next
@@ -941,7 +941,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 _Netcon.WriteText(writer)
                 ' Each result is written in list order, giving one Results element per entry. An
                 ' empty list writes no Results element.
-                For Each result As TransytResults2 In _Resultss
+                For Each result As ExitLinkResults In _Resultss
                     result.WriteText(writer)
                 Next
                 text = _AnalysisSetDataGroup.GetXmlText()
@@ -1012,7 +1012,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' The index goes straight to the list with no range check. After loading a node without
         ''' Results elements, the list is empty.
         ''' </summary>
-        Public Function GetResult(index As Integer) As TransytResults2
+        Public Function GetResult(index As Integer) As ExitLinkResults
             Return Resultss(index)
         End Function
 

@@ -26,8 +26,8 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _StopsAndDelays As LinkStopsAndDelays
         Private WithEvents _QueuesAndBlocking As LinkQueuesAndBlocking
         Private WithEvents _FuelConsumption As LinkFuelResults
-        Private WithEvents _JourneyTimes As JourneyTimeResults2
-        Private WithEvents _Flare As FlareResults6
+        Private WithEvents _JourneyTimes As LinkJourneyTimesResults
+        Private WithEvents _Flare As LinkFlareResults
         Private WithEvents _Advanced As LinkAdvancedResults
 
 #End Region ' Member Variables
@@ -146,7 +146,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
         <CollectionItem(True, False)>
-        Public ReadOnly Property JourneyTimes As JourneyTimeResults2
+        Public ReadOnly Property JourneyTimes As LinkJourneyTimesResults
             Get
                 Return _JourneyTimes
             End Get
@@ -158,7 +158,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
         <CollectionItem(True, False)>
-        Public ReadOnly Property Flare As FlareResults6
+        Public ReadOnly Property Flare As LinkFlareResults
             Get
                 Return _Flare
             End Get
@@ -201,8 +201,8 @@ Namespace TRANSYTDataModel.TRANSYTData
             Me._StopsAndDelays = New LinkStopsAndDelays(Me, SetDefaults)
             Me._QueuesAndBlocking = New LinkQueuesAndBlocking(Me, SetDefaults)
             Me._FuelConsumption = New LinkFuelResults(Me, SetDefaults)
-            Me._JourneyTimes = New JourneyTimeResults2(Me, SetDefaults)
-            Me._Flare = New FlareResults6(Me, SetDefaults)
+            Me._JourneyTimes = New LinkJourneyTimesResults(Me, SetDefaults)
+            Me._Flare = New LinkFlareResults(Me, SetDefaults)
             Me._Advanced = New LinkAdvancedResults(Me, SetDefaults)
             ' Only the time segment gets its defaults here. Each part receives SetDefaults in its
             ' own constructor and handles it there.
@@ -224,8 +224,8 @@ Namespace TRANSYTDataModel.TRANSYTData
             Me._StopsAndDelays = New LinkStopsAndDelays(Me, itemToClone._StopsAndDelays)
             Me._QueuesAndBlocking = New LinkQueuesAndBlocking(Me, itemToClone._QueuesAndBlocking)
             Me._FuelConsumption = New LinkFuelResults(Me, itemToClone._FuelConsumption)
-            Me._JourneyTimes = New JourneyTimeResults2(Me, itemToClone._JourneyTimes)
-            Me._Flare = New FlareResults6(Me, itemToClone._Flare)
+            Me._JourneyTimes = New LinkJourneyTimesResults(Me, itemToClone._JourneyTimes)
+            Me._Flare = New LinkFlareResults(Me, itemToClone._Flare)
             Me._Advanced = New LinkAdvancedResults(Me, itemToClone._Advanced)
         End Sub
 

@@ -333,7 +333,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
 
-        Private WithEvents _Resultss As TimeSegmentCollection(Of ResultsSection2)
+        Private WithEvents _Resultss As TimeSegmentCollection(Of PathSegmentResults)
         Private ReadOnly Property ResultsA1() As ISchemaEnumerable(Of ILTSResults) Implements ILink.Results
             Get
                 Return (_Resultss)
@@ -344,7 +344,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' True as the attribute's second argument.
         ''' </summary>
         <CollectionItem(True, True)>
-        Public ReadOnly Property Resultss() As ITimeSegmentList(Of ResultsSection2)
+        Public ReadOnly Property Resultss() As ITimeSegmentList(Of PathSegmentResults)
             Get
                 Return (_Resultss)
             End Get
@@ -416,14 +416,14 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Flares = New PathSegmentFlares(Me, SetDefaults)
             _Lanes = New PathSegmentLanes(Me, SetDefaults)
             _Netcon = New Netcon4(Me, SetDefaults)
-            _Resultss = New TimeSegmentCollection(Of ResultsSection2)(Me, "Results")
+            _Resultss = New TimeSegmentCollection(Of PathSegmentResults)(Me, "Results")
             _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
             _ResultSetDataGroup = New ResultSetField(Me, "ResultSetDataGroup")
 
             If SetDefaults Then
                 ' A defaulted segment starts with exactly one results section. Without defaults
                 ' the list stays empty until WriteXml or AddChild fills it.
-                _Resultss.Add(New ResultsSection2(Me, SetDefaults))
+                _Resultss.Add(New PathSegmentResults(Me, SetDefaults))
 
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
@@ -490,7 +490,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Flares = New PathSegmentFlares(Me, itemToClone._Flares)
             _Lanes = New PathSegmentLanes(Me, itemToClone._Lanes)
             _Netcon = New Netcon4(Me, itemToClone._Netcon)
-            _Resultss = New TimeSegmentCollection(Of ResultsSection2)(Me, itemToClone._Resultss.Schema)
+            _Resultss = New TimeSegmentCollection(Of PathSegmentResults)(Me, itemToClone._Resultss.Schema)
             _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
             _ResultSetDataGroup = New ResultSetField(Me, itemToClone._ResultSetDataGroup.Schema)
         End Sub
@@ -657,7 +657,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             Me._Netcon.AddChild(clone._Netcon)
             Me._Resultss.Clear()
             For Each source In clone._Resultss
-                Me._Resultss.Add(DirectCast(source.Merge(Me), ResultsSection2))
+                Me._Resultss.Add(DirectCast(source.Merge(Me), PathSegmentResults))
             Next
             Me._AnalysisSetDataGroup.AddChild(clone._AnalysisSetDataGroup)
             Me._ResultSetDataGroup.AddChild(clone._ResultSetDataGroup)
@@ -818,7 +818,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             For Each xmlAdd As XmlNode In elemNodes
                 ' Sections are built without defaults, so only the values read from the node end
                 ' up in them.
-                Dim newChild As New ResultsSection2(Me, False)
+                Dim newChild As New PathSegmentResults(Me, False)
                 newChild.WriteXml(xmlAdd)
                 Me._Resultss.Add(newChild)
             Next
@@ -1047,7 +1047,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' A segment built with defaults holds exactly one results section until XML or a merge
         ''' replaces the list.
         ''' </summary>
-        Public Function GetResult(index As Integer) As ResultsSection2
+        Public Function GetResult(index As Integer) As PathSegmentResults
             Return Me.Resultss.GetItemByTimeSegment(index)
         End Function
         Public Function GetFlare(index As Integer) As Flare2

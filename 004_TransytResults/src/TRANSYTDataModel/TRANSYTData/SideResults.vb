@@ -167,7 +167,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         ''' <exclude/> Private 
-        Private WithEvents m_FuelConsumption As FuelResults4
+        Private WithEvents m_FuelConsumption As SideFuelResults
         ''' <exclude/> ILTSResults.FuelConsumption
         Private ReadOnly Property ILTSResults_FuelConsumption() As IResultsFuelConsumption Implements ILTSResults.FuelConsumption
             Get
@@ -175,14 +175,14 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
         <CollectionItem(True, False)> _
-        Public ReadOnly Property FuelConsumption() As FuelResults4
+        Public ReadOnly Property FuelConsumption() As SideFuelResults
             Get
                 Return m_FuelConsumption
             End Get
         End Property
 
         ''' <exclude/> Private 
-        Private WithEvents m_JourneyTimes As JourneyTimesResults7
+        Private WithEvents m_JourneyTimes As SideJourneyTimesResults
         ''' <exclude/> ILTSResults.JourneyTimes
         Private ReadOnly Property ILTSResults_JourneyTimes() As IResultsJourneyTimes Implements ILTSResults.JourneyTimes
             Get
@@ -190,14 +190,14 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
         <CollectionItem(True, False)> _
-        Public ReadOnly Property JourneyTimes() As JourneyTimesResults7
+        Public ReadOnly Property JourneyTimes() As SideJourneyTimesResults
             Get
                 Return m_JourneyTimes
             End Get
         End Property
 
         ''' <exclude/> Private 
-        Private WithEvents m_Flare As FlareResults9
+        Private WithEvents m_Flare As SideFlareResults
         ''' <exclude/> ILTSResults.Flare
         Private ReadOnly Property ILTSResults_Flare() As IResultsFlare Implements ILTSResults.Flare
             Get
@@ -205,7 +205,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
         <CollectionItem(True, False)> _
-        Public ReadOnly Property Flare() As FlareResults9
+        Public ReadOnly Property Flare() As SideFlareResults
             Get
                 Return m_Flare
             End Get
@@ -252,9 +252,9 @@ Namespace TRANSYTDataModel.TRANSYTData
             m_FlowsAndSignals = New FlowsAndSignalsModel(Me, SetDefaults)
             m_StopsAndDelays = New SideStopsAndDelays(Me, SetDefaults)
             m_QueuesAndBlocking = New SideQueuesAndBlocking(Me, SetDefaults)
-            m_FuelConsumption = New FuelResults4(Me, SetDefaults)
-            m_JourneyTimes = New JourneyTimesResults7(Me, SetDefaults)
-            m_Flare = New FlareResults9(Me, SetDefaults)
+            m_FuelConsumption = New SideFuelResults(Me, SetDefaults)
+            m_JourneyTimes = New SideJourneyTimesResults(Me, SetDefaults)
+            m_Flare = New SideFlareResults(Me, SetDefaults)
             m_Advanced = New SideAdvancedResults(Me, SetDefaults)
 
             ' Each child block already received SetDefaults in its own constructor. Only the
@@ -282,9 +282,9 @@ Namespace TRANSYTDataModel.TRANSYTData
             m_FlowsAndSignals = New FlowsAndSignalsModel(Me, itemToClone.m_FlowsAndSignals)
             m_StopsAndDelays = New SideStopsAndDelays(Me, itemToClone.m_StopsAndDelays)
             m_QueuesAndBlocking = New SideQueuesAndBlocking(Me, itemToClone.m_QueuesAndBlocking)
-            m_FuelConsumption = New FuelResults4(Me, itemToClone.m_FuelConsumption)
-            m_JourneyTimes = New JourneyTimesResults7(Me, itemToClone.m_JourneyTimes)
-            m_Flare = New FlareResults9(Me, itemToClone.m_Flare)
+            m_FuelConsumption = New SideFuelResults(Me, itemToClone.m_FuelConsumption)
+            m_JourneyTimes = New SideJourneyTimesResults(Me, itemToClone.m_JourneyTimes)
+            m_Flare = New SideFlareResults(Me, itemToClone.m_Flare)
             m_Advanced = New SideAdvancedResults(Me, itemToClone.m_Advanced)
 
         End Sub

@@ -21,9 +21,9 @@ Namespace TRANSYTDataModel.TRANSYTData
 		Private WithEvents _FlowsAndSignals As TransytResults.FlowsAndSignalsSet
 		Private WithEvents _StopsAndDelays As TransytResults.TrafficStreamStopsAndDelays
 		Private WithEvents _QueuesAndBlocking As TransytResults.TrafficStreamQueuesAndBlocking
-		Private WithEvents _FuelConsumption As TransytResults.FuelResults2
-		Private WithEvents _JourneyTimes As TransytResults.JourneyTimesResults4
-		Private WithEvents _Flare As TransytResults.FlareResults5
+		Private WithEvents _FuelConsumption As TransytResults.TrafficStreamFuelResults
+		Private WithEvents _JourneyTimes As TransytResults.TrafficStreamJourneyTimesResults
+		Private WithEvents _Flare As TransytResults.TrafficStreamFlareResults
 		Private WithEvents _Advanced As TransytResults.TrafficStreamAdvancedResults
 
 		Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -138,7 +138,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property FuelConsumption() As TransytResults.FuelResults2
+		Public ReadOnly Property FuelConsumption() As TransytResults.TrafficStreamFuelResults
 			Get
 				Return _FuelConsumption
 			End Get
@@ -151,7 +151,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property JourneyTimes() As TransytResults.JourneyTimesResults4
+		Public ReadOnly Property JourneyTimes() As TransytResults.TrafficStreamJourneyTimesResults
 			Get
 				Return _JourneyTimes
 			End Get
@@ -164,7 +164,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property Flare() As TransytResults.FlareResults5
+		Public ReadOnly Property Flare() As TransytResults.TrafficStreamFlareResults
 			Get
 				Return _Flare
 			End Get
@@ -204,9 +204,9 @@ Namespace TRANSYTDataModel.TRANSYTData
 			_FlowsAndSignals = New TransytResults.FlowsAndSignalsSet(Me, SetDefaults)
 			_StopsAndDelays = New TransytResults.TrafficStreamStopsAndDelays(Me, SetDefaults)
 			_QueuesAndBlocking = New TransytResults.TrafficStreamQueuesAndBlocking(Me, SetDefaults)
-			_FuelConsumption = New TransytResults.FuelResults2(Me, SetDefaults)
-			_JourneyTimes = New TransytResults.JourneyTimesResults4(Me, SetDefaults)
-			_Flare = New TransytResults.FlareResults5(Me, SetDefaults)
+			_FuelConsumption = New TransytResults.TrafficStreamFuelResults(Me, SetDefaults)
+			_JourneyTimes = New TransytResults.TrafficStreamJourneyTimesResults(Me, SetDefaults)
+			_Flare = New TransytResults.TrafficStreamFlareResults(Me, SetDefaults)
 			_Advanced = New TransytResults.TrafficStreamAdvancedResults(Me, SetDefaults)
 
 			' Only the time segment gets its defaults here. Each section received SetDefaults in
@@ -231,9 +231,9 @@ Namespace TRANSYTDataModel.TRANSYTData
 			_FlowsAndSignals = New TransytResults.FlowsAndSignalsSet(Me, itemToClone._FlowsAndSignals)
 			_StopsAndDelays = New TransytResults.TrafficStreamStopsAndDelays(Me, itemToClone._StopsAndDelays)
 			_QueuesAndBlocking = New TransytResults.TrafficStreamQueuesAndBlocking(Me, itemToClone._QueuesAndBlocking)
-			_FuelConsumption = New TransytResults.FuelResults2(Me, itemToClone._FuelConsumption)
-			_JourneyTimes = New TransytResults.JourneyTimesResults4(Me, itemToClone._JourneyTimes)
-			_Flare = New TransytResults.FlareResults5(Me, itemToClone._Flare)
+			_FuelConsumption = New TransytResults.TrafficStreamFuelResults(Me, itemToClone._FuelConsumption)
+			_JourneyTimes = New TransytResults.TrafficStreamJourneyTimesResults(Me, itemToClone._JourneyTimes)
+			_Flare = New TransytResults.TrafficStreamFlareResults(Me, itemToClone._Flare)
 			_Advanced = New TransytResults.TrafficStreamAdvancedResults(Me, itemToClone._Advanced)
 		End Sub
 

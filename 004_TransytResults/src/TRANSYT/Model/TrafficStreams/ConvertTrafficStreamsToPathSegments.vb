@@ -218,7 +218,7 @@ Public Class ConvertTrafficStreamsToPathSegments
         End If
 
         Dim numberOfTimeSegments As Integer = dataFileTransyt.TimeSegmentManager.NumberOfTimeSegments
-        TimeSegmentAligner.SyncTimeSegmentItems(Of ResultsSection2)(mainFeederPathSegment, numberOfTimeSegments, False, False)
+        TimeSegmentAligner.SyncTimeSegmentItems(Of PathSegmentResults)(mainFeederPathSegment, numberOfTimeSegments, False, False)
 
         ' GetStopsDelays throws for any vehicle kind other than Kind0, Kind1 and Kind2. The Select
         ' Case blocks on vehicleKind below therefore never see another kind.

@@ -4,13 +4,13 @@ Namespace TransytResults
     ''' values. The set must match in the constructors, Dispose, AddChild, WriteXml, WriteText and
     ''' the Handles list of OnDataChanged, or a field will be missed.
     ''' </summary>
-    Public Class FuelMetrics2
+    Public Class ExitLinkFuelResults
         Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption
 #Region " Code for Schema Class "
         Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
-        Private m_Parent As TransytResults2
+        Private m_Parent As ExitLinkResults
 
-        ReadOnly Property Parent() As TransytResults2
+        ReadOnly Property Parent() As ExitLinkResults
             Get
                 Return m_Parent
             End Get
@@ -18,7 +18,7 @@ Namespace TransytResults
 
         ''' <summary>
         ''' Exposes the same parent through the interface as an IModelObject; the public Parent
-        ''' gives the typed TransytResults2.
+        ''' gives the typed ExitLinkResults.
         ''' </summary>
         Private ReadOnly Property Parent1() As Core.IModelObject Implements Core.IHierarchyNode.Parent
             Get
@@ -100,11 +100,11 @@ Namespace TransytResults
         ''' Applies defaults to every field; use the overload with SetDefaults False when the values
         ''' are about to be loaded anyway.
         ''' </summary>
-        Public Sub New(ByVal parentIn As TransytResults2)
+        Public Sub New(ByVal parentIn As ExitLinkResults)
             MyClass.New(parentIn, True)
         End Sub
 
-        Public Sub New(ByVal parentIn As TransytResults2, ByVal SetDefaults As Boolean)
+        Public Sub New(ByVal parentIn As ExitLinkResults, ByVal SetDefaults As Boolean)
 
             'First do the setting of properties, which must always be done
             m_Parent = parentIn
@@ -142,7 +142,7 @@ Namespace TransytResults
 
         End Sub
 
-        Public Sub New(ByVal parentIn As TransytResults2, ByVal itemToClone As FuelMetrics2)
+        Public Sub New(ByVal parentIn As ExitLinkResults, ByVal itemToClone As ExitLinkFuelResults)
             'First do the setting of properties, which must always be done
             m_Parent = parentIn
             ' The schema is shared with the item being cloned rather than looked up from parentIn.
@@ -234,15 +234,15 @@ Namespace TransytResults
         ''' copy would hold no results.
         ''' </summary>
         Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-            Dim newItem As New FuelMetrics2(CType(parentIn, TransytResults2), Me)
+            Dim newItem As New ExitLinkFuelResults(CType(parentIn, ExitLinkResults), Me)
             newItem.AddChild(Me)      'Added AFTER fixing constuctor
             Return newItem
         End Function
 
         Public Sub AddChild(ByVal itemToCopyFrom As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-            ' Throws InvalidCastException for any node that is not a FuelMetrics2. This copies
+            ' Throws InvalidCastException for any node that is not a ExitLinkFuelResults. This copies
             ' values into the existing fields and adds no new child node.
-            Dim typedItemToCopyFrom As FuelMetrics2 = CType(itemToCopyFrom, FuelMetrics2)
+            Dim typedItemToCopyFrom As ExitLinkFuelResults = CType(itemToCopyFrom, ExitLinkFuelResults)
             '
             ' Call CopyFrom on child object fields
             '

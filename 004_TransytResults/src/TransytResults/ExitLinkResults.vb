@@ -12,7 +12,7 @@ Namespace TransytResults
 ''' Holds the time segment and nine result sections for one exit link. It copies them for a new
 ''' link, reads them from XML, writes them as text and passes on change notices from every section.
 ''' </summary>
-Public Class TransytResults2
+Public Class ExitLinkResults
     Implements IModelObject, IMembershipItem, ITimeSegmentItem, TRANSYTDataModel.TRANSYTData.ILTSResults
     Implements IDisposable
 
@@ -153,7 +153,7 @@ Public Class TransytResults2
 #End Region
 
 #Region " FuelConsumption property : "
-    Private WithEvents _FuelConsumption As FuelMetrics2
+    Private WithEvents _FuelConsumption As ExitLinkFuelResults
     Private ReadOnly Property Interface_ILTSResults_FuelConsumption As TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption Implements TRANSYTDataModel.TRANSYTData.ILTSResults.FuelConsumption
         Get
             Return _FuelConsumption
@@ -161,7 +161,7 @@ Public Class TransytResults2
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property FuelConsumption() As FuelMetrics2
+    Public ReadOnly Property FuelConsumption() As ExitLinkFuelResults
         Get
             Return _FuelConsumption
         End Get
@@ -169,7 +169,7 @@ Public Class TransytResults2
 #End Region
 
 #Region " JourneyTimes property : "
-    Private WithEvents _JourneyTimes As JourneyTimesResults6
+    Private WithEvents _JourneyTimes As ExitLinkJourneyTimesResults
     Private ReadOnly Property Interface_ILTSResults_JourneyTimes As TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes Implements TRANSYTDataModel.TRANSYTData.ILTSResults.JourneyTimes
         Get
             Return _JourneyTimes
@@ -177,7 +177,7 @@ Public Class TransytResults2
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property JourneyTimes() As JourneyTimesResults6
+    Public ReadOnly Property JourneyTimes() As ExitLinkJourneyTimesResults
         Get
             Return _JourneyTimes
         End Get
@@ -185,7 +185,7 @@ Public Class TransytResults2
 #End Region
 
 #Region " Flare property : "
-    Private WithEvents _Flare As FlareResults8
+    Private WithEvents _Flare As ExitLinkFlareResults
     Private ReadOnly Property Interface_ILTSResults_Flare As TRANSYTDataModel.TRANSYTData.IResultsFlare Implements TRANSYTDataModel.TRANSYTData.ILTSResults.Flare
         Get
             Return _Flare
@@ -193,7 +193,7 @@ Public Class TransytResults2
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Flare() As FlareResults8
+    Public ReadOnly Property Flare() As ExitLinkFlareResults
         Get
             Return _Flare
         End Get
@@ -238,9 +238,9 @@ Public Class TransytResults2
         _FlowsAndSignals = New ExitLinkFlowsAndSignals(Me, SetDefaults)
         _StopsAndDelays = New ExitLinkStopsAndDelays(Me, SetDefaults)
         _QueuesAndBlocking = New ExitLinkQueuesAndBlocking(Me, SetDefaults)
-        _FuelConsumption = New FuelMetrics2(Me, SetDefaults)
-        _JourneyTimes = New JourneyTimesResults6(Me, SetDefaults)
-        _Flare = New FlareResults8(Me, SetDefaults)
+        _FuelConsumption = New ExitLinkFuelResults(Me, SetDefaults)
+        _JourneyTimes = New ExitLinkJourneyTimesResults(Me, SetDefaults)
+        _Flare = New ExitLinkFlareResults(Me, SetDefaults)
         _Advanced = New ExitLinkAdvancedResults(Me, SetDefaults)
 
         If SetDefaults Then
@@ -255,7 +255,7 @@ Public Class TransytResults2
     ''' value. Merge then calls AddChild, which copies the value with CopyFrom and fills the
     ''' sections.
     ''' </summary>
-    Public Sub New(parentIn As ExitLink, itemToClone As TransytResults2)
+    Public Sub New(parentIn As ExitLink, itemToClone As ExitLinkResults)
         ' Set the parent of this item and identifier :
         _Parent = parentIn
         _Schema = itemToClone.Schema
@@ -268,9 +268,9 @@ Public Class TransytResults2
         _FlowsAndSignals = New ExitLinkFlowsAndSignals(Me, itemToClone._FlowsAndSignals)
         _StopsAndDelays = New ExitLinkStopsAndDelays(Me, itemToClone._StopsAndDelays)
         _QueuesAndBlocking = New ExitLinkQueuesAndBlocking(Me, itemToClone._QueuesAndBlocking)
-        _FuelConsumption = New FuelMetrics2(Me, itemToClone._FuelConsumption)
-        _JourneyTimes = New JourneyTimesResults6(Me, itemToClone._JourneyTimes)
-        _Flare = New FlareResults8(Me, itemToClone._Flare)
+        _FuelConsumption = New ExitLinkFuelResults(Me, itemToClone._FuelConsumption)
+        _JourneyTimes = New ExitLinkJourneyTimesResults(Me, itemToClone._JourneyTimes)
+        _Flare = New ExitLinkFlareResults(Me, itemToClone._Flare)
         _Advanced = New ExitLinkAdvancedResults(Me, itemToClone._Advanced)
     End Sub
 
@@ -347,7 +347,7 @@ Public Class TransytResults2
     As IModelObject _
     Implements IModelObject.Merge
         Dim newParent As ExitLink = CType(parentIn, ExitLink)
-        Dim cloneResults As New TransytResults2(newParent, Me)
+        Dim cloneResults As New ExitLinkResults(newParent, Me)
 
         ' Clone all user data links from OldResults to the NewResults object and set internal links between the two.
         cloneResults.AddChild(Me)
@@ -355,12 +355,12 @@ Public Class TransytResults2
     End Function
 
     ''' <summary>
-    ''' itemToCloneIn must be a TransytResults2, or CType throws. Values are copied into sections
+    ''' itemToCloneIn must be a ExitLinkResults, or CType throws. Values are copied into sections
     ''' this object already owns, so the constructor must have created them first.
     ''' </summary>
     Public Sub AddChild(itemToCloneIn As IHierarchyNode) _
     Implements IHierarchyNode.AddChild
-        Dim OldResults As TransytResults2 = CType(itemToCloneIn, TransytResults2)
+        Dim OldResults As ExitLinkResults = CType(itemToCloneIn, ExitLinkResults)
         _AttTimeSegment.CopyFrom(OldResults._AttTimeSegment)
         _VehicleSummary.AddChild(OldResults._VehicleSummary)
 

@@ -8,7 +8,7 @@ Namespace TransytResults
     ''' Flare-lane result record under a NormalResults parent. It holds six value fields and passes
     ''' their change events on as its own DataChangedEvent.
     ''' </summary>
-    Public Class FlareResults3
+    Public Class NormalFlareResults
         Implements System.IDisposable, IModelObject, TRANSYTDataModel.TRANSYTData.IResultsFlare
 
         Public ReadOnly Property Parent() As NormalResults
@@ -141,7 +141,7 @@ Namespace TransytResults
         ''' Clone constructor. It reuses the source's schema elements but copies no values and
         ''' applies no defaults. Merge fills in the values afterwards through AddChild.
         ''' </summary>
-        Public Sub New(ByVal parentIn As NormalResults, ByVal itemToClone As FlareResults3)
+        Public Sub New(ByVal parentIn As NormalResults, ByVal itemToClone As NormalFlareResults)
             ' Constructor used when cloning from another object of the same type
 
             _Parent = parentIn
@@ -206,17 +206,17 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
             Dim parentResults As NormalResults = DirectCast(parentIn, NormalResults)
-            Dim NewFlare As FlareResults3 = New FlareResults3(parentResults, Me)
+            Dim NewFlare As NormalFlareResults = New NormalFlareResults(parentResults, Me)
             NewFlare.AddChild(Me)
             Return NewFlare
         End Function
 
         ''' <summary>
         ''' Overwrites every field with the values from itemToCopy and adds no child. itemToCopy
-        ''' must be a FlareResults3, or DirectCast throws.
+        ''' must be a NormalFlareResults, or DirectCast throws.
         ''' </summary>
         Public Sub AddChild(ByVal itemToCopy As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim copyFlare As FlareResults3 = DirectCast(itemToCopy, FlareResults3)
+            Dim copyFlare As NormalFlareResults = DirectCast(itemToCopy, NormalFlareResults)
             _FlarePresent.CopyFrom(copyFlare._FlarePresent)
             _FlareComponents.CopyFrom(copyFlare._FlareComponents)
             _DegreeOfSaturation.CopyFrom(copyFlare._DegreeOfSaturation)

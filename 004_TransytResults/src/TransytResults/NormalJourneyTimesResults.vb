@@ -8,7 +8,7 @@ Namespace TransytResults
     ''' Journey-time result record under a NormalResults parent. It holds five value fields and
     ''' passes their change events on as its own DataChangedEvent.
     ''' </summary>
-    Public Class JourneyTimesResults2
+    Public Class NormalJourneyTimesResults
         Implements System.IDisposable, IModelObject, TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes
 
         Public ReadOnly Property Parent() As NormalResults
@@ -129,7 +129,7 @@ Namespace TransytResults
         ''' Clone constructor. It reuses the source's schema elements but copies no values and
         ''' applies no defaults. Merge fills in the values afterwards through AddChild.
         ''' </summary>
-        Public Sub New(ByVal parentIn As NormalResults, ByVal itemToClone As JourneyTimesResults2)
+        Public Sub New(ByVal parentIn As NormalResults, ByVal itemToClone As NormalJourneyTimesResults)
             ' Constructor used when cloning from another object of the same type
 
             _Parent = parentIn
@@ -191,17 +191,17 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
             Dim parentResults As NormalResults = DirectCast(parentIn, NormalResults)
-            Dim NewJourneyTimes As JourneyTimesResults2 = New JourneyTimesResults2(parentResults, Me)
+            Dim NewJourneyTimes As NormalJourneyTimesResults = New NormalJourneyTimesResults(parentResults, Me)
             NewJourneyTimes.AddChild(Me)
             Return NewJourneyTimes
         End Function
 
         ''' <summary>
         ''' Overwrites every field with the values from itemToCopy and adds no child. itemToCopy
-        ''' must be a JourneyTimesResults2, or DirectCast throws.
+        ''' must be a NormalJourneyTimesResults, or DirectCast throws.
         ''' </summary>
         Public Sub AddChild(ByVal itemToCopy As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim copyJourneyTimes As JourneyTimesResults2 = DirectCast(itemToCopy, JourneyTimesResults2)
+            Dim copyJourneyTimes As NormalJourneyTimesResults = DirectCast(itemToCopy, NormalJourneyTimesResults)
             _DistanceTravelled.CopyFrom(copyJourneyTimes._DistanceTravelled)
             _TimeSpent.CopyFrom(copyJourneyTimes._TimeSpent)
             _MeanJourneySpeed.CopyFrom(copyJourneyTimes._MeanJourneySpeed)

@@ -12,7 +12,7 @@ Namespace TransytResults
 ''' parent's "Flare" schema child, pass change notices up through this record, and are read and
 ''' written under the element names they were created with.
 ''' </summary>
-Public Class FlareResults4
+Public Class TramFlareResults
     Implements IDisposable
     Implements IModelObject
     Implements IResultsFlare
@@ -130,7 +130,7 @@ Public Class FlareResults4
     ''' afterwards through AddChild. Because the schemas come from the source, the new parent's
     ''' schema is never looked up.
     ''' </summary>
-    Public Sub New(parentIn As TramResults, itemToClone As FlareResults4)
+    Public Sub New(parentIn As TramResults, itemToClone As TramFlareResults)
 
         'Constructor is used when cloning an existing item
 
@@ -213,16 +213,16 @@ Public Class FlareResults4
     ''' InvalidCastException.
     ''' </summary>
     Public Function Merge(parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim newClass As New FlareResults4(CType(parentIn, TramResults), Me)             'create a new instance of our own type
+        Dim newClass As New TramFlareResults(CType(parentIn, TramResults), Me)             'create a new instance of our own type
         newClass.AddChild(Me)                                                           'copy ourselves into the new instance
         Return newClass                                                                 'normal return
     End Function
     ''' <summary>
-    ''' Each field is overwritten with the matching field of source. source must be a FlareResults4,
+    ''' Each field is overwritten with the matching field of source. source must be a TramFlareResults,
     ''' or the cast throws InvalidCastException.
     ''' </summary>
     Public Sub AddChild(source As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim sourceItem = CType(source, FlareResults4)
+        Dim sourceItem = CType(source, TramFlareResults)
 
         _FlarePresent.CopyFrom(sourceItem._FlarePresent)
         _FlareComponents.CopyFrom(sourceItem._FlareComponents)

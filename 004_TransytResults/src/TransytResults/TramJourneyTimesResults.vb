@@ -12,7 +12,7 @@ Namespace TransytResults
 ''' parent's "JourneyTimes" schema child, passes its change notices up through this record, and is
 ''' read and written under the element name it was created with.
 ''' </summary>
-Public Class JourneyTimesResults3
+Public Class TramJourneyTimesResults
     Implements IDisposable
     Implements IModelObject
     Implements IResultsJourneyTimes
@@ -121,7 +121,7 @@ Public Class JourneyTimesResults3
     ''' afterwards through AddChild. Because the schemas come from the source, the new parent's
     ''' schema is never looked up.
     ''' </summary>
-    Public Sub New(parentIn As TramResults, itemToClone As JourneyTimesResults3)
+    Public Sub New(parentIn As TramResults, itemToClone As TramJourneyTimesResults)
 
         'Constructor is used when cloning an existing item
 
@@ -202,16 +202,16 @@ Public Class JourneyTimesResults3
     ''' InvalidCastException.
     ''' </summary>
     Public Function Merge(parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim newClass As New JourneyTimesResults3(CType(parentIn, TramResults), Me)      'create a new instance of our own type
+        Dim newClass As New TramJourneyTimesResults(CType(parentIn, TramResults), Me)      'create a new instance of our own type
         newClass.AddChild(Me)                                                           'copy ourselves into the new instance
         Return newClass                                                                 'normal return
     End Function
     ''' <summary>
     ''' Each field is overwritten with the matching field of source; nothing is added. source must
-    ''' be a JourneyTimesResults3, or the cast throws InvalidCastException.
+    ''' be a TramJourneyTimesResults, or the cast throws InvalidCastException.
     ''' </summary>
     Public Sub AddChild(source As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim sourceItem = CType(source, JourneyTimesResults3)
+        Dim sourceItem = CType(source, TramJourneyTimesResults)
 
         _DistanceTravelled.CopyFrom(sourceItem._DistanceTravelled)
         _TimeSpent.CopyFrom(sourceItem._TimeSpent)

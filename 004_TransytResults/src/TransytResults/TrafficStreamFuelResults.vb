@@ -7,7 +7,7 @@ Namespace TransytResults
 '====================================================================================
 '========================Fuel Consumption============================================
 '==================================================================
-Public Class FuelResults2 ' Fuel Consumption
+Public Class TrafficStreamFuelResults ' Fuel Consumption
     Implements IDisposable
     Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption
     Implements IModelObject
@@ -166,7 +166,7 @@ Public Class FuelResults2 ' Fuel Consumption
     End Sub
 
     'Clone Constructor
-    Public Sub New(parentIn As TRANSYTDataModel.TRANSYTData.TrafficStreamResults, itemToClone As FuelResults2)
+    Public Sub New(parentIn As TRANSYTDataModel.TRANSYTData.TrafficStreamResults, itemToClone As TrafficStreamFuelResults)
         ' Clone constructor: it takes the schema from itemToClone, not from parentIn, and applies
         ' no defaults. The values are copied in afterwards by AddChild.
         parentItem = parentIn
@@ -239,7 +239,7 @@ Public Class FuelResults2 ' Fuel Consumption
 
         Dim parent As TRANSYTDataModel.TRANSYTData.TrafficStreamResults = DirectCast(parentIn, TRANSYTDataModel.TRANSYTData.TrafficStreamResults)
 
-        Dim retClone As New FuelResults2(parent, Me)
+        Dim retClone As New TrafficStreamFuelResults(parent, Me)
         ' Copies the values into the new nodes, which the clone constructor created empty.
         retClone.AddChild(Me)
         Return retClone
@@ -251,12 +251,12 @@ Public Class FuelResults2 ' Fuel Consumption
 #Region "CopyFrom Method"
 
     ''' <summary>
-    ''' obj must be a FuelResults2. Despite the name, this copies its eight values into this
+    ''' obj must be a TrafficStreamFuelResults. Despite the name, this copies its eight values into this
     ''' object's existing nodes one for one and adds no child.
     ''' </summary>
     Public Sub AddChild(obj As IHierarchyNode) Implements IHierarchyNode.AddChild
 
-        Dim items As FuelResults2 = DirectCast(obj, FuelResults2)
+        Dim items As TrafficStreamFuelResults = DirectCast(obj, TrafficStreamFuelResults)
         _FuelConsumptionCruise.CopyFrom(items._FuelConsumptionCruise)
         _FuelConsumptionDelay.CopyFrom(items._FuelConsumptionDelay)
         _FuelConsumptionStops.CopyFrom(items._FuelConsumptionStops)

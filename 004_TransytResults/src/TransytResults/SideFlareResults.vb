@@ -10,7 +10,7 @@ Namespace TransytResults
 ''' Flare results for one side. FlarePresent is a BoolDataItem and uses ReadXml and WriteXml. All
 ''' the other fields use LoadFromXml and ToXmlValue.
 ''' </summary>
-Public Class FlareResults9
+Public Class SideFlareResults
     Implements IDisposable, IModelObject, IResultsFlare
 #Region " Private Data "
     Private _Parent As SideResults
@@ -117,7 +117,7 @@ Public Class FlareResults9
 
     '----------------------------------------------------------------------------------
 
-    Public Sub New(ByVal parentIn As SideResults, ByVal itemToClone As FlareResults9)
+    Public Sub New(ByVal parentIn As SideResults, ByVal itemToClone As SideFlareResults)
 
         ' Init parent
         Me._Parent = parentIn
@@ -300,7 +300,7 @@ Public Class FlareResults9
     ''' </summary>
     Public Function Merge(ByVal NewParent As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim NewParentResults As SideResults = DirectCast(NewParent, SideResults)
-        Dim NewFlare As New FlareResults9(NewParentResults, Me)
+        Dim NewFlare As New SideFlareResults(NewParentResults, Me)
         NewFlare.AddChild(Me)
         Return NewFlare
     End Function
@@ -309,9 +309,9 @@ Public Class FlareResults9
 
     Public Sub AddChild(ByVal CopyFrom As IHierarchyNode) Implements IHierarchyNode.AddChild
 
-        ' CopyFrom must be a FlareResults9, or DirectCast throws. Each field takes its value from
+        ' CopyFrom must be a SideFlareResults, or DirectCast throws. Each field takes its value from
         ' the matching field, and nothing is added as a new child.
-        With DirectCast(CopyFrom, FlareResults9)
+        With DirectCast(CopyFrom, SideFlareResults)
             Me._FlarePresent.CopyFrom(._FlarePresent)
             Me._FlareComponents.CopyFrom(._FlareComponents)
 

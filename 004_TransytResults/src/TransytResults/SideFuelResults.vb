@@ -5,7 +5,7 @@ Namespace TransytResults
 ''' One side's fuel consumption and fuel economy results for cruise, delay, stops and total.
 ''' Consumption values are held in ExtraNode and economy values in PlainNode.
 ''' </summary>
-Public Class FuelResults4
+Public Class SideFuelResults
     Implements Core.IModelObject
     Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption
     Private m_Parent As SideResults
@@ -153,7 +153,7 @@ Public Class FuelResults4
     ''' counterpart in itemToClone, and the outer schema comes from itemToClone rather than from
     ''' parentIn.
     ''' </summary>
-    Public Sub New(ByVal parentIn As SideResults, ByVal itemToClone As FuelResults4)
+    Public Sub New(ByVal parentIn As SideResults, ByVal itemToClone As SideFuelResults)
 		m_Parent = parentIn
 		m_Schema = itemToClone.Schema
 
@@ -224,15 +224,15 @@ Public Class FuelResults4
     ''' </summary>
     Public Function Merge(newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
         Dim typedParent As SideResults = CType(newParent, SideResults)
-        Dim c As New FuelResults4(typedParent, Me)
+        Dim c As New SideFuelResults(typedParent, Me)
         c.AddChild(Me)
         Return c
     End Function
 
     Public Sub AddChild(fromObject As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        ' The cast throws if fromObject is not a FuelResults4. Values are copied node by node into
+        ' The cast throws if fromObject is not a SideFuelResults. Values are copied node by node into
         ' the existing nodes, which stay in place.
-        Dim typedFromObject As FuelResults4 = CType(fromObject, FuelResults4)
+        Dim typedFromObject As SideFuelResults = CType(fromObject, SideFuelResults)
 		_FuelConsumptionCruise.CopyFrom(typedFromObject._FuelConsumptionCruise)
 		_FuelConsumptionDelay.CopyFrom(typedFromObject._FuelConsumptionDelay)
 		_FuelConsumptionStops.CopyFrom(typedFromObject._FuelConsumptionStops)

@@ -11,7 +11,7 @@ Namespace TransytResults
 ''' Flare result values for one results node, held under the "Flare" schema element and saved as a
 ''' Flare XML element.
 ''' </summary>
-Public Class FlareResults2
+Public Class FeederPathSegmentFlareResults
     Implements IDisposable
     Implements IModelObject
     Implements TRANSYTData.IResultsFlare
@@ -151,7 +151,7 @@ Public Class FlareResults2
     ''' and no values are copied here. Merge follows up with AddChild to fill them. itemToClone must
     ''' not be Nothing.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ResultsNode, ByVal itemToClone As FlareResults2)
+    Public Sub New(ByVal parentIn As ResultsNode, ByVal itemToClone As FeederPathSegmentFlareResults)
         myParentResultsLink = parentIn
         Me.mySchema = itemToClone.Schema
 
@@ -182,7 +182,7 @@ Public Class FlareResults2
     ''' </summary>
     Public Function Merge(ByVal parent As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim parentNode As ResultsNode = DirectCast(parent, ResultsNode)
-        Dim cloned As New FlareResults2(parentNode, Me)
+        Dim cloned As New FeederPathSegmentFlareResults(parentNode, Me)
         ' The clone constructor copies only schemas, so the values are copied in here. This object
         ' stays as it is.
         cloned.AddChild(Me)
@@ -194,10 +194,10 @@ Public Class FlareResults2
 #Region "Copy Method"
 
     ''' <summary>
-    ''' Replaces all six values with those of other, which must be a FlareResults2.
+    ''' Replaces all six values with those of other, which must be a FeederPathSegmentFlareResults.
     ''' </summary>
     Public Sub AddChild(ByVal other As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim otherNode As FlareResults2 = DirectCast(other, FlareResults2)
+        Dim otherNode As FeederPathSegmentFlareResults = DirectCast(other, FeederPathSegmentFlareResults)
 
         'VARIABLES**************************************************
         Me._FlarePresent.CopyFrom(otherNode._FlarePresent)

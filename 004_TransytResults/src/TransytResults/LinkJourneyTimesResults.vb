@@ -11,7 +11,7 @@ Namespace TransytResults
 ''' that raises its own change events. This class relays those events and reads and writes the
 ''' fields as one "JourneyTimes" element.
 ''' </summary>
-Public Class JourneyTimeResults2
+Public Class LinkJourneyTimesResults
     Implements IDisposable
     Implements IModelObject
     Implements IResultsJourneyTimes
@@ -120,7 +120,7 @@ Public Class JourneyTimeResults2
     ''' Clone constructor: it reuses the source's schema objects but copies no values. Merge fills
     ''' in the values afterwards through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As LinkResults, ByVal itemToClone As JourneyTimeResults2)
+    Public Sub New(ByVal parentIn As LinkResults, ByVal itemToClone As LinkJourneyTimesResults)
         _Parent = parentIn
 
         _Schema = itemToClone.Schema
@@ -176,17 +176,17 @@ Public Class JourneyTimeResults2
     ''' </summary>
     Public Function Merge(ByVal cloneParent As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim cloneParent0 As LinkResults = DirectCast(cloneParent, LinkResults)
-        Dim retVal As New JourneyTimeResults2(cloneParent0, Me)
+        Dim retVal As New LinkJourneyTimesResults(cloneParent0, Me)
         DirectCast(retVal, IHierarchyNode).AddChild(Me)
         Return retVal
     End Function
 
     ''' <summary>
-    ''' Copies each field's value from another JourneyTimeResults2 and does not attach any node.
+    ''' Copies each field's value from another LinkJourneyTimesResults and does not attach any node.
     ''' Passing any other type throws.
     ''' </summary>
     Public Sub AddChild(ByVal itemToCopy As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim source As JourneyTimeResults2 = DirectCast(itemToCopy, JourneyTimeResults2)
+        Dim source As LinkJourneyTimesResults = DirectCast(itemToCopy, LinkJourneyTimesResults)
         _DistanceTravelled.CopyFrom(source._DistanceTravelled)
         _TimeSpent.CopyFrom(source._TimeSpent)
         _MeanJourneySpeed.CopyFrom(source._MeanJourneySpeed)

@@ -9,13 +9,13 @@ Imports SchemaModel
 Imports Utilities
 
 Namespace TransytResults
-Public Class FuelResults3
+Public Class EntryLinkFuelResults
     Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption, IModelObject, IDisposable
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-    Private _parent As ResultsSection3
-    Public ReadOnly Property Parent As ResultsSection3
+    Private _parent As EntryLinkResults
+    Public ReadOnly Property Parent As EntryLinkResults
         Get
             Return _parent
         End Get
@@ -96,14 +96,14 @@ Return _FuelEconomyTotal
 End Get
 End Property
 ' Base constructor
-Public Sub New(ByVal parentIn As ResultsSection3)
+Public Sub New(ByVal parentIn As EntryLinkResults)
     Me.New(parentIn, True)
 End Sub
 ''' <summary>
 ''' parentIn must not be Nothing, because its schema is read at once to find the FuelConsumption
 ''' child.
 ''' </summary>
-Public Sub New(ByVal parentIn As ResultsSection3, ByVal SetDefaults As Boolean)
+Public Sub New(ByVal parentIn As EntryLinkResults, ByVal SetDefaults As Boolean)
     _parent = parentIn
     ' The parent's schema must contain a child named FuelConsumption. That name also matches the
     ' outer element that WriteText writes.
@@ -133,7 +133,7 @@ Public Sub New(ByVal parentIn As ResultsSection3, ByVal SetDefaults As Boolean)
 End Sub
 
 ' Clone constructor
-Public Sub New(ByVal parentIn As ResultsSection3, ByVal itemToClone As FuelResults3)
+Public Sub New(ByVal parentIn As EntryLinkResults, ByVal itemToClone As EntryLinkFuelResults)
     ' Takes the schema from itemToClone rather than looking it up under parentIn, so the copy
     ' keeps the source's schema even if parentIn's schema differs.
     _parent = parentIn
@@ -206,25 +206,25 @@ End Sub
 
     End Sub
 ''' <summary>
-''' Builds a copy under newParent. newParent must be a ResultsSection3, or CType throws an
+''' Builds a copy under newParent. newParent must be a EntryLinkResults, or CType throws an
 ''' InvalidCastException.
 ''' </summary>
 Public Function Merge(ByVal newParent As IModelObject) As IModelObject Implements IModelObject.Merge
         ' The clone constructor copies only the schemas, so the values still have to be copied in
         ' a separate step.
-        Dim newItem As New FuelResults3(CType(newParent, ResultsSection3), Me)
+        Dim newItem As New EntryLinkFuelResults(CType(newParent, EntryLinkResults), Me)
         ' Without this call the new item would hold empty nodes, because the clone constructor
         ' applies no defaults.
         newItem.AddChild(Me)
         Return newItem
     End Function
     ''' <summary>
-    ''' itemToCloneFrom must be a FuelResults3, or CType throws. This overwrites all eight values
+    ''' itemToCloneFrom must be a EntryLinkFuelResults, or CType throws. This overwrites all eight values
     ''' and keeps this item's own schemas.
     ''' </summary>
     Public Sub AddChild(ByVal itemToCloneFrom As IHierarchyNode) Implements IHierarchyNode.AddChild
         'Copy data from cloned item into this
-        Dim typedItemToCloneFrom As FuelResults3 = CType(itemToCloneFrom, FuelResults3)
+        Dim typedItemToCloneFrom As EntryLinkFuelResults = CType(itemToCloneFrom, EntryLinkFuelResults)
         _FuelConsumptionCruise.CopyFrom(typedItemToCloneFrom._FuelConsumptionCruise)
         _FuelConsumptionDelay.CopyFrom(typedItemToCloneFrom._FuelConsumptionDelay)
         _FuelConsumptionStops.CopyFrom(typedItemToCloneFrom._FuelConsumptionStops)

@@ -11,7 +11,7 @@ Namespace TransytResults
 ''' whose change events are relayed upwards. The class reads and writes them as one "Flare" element,
 ''' with the fields in a fixed order.
 ''' </summary>
-Public Class FlareResults6
+Public Class LinkFlareResults
     Implements IDisposable
     Implements IModelObject
     Implements IResultsFlare
@@ -131,7 +131,7 @@ Public Class FlareResults6
     ''' Clone constructor: it reuses each source field's schema but copies no values. Merge fills in
     ''' the values afterwards through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As LinkResults, ByVal itemToClone As FlareResults6)
+    Public Sub New(ByVal parentIn As LinkResults, ByVal itemToClone As LinkFlareResults)
         _Parent = parentIn
 
         _Schema = itemToClone.Schema
@@ -191,17 +191,17 @@ Public Class FlareResults6
     ''' </summary>
     Public Function Merge(ByVal cloneParent As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim cloneParent0 As LinkResults = DirectCast(cloneParent, LinkResults)
-        Dim retVal As New FlareResults6(cloneParent0, Me)
+        Dim retVal As New LinkFlareResults(cloneParent0, Me)
         DirectCast(retVal, IHierarchyNode).AddChild(Me)
         Return retVal
     End Function
 
     ''' <summary>
-    ''' Copies each field's value from another FlareResults6 and does not attach any node. Passing
+    ''' Copies each field's value from another LinkFlareResults and does not attach any node. Passing
     ''' any other type throws.
     ''' </summary>
     Public Sub AddChild(ByVal itemToCopy As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim source As FlareResults6 = DirectCast(itemToCopy, FlareResults6)
+        Dim source As LinkFlareResults = DirectCast(itemToCopy, LinkFlareResults)
         _FlarePresent.CopyFrom(source._FlarePresent)
         _FlareComponents.CopyFrom(source._FlareComponents)
         _DegreeOfSaturation.CopyFrom(source._DegreeOfSaturation)

@@ -10,7 +10,7 @@ Namespace TransytResults
 ''' Results for journey times on one side. Each value is a field owned by this object, and any
 ''' change to a field is passed on through DataChangedEvent.
 ''' </summary>
-Public Class JourneyTimesResults7
+Public Class SideJourneyTimesResults
     Implements IDisposable, IModelObject, IResultsJourneyTimes
 #Region " Private Data "
     Private _Parent As SideResults
@@ -104,7 +104,7 @@ Public Class JourneyTimesResults7
 
     '----------------------------------------------------------------------------------
 
-    Public Sub New(ByVal parentIn As SideResults, ByVal itemToClone As JourneyTimesResults7)
+    Public Sub New(ByVal parentIn As SideResults, ByVal itemToClone As SideJourneyTimesResults)
 
         ' Init parent
         Me._Parent = parentIn
@@ -274,7 +274,7 @@ Public Class JourneyTimesResults7
     ''' </summary>
     Public Function Merge(ByVal NewParent As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim NewParentResults As SideResults = DirectCast(NewParent, SideResults)
-        Dim NewJourneyTimes As New JourneyTimesResults7(NewParentResults, Me)
+        Dim NewJourneyTimes As New SideJourneyTimesResults(NewParentResults, Me)
         NewJourneyTimes.AddChild(Me)
         Return NewJourneyTimes
     End Function
@@ -283,9 +283,9 @@ Public Class JourneyTimesResults7
 
     Public Sub AddChild(ByVal CopyFrom As IHierarchyNode) Implements IHierarchyNode.AddChild
 
-        ' CopyFrom must be a JourneyTimesResults7, or DirectCast throws. Each field takes its
+        ' CopyFrom must be a SideJourneyTimesResults, or DirectCast throws. Each field takes its
         ' value from the matching field, and nothing is added as a new child.
-        With DirectCast(CopyFrom, JourneyTimesResults7)
+        With DirectCast(CopyFrom, SideJourneyTimesResults)
 
             Me._DistanceTravelled.CopyFrom(._DistanceTravelled)
             Me._TimeSpent.CopyFrom(._TimeSpent)

@@ -5,7 +5,7 @@ Imports DataTypes
 Imports TRANSYTDataModel.TRANSYTData
 
 Namespace TransytResults
-Public Class ResultsSection3
+Public Class EntryLinkResults
     Implements IDisposable, IModelObject, IMembershipItem, ITimeSegmentItem, ILTSResults
 
 #Region "Constructor, Parent and Schema"
@@ -28,9 +28,9 @@ Public Class ResultsSection3
         Me._FlowsAndSignals = New EntryLinkFlowsAndSignals(Me, SetDefaults)
         Me._StopsAndDelays = New EntryLinkStopsAndDelays(Me, SetDefaults)
         Me._QueuesAndBlocking = New EntryLinkQueuesAndBlocking(Me, SetDefaults)
-        Me._FuelConsumption = New FuelResults3(Me, SetDefaults)
-        Me._JourneyTimes = New JourneyTimesResults5(Me, SetDefaults)
-        Me._Flare = New FlareResults7(Me, SetDefaults)
+        Me._FuelConsumption = New EntryLinkFuelResults(Me, SetDefaults)
+        Me._JourneyTimes = New EntryLinkJourneyTimesResults(Me, SetDefaults)
+        Me._Flare = New EntryLinkFlareResults(Me, SetDefaults)
         Me._Advanced = New EntryLinkAdvancedResults(Me, SetDefaults)
 
         ' Only the time segment gets its defaults here. Each result group got the same flag in its
@@ -43,7 +43,7 @@ Public Class ResultsSection3
 
     End Sub
 
-    Public Sub New(parentIn As EntryLink, itemToClone As ResultsSection3)
+    Public Sub New(parentIn As EntryLink, itemToClone As EntryLinkResults)
         m_parentEntryLink = parentIn
         ' The schema is taken from the source item, not looked up under parentIn, so a clone keeps
         ' the source's schema whatever its new parent is. SetDefaults is not applied on this path.
@@ -55,9 +55,9 @@ Public Class ResultsSection3
         Me._FlowsAndSignals = New EntryLinkFlowsAndSignals(Me, itemToClone._FlowsAndSignals)
         Me._StopsAndDelays = New EntryLinkStopsAndDelays(Me, itemToClone._StopsAndDelays)
         Me._QueuesAndBlocking = New EntryLinkQueuesAndBlocking(Me, itemToClone._QueuesAndBlocking)
-        Me._FuelConsumption = New FuelResults3(Me, itemToClone._FuelConsumption)
-        Me._JourneyTimes = New JourneyTimesResults5(Me, itemToClone._JourneyTimes)
-        Me._Flare = New FlareResults7(Me, itemToClone._Flare)
+        Me._FuelConsumption = New EntryLinkFuelResults(Me, itemToClone._FuelConsumption)
+        Me._JourneyTimes = New EntryLinkJourneyTimesResults(Me, itemToClone._JourneyTimes)
+        Me._Flare = New EntryLinkFlareResults(Me, itemToClone._Flare)
         Me._Advanced = New EntryLinkAdvancedResults(Me, itemToClone._Advanced)
 
     End Sub
@@ -191,7 +191,7 @@ Public Class ResultsSection3
         ' The cloning constructor copies only structure and schema, with no values. AddChild then
         ' copies the values from Me, so the new item matches Me but hangs under parentIn. A
         ' parentIn that is not an EntryLink throws InvalidCastException.
-        Dim newItem As New ResultsSection3(DirectCast(parentIn, EntryLink), Me)
+        Dim newItem As New EntryLinkResults(DirectCast(parentIn, EntryLink), Me)
 
         newItem.AddChild(Me)
 
@@ -205,9 +205,9 @@ Public Class ResultsSection3
     ''' </summary>
     Public Sub AddChild(fromItem As IHierarchyNode) Implements IHierarchyNode.AddChild
 
-        ' DirectCast throws InvalidCastException when fromItem is not a ResultsSection3, and a
+        ' DirectCast throws InvalidCastException when fromItem is not a EntryLinkResults, and a
         ' null fromItem fails at the first copy.
-        Dim itemToCopy As ResultsSection3 = DirectCast(fromItem, ResultsSection3)
+        Dim itemToCopy As EntryLinkResults = DirectCast(fromItem, EntryLinkResults)
 
         ' The time segment is copied by value here because the cloning constructor gives it only
         ' the schema.
@@ -396,40 +396,40 @@ Public Class ResultsSection3
         End Get
     End Property
 
-    Private WithEvents _FuelConsumption As FuelResults3
+    Private WithEvents _FuelConsumption As EntryLinkFuelResults
     Private ReadOnly Property ILTSResults_FuelConsumption() As IResultsFuelConsumption Implements ILTSResults.FuelConsumption
         Get
             Return _FuelConsumption
         End Get
     End Property
 
-    <CollectionItem(True, False)> Public ReadOnly Property FuelConsumption As FuelResults3
+    <CollectionItem(True, False)> Public ReadOnly Property FuelConsumption As EntryLinkFuelResults
         Get
             Return _FuelConsumption
         End Get
     End Property
 
-    Private WithEvents _JourneyTimes As JourneyTimesResults5
+    Private WithEvents _JourneyTimes As EntryLinkJourneyTimesResults
     Private ReadOnly Property ILTSResults_JourneyTimes() As IResultsJourneyTimes Implements ILTSResults.JourneyTimes
         Get
             Return _JourneyTimes
         End Get
     End Property
 
-    <CollectionItem(True, False)> Public ReadOnly Property JourneyTimes As JourneyTimesResults5
+    <CollectionItem(True, False)> Public ReadOnly Property JourneyTimes As EntryLinkJourneyTimesResults
         Get
             Return _JourneyTimes
         End Get
     End Property
 
-    Private WithEvents _Flare As FlareResults7
+    Private WithEvents _Flare As EntryLinkFlareResults
     Private ReadOnly Property ILTSResults_Flare() As IResultsFlare Implements ILTSResults.Flare
         Get
             Return _Flare
         End Get
     End Property
 
-    <CollectionItem(True, False)> Public ReadOnly Property Flare As FlareResults7
+    <CollectionItem(True, False)> Public ReadOnly Property Flare As EntryLinkFlareResults
         Get
             Return _Flare
         End Get
