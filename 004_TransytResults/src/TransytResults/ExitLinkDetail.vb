@@ -57,7 +57,7 @@ Namespace TransytResults
 
             _ProfileType = New ProfileTypeSetting(Me, "ProfileType")
             _Flowss = New TimeSegmentCollection(Of FlowEntry)(Me, "Flows")
-            _Advanced = New AdvancedSettings8(Me, SetDefaults)
+            _Advanced = New ExitLinkFlowsAdvanced(Me, SetDefaults)
             _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
             If SetDefaults Then
                 _Flowss.Add(New FlowEntry(Me, SetDefaults))
@@ -78,7 +78,7 @@ Namespace TransytResults
             _ProfileType = New ProfileTypeSetting(Me, itemToClone._ProfileType.Schema)
 
             _Flowss = New TimeSegmentCollection(Of FlowEntry)(Me, itemToClone._Flowss.Schema)
-            _Advanced = New AdvancedSettings8(Me, itemToClone._Advanced)
+            _Advanced = New ExitLinkFlowsAdvanced(Me, itemToClone._Advanced)
 
             _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
         End Sub
@@ -238,7 +238,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Private WithEvents _Advanced As AdvancedSettings8
+        Private WithEvents _Advanced As ExitLinkFlowsAdvanced
         Private ReadOnly Property IFlowOwner_Advanced() As IAdvancedSettings Implements IFlowOwner.Advanced
             Get
                 Return _Advanced
@@ -246,7 +246,7 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property Advanced() As AdvancedSettings8
+        Public ReadOnly Property Advanced() As ExitLinkFlowsAdvanced
             Get
                 Return _Advanced
             End Get

@@ -68,7 +68,7 @@ Namespace TransytResults
             _RelativeEndDisplacement = New DataTypes.IntNode(Me, "RelativeEndDisplacement")
             ' Advanced receives the flag and deals with its own defaults, which is why it is not
             ' in the InitializeFieldValue list below.
-            _Advanced = New AdvancedSettings7(Me, SetDefaults)
+            _Advanced = New ExitLinkModellingAdvanced(Me, SetDefaults)
             ' AnalysisSetDataGroup gets no InitializeFieldValue call, so it keeps its constructor state
             ' even when SetDefaults is True.
             _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
@@ -130,7 +130,7 @@ Namespace TransytResults
             _RelativeEndDisplacement = New DataTypes.IntNode(Me, itemToClone._RelativeEndDisplacement.Schema)
             ' The source's Advanced object is passed in whole so that it can build its own
             ' structure from it.
-            _Advanced = New AdvancedSettings7(Me, itemToClone._Advanced)
+            _Advanced = New ExitLinkModellingAdvanced(Me, itemToClone._Advanced)
             _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
         End Sub
 
@@ -333,11 +333,11 @@ Namespace TransytResults
             End Get
         End Property
 
-        Private WithEvents _Advanced As AdvancedSettings7
+        Private WithEvents _Advanced As ExitLinkModellingAdvanced
 
         ''' <summary>
         ''' Gives ILinkTraffic the Advanced object as IAdvancedOptions, while the public Advanced
-        ''' property keeps the concrete AdvancedSettings7 type.
+        ''' property keeps the concrete ExitLinkModellingAdvanced type.
         ''' </summary>
         Private ReadOnly Property ILinkTraffic_Advanced As IAdvancedOptions Implements ILinkTraffic.Advanced
             Get
@@ -346,7 +346,7 @@ Namespace TransytResults
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property Advanced As AdvancedSettings7
+        Public ReadOnly Property Advanced As ExitLinkModellingAdvanced
             Get
                 Return _Advanced
             End Get

@@ -60,14 +60,14 @@ Namespace TransytResults
 			End Get
 		End Property
 
-		Private WithEvents _Advanced As AdvancedSettings6
+		Private WithEvents _Advanced As FeederPathSegmentFlowsAdvanced
 		Private ReadOnly Property IFlowOwner_Advanced() As IAdvancedSettings Implements IFlowOwner.Advanced
 			Get
 				Return (Me._Advanced)
 			End Get
 		End Property
 		<CollectionItem((True), (False))> _
-		Public ReadOnly Property Advanced() As AdvancedSettings6
+		Public ReadOnly Property Advanced() As FeederPathSegmentFlowsAdvanced
 			Get
 				Return (Me._Advanced)
 			End Get
@@ -95,7 +95,7 @@ Namespace TransytResults
 
 			Me._ProfileType = New ProfileTypeSetting(Me, "ProfileType")
 			Me._Flowss = New TimeSegmentCollection(Of TimeSegmentFlow)(Me, "Flows")
-			Me._Advanced = New AdvancedSettings6(Me, SetDefaults)
+			Me._Advanced = New FeederPathSegmentFlowsAdvanced(Me, SetDefaults)
 			Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 			' With SetDefaults False the flow list starts empty and no defaults are applied, so a
 			' caller loading from XML does not get an extra default segment.
@@ -113,7 +113,7 @@ Namespace TransytResults
 
 			Me._ProfileType = New ProfileTypeSetting(Me, itemToClone._ProfileType.Schema)
 			Me._Flowss = New TimeSegmentCollection(Of TimeSegmentFlow)(Me, itemToClone._Flowss.Schema)
-			Me._Advanced = New AdvancedSettings6(Me, itemToClone._Advanced)
+			Me._Advanced = New FeederPathSegmentFlowsAdvanced(Me, itemToClone._Advanced)
 			' These copies get only schemas here; values come from AddChild, which Merge calls
 			' next.
 			Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)

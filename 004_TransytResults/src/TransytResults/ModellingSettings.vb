@@ -192,13 +192,13 @@ Public Class ModellingSettings
     Private WithEvents _RelativeEndDisplacement As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Advanced() As AdvancedSettings5
+    Public ReadOnly Property Advanced() As FeederPathSegmentModellingAdvanced
         Get
             Return _Advanced
         End Get
     End Property
     ''' <summary>
-    ''' Gives the same AdvancedSettings5 instance as Advanced, typed as IAdvancedOptions for
+    ''' Gives the same FeederPathSegmentModellingAdvanced instance as Advanced, typed as IAdvancedOptions for
     ''' ILinkTraffic.
     ''' </summary>
     Private ReadOnly Property ILinkTraffic_Advanced As IAdvancedOptions Implements ILinkTraffic.Advanced
@@ -206,7 +206,7 @@ Public Class ModellingSettings
             Return _Advanced
         End Get
     End Property
-    Private WithEvents _Advanced As AdvancedSettings5
+    Private WithEvents _Advanced As FeederPathSegmentModellingAdvanced
 
     <CollectionItem(True, False)>
     Public ReadOnly Property AnalysisSetDataGroup() As SimpleDataItem Implements ILinkTraffic.AnalysisSetDataGroup
@@ -257,7 +257,7 @@ Public Class ModellingSettings
 
         ' Advanced is given SetDefaults and handles its own defaults, so it is not in the
         ' InitializeFieldValue list below.
-        _Advanced = New AdvancedSettings5(Me, SetDefaults)
+        _Advanced = New FeederPathSegmentModellingAdvanced(Me, SetDefaults)
 
         ' AnalysisSetDataGroup gets no InitializeFieldValue call, so it keeps whatever state its
         ' constructor leaves, even when SetDefaults is True.
@@ -326,7 +326,7 @@ Public Class ModellingSettings
 
         ' Advanced is built with its own clone constructor instead of from a schema, so whatever
         ' it copies is decided there.
-        _Advanced = New AdvancedSettings5(Me, itemToClone._Advanced)
+        _Advanced = New FeederPathSegmentModellingAdvanced(Me, itemToClone._Advanced)
 
         ' AnalysisSetDataGroup is rebuilt from its schema only; its content arrives later through
         ' AddChild.

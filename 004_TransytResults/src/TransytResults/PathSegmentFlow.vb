@@ -67,7 +67,7 @@ Public Class PathSegmentFlow
         End Get
     End Property
 
-    Private WithEvents _Advanced As TransytResults.AdvancedSettings4
+    Private WithEvents _Advanced As TransytResults.PathSegmentFlowsAdvanced
     Private ReadOnly Property advancedSettings As IAdvancedSettings Implements IFlowOwner.Advanced
         Get
             Return _Advanced
@@ -75,7 +75,7 @@ Public Class PathSegmentFlow
     End Property
 
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property Advanced As TransytResults.AdvancedSettings4
+    Public ReadOnly Property Advanced As TransytResults.PathSegmentFlowsAdvanced
         Get
             Return _Advanced
         End Get
@@ -106,7 +106,7 @@ Public Class PathSegmentFlow
 
         _ProfileType = New TransytResults.ProfileTypeSetting(Me, "ProfileType")
         _Flowss = New Core.TimeSegmentCollection(Of TransytResults.FlowSegment)(Me, "Flows")
-        _Advanced = New TransytResults.AdvancedSettings4(Me, SetDefaults)
+        _Advanced = New TransytResults.PathSegmentFlowsAdvanced(Me, SetDefaults)
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
         If SetDefaults Then
 
@@ -131,7 +131,7 @@ Public Class PathSegmentFlow
 
         _ProfileType = New TransytResults.ProfileTypeSetting(Me, itemToClone._ProfileType.Schema)
         _Flowss = New Core.TimeSegmentCollection(Of TransytResults.FlowSegment)(Me, itemToClone._Flowss.Schema)
-        _Advanced = New TransytResults.AdvancedSettings4(Me, itemToClone._Advanced)
+        _Advanced = New TransytResults.PathSegmentFlowsAdvanced(Me, itemToClone._Advanced)
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
     End Sub
 

@@ -170,7 +170,7 @@ Namespace TransytResults
                 Return _RelativeEndDisplacement
             End Get
         End Property
-        Private WithEvents _Advanced As AdvancedSettings3
+        Private WithEvents _Advanced As PathSegmentModellingAdvanced
 
         ''' <summary>
         ''' Hands out the same Advanced object through ILinkTraffic as IAdvancedOptions, while the
@@ -183,7 +183,7 @@ Namespace TransytResults
         End Property
 
 
-        <Core.CollectionItem(True, False)> Public ReadOnly Property Advanced() As AdvancedSettings3
+        <Core.CollectionItem(True, False)> Public ReadOnly Property Advanced() As PathSegmentModellingAdvanced
             Get
                 Return _Advanced
             End Get
@@ -237,7 +237,7 @@ Namespace TransytResults
             _RelativeEndDisplacement = New DataTypes.IntNode(Me, "RelativeEndDisplacement")
             ' Advanced receives SetDefaults itself and is therefore absent from the InitializeFieldValue
             ' list below. AnalysisSetDataGroup is not passed to InitializeFieldValue in either case.
-            _Advanced = New AdvancedSettings3(Me, SetDefaults)
+            _Advanced = New PathSegmentModellingAdvanced(Me, SetDefaults)
             _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
 
             If SetDefaults Then
@@ -293,7 +293,7 @@ Namespace TransytResults
             _ExcessGapAcceptingPenalty = New DataTypes.DoubleField(Me, itemToClone._ExcessGapAcceptingPenalty.Schema)
             _RelativeStartDisplacement = New DataTypes.IntNode(Me, itemToClone._RelativeStartDisplacement.Schema)
             _RelativeEndDisplacement = New DataTypes.IntNode(Me, itemToClone._RelativeEndDisplacement.Schema)
-            _Advanced = New AdvancedSettings3(Me, itemToClone._Advanced)
+            _Advanced = New PathSegmentModellingAdvanced(Me, itemToClone._Advanced)
             _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
         End Sub
 

@@ -198,7 +198,7 @@ Public Class ControllerStream
         End Get
     End Property
 
-    Private WithEvents _Advanced As AdvancedSettings2
+    Private WithEvents _Advanced As ControllerStreamAdvanced
     Private ReadOnly Property AdvancedInterface() As BendContracts.IAdvancedSettings Implements IIntersection.Advanced
         Get
             Return _Advanced
@@ -206,7 +206,7 @@ Public Class ControllerStream
     End Property
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Advanced() As AdvancedSettings2
+    Public ReadOnly Property Advanced() As ControllerStreamAdvanced
         Get
             Return _Advanced
         End Get
@@ -401,7 +401,7 @@ Public Class ControllerStream
         _Properties = New Properties(Me, SetDefaults)
         _Offsets = New OffsetSettings(Me, SetDefaults)
         _Optimisation = New Optimisation(Me, SetDefaults)
-        _Advanced = New AdvancedSettings2(Me, SetDefaults)
+        _Advanced = New ControllerStreamAdvanced(Me, SetDefaults)
         _Phases = New ControllerPhases(Me, SetDefaults)
         _Delays = New PhaseDelayCollection(Me, SetDefaults)
         _StageLibrary = New StageLibraryCollection(Me, SetDefaults)
@@ -454,7 +454,7 @@ Public Class ControllerStream
         _Properties = New Properties(Me, itemToClone._Properties)
         _Offsets = New OffsetSettings(Me, itemToClone._Offsets)
         _Optimisation = New Optimisation(Me, itemToClone._Optimisation)
-        _Advanced = New AdvancedSettings2(Me, itemToClone._Advanced)
+        _Advanced = New ControllerStreamAdvanced(Me, itemToClone._Advanced)
         _Phases = New ControllerPhases(Me, itemToClone._Phases)
         _Delays = New PhaseDelayCollection(Me, itemToClone._Delays)
         _StageLibrary = New StageLibraryCollection(Me, itemToClone._StageLibrary)

@@ -65,7 +65,7 @@ Public Class SideModelling
     Private WithEvents _ExcessGapAcceptingPenalty As DoubleField
     Private WithEvents _RelativeStartDisplacement As IntNode
     Private WithEvents _RelativeEndDisplacement As IntNode
-    Private WithEvents _Advanced As AdvancedSettings9
+    Private WithEvents _Advanced As SideModellingAdvanced
     Private WithEvents _AnalysisSetDataGroup As SimpleDataItem
 
 
@@ -193,7 +193,7 @@ Public Class SideModelling
         End Get
     End Property
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Advanced As AdvancedSettings9
+    Public ReadOnly Property Advanced As SideModellingAdvanced
         Get
             Return _Advanced
         End Get
@@ -248,7 +248,7 @@ Public Class SideModelling
         _RelativeEndDisplacement = New IntNode(Me, "RelativeEndDisplacement")
         ' The advanced group receives the flag itself and applies its own defaults. Neither it nor
         ' AnalysisSetDataGroup is in the InitializeFieldValue list below.
-        _Advanced = New AdvancedSettings9(Me, SetDefaults)
+        _Advanced = New SideModellingAdvanced(Me, SetDefaults)
         _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
 
         If SetDefaults = True Then
@@ -310,7 +310,7 @@ Public Class SideModelling
         _RelativeEndDisplacement = New IntNode(Me, itemToClone._RelativeEndDisplacement.Schema)
         ' The advanced group is given the whole source object, not just its schema, and clones
         ' itself from it.
-        _Advanced = New AdvancedSettings9(Me, itemToClone._Advanced)
+        _Advanced = New SideModellingAdvanced(Me, itemToClone._Advanced)
         _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
 
     End Sub

@@ -7,7 +7,7 @@ Namespace TransytResults
 ''' element of the "Advanced" schema. It owns those nodes: it disposes, copies, loads and writes
 ''' them, and relays their change events to its own listeners.
 ''' </summary>
-Public Class AdvancedSettings5
+Public Class FeederPathSegmentModellingAdvanced
     Implements System.IDisposable, Core.IModelObject, IAdvancedOptions
 
 #Region " Constructors "
@@ -100,7 +100,7 @@ Public Class AdvancedSettings5
     ''' No values are copied and no defaults are applied here; Merge follows it with AddChild to
     ''' fill in the values. parentIn is only stored, so it may be Nothing.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ModellingSettings, ByVal itemToClone As AdvancedSettings5)
+    Public Sub New(ByVal parentIn As ModellingSettings, ByVal itemToClone As FeederPathSegmentModellingAdvanced)
         Me.mParent = parentIn
         Me.mSchema = itemToClone.Schema
 
@@ -762,7 +762,7 @@ Public Class AdvancedSettings5
         ' Merge builds an empty clone under ToParent that shares this object's schema elements,
         ' then copies every value into it through AddChild. ToParent must be a ModellingSettings
         ' or Nothing; any other type makes CType throw InvalidCastException.
-        Dim newItem As AdvancedSettings5 = New AdvancedSettings5(CType(ToParent, ModellingSettings), Me)
+        Dim newItem As FeederPathSegmentModellingAdvanced = New FeederPathSegmentModellingAdvanced(CType(ToParent, ModellingSettings), Me)
         ' Here AddChild copies values from Me into newItem; it does not attach Me as a child.
         newItem.AddChild(Me)
         Return newItem
@@ -771,9 +771,9 @@ Public Class AdvancedSettings5
     Public Sub AddChild(ByVal ToCopyFrom As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         ' Values are copied from ToCopyFrom into the child nodes this object already holds. No
         ' node is replaced, so the WithEvents bindings stay in place. DirectCast throws
-        ' InvalidCastException unless ToCopyFrom is an AdvancedSettings5. Nothing fails with
+        ' InvalidCastException unless ToCopyFrom is an FeederPathSegmentModellingAdvanced. Nothing fails with
         ' NullReferenceException at the first Source field read.
-        Dim Source As AdvancedSettings5 = DirectCast(ToCopyFrom, AdvancedSettings5)
+        Dim Source As FeederPathSegmentModellingAdvanced = DirectCast(ToCopyFrom, FeederPathSegmentModellingAdvanced)
 
         _NormalDispersalType.CopyFrom(Source._NormalDispersalType)
 

@@ -10,7 +10,7 @@ Namespace TransytResults
 ''' <summary>
 ''' Took the shortcut and made Advanced an MetaCSV
 ''' </summary>
-Public Class AdvancedSettings8
+Public Class ExitLinkFlowsAdvanced
     Implements IDisposable
     Implements IModelObject
     Implements IAdvancedSettings
@@ -71,7 +71,7 @@ Public Class AdvancedSettings8
     ''' source item's schema. It does not copy values or apply defaults. Merge fills the values in
     ''' through AddChild.
     ''' </summary>
-    Public Sub New(parentIn As ExitLinkDetail, itemToClone As AdvancedSettings8)
+    Public Sub New(parentIn As ExitLinkDetail, itemToClone As ExitLinkFlowsAdvanced)
         mParent = parentIn
         mSchema = itemToClone.Schema
         _Detectors = New MetaCSV(Me, itemToClone.Detectors.Schema)
@@ -124,7 +124,7 @@ Public Class AdvancedSettings8
         Dim typedParent As ExitLinkDetail = DirectCast(parentIn, ExitLinkDetail)
         ' Build the copy under the new parent first, then copy Detectors from this instance into
         ' it.
-        Dim newObject As New AdvancedSettings8(typedParent, Me)
+        Dim newObject As New ExitLinkFlowsAdvanced(typedParent, Me)
         newObject.AddChild(Me)
 
         Return newObject
@@ -136,8 +136,8 @@ Public Class AdvancedSettings8
     ''' <param name="objectToCopy">The object to copy from.</param>
     Public Sub AddChild(objectToCopy As IHierarchyNode) Implements IHierarchyNode.AddChild
 
-        ' Throws InvalidCastException if objectToCopy is not an AdvancedSettings8.
-        Dim typedObjectToCopy As AdvancedSettings8 = DirectCast(objectToCopy, AdvancedSettings8)
+        ' Throws InvalidCastException if objectToCopy is not an ExitLinkFlowsAdvanced.
+        Dim typedObjectToCopy As ExitLinkFlowsAdvanced = DirectCast(objectToCopy, ExitLinkFlowsAdvanced)
 
         Detectors.CopyFrom(typedObjectToCopy.Detectors)
 

@@ -10,7 +10,7 @@ Namespace TransytResults
     ''' <summary>
     ''' Data class holding TRANSYT network advanced data.
     ''' </summary>
-    Public Class AdvancedSettings7
+    Public Class ExitLinkModellingAdvanced
         Implements IDisposable
         Implements IModelObject
         Implements IAdvancedOptions
@@ -364,7 +364,7 @@ Namespace TransytResults
 #Region "Constructor"
 
         ''' <summary>
-        ''' Initializes a new instance of the <see cref="AdvancedSettings7"/> class.
+        ''' Initializes a new instance of the <see cref="ExitLinkModellingAdvanced"/> class.
         ''' </summary>
         ''' <param name="parentIn">The parent.</param>
         Public Sub New(parentIn As ExitLinkModel)
@@ -373,7 +373,7 @@ Namespace TransytResults
         End Sub
 
         ''' <summary>
-        ''' Initializes a new instance of the <see cref="AdvancedSettings7"/> class.
+        ''' Initializes a new instance of the <see cref="ExitLinkModellingAdvanced"/> class.
         ''' </summary>
         ''' <param name="parentIn">The parent.</param>
         ''' <param name="SetDefaults">If <c>true</c> set default values automatically.</param>
@@ -450,11 +450,11 @@ Namespace TransytResults
         End Sub
 
         ''' <summary>
-        ''' Initializes a new instance of the <see cref="AdvancedSettings7"/> class as a clone of the specified object.
+        ''' Initializes a new instance of the <see cref="ExitLinkModellingAdvanced"/> class as a clone of the specified object.
         ''' </summary>
         ''' <param name="parentIn">The parent.</param>
         ''' <param name="itemToClone">The item to clone.</param>
-        Public Sub New(parentIn As ExitLinkModel, itemToClone As AdvancedSettings7)
+        Public Sub New(parentIn As ExitLinkModel, itemToClone As ExitLinkModellingAdvanced)
 
             ' Initialize data
             _Parent = parentIn
@@ -617,7 +617,7 @@ Namespace TransytResults
             ' The clone must be constructed before the copy because AddChild writes into the child
             ' fields that the constructor creates. Construction alone would leave the new children
             ' without the source's values.
-            Dim cmpNew As New AdvancedSettings7(parentToCloneInto, Me)
+            Dim cmpNew As New ExitLinkModellingAdvanced(parentToCloneInto, Me)
             ' ... and assign
             cmpNew.AddChild(Me)
             ' The returned object is the new copy attached to parentOrMum, not this instance.
@@ -635,13 +635,13 @@ Namespace TransytResults
         Public Sub AddChild(itemToCopyFromIn As IHierarchyNode) Implements IHierarchyNode.AddChild
 
             ' Take a copy of the item to copy data from
-            Dim itemToCopyFrom As AdvancedSettings7 = CType(itemToCopyFromIn, AdvancedSettings7)
+            Dim itemToCopyFrom As ExitLinkModellingAdvanced = CType(itemToCopyFromIn, ExitLinkModellingAdvanced)
 
             ' Assign data
             _NormalDispersalType.CopyFrom(itemToCopyFrom.[_NormalDispersalType])
             ' The copy call follows the member's type. IntNode, DoubleField and BoolDataItem use
             ' CopyFrom, and the other types use AddChild. A new member should use the call its
-            ' type provides. itemToCopyFromIn must be an AdvancedSettings7, or the cast above
+            ' type provides. itemToCopyFromIn must be an ExitLinkModellingAdvanced, or the cast above
             ' throws an InvalidCastException.
             _NormalDispersalCoefficient.CopyFrom(itemToCopyFrom.[_NormalDispersalCoefficient])
             _NormalTravelTimeCoefficient.CopyFrom(itemToCopyFrom.[_NormalTravelTimeCoefficient])

@@ -2,7 +2,7 @@ Namespace TransytResults
 ''' <summary>
 ''' The advanced settings of one controller stream.
 ''' </summary>
-Public Class AdvancedSettings2
+Public Class ControllerStreamAdvanced
     Implements IDisposable, Core.IModelObject, BendContracts.IAdvancedSettings
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -46,7 +46,7 @@ Public Class AdvancedSettings2
     ''' Cloning constructor: the same structure and schemas as itemToClone, no values. Merge copies
     ''' the values in afterwards through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.ControllerStream, ByVal itemToClone As AdvancedSettings2)
+    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.ControllerStream, ByVal itemToClone As ControllerStreamAdvanced)
         _Parent = parentIn
         _Schema = itemToClone.Schema
         _SignalsManipulationMode = New BendContracts.ManipulationMode(Me, itemToClone._SignalsManipulationMode.Schema)
@@ -82,15 +82,15 @@ Public Class AdvancedSettings2
     End Sub
 
     Public Function Merge(ByVal parentNode As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim cloneObject As New AdvancedSettings2(DirectCast(parentNode, TRANSYTDataModel.TRANSYTData.ControllerStream), Me)
+        Dim cloneObject As New ControllerStreamAdvanced(DirectCast(parentNode, TRANSYTDataModel.TRANSYTData.ControllerStream), Me)
         cloneObject.AddChild(Me)
         Return cloneObject
     End Function
     ''' <summary>
-    ''' Copies every value of dataNode, which must be a AdvancedSettings2, into this one; lists are replaced.
+    ''' Copies every value of dataNode, which must be a ControllerStreamAdvanced, into this one; lists are replaced.
     ''' </summary>
     Public Sub AddChild(ByVal dataNode As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim dataToClone As AdvancedSettings2 = DirectCast(dataNode, AdvancedSettings2)
+        Dim dataToClone As ControllerStreamAdvanced = DirectCast(dataNode, ControllerStreamAdvanced)
         Dim theirLeaves = dataToClone.Leaves()
         Dim myLeaves = Leaves()
         For index As Integer = 0 To myLeaves.Length - 1

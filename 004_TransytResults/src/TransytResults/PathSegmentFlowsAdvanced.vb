@@ -3,18 +3,18 @@ Namespace TransytResults
 ''' Settings held under a path segment flow's "Advanced" schema node; change events of its detector
 ''' list are forwarded to listeners of this object.
 ''' </summary>
-Public Class AdvancedSettings4
+Public Class PathSegmentFlowsAdvanced
     Implements System.IDisposable, Core.IModelObject, IAdvancedSettings
 
     Private _Parent As PathSegmentFlow
     Private WithEvents _Detectors As Framework.DataModel.Types.MetaCSV
 
-    'constructor for AdvancedSettings4
+    'constructor for PathSegmentFlowsAdvanced
     Public Sub New (parentIn as PathSegmentFlow)
         Me.New(parentIn, True)
     End Sub
 
-    'constructor for AdvancedSettings4
+    'constructor for PathSegmentFlowsAdvanced
     Public Sub New (parentIn as PathSegmentFlow, SetDefaults as Boolean)
         MyBase.New()
         _Parent = parentIn
@@ -29,8 +29,8 @@ Public Class AdvancedSettings4
 
     End Sub
 
-    'clone constructor for AdvancedSettings4
-    Public Sub New (parentIn as PathSegmentFlow, itemToClone as AdvancedSettings4)
+    'clone constructor for PathSegmentFlowsAdvanced
+    Public Sub New (parentIn as PathSegmentFlow, itemToClone as PathSegmentFlowsAdvanced)
         MyBase.New()
         _Parent = parentIn
         _Schema = itemToClone.Schema
@@ -95,14 +95,14 @@ Public Class AdvancedSettings4
 
         ' The clone constructor leaves the detector list unfilled, so AddChild must follow to copy
         ' this instance's values.
-        Dim clone as new AdvancedSettings4(parentIn, Me) 
+        Dim clone as new PathSegmentFlowsAdvanced(parentIn, Me) 
         clone.AddChild(Me)    
         Merge = clone
 
     End Function
 
     Public Sub AddChild (ItemToCopy as Core.IHierarchyNode) implements Core.IHierarchyNode.AddChild
-        Dim PL as AdvancedSettings4
+        Dim PL as PathSegmentFlowsAdvanced
         ' An item of another type throws InvalidCastException here, and Nothing fails on the next
         ' line.
         PL = ItemToCopy

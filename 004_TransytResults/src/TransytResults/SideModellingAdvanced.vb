@@ -9,7 +9,7 @@ Namespace TransytResults
 ''' Settings node for the "Advanced" part of one side's modelling. It owns 27 child nodes, hands out
 ''' each one through a read-only property, and forwards every child's DataChangedEvent as its own.
 ''' </summary>
-Public Class AdvancedSettings9
+Public Class SideModellingAdvanced
 Implements IDisposable
 Implements Core.IModelObject
 Implements IAdvancedOptions
@@ -370,7 +370,7 @@ Implements IAdvancedOptions
     '*************************************************************************************************************
     '*************************************************************************************************************
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.SideModelling,
-                   ByVal itemToClone As AdvancedSettings9)
+                   ByVal itemToClone As SideModellingAdvanced)
 
         ' The new object is attached to parentIn, which need not be itemToClone's parent. This is
         ' how Merge moves a copy under a different SideModelling.
@@ -556,7 +556,7 @@ Implements IAdvancedOptions
         Dim NewParent As TRANSYTDataModel.TRANSYTData.SideModelling = DirectCast(parentIn, TRANSYTDataModel.TRANSYTData.SideModelling)
         ' Builds an empty shell with this object's schemas under the new parent, without applying
         ' any defaults.
-        Dim NewOutput As New AdvancedSettings9(NewParent, Me)
+        Dim NewOutput As New SideModellingAdvanced(NewParent, Me)
 
         ' Copies this object's values into the shell. The result therefore starts as an exact
         ' value copy of Me, not a mix of defaults and source data.
@@ -570,10 +570,10 @@ Implements IAdvancedOptions
     '*************************************************************************************************************
     '*************************************************************************************************************
     Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        ' source must be an AdvancedSettings9, or DirectCast throws InvalidCastException. Every
+        ' source must be an SideModellingAdvanced, or DirectCast throws InvalidCastException. Every
         ' child of this object is overwritten from the matching child of source, so this call also
         ' serves as a full copy of the settings.
-        Dim sourceSettings As AdvancedSettings9 = DirectCast(source, AdvancedSettings9)
+        Dim sourceSettings As SideModellingAdvanced = DirectCast(source, SideModellingAdvanced)
 
         ' IntNode, DoubleField and BoolDataItem children take values through CopyFrom. The other
         ' node types take them through their own AddChild. Each line must use the method that its

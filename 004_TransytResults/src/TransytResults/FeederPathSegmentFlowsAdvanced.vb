@@ -16,7 +16,7 @@ Namespace TransytResults
 ''' Settings under a flow profile's "Advanced" schema element. It holds one CSV-valued Detectors
 ''' item and passes that item's change notices up.
 ''' </summary>
-Public Class AdvancedSettings6
+Public Class FeederPathSegmentFlowsAdvanced
     Implements IDisposable
     Implements IModelObject
     Implements IAdvancedSettings
@@ -75,7 +75,7 @@ Public Class AdvancedSettings6
     ''' Clone constructor: takes only the schemas from itemToClone and applies no defaults. Merge
     ''' then fills in the values through AddChild.
     ''' </summary>
-    Public Sub New(parentIn As FlowProfile, itemToClone As AdvancedSettings6)
+    Public Sub New(parentIn As FlowProfile, itemToClone As FeederPathSegmentFlowsAdvanced)
 
         m_Parent = parentIn
         m_Schema = itemToClone.Schema
@@ -127,16 +127,16 @@ Public Class AdvancedSettings6
     ''' then calling AddChild gives a copy attached to parentIn that holds Me's values.
     ''' </summary>
     Public Function Merge(parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim Parameter As New AdvancedSettings6(CType(parentIn, FlowProfile), Me)
+        Dim Parameter As New FeederPathSegmentFlowsAdvanced(CType(parentIn, FlowProfile), Me)
         Parameter.AddChild(Me)
         Return Parameter
     End Function
 
     ''' <summary>
-    ''' rhsParameter must be an AdvancedSettings6, else CType throws InvalidCastException.
+    ''' rhsParameter must be an FeederPathSegmentFlowsAdvanced, else CType throws InvalidCastException.
     ''' </summary>
     Public Sub AddChild(rhsParameter As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim rhs As AdvancedSettings6 = CType(rhsParameter, AdvancedSettings6)
+        Dim rhs As FeederPathSegmentFlowsAdvanced = CType(rhsParameter, FeederPathSegmentFlowsAdvanced)
 
         _Detectors.CopyFrom(rhs._Detectors)
 

@@ -11,10 +11,10 @@ Namespace TransytResults
     ''' object as its parent and is named by the same string used as its XML element name. Change
     ''' events from every child are passed up through DataChangedEvent.
     ''' </summary>
-    Public Class AdvancedSettings3
+    Public Class PathSegmentModellingAdvanced
         Implements IDisposable, IModelObject, IAdvancedOptions
 
-#Region "  AdvancedSettings3 Declarations "
+#Region "  PathSegmentModellingAdvanced Declarations "
 
         ''' <summary>
         ''' Raised once for each change in any child. The sender is the child that changed, not this
@@ -277,7 +277,7 @@ Namespace TransytResults
             End Get
         End Property
 
-#End Region 'AdvancedSettings3 Declarations
+#End Region 'PathSegmentModellingAdvanced Declarations
 
 #Region "  Constructors "
 
@@ -367,7 +367,7 @@ Namespace TransytResults
         ''' be disposed, since Dispose sets its child fields to Nothing and reading .Schema from
         ''' them would throw.
         ''' </summary>
-        Public Sub New(ByVal parentIn As PathSegmentModelling, ByVal itemToClone As AdvancedSettings3)
+        Public Sub New(ByVal parentIn As PathSegmentModelling, ByVal itemToClone As PathSegmentModellingAdvanced)
             _Parent = parentIn
             ' The schema object is shared with the source, not looked up again from parentIn, so
             ' the clone keeps the source's schema even if parentIn's differs.
@@ -507,7 +507,7 @@ Namespace TransytResults
         ''' </summary>
         Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
             ' The cloning constructor copies only schemas, so the values arrive in the next step.
-            Dim newItem As New AdvancedSettings3(DirectCast(parentIn, PathSegmentModelling), Me)
+            Dim newItem As New PathSegmentModellingAdvanced(DirectCast(parentIn, PathSegmentModelling), Me)
             ' Copies this object's child values into the new item. This call must follow
             ' construction, because AddChild writes into children that the constructor creates.
             newItem.AddChild(Me)
@@ -516,12 +516,12 @@ Namespace TransytResults
 
         ''' <summary>
         ''' Copies every child value from itemToCopy into this object's existing children, which
-        ''' stay the same instances. itemToCopy must be an AdvancedSettings3, or DirectCast throws
+        ''' stay the same instances. itemToCopy must be an PathSegmentModellingAdvanced, or DirectCast throws
         ''' InvalidCastException. It must not be disposed, since its properties would return
         ''' Nothing.
         ''' </summary>
         Sub AddChild(ByVal itemToCopy As IHierarchyNode) Implements IHierarchyNode.AddChild
-            With DirectCast(itemToCopy, AdvancedSettings3)
+            With DirectCast(itemToCopy, PathSegmentModellingAdvanced)
                 ' Node-type children are copied with AddChild, and IntNode, DoubleField and
                 ' BoolDataItem children with CopyFrom. A new child must use the method that
                 ' matches its type.
