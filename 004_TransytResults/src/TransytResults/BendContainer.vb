@@ -13,14 +13,14 @@ Public Class BendContainer
 
 #Region " Class Factory "
 
-    Private _ParentIn As NetconData2
+    Private _ParentIn As EntryLinkSourceNetcon
     Private ReadOnly _Schema As SchemaModel.SchemaElement
-    Private WithEvents _Bends As DataCollection(Of Bend8)
+    Private WithEvents _Bends As DataCollection(Of EntryLinkSourceNetconBend)
     Private _IsDisposed As Boolean
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-    Public ReadOnly Property [Parent]() As NetconData2
+    Public ReadOnly Property [Parent]() As EntryLinkSourceNetcon
         Get
             Return _ParentIn
         End Get
@@ -46,38 +46,38 @@ Public Class BendContainer
         End Get
     End Property
     <CollectionItem(True, True)>
-    Public ReadOnly Property Bends() As ISortableList(Of Bend8)
+    Public ReadOnly Property Bends() As ISortableList(Of EntryLinkSourceNetconBend)
         Get
             Return _Bends
         End Get
     End Property
 
-    Public Sub New(ByVal parentIn As NetconData2)
+    Public Sub New(ByVal parentIn As EntryLinkSourceNetcon)
         Me.New(parentIn, True)
     End Sub
     ''' <summary>
     ''' With SetDefaults True the list starts with two default bends. With False it starts empty,
     ''' which lets loaded or copied bends be added without defaults mixed in.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetconData2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As EntryLinkSourceNetcon, ByVal SetDefaults As Boolean)
         _ParentIn = parentIn
         ' The schema is looked up by the name "Bends" on the parent's schema, so parentIn must not
         ' be Nothing and its schema must have that child.
         _Schema = _ParentIn.Schema.Children("Bends")
-        _Bends = New DataCollection(Of Bend8)(Me, "Bend")
+        _Bends = New DataCollection(Of EntryLinkSourceNetconBend)(Me, "Bend")
         If SetDefaults Then
-            _Bends.Add(New Bend8(Me, SetDefaults))
-            _Bends.Add(New Bend8(Me, SetDefaults))
+            _Bends.Add(New EntryLinkSourceNetconBend(Me, SetDefaults))
+            _Bends.Add(New EntryLinkSourceNetconBend(Me, SetDefaults))
         End If
     End Sub
     ''' <summary>
     ''' This copy constructor takes only the schemas and leaves the list empty. Bends are copied
     ''' later by AddChild, as Merge does.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetconData2, ByVal itemToClone As BendContainer)
+    Public Sub New(ByVal parentIn As EntryLinkSourceNetcon, ByVal itemToClone As BendContainer)
         _ParentIn = parentIn
         _Schema = itemToClone.Schema
-        _Bends = New DataCollection(Of Bend8)(Me, itemToClone._Bends.Schema)
+        _Bends = New DataCollection(Of EntryLinkSourceNetconBend)(Me, itemToClone._Bends.Schema)
     End Sub
 
     Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
@@ -92,7 +92,7 @@ Public Class BendContainer
     Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
         If Not Me._IsDisposed Then
             If disposing Then
-                For Each ChildToDispose As Bend8 In _Bends
+                For Each ChildToDispose As EntryLinkSourceNetconBend In _Bends
                     ChildToDispose.Dispose()
                 Next
                 Me._Bends.Clear()
@@ -107,11 +107,11 @@ Public Class BendContainer
         GC.SuppressFinalize(Me)
     End Sub
     ''' <summary>
-    ''' Makes a deep copy under a new parent. parentIn must be a NetconData2 or the CType throws
+    ''' Makes a deep copy under a new parent. parentIn must be a EntryLinkSourceNetcon or the CType throws
     ''' InvalidCastException.
     ''' </summary>
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim NewParent As NetconData2 = CType(parentIn, NetconData2)
+        Dim NewParent As EntryLinkSourceNetcon = CType(parentIn, EntryLinkSourceNetcon)
         Dim NewCopy As New BendContainer(NewParent, Me)
         NewCopy.AddChild(Me)
         Return NewCopy
@@ -123,8 +123,8 @@ Public Class BendContainer
     Public Sub AddChild(ByVal cloneSourceIn As IHierarchyNode) Implements IHierarchyNode.AddChild
         Dim cloneSource As BendContainer = CType(cloneSourceIn, BendContainer)
         _Bends.Clear()
-        For Each oldchild As Bend8 In cloneSource._Bends
-            Me._Bends.Add(CType(oldchild.Merge(Me), Bend8))
+        For Each oldchild As EntryLinkSourceNetconBend In cloneSource._Bends
+            Me._Bends.Add(CType(oldchild.Merge(Me), EntryLinkSourceNetconBend))
         Next
     End Sub
     ''' <summary>
@@ -137,7 +137,7 @@ Public Class BendContainer
         For Each ObjectChildnode As System.Xml.XmlNode In objectNode.SelectNodes("Bend")
             ' False skips defaults, so a bend whose XML lacks Index or Position is not given a
             ' default value.
-            Dim NewBend As New Bend8(Me, False)
+            Dim NewBend As New EntryLinkSourceNetconBend(Me, False)
             NewBend.WriteXml(ObjectChildnode)
             _Bends.Add(NewBend)
         Next
@@ -147,7 +147,7 @@ Public Class BendContainer
         ' empty list still writes the opening and closing Bends lines.
         If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
             streamWriterIn.WriteLine("<Bends>")
-            For Each IteratorBend As Bend8 In _Bends
+            For Each IteratorBend As EntryLinkSourceNetconBend In _Bends
                 IteratorBend.WriteText(streamWriterIn)
             Next
             streamWriterIn.WriteLine("</Bends>")

@@ -5,7 +5,7 @@ Imports Framework.DataModel
 
 Namespace TransytResults
 ''' <summary>
-''' One bend point in a BendList4, with an Index and a Position. Its schema is the parent's "Bend"
+''' One bend point in a EntryLinkNetconBends, with an Index and a Position. Its schema is the parent's "Bend"
 ''' child.
 ''' </summary>
 Public Class BendItem
@@ -19,8 +19,8 @@ Public Class BendItem
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 	
 	
-	Private m_Parent As BendList4
-	Public ReadOnly Property Parent() As BendList4
+	Private m_Parent As EntryLinkNetconBends
+	Public ReadOnly Property Parent() As EntryLinkNetconBends
 		Get
 			Return m_Parent
 		End Get
@@ -66,11 +66,11 @@ Public Class BendItem
 	End Property
 	
 	'	Constructors
-    Public Sub New(ByVal parentIn As BendList4)
+    Public Sub New(ByVal parentIn As EntryLinkNetconBends)
 		Me.New(parentIn, True)
 	End Sub
 	'	Attach to parent and Schema
-    Public Sub New(ByVal parentIn As BendList4, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As EntryLinkNetconBends, ByVal SetDefaults As Boolean)
 		MyBase.New()
 		m_Parent = parentIn
         ' The parent must not be Nothing, and its Schema must be set before this constructor runs.
@@ -88,7 +88,7 @@ Public Class BendItem
 	End Sub
 	
     '	Attach to parent and Schema
-    Public Sub New(ByVal parentIn As BendList4, ByVal itemToClone As BendItem)
+    Public Sub New(ByVal parentIn As EntryLinkNetconBends, ByVal itemToClone As BendItem)
         ' Copies schema only. Index and Position values are filled by AddChild when called from
         ' Merge.
         MyBase.New()
@@ -126,11 +126,11 @@ Public Class BendItem
 	End Sub
 	
 	''' <summary>
-	''' newParent must be a BendList4, or CType throws. The result is an independent copy attached
+	''' newParent must be a EntryLinkNetconBends, or CType throws. The result is an independent copy attached
 	''' to newParent.
 	''' </summary>
 	Public Function Merge(ByVal newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-		Dim objParent As BendList4 = CType(newParent, BendList4)
+		Dim objParent As EntryLinkNetconBends = CType(newParent, EntryLinkNetconBends)
 		Dim dm As BendItem = New BendItem(objParent, Me)
         dm.AddChild(Me)
         Return dm

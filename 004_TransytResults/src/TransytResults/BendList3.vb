@@ -3,24 +3,24 @@ Imports System.IO
 
 Namespace TransytResults
 ''' <summary>
-''' Class Bends in item of class Netcon7
-''' - container for items of class Bend7
+''' Class Bends in item of class LinkLaneNetcon
+''' - container for items of class LinkLaneNetconBend
 ''' </summary>
-Public Class BendList3
+Public Class LinkLaneNetconBends
     Implements IDisposable, Core.IModelObject, BendContracts.IBendList, IBendCollection
 
     ''' <summary>
-    ''' Ordered container of Bend7 items under one Netcon7. Its XML form is a Bends element holding
+    ''' Ordered container of LinkLaneNetconBend items under one LinkLaneNetcon. Its XML form is a Bends element holding
     ''' one Bend element per item, in list order.
     ''' </summary>
-    Private m_Parent As Netcon7
+    Private m_Parent As LinkLaneNetcon
     Private ReadOnly m_Schema As SchemaModel.SchemaElement
-    Private WithEvents _Bends As Core.DataCollection(Of Bend7)
+    Private WithEvents _Bends As Core.DataCollection(Of LinkLaneNetconBend)
     Private m_IsDisposed As Boolean
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
-    Public ReadOnly Property Parent() As Netcon7
+    Public ReadOnly Property Parent() As LinkLaneNetcon
         Get
             Return m_Parent
         End Get
@@ -51,39 +51,39 @@ Public Class BendList3
     End Property
 
     <Core.CollectionItem(True, True)>
-    Public ReadOnly Property Bends() As Core.ISortableList(Of Bend7)
+    Public ReadOnly Property Bends() As Core.ISortableList(Of LinkLaneNetconBend)
         Get
             Return _Bends
         End Get
     End Property
 
-    ' Constructor - called from New instance of Netcon7
-    Public Sub New(ByVal parentIn As Netcon7)
+    ' Constructor - called from New instance of LinkLaneNetcon
+    Public Sub New(ByVal parentIn As LinkLaneNetcon)
         Call Me.New(parentIn, True)
     End Sub
 
-    ' Constructor - called from New instance of Netcon7
-    Public Sub New(ByVal parentIn As Netcon7, ByVal SetDefaults As Boolean)
+    ' Constructor - called from New instance of LinkLaneNetcon
+    Public Sub New(ByVal parentIn As LinkLaneNetcon, ByVal SetDefaults As Boolean)
         m_Parent = parentIn
         m_Schema = m_Parent.Schema.Children("Bends")
         ' The collection is named "Bend", which is the same element name that WriteXml selects and
-        ' that Bend7.WriteText emits.
-        _Bends = New Core.DataCollection(Of Bend7)(Me, "Bend")
+        ' that LinkLaneNetconBend.WriteText emits.
+        _Bends = New Core.DataCollection(Of LinkLaneNetconBend)(Me, "Bend")
         If SetDefaults Then
             ' A default bend list always holds exactly two bends, each built with its own
             ' defaults.
-            _Bends.Add(New Bend7(Me, SetDefaults))
-            _Bends.Add(New Bend7(Me, SetDefaults))
+            _Bends.Add(New LinkLaneNetconBend(Me, SetDefaults))
+            _Bends.Add(New LinkLaneNetconBend(Me, SetDefaults))
         End If
     End Sub
 
-    ' Clone Constructor - called from New instance of Netcon7
-    Public Sub New(ByVal parentIn As Netcon7, ByVal itemToClone As BendList3)
+    ' Clone Constructor - called from New instance of LinkLaneNetcon
+    Public Sub New(ByVal parentIn As LinkLaneNetcon, ByVal itemToClone As LinkLaneNetconBends)
         m_Parent = parentIn
         m_Schema = itemToClone.Schema
-        ' Like Netcon7's clone constructor, this copies only the schema. The list stays empty
+        ' Like LinkLaneNetcon's clone constructor, this copies only the schema. The list stays empty
         ' until AddChild fills it.
-        _Bends = New Core.DataCollection(Of Bend7)(Me, itemToClone._Bends.Schema)
+        _Bends = New Core.DataCollection(Of LinkLaneNetconBend)(Me, itemToClone._Bends.Schema)
     End Sub
 
     Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
@@ -101,7 +101,7 @@ Public Class BendList3
             If disposing Then
                 ' Each bend is disposed here because the list is then cleared and dropped, leaving
                 ' no other reference from this object.
-                For Each Itm As Bend7 In _Bends
+                For Each Itm As LinkLaneNetconBend In _Bends
                     Itm.Dispose()
                 Next
                 _Bends.Clear()
@@ -123,12 +123,12 @@ Public Class BendList3
     ''' <summary>
     ''' Create a new instance of Bends which is a clone of this one
     ''' </summary>
-    ''' <param name="parentIn">The Netcon7 instance which will be the parent of the new instance. May or may not be the same as the original instance parent - depending on circumstances.</param>
+    ''' <param name="parentIn">The LinkLaneNetcon instance which will be the parent of the new instance. May or may not be the same as the original instance parent - depending on circumstances.</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim ParentCast As Netcon7 = DirectCast(parentIn, Netcon7)
-        Dim NewCopy As New BendList3(ParentCast, Me)
+        Dim ParentCast As LinkLaneNetcon = DirectCast(parentIn, LinkLaneNetcon)
+        Dim NewCopy As New LinkLaneNetconBends(ParentCast, Me)
         NewCopy.AddChild(Me)
         Return NewCopy
     End Function
@@ -139,14 +139,14 @@ Public Class BendList3
     ''' <param name="itemToCopy"></param>
     ''' <remarks></remarks>
     Public Sub AddChild(ByVal itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim CastItem As BendList3 = DirectCast(itemToCopy, BendList3)
+        Dim CastItem As LinkLaneNetconBends = DirectCast(itemToCopy, LinkLaneNetconBends)
         ' Clearing comes first, so itemToCopy must not be this same instance. Otherwise the source
         ' is emptied before the loop and the result has zero bends.
         _Bends.Clear()
-        For Each Itm As Bend7 In CastItem._Bends
+        For Each Itm As LinkLaneNetconBend In CastItem._Bends
             ' Each bend is deep-copied through Merge with this list as its parent. The copies are
             ' never shared with the source list.
-            Me._Bends.Add(DirectCast(Itm.Merge(Me), Bend7))
+            Me._Bends.Add(DirectCast(Itm.Merge(Me), LinkLaneNetconBend))
         Next
     End Sub
 
@@ -164,7 +164,7 @@ Public Class BendList3
         For Each XMLBendNode As XmlNode In BendNodeList
             ' Built with SetDefaults False, so an attribute or element missing from the XML stays
             ' at the constructor value rather than the schema default.
-            Dim Itm As New Bend7(Me, False)
+            Dim Itm As New LinkLaneNetconBend(Me, False)
             Itm.WriteXml(XMLBendNode)
             _Bends.Add(Itm)
         Next XMLBendNode
@@ -177,10 +177,10 @@ Public Class BendList3
     ''' <remarks></remarks>
     Public Sub WriteText(ByVal streamWriter As StreamWriter) Implements Core.IModelObject.WriteText
         ' If the list is not permitted, no Bends element is written. A later read then keeps
-        ' whatever bends the new Netcon7 was constructed with.
+        ' whatever bends the new LinkLaneNetcon was constructed with.
         If PermittedTrafficChecker.IsSchemaPermitted(Me, m_Schema) Then
             streamWriter.WriteLine("<Bends>")
-            For Each Itm As Bend7 In _Bends
+            For Each Itm As LinkLaneNetconBend In _Bends
                 Itm.WriteText(streamWriter)
             Next
             streamWriter.WriteLine("</Bends>")
@@ -191,6 +191,6 @@ Public Class BendList3
         RaiseEvent DataChangedEvent(sender, args)
     End Sub
 
-End Class 'BendList3
+End Class 'LinkLaneNetconBends
 
 End Namespace

@@ -1,6 +1,6 @@
 Namespace TransytResults
   ''' <summary>
-  ''' Holds a NetconGroup's bend points as Bend4 items and re-raises any change inside them as its
+  ''' Holds a NetconGroup's bend points as FeederPathSegmentSourceNetconBend items and re-raises any change inside them as its
   ''' own DataChanged event.
   ''' </summary>
   Public Class BendGroup : Implements IDisposable, Core.IModelObject, BendContracts.IBendList, IBendCollection
@@ -19,14 +19,14 @@ Namespace TransytResults
     Public Sub New(ByVal parentIn As NetconGroup, ByVal SetDefaults As Boolean)
       parentM = parentIn
       _Schema = Parent.Schema.Children("Bends")
-      Me._Bends = New Core.DataCollection(Of Bend4)(Me, "Bend")
+      Me._Bends = New Core.DataCollection(Of FeederPathSegmentSourceNetconBend)(Me, "Bend")
       If SetDefaults Then
         'Bends
         With Me._Bends
           ' With defaults, a new group starts with two bends. Each bend also gets its own field
           ' defaults.
-          .Add(New Bend4(Me, SetDefaults))
-          .Add(New Bend4(Me, SetDefaults))
+          .Add(New FeederPathSegmentSourceNetconBend(Me, SetDefaults))
+          .Add(New FeederPathSegmentSourceNetconBend(Me, SetDefaults))
         End With
       End If
     End Sub
@@ -37,7 +37,7 @@ Namespace TransytResults
     Public Sub New(ByVal parentIn As NetconGroup, ByVal itemToClone As BendGroup)
       parentM = parentIn
       _Schema = itemToClone.Schema
-      Me._Bends = New Core.DataCollection(Of Bend4)(Me, itemToClone._Bends.Schema)
+      Me._Bends = New Core.DataCollection(Of FeederPathSegmentSourceNetconBend)(Me, itemToClone._Bends.Schema)
     End Sub
 #End Region 'Constructors
 #Region "Ancestors"
@@ -80,7 +80,7 @@ Namespace TransytResults
 #Region "Immediate Children"
 
     'Bends
-    Private WithEvents _Bends As Core.DataCollection(Of Bend4)
+    Private WithEvents _Bends As Core.DataCollection(Of FeederPathSegmentSourceNetconBend)
 #End Region 'Immediate Children
 #Region "Collections"
 
@@ -97,7 +97,7 @@ Namespace TransytResults
     End Property
 
     <Core.CollectionItem(True, True)>
-    Public ReadOnly Property Bends() As Core.ISortableList(Of Bend4)
+    Public ReadOnly Property Bends() As Core.ISortableList(Of FeederPathSegmentSourceNetconBend)
       Get
         Return _Bends
       End Get
@@ -119,7 +119,7 @@ Namespace TransytResults
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
       If Not disposedValue Then
         If disposing Then
-          For Each item As Bend4 In _Bends
+          For Each item As FeederPathSegmentSourceNetconBend In _Bends
             item.Dispose()
           Next
           _Bends.Clear()
@@ -138,7 +138,7 @@ Namespace TransytResults
 #Region "IClonable Support"
 
     ''' <summary>
-    ''' newParent must be a NetconGroup, or DirectCast throws. The result gets new Bend4 items owned
+    ''' newParent must be a NetconGroup, or DirectCast throws. The result gets new FeederPathSegmentSourceNetconBend items owned
     ''' by the result, not shared ones.
     ''' </summary>
     Public Function Merge(ByVal newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
@@ -155,9 +155,9 @@ Namespace TransytResults
     Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
       Dim sourceGroup As BendGroup = DirectCast(source, BendGroup)
       _Bends.Clear()
-      For Each item As Bend4 In sourceGroup._Bends
+      For Each item As FeederPathSegmentSourceNetconBend In sourceGroup._Bends
         ' Merging with Me as parent makes each copy belong to this group.
-        _Bends.Add(DirectCast(item.Merge(Me), Bend4))
+        _Bends.Add(DirectCast(item.Merge(Me), FeederPathSegmentSourceNetconBend))
       Next
     End Sub
 #End Region 'IClonable Support
@@ -172,7 +172,7 @@ Namespace TransytResults
       For Each childNode As Xml.XmlNode In node.SelectNodes("Bend")
         ' False skips the defaults, so a field missing from the XML stays unset instead of taking
         ' a default.
-        Dim item As New Bend4(Me, False)
+        Dim item As New FeederPathSegmentSourceNetconBend(Me, False)
         item.WriteXml(childNode)
         _Bends.Add(item)
       Next
@@ -185,7 +185,7 @@ Namespace TransytResults
     Public Sub WriteText(ByVal writer As IO.StreamWriter) Implements Core.IModelObject.WriteText
       If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
         writer.WriteLine("<Bends>")
-        For Each item As Bend4 In _Bends
+        For Each item As FeederPathSegmentSourceNetconBend In _Bends
           item.WriteText(writer)
         Next
         writer.WriteLine("</Bends>")
@@ -198,7 +198,7 @@ Namespace TransytResults
   ''' One bend point: an Index attribute and a Position vector, both forwarding their changes
   ''' through DataChanged.
   ''' </summary>
-  Public Class Bend4 : Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IBend2, TRANSYTDataModel.TRANSYTData.IBend
+  Public Class FeederPathSegmentSourceNetconBend : Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IBend2, TRANSYTDataModel.TRANSYTData.IBend
 #Region "Occurences"
     Private ReadOnly _Schema As SchemaModel.SchemaElement
 #End Region 'Occurences
@@ -222,7 +222,7 @@ Namespace TransytResults
     ''' <summary>
     ''' The fields take the clone's schemas but hold no values until AddChild copies them.
     ''' </summary>
-    Public Sub New(ByVal parentIn As BendGroup, ByVal itemToClone As Bend4)
+    Public Sub New(ByVal parentIn As BendGroup, ByVal itemToClone As FeederPathSegmentSourceNetconBend)
       MyBase.New()
       parentM = parentIn
       _Schema = itemToClone.Schema
@@ -317,17 +317,17 @@ Namespace TransytResults
 
     Public Function Merge(ByVal newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
       Dim parentGroup As BendGroup = DirectCast(newParent, BendGroup)
-      Dim result As New Bend4(parentGroup, Me)
+      Dim result As New FeederPathSegmentSourceNetconBend(parentGroup, Me)
       result.AddChild(Me)
       Return result
     End Function
 
     ''' <summary>
-    ''' Copies values into this bend's existing fields. The source must be a Bend4, or DirectCast
+    ''' Copies values into this bend's existing fields. The source must be a FeederPathSegmentSourceNetconBend, or DirectCast
     ''' throws.
     ''' </summary>
     Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-      Dim sourceBend As Bend4 = DirectCast(source, Bend4)
+      Dim sourceBend As FeederPathSegmentSourceNetconBend = DirectCast(source, FeederPathSegmentSourceNetconBend)
       _AttIndex.CopyFrom(sourceBend._AttIndex)
       _Position.CopyFrom(sourceBend._Position)
     End Sub
@@ -374,5 +374,5 @@ Namespace TransytResults
       End If
     End Sub
 #End Region 'Tree XML Support
-  End Class 'Bend4
+  End Class 'FeederPathSegmentSourceNetconBend
 End Namespace

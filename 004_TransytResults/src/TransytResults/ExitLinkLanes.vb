@@ -43,7 +43,7 @@ Public Class ExitLinkLanes
         RaiseEvent DataChangedEvent(sender, e)
     End Sub
 
-    Private WithEvents _Lanes As UniqueIdCollection(Of Lane6)
+    Private WithEvents _Lanes As UniqueIdCollection(Of ExitLinkLane)
     ''' <summary>
     ''' Exposes the same collection through ILaneOwner, typed as ILane.
     ''' </summary>
@@ -53,7 +53,7 @@ Public Class ExitLinkLanes
         End Get
     End Property
 
-    <CollectionItem(True, True)> ReadOnly Property Lanes() As IUniqueIndexed(Of Lane6)
+    <CollectionItem(True, True)> ReadOnly Property Lanes() As IUniqueIndexed(Of ExitLinkLane)
         Get
             Return _Lanes
         End Get
@@ -73,9 +73,9 @@ Public Class ExitLinkLanes
         _parent = parentIn
         _schema = _parent.Schema.Children.Item("Lanes")
 
-        _Lanes = New UniqueIdCollection(Of Lane6)(Me, "Lane")
+        _Lanes = New UniqueIdCollection(Of ExitLinkLane)(Me, "Lane")
         If SetDefaults Then
-            _Lanes.Add(New Lane6(Me, SetDefaults))
+            _Lanes.Add(New ExitLinkLane(Me, SetDefaults))
         End If
     End Sub
 
@@ -89,7 +89,7 @@ Public Class ExitLinkLanes
         _parent = parentIn
         _schema = itemToClone.Schema
 
-        _Lanes = New UniqueIdCollection(Of Lane6)(Me, itemToClone._Lanes.Schema)
+        _Lanes = New UniqueIdCollection(Of ExitLinkLane)(Me, itemToClone._Lanes.Schema)
     End Sub
 
     Private _isDisposed As Boolean = False
@@ -105,7 +105,7 @@ Public Class ExitLinkLanes
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not (_isDisposed) Then
             If (disposing) Then
-                For Each lane As Lane6 In _Lanes
+                For Each lane As ExitLinkLane In _Lanes
                     lane.Dispose()
                 Next
 
@@ -138,7 +138,7 @@ Public Class ExitLinkLanes
     Public Sub AddChild(ByVal source As IHierarchyNode) Implements IHierarchyNode.AddChild
         Dim sourceLanes As ExitLinkLanes = source
         _Lanes.Clear()
-        For Each lane As Lane6 In sourceLanes._Lanes
+        For Each lane As ExitLinkLane In sourceLanes._Lanes
             _Lanes.Add(lane.Merge(Me))
         Next
     End Sub
@@ -151,7 +151,7 @@ Public Class ExitLinkLanes
     Public Sub WriteXml(ByVal node As System.Xml.XmlNode) Implements IModelObject.WriteXml
         _Lanes.Clear()
         For Each laneNode As System.Xml.XmlNode In node.SelectNodes("Lane")
-            Dim lane As Lane6 = New Lane6(Me, False)
+            Dim lane As ExitLinkLane = New ExitLinkLane(Me, False)
             lane.WriteXml(laneNode)
             _Lanes.Add(lane)
         Next
@@ -164,7 +164,7 @@ Public Class ExitLinkLanes
     Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements IModelObject.WriteText
         If (PermittedTrafficChecker.IsSchemaPermitted(Me, _schema) = False) Then Exit Sub
         writer.WriteLine("<Lanes>")
-        For Each lane As Lane6 In _Lanes
+        For Each lane As ExitLinkLane In _Lanes
             lane.WriteText(writer)
         Next
         writer.WriteLine("</Lanes>")

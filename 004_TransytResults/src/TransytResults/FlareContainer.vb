@@ -15,7 +15,7 @@ Public Class FlareContainer
 
     Private _ParentIn As TRANSYTDataModel.TRANSYTData.EntryLink
     Private ReadOnly _Schema As SchemaModel.SchemaElement
-    Private WithEvents _Flares As DataCollection(Of Flare4)
+    Private WithEvents _Flares As DataCollection(Of EntryLinkFlare)
     Private _IsDisposed As Boolean
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
@@ -41,7 +41,7 @@ Public Class FlareContainer
         End Get
     End Property
     <CollectionItem(True, True)>
-    Public ReadOnly Property Flares() As ISortableList(Of Flare4)
+    Public ReadOnly Property Flares() As ISortableList(Of EntryLinkFlare)
         Get
             Return _Flares
         End Get
@@ -59,7 +59,7 @@ Public Class FlareContainer
         ' The schema is looked up by the name "Flares" on the parent's schema, so parentIn must
         ' not be Nothing.
         _Schema = _ParentIn.Schema.Children("Flares")
-        _Flares = New DataCollection(Of Flare4)(Me, "Flare")
+        _Flares = New DataCollection(Of EntryLinkFlare)(Me, "Flare")
     End Sub
     ''' <summary>
     ''' This copy constructor takes only the schemas. Flares are copied later by AddChild.
@@ -67,7 +67,7 @@ Public Class FlareContainer
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.EntryLink, ByVal itemToClone As FlareContainer)
         _ParentIn = parentIn
         _Schema = itemToClone.Schema
-        _Flares = New DataCollection(Of Flare4)(Me, itemToClone._Flares.Schema)
+        _Flares = New DataCollection(Of EntryLinkFlare)(Me, itemToClone._Flares.Schema)
     End Sub
 
     Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
@@ -82,7 +82,7 @@ Public Class FlareContainer
     Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
         If Not Me._IsDisposed Then
             If disposing Then
-                For Each ChildToDispose As Flare4 In _Flares
+                For Each ChildToDispose As EntryLinkFlare In _Flares
                     ChildToDispose.Dispose()
                 Next
                 Me._Flares.Clear()
@@ -111,8 +111,8 @@ Public Class FlareContainer
     Public Sub AddChild(ByVal cloneSourceIn As IHierarchyNode) Implements IHierarchyNode.AddChild
         Dim cloneSource As FlareContainer = CType(cloneSourceIn, FlareContainer)
         _Flares.Clear()
-        For Each oldchild As Flare4 In cloneSource._Flares
-            Me._Flares.Add(CType(oldchild.Merge(Me), Flare4))
+        For Each oldchild As EntryLinkFlare In cloneSource._Flares
+            Me._Flares.Add(CType(oldchild.Merge(Me), EntryLinkFlare))
         Next
     End Sub
     ''' <summary>
@@ -123,7 +123,7 @@ Public Class FlareContainer
         _Flares.Clear()
 
         For Each ObjectChildnode As System.Xml.XmlNode In objectNode.SelectNodes("Flare")
-            Dim NewFlare As New Flare4(Me, False)
+            Dim NewFlare As New EntryLinkFlare(Me, False)
             NewFlare.WriteXml(ObjectChildnode)
             _Flares.Add(NewFlare)
         Next
@@ -133,7 +133,7 @@ Public Class FlareContainer
         ' Flares tags.
         If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
             streamWriterIn.WriteLine("<Flares>")
-            For Each IteratorFlare As Flare4 In _Flares
+            For Each IteratorFlare As EntryLinkFlare In _Flares
                 IteratorFlare.WriteText(streamWriterIn)
             Next
             streamWriterIn.WriteLine("</Flares>")

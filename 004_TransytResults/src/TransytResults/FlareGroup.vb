@@ -1,6 +1,6 @@
 Namespace TransytResults
   ''' <summary>
-  ''' Holds a Link2's lane flares as Flare3 items and re-raises changes inside them as its own
+  ''' Holds a Link2's lane flares as FeederPathSegmentFlare items and re-raises changes inside them as its own
   ''' DataChanged event.
   ''' </summary>
   Public Class FlareGroup : Implements IDisposable, Core.IModelObject, IFlareList
@@ -19,7 +19,7 @@ Namespace TransytResults
     Public Sub New(ByVal parentIn As Link2, ByVal SetDefaults As Boolean)
       parentM = parentIn
       _Schema = Parent.Schema.Children("Flares")
-      Me._Flares = New Core.DataCollection(Of Flare3)(Me, "Flare")
+      Me._Flares = New Core.DataCollection(Of FeederPathSegmentFlare)(Me, "Flare")
     End Sub
     ''' <summary>
     ''' Only the schemas are copied here. The flares are added by AddChild.
@@ -27,7 +27,7 @@ Namespace TransytResults
     Public Sub New(ByVal parentIn As Link2, ByVal itemToClone As FlareGroup)
       parentM = parentIn
       _Schema = itemToClone.Schema
-      Me._Flares = New Core.DataCollection(Of Flare3)(Me, itemToClone._Flares.Schema)
+      Me._Flares = New Core.DataCollection(Of FeederPathSegmentFlare)(Me, itemToClone._Flares.Schema)
     End Sub
 #End Region 'Constructors
 #Region "Ancestors"
@@ -66,7 +66,7 @@ Namespace TransytResults
 #Region "Immediate Children"
 
     'Flares
-    Private WithEvents _Flares As Core.DataCollection(Of Flare3)
+    Private WithEvents _Flares As Core.DataCollection(Of FeederPathSegmentFlare)
 #End Region 'Immediate Children
 #Region "Collections"
 
@@ -77,7 +77,7 @@ Namespace TransytResults
     End Property
 
     <Core.CollectionItem(True, True)>
-    Public ReadOnly Property Flares() As Core.ISortableList(Of Flare3)
+    Public ReadOnly Property Flares() As Core.ISortableList(Of FeederPathSegmentFlare)
       Get
         Return _Flares
       End Get
@@ -99,7 +99,7 @@ Namespace TransytResults
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
       If Not disposedValue Then
         If disposing Then
-          For Each item As Flare3 In _Flares
+          For Each item As FeederPathSegmentFlare In _Flares
             item.Dispose()
           Next
           _Flares.Clear()
@@ -134,8 +134,8 @@ Namespace TransytResults
     Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
       Dim sourceGroup As FlareGroup = DirectCast(source, FlareGroup)
       _Flares.Clear()
-      For Each item As Flare3 In sourceGroup._Flares
-        _Flares.Add(DirectCast(item.Merge(Me), Flare3))
+      For Each item As FeederPathSegmentFlare In sourceGroup._Flares
+        _Flares.Add(DirectCast(item.Merge(Me), FeederPathSegmentFlare))
       Next
     End Sub
 #End Region 'IClonable Support
@@ -148,7 +148,7 @@ Namespace TransytResults
     Public Sub WriteXml(ByVal node As Xml.XmlNode) Implements Core.IModelObject.WriteXml
       _Flares.Clear()
       For Each childNode As Xml.XmlNode In node.SelectNodes("Flare")
-        Dim item As New Flare3(Me, False)
+        Dim item As New FeederPathSegmentFlare(Me, False)
         item.WriteXml(childNode)
         _Flares.Add(item)
       Next
@@ -160,7 +160,7 @@ Namespace TransytResults
     Public Sub WriteText(ByVal writer As IO.StreamWriter) Implements Core.IModelObject.WriteText
       If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
         writer.WriteLine("<Flares>")
-        For Each item As Flare3 In _Flares
+        For Each item As FeederPathSegmentFlare In _Flares
           item.WriteText(writer)
         Next
         writer.WriteLine("</Flares>")

@@ -43,9 +43,9 @@ Namespace TransytResults
             End Get
         End Property
 
-        Private WithEvents _Lanes As UniqueIdCollection(Of Lane3)
+        Private WithEvents _Lanes As UniqueIdCollection(Of FeederPathSegmentLane)
         <CollectionItem(True, True)>
-        Public ReadOnly Property Lanes() As IUniqueIndexed(Of Lane3)
+        Public ReadOnly Property Lanes() As IUniqueIndexed(Of FeederPathSegmentLane)
             Get
                 Return _Lanes
             End Get
@@ -64,12 +64,12 @@ Namespace TransytResults
         Public Sub New(ByVal parentIn As Link2, ByVal SetDefaults As Boolean)
             _Parent = parentIn
             _Schema = _Parent.Schema.Children("Lanes")
-            _Lanes = New UniqueIdCollection(Of Lane3)(Me, "Lane")
+            _Lanes = New UniqueIdCollection(Of FeederPathSegmentLane)(Me, "Lane")
 
             ' A group made with defaults starts with one default lane; without defaults it starts
             ' empty.
             If SetDefaults Then
-                _Lanes.Add(New Lane3(Me, SetDefaults))
+                _Lanes.Add(New FeederPathSegmentLane(Me, SetDefaults))
             End If
         End Sub
         ''' <summary>
@@ -79,7 +79,7 @@ Namespace TransytResults
         Public Sub New(ByVal parentIn As Link2, ByVal itemToClone As LaneGroup)
             _Parent = parentIn
             _Schema = itemToClone.Schema
-            _Lanes = New UniqueIdCollection(Of Lane3)(Me, itemToClone._Lanes.Schema)
+            _Lanes = New UniqueIdCollection(Of FeederPathSegmentLane)(Me, itemToClone._Lanes.Schema)
         End Sub
 
 #End Region
@@ -100,7 +100,7 @@ Namespace TransytResults
         Protected Overridable Sub Dispose(ByVal disposing As Boolean)
             If Not _IsDisposed Then
                 If disposing Then
-                    For Each i As Lane3 In _Lanes
+                    For Each i As FeederPathSegmentLane In _Lanes
                         i.Dispose()
                     Next
                     _Lanes.Clear()
@@ -141,8 +141,8 @@ Namespace TransytResults
             Dim strongTypedSourceItem As LaneGroup = DirectCast(sourceObject, LaneGroup)
 
             _Lanes.Clear()
-            For Each l As Lane3 In strongTypedSourceItem._Lanes
-                _Lanes.Add(DirectCast(l.Merge(Me), Lane3))
+            For Each l As FeederPathSegmentLane In strongTypedSourceItem._Lanes
+                _Lanes.Add(DirectCast(l.Merge(Me), FeederPathSegmentLane))
             Next
 
         End Sub
@@ -160,7 +160,7 @@ Namespace TransytResults
 
             _Lanes.Clear()
             For Each ni As XmlNode In xmlNode.SelectNodes("Lane")
-                Dim l As New Lane3(Me, False)
+                Dim l As New FeederPathSegmentLane(Me, False)
                 l.WriteXml(ni)
                 _Lanes.Add(l)
             Next
@@ -174,7 +174,7 @@ Namespace TransytResults
 
             If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
                 streamWriter.WriteLine("<Lanes>")
-                For Each l As Lane3 In _Lanes
+                For Each l As FeederPathSegmentLane In _Lanes
                     l.WriteText(streamWriter)
                 Next
                 streamWriter.WriteLine("</Lanes>")

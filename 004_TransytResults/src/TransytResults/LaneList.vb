@@ -59,7 +59,7 @@ Namespace TransytResults
         ''' <summary>
         ''' The lanes
         '''</summary>
-        Private WithEvents _Lanes As UniqueIdCollection(Of Lane5)
+        Private WithEvents _Lanes As UniqueIdCollection(Of EntryLinkLane)
 
         ''' <summary>
         ''' The same collection exposed as ILaneOwner.Lane, typed as ISchemaEnumerable(Of ILane).
@@ -71,7 +71,7 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, True)>
-        Public ReadOnly Property Lanes As IUniqueIndexed(Of Lane5)
+        Public ReadOnly Property Lanes As IUniqueIndexed(Of EntryLinkLane)
             Get
                 Return _Lanes
             End Get
@@ -95,7 +95,7 @@ Namespace TransytResults
             _schema = _parent.Schema.Children("Lanes")
             ' The collection is owned by this list. Its change events are handled by
             ' OnLanesDataChanged.
-            _Lanes = New UniqueIdCollection(Of Lane5)(Me, "Lane")
+            _Lanes = New UniqueIdCollection(Of EntryLinkLane)(Me, "Lane")
 
 
             ' With defaults the list starts with one default lane. Without defaults it starts
@@ -103,7 +103,7 @@ Namespace TransytResults
             If SetDefaults Then
 
 
-                _Lanes.Add(New Lane5(Me, SetDefaults))
+                _Lanes.Add(New EntryLinkLane(Me, SetDefaults))
 
             End If
         End Sub
@@ -121,7 +121,7 @@ Namespace TransytResults
 
             ' Clone constructor: it makes an empty collection with the source's schema. The lanes
             ' are added by AddChild from Merge.
-            _Lanes = New UniqueIdCollection(Of Lane5)(Me, itemToClone._Lanes.Schema)
+            _Lanes = New UniqueIdCollection(Of EntryLinkLane)(Me, itemToClone._Lanes.Schema)
 
         End Sub
 #End Region
@@ -141,7 +141,7 @@ Namespace TransytResults
                 If disposing Then
                     'child
 
-                    For Each lane As Lane5 In _Lanes
+                    For Each lane As EntryLinkLane In _Lanes
 
 
                         lane.Dispose()
@@ -198,8 +198,8 @@ Namespace TransytResults
             ' Replaces the contents rather than appending. Each lane is merged with this list as
             ' its parent, so the copies belong here and not to the source.
             _Lanes.Clear()
-            For Each lane As Lane5 In c._Lanes
-                _Lanes.Add(CType(lane.Merge(Me), Lane5))
+            For Each lane As EntryLinkLane In c._Lanes
+                _Lanes.Add(CType(lane.Merge(Me), EntryLinkLane))
             Next
         End Sub
 
@@ -219,7 +219,7 @@ Namespace TransytResults
 
             For Each laneNode As XmlNode In node.SelectNodes("Lane")
                 ' Created without defaults, so only the values read from laneNode are set.
-                Dim lane As New Lane5(Me, False)
+                Dim lane As New EntryLinkLane(Me, False)
                 lane.WriteXml(laneNode)
                 _Lanes.Add(lane)
             Next
@@ -242,7 +242,7 @@ Namespace TransytResults
             ' An empty list still writes a Lanes element, with opening and closing tags and no
             ' lanes between them.
             xmlOut.WriteLine("<Lanes>")
-            For Each lane As Lane5 In _Lanes
+            For Each lane As EntryLinkLane In _Lanes
                 lane.WriteText(xmlOut)
             Next
 

@@ -53,7 +53,7 @@ Public Class Link2
     Private WithEvents _Sources As SourceSet
     Private WithEvents _Flares As FlareGroup
     Private WithEvents _Lanes As LaneGroup
-    Private WithEvents _Netcon As Netcon6
+    Private WithEvents _Netcon As FeederPathSegmentNetcon
     Private WithEvents _Resultss As TimeSegmentCollection(Of ResultsNode)
     Private WithEvents _AnalysisSetDataGroup As SimpleDataItem
     Private WithEvents _ResultSetDataGroup As ResultSetField
@@ -334,7 +334,7 @@ Public Class Link2
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Netcon As Netcon6
+    Public ReadOnly Property Netcon As FeederPathSegmentNetcon
         Get
             Return Me._Netcon
         End Get
@@ -415,7 +415,7 @@ Public Class Link2
         Me._Sources = New SourceSet(Me, SetDefaults)
         Me._Flares = New FlareGroup(Me, SetDefaults)
         Me._Lanes = New LaneGroup(Me, SetDefaults)
-        Me._Netcon = New Netcon6(Me, SetDefaults)
+        Me._Netcon = New FeederPathSegmentNetcon(Me, SetDefaults)
         ' "Results" is also the element name that WriteXml selects and that each results node
         ' writes.
         Me._Resultss = New TimeSegmentCollection(Of ResultsNode)(Me, "Results")
@@ -487,7 +487,7 @@ Public Class Link2
         Me._Sources = New SourceSet(Me, itemToClone._Sources)
         Me._Flares = New FlareGroup(Me, itemToClone._Flares)
         Me._Lanes = New LaneGroup(Me, itemToClone._Lanes)
-        Me._Netcon = New Netcon6(Me, itemToClone._Netcon)
+        Me._Netcon = New FeederPathSegmentNetcon(Me, itemToClone._Netcon)
         Me._Resultss = New TimeSegmentCollection(Of ResultsNode)(Me, itemToClone._Resultss.Schema)
         Me._AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
         Me._ResultSetDataGroup = New ResultSetField(Me, itemToClone._ResultSetDataGroup.Schema)

@@ -30,7 +30,7 @@ Namespace TransytResults
         Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
 
 
-        Private WithEvents _Lanes As UniqueIdCollection(Of Lane4)
+        Private WithEvents _Lanes As UniqueIdCollection(Of LinkLane)
 
         Private ReadOnly Property ILaneOwner_Lane As ISchemaEnumerable(Of ILane) Implements ILaneOwner.Lane
             Get
@@ -39,7 +39,7 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, True)>
-        Public ReadOnly Property Lanes As IUniqueIndexed(Of Lane4)
+        Public ReadOnly Property Lanes As IUniqueIndexed(Of LinkLane)
             Get
                 Return _Lanes
             End Get
@@ -59,9 +59,9 @@ Namespace TransytResults
             _Parent = parentIn
             Schema = _Parent.Schema.Children("Lanes")
 
-            _Lanes = New UniqueIdCollection(Of Lane4)(Me, "Lane")
+            _Lanes = New UniqueIdCollection(Of LinkLane)(Me, "Lane")
             If SetDefaults Then
-                _Lanes.Add(New Lane4(Me, SetDefaults))
+                _Lanes.Add(New LinkLane(Me, SetDefaults))
             End If
         End Sub
 
@@ -74,7 +74,7 @@ Namespace TransytResults
             _Parent = parentIn
             Schema = itemToClone.Schema
 
-            _Lanes = New UniqueIdCollection(Of Lane4)(Me, itemToClone._Lanes.Schema)
+            _Lanes = New UniqueIdCollection(Of LinkLane)(Me, itemToClone._Lanes.Schema)
 
         End Sub
 
@@ -137,7 +137,7 @@ Namespace TransytResults
 
             _Lanes.Clear()
             For Each item In typeditem._Lanes
-                _Lanes.Add(DirectCast(item.Merge(Me), Lane4))
+                _Lanes.Add(DirectCast(item.Merge(Me), LinkLane))
             Next
         End Sub
 
@@ -158,7 +158,7 @@ Namespace TransytResults
         Public Sub WriteXml(ByVal xmlNode As Xml.XmlNode) Implements IModelObject.WriteXml
             _Lanes.Clear()
             For Each node As Xml.XmlNode In xmlNode.SelectNodes("Lane")
-                Dim newItem As New Lane4(Me, False)
+                Dim newItem As New LinkLane(Me, False)
                 newItem.WriteXml(node)
                 _Lanes.Add(newItem)
             Next
@@ -170,7 +170,7 @@ Namespace TransytResults
             If PermittedTrafficChecker.IsSchemaPermitted(Me, Schema) Then
                 streamWriter.WriteLine("<Lanes>")
 
-                For Each item As Lane4 In _Lanes
+                For Each item As LinkLane In _Lanes
 
                     item.WriteText(streamWriter)
                 Next

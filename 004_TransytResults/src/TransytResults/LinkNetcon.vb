@@ -18,7 +18,7 @@ Public Class LinkNetcon
 
     Private _parent As Link
     Private ReadOnly _schema As SchemaElement
-    Private WithEvents _Bends As NetconBends2
+    Private WithEvents _Bends As LinkNetconBends
     Private WithEvents _LeftUserMovement As BoolDataItem
     Private WithEvents _AheadUserMovement As BoolDataItem
     Private WithEvents _RightUserMovement As BoolDataItem
@@ -51,7 +51,7 @@ Public Class LinkNetcon
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Bends As NetconBends2
+    Public ReadOnly Property Bends As LinkNetconBends
         Get
             Return _Bends
         End Get
@@ -103,7 +103,7 @@ Public Class LinkNetcon
     Public Sub New(parentIn As Link, SetDefaults As Boolean)
         _parent = parentIn
         _schema = _parent.Schema.Children("Netcon")
-        _Bends = New NetconBends2(Me, SetDefaults)
+        _Bends = New LinkNetconBends(Me, SetDefaults)
         _LeftUserMovement = New BoolDataItem(Me, "LeftUserMovement")
         _AheadUserMovement = New BoolDataItem(Me, "AheadUserMovement")
         _RightUserMovement = New BoolDataItem(Me, "RightUserMovement")
@@ -125,7 +125,7 @@ Public Class LinkNetcon
     Public Sub New(parentIn As Link, itemToClone As LinkNetcon)
         _parent = parentIn
         _schema = itemToClone.Schema
-        _Bends = New NetconBends2(Me, itemToClone._Bends)
+        _Bends = New LinkNetconBends(Me, itemToClone._Bends)
         _LeftUserMovement = New BoolDataItem(Me, itemToClone._LeftUserMovement.Schema)
         _AheadUserMovement = New BoolDataItem(Me, itemToClone._AheadUserMovement.Schema)
         _RightUserMovement = New BoolDataItem(Me, itemToClone._RightUserMovement.Schema)

@@ -9,7 +9,7 @@ Namespace TransytResults
 ''' Position as a child element. WriteXml and WriteText must keep that split, or the values are lost
 ''' on a round trip.
 ''' </summary>
-Public Class Bend5
+Public Class FeederPathSegmentLaneNetconBend
     Implements IDisposable
     Implements Core.IModelObject
     Implements Framework.DataModel.IHasIndex
@@ -27,7 +27,7 @@ Public Class Bend5
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
     ''' <summary>
-    ''' Changes to Index or Position are passed up with the original sender, so BendList and Netcon5
+    ''' Changes to Index or Position are passed up with the original sender, so BendList and FeederPathSegmentLaneNetcon
     ''' listeners see which field changed.
     ''' </summary>
     Private Sub ChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _AttIndex.DataChangedEvent, _Position.DataChangedEvent
@@ -153,7 +153,7 @@ Public Class Bend5
     ' pass the copy to UtilDataModel.Paste() which copies
     ' the values into the original instance.
     Public Sub New(ByVal parentIn As BendList, _
-                   ByVal itemToClone As Bend5)
+                   ByVal itemToClone As FeederPathSegmentLaneNetconBend)
         ' Only the schemas of Index and Position are taken from itemToClone. The values come from
         ' AddChild, which Merge calls next.
         MyBase.New()
@@ -237,13 +237,13 @@ Public Class Bend5
 
     ''' <summary>
     ''' parentIn must be a BendList, or DirectCast throws InvalidCastException. The clone is a new
-    ''' Bend5 whose parent is the new list.
+    ''' FeederPathSegmentLaneNetconBend whose parent is the new list.
     ''' </summary>
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
         ' Cast output parameter to correct type.
         Dim newParent As BendList = DirectCast(parentIn, BendList)
         ' Create new object using the copy constructor.
-        Dim clone As New Bend5(newParent, Me)
+        Dim clone As New FeederPathSegmentLaneNetconBend(newParent, Me)
 
         ' Use AddChild() to copy all data.
         clone.AddChild(Me)
@@ -253,12 +253,12 @@ Public Class Bend5
     End Function
 
     ''' <summary>
-    ''' itemIn must be a Bend5. Both fields are overwritten from the source, and the parent stays as
+    ''' itemIn must be a FeederPathSegmentLaneNetconBend. Both fields are overwritten from the source, and the parent stays as
     ''' it was.
     ''' </summary>
     Public Sub AddChild(ByVal itemIn As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         ' Casting is safe because this class can only have the same type of parent.
-        Dim itemToPaste As Bend5 = DirectCast(itemIn, Bend5)
+        Dim itemToPaste As FeederPathSegmentLaneNetconBend = DirectCast(itemIn, FeederPathSegmentLaneNetconBend)
         ' Copy the data of any attributes.
         _AttIndex.CopyFrom(itemToPaste._AttIndex)
         _Position.CopyFrom(itemToPaste._Position)

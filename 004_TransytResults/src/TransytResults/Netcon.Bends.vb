@@ -5,7 +5,7 @@ Imports System.Drawing.Drawing2D
 
 Namespace TransytResults
 ''' <summary>
-''' Ordered list of Bend5 items under a Netcon5. With defaults it holds two bends. Loading XML or
+''' Ordered list of FeederPathSegmentLaneNetconBend items under a FeederPathSegmentLaneNetcon. With defaults it holds two bends. Loading XML or
 ''' pasting replaces the whole list rather than adding to it.
 ''' </summary>
 Public Class BendList
@@ -34,9 +34,9 @@ Public Class BendList
 
 #Region " Parents "
 
-    Private _parent As Netcon5
+    Private _parent As FeederPathSegmentLaneNetcon
 
-    Public ReadOnly Property Parent() As Netcon5
+    Public ReadOnly Property Parent() As FeederPathSegmentLaneNetcon
         Get
             Return _parent
         End Get
@@ -67,7 +67,7 @@ Public Class BendList
 
 #Region " Bend "
 
-    Private WithEvents _Bends As Core.DataCollection(Of Bend5)
+    Private WithEvents _Bends As Core.DataCollection(Of FeederPathSegmentLaneNetconBend)
 
     Private ReadOnly Property IBendListBend() As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
         Get
@@ -82,7 +82,7 @@ Public Class BendList
     End Property
 
     <Core.CollectionItem(True, True)> _
-    Public ReadOnly Property Bends() As Core.ISortableList(Of Bend5)
+    Public ReadOnly Property Bends() As Core.ISortableList(Of FeederPathSegmentLaneNetconBend)
         Get
             Return _Bends
         End Get
@@ -94,16 +94,16 @@ Public Class BendList
 
 #Region " Initialisation "
 
-    Public Sub New(ByVal parentIn As Netcon5)
+    Public Sub New(ByVal parentIn As FeederPathSegmentLaneNetcon)
         Me.New(parentIn, True)
     End Sub
 
     ''' <summary>
     ''' parentIn must not be Nothing, and its schema must have a "Bends" child. _schema must be set
-    ''' before any Bend5 is built, because the Bend5 constructor reads this list's
+    ''' before any FeederPathSegmentLaneNetconBend is built, because the FeederPathSegmentLaneNetconBend constructor reads this list's
     ''' Schema.Children("Bend").
     ''' </summary>
-    Public Sub New(ByVal parentIn As Netcon5, _
+    Public Sub New(ByVal parentIn As FeederPathSegmentLaneNetcon, _
                    ByVal SetDefaults As Boolean)
         MyBase.New()
         ' Set parent.
@@ -111,13 +111,13 @@ Public Class BendList
         ' Set schema.
         _schema = _parent.Schema.Children("Bends")
         ' Create child items.
-        _Bends = New Core.DataCollection(Of Bend5)(Me, "Bend")
+        _Bends = New Core.DataCollection(Of FeederPathSegmentLaneNetconBend)(Me, "Bend")
         ' SetDefaults is passed on, so each of the two default bends also gets its own defaults.
         ' With SetDefaults False the list stays empty.
         If SetDefaults Then
             ' Add two defaults.
-            _Bends.Add(New Bend5(Me, SetDefaults))
-            _Bends.Add(New Bend5(Me, SetDefaults))
+            _Bends.Add(New FeederPathSegmentLaneNetconBend(Me, SetDefaults))
+            _Bends.Add(New FeederPathSegmentLaneNetconBend(Me, SetDefaults))
         End If
     End Sub
 
@@ -130,7 +130,7 @@ Public Class BendList
     ' Ideally the IPlugin would create a copy and then 
     ' pass the copy to UtilDataModel.Paste() which copies
     ' the values into the original instance.
-    Public Sub New(ByVal parentIn As Netcon5, _
+    Public Sub New(ByVal parentIn As FeederPathSegmentLaneNetcon, _
                    ByVal itemToClone As BendList)
         ' Creates an empty collection with the source's schema. No bends are copied until AddChild
         ' runs.
@@ -141,7 +141,7 @@ Public Class BendList
         ' we need to ensure that the schema is valid.
         _schema = itemToClone.Schema
         ' Create child items.
-        _Bends = New Core.DataCollection(Of Bend5)(Me, itemToClone._Bends.Schema)
+        _Bends = New Core.DataCollection(Of FeederPathSegmentLaneNetconBend)(Me, itemToClone._Bends.Schema)
     End Sub
 
 #End Region
@@ -183,7 +183,7 @@ Public Class BendList
             If disposing Then
                 ' Dispose, release and set to nothing any
                 ' child objects here.
-                Dim enumerator As IEnumerator(Of Bend5) = Nothing
+                Dim enumerator As IEnumerator(Of FeederPathSegmentLaneNetconBend) = Nothing
                 Try
                     enumerator = _Bends.GetEnumerator
                     While enumerator.MoveNext
@@ -223,7 +223,7 @@ Public Class BendList
 
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
         ' Cast output parameter to correct type.
-        Dim newParent As Netcon5 = DirectCast(parentIn, Netcon5)
+        Dim newParent As FeederPathSegmentLaneNetcon = DirectCast(parentIn, FeederPathSegmentLaneNetcon)
         ' Create new object using the copy constructor.
         Dim clone As New BendList(newParent, Me)
 
@@ -236,7 +236,7 @@ Public Class BendList
 
     ''' <summary>
     ''' itemIn must be a BendList, or DirectCast throws InvalidCastException. Each source bend is
-    ''' copied with Merge(Me), so every copy is a new Bend5 whose parent is this list.
+    ''' copied with Merge(Me), so every copy is a new FeederPathSegmentLaneNetconBend whose parent is this list.
     ''' </summary>
     Public Sub AddChild(ByVal itemIn As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
 
@@ -247,12 +247,12 @@ Public Class BendList
         _Bends.Clear()
         ' Clear runs before the source is read, so itemIn must be a different list. Passing this
         ' list itself leaves it empty.
-        Dim enumerator As IEnumerator(Of Bend5) = Nothing
+        Dim enumerator As IEnumerator(Of FeederPathSegmentLaneNetconBend) = Nothing
         Try
             enumerator = itemToPaste._Bends.GetEnumerator
             While enumerator.MoveNext
                 With enumerator.Current
-                    _Bends.Add(DirectCast(.Merge(Me), Bend5))
+                    _Bends.Add(DirectCast(.Merge(Me), FeederPathSegmentLaneNetconBend))
                 End With
             End While
         Finally
@@ -278,7 +278,7 @@ Public Class BendList
         For Each item As System.Xml.XmlNode In xmlNode.SelectNodes("Bend")
             ' The bend is filled from XML before Add, so it joins the list with its data already
             ' loaded.
-            Dim child As New Bend5(Me, False)
+            Dim child As New FeederPathSegmentLaneNetconBend(Me, False)
             child.WriteXml(item)
             _Bends.Add(child)
         Next item
@@ -303,7 +303,7 @@ Public Class BendList
         ' complexity wrt XML. Those with one to many attributes and those with
         ' only a few elements
         ' one-to-many attributes and child-items.
-        Dim enumerator As IEnumerator(Of Bend5) = Nothing
+        Dim enumerator As IEnumerator(Of FeederPathSegmentLaneNetconBend) = Nothing
         Try
             enumerator = _Bends.GetEnumerator
             While enumerator.MoveNext

@@ -5,11 +5,11 @@ Imports System.Drawing.Drawing2D
 
 Namespace TransytResults
 ''' <summary>
-''' Holds the bends and the five movement flags under one Lane3 parent. Every child is created in
+''' Holds the bends and the five movement flags under one FeederPathSegmentLane parent. Every child is created in
 ''' the constructor and stays non-Nothing until Dispose. The copy, paste and XML methods depend on
 ''' that, because none of them check for Nothing.
 ''' </summary>
-Public Class Netcon5
+Public Class FeederPathSegmentLaneNetcon
     Implements IMovementSettings
     Implements IDisposable
 
@@ -34,9 +34,9 @@ Public Class Netcon5
 
 #Region " Parents "
 
-    Private _parent As Lane3
+    Private _parent As FeederPathSegmentLane
 
-    Public ReadOnly Property Parent() As Lane3
+    Public ReadOnly Property Parent() As FeederPathSegmentLane
         Get
             Return _parent
         End Get
@@ -159,7 +159,7 @@ Public Class Netcon5
 
 #Region " Initialisation "
 
-    Public Sub New(ByVal parentIn As Lane3)
+    Public Sub New(ByVal parentIn As FeederPathSegmentLane)
         Me.New(parentIn, True)
     End Sub
 
@@ -169,7 +169,7 @@ Public Class Netcon5
     ''' Schema.Children("Bends"). With SetDefaults False the bend list starts empty instead of
     ''' holding two default bends.
     ''' </summary>
-    Public Sub New(ByVal parentIn As Lane3, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As FeederPathSegmentLane, ByVal SetDefaults As Boolean)
         MyBase.New()
         ' Set parent.
         _parent = parentIn
@@ -201,8 +201,8 @@ Public Class Netcon5
     ' Ideally the IPlugin would create a copy and then 
     ' pass the copy to UtilDataModel.Paste() which copies
     ' the values into the original instance.
-    Public Sub New(ByVal parentIn As Lane3, _
-                   ByVal itemToClone As Netcon5)
+    Public Sub New(ByVal parentIn As FeederPathSegmentLane, _
+                   ByVal itemToClone As FeederPathSegmentLaneNetcon)
         ' Only schemas are taken from itemToClone: the bend list starts empty and no flag values
         ' are copied. The data arrives when AddChild is called on the new item, as Merge does, so
         ' this constructor on its own gives an empty shell.
@@ -302,14 +302,14 @@ Public Class Netcon5
 
 
     ''' <summary>
-    ''' parentIn must be a Lane3, or DirectCast throws InvalidCastException. The copy constructor
+    ''' parentIn must be a FeederPathSegmentLane, or DirectCast throws InvalidCastException. The copy constructor
     ''' builds an empty item with matching schemas, and AddChild then fills it from this item.
     ''' </summary>
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
         ' Cast output parameter to correct type.
-        Dim newParent As Lane3 = DirectCast(parentIn, Lane3)
+        Dim newParent As FeederPathSegmentLane = DirectCast(parentIn, FeederPathSegmentLane)
         ' Create new object using the copy constructor.
-        Dim clone As New Netcon5(newParent, Me)
+        Dim clone As New FeederPathSegmentLaneNetcon(newParent, Me)
 
         ' Use AddChild() to copy all data.
         clone.AddChild(Me)
@@ -319,13 +319,13 @@ Public Class Netcon5
     End Function
 
     ''' <summary>
-    ''' itemIn must be a Netcon5, or DirectCast throws InvalidCastException. The bends are replaced,
+    ''' itemIn must be a FeederPathSegmentLaneNetcon, or DirectCast throws InvalidCastException. The bends are replaced,
     ''' not appended to: the bend list is cleared and refilled with copies of the source's bends.
     ''' </summary>
     Public Sub AddChild(ByVal itemIn As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
 
         ' Casting is safe because this class can only have the same type of parent.
-        Dim itemToPaste As Netcon5 = DirectCast(itemIn, Netcon5)
+        Dim itemToPaste As FeederPathSegmentLaneNetcon = DirectCast(itemIn, FeederPathSegmentLaneNetcon)
 
         ' Copy the data of any child items.
         _Bends.AddChild(itemToPaste._Bends)

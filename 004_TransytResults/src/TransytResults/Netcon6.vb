@@ -7,7 +7,7 @@ Imports BendContracts
 Imports Utilities
 
 Namespace TransytResults
-Public Class Netcon6
+Public Class FeederPathSegmentNetcon
     Implements IDisposable, IModelObject, IMovementSettings
 #Region "Auto-Generated Code-------------------------------- DO NOT MODIFY by hand"
 
@@ -44,9 +44,9 @@ Public Class Netcon6
 
 #Region "Children------------------------------------------------"
 #Region "Bends"
-    Private WithEvents _Bends As BendList2
+    Private WithEvents _Bends As FeederPathSegmentNetconBends
     ''' <summary>
-    ''' The same BendList2 is exposed through IMovementSettings as an IBendCollection.
+    ''' The same FeederPathSegmentNetconBends is exposed through IMovementSettings as an IBendCollection.
     ''' </summary>
     Private ReadOnly Property IMovementSettings_Bends() As IBendCollection Implements IMovementSettings.Bends
         Get
@@ -54,7 +54,7 @@ Public Class Netcon6
         End Get
     End Property
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Bends() As BendList2
+    Public ReadOnly Property Bends() As FeederPathSegmentNetconBends
         Get
             Return _Bends
         End Get
@@ -113,11 +113,11 @@ Public Class Netcon6
     End Sub
     Public Sub New(ByVal parentIn As Link2, ByVal SetDefaults As Boolean)
         ParentValue = parentIn
-        ' SchemaValue must be set before the children are built, because the BendList2 constructor
+        ' SchemaValue must be set before the children are built, because the FeederPathSegmentNetconBends constructor
         ' reads this object's Schema to find "Bends". parentIn must not be Nothing.
         SchemaValue = ParentValue.Schema.Children("Netcon")
 
-        _Bends = New BendList2(Me, SetDefaults)
+        _Bends = New FeederPathSegmentNetconBends(Me, SetDefaults)
         _LeftUserMovement = New BoolDataItem(Me, "LeftUserMovement")
         _AheadUserMovement = New BoolDataItem(Me, "AheadUserMovement")
         _RightUserMovement = New BoolDataItem(Me, "RightUserMovement")
@@ -136,11 +136,11 @@ Public Class Netcon6
     ''' Only the schema is taken from itemToClone. The bends start empty and the flags hold no
     ''' copied values until AddChild runs, as Merge does.
     ''' </summary>
-    Public Sub New(ByVal parentIn As Link2, ByVal itemToClone As Netcon6)
+    Public Sub New(ByVal parentIn As Link2, ByVal itemToClone As FeederPathSegmentNetcon)
         ParentValue = parentIn
         SchemaValue = itemToClone.Schema
 
-        _Bends = New BendList2(Me, itemToClone._Bends)
+        _Bends = New FeederPathSegmentNetconBends(Me, itemToClone._Bends)
         _LeftUserMovement = New BoolDataItem(Me, itemToClone._LeftUserMovement.Schema)
         _AheadUserMovement = New BoolDataItem(Me, itemToClone._AheadUserMovement.Schema)
         _RightUserMovement = New BoolDataItem(Me, itemToClone._RightUserMovement.Schema)
@@ -195,13 +195,13 @@ Public Class Netcon6
     ''' </summary>
     Public Function Merge(ByVal Parent As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim ParentAsSpecificType As Link2 = CType(Parent, Link2)
-        Dim ResultAsSpecificType As Netcon6 = _
-            New Netcon6(ParentAsSpecificType, Me)
+        Dim ResultAsSpecificType As FeederPathSegmentNetcon = _
+            New FeederPathSegmentNetcon(ParentAsSpecificType, Me)
         ResultAsSpecificType.AddChild(Me)
         Return ResultAsSpecificType
     End Function
     Public Sub AddChild(ByVal itemToImplement As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim item As Netcon6 = CType(itemToImplement, Netcon6)
+        Dim item As FeederPathSegmentNetcon = CType(itemToImplement, FeederPathSegmentNetcon)
         ' Bends are replaced wholesale, while the five flags are copied value by value.
         _Bends.AddChild(item._Bends)
         _LeftUserMovement.CopyFrom(item._LeftUserMovement)
@@ -296,7 +296,7 @@ Public Class Netcon6
 #End Region ' Child Events
 #End Region ' Auto-Generated Code-------------------------------- DO NOT MODIFY by hand
 End Class
-Public Class BendList2
+Public Class FeederPathSegmentNetconBends
     Implements IDisposable, IModelObject, IBendList, IBendCollection
 #Region "Auto-Generated Code-------------------------------- DO NOT MODIFY by hand"
 #Region "Events-------------------------------------------------"
@@ -304,9 +304,9 @@ Public Class BendList2
 #End Region
 
 #Region "Construction/Destruction Methods-----------------------"
-    Private ParentValue As Netcon6
+    Private ParentValue As FeederPathSegmentNetcon
 #Region "Parent"
-    Public ReadOnly Property Parent() As Netcon6
+    Public ReadOnly Property Parent() As FeederPathSegmentNetcon
         Get
             Return ParentValue
         End Get
@@ -329,7 +329,7 @@ Public Class BendList2
 
 #Region "Children------------------------------------------------"
 #Region "Bends"
-    Private WithEvents _Bends As DataCollection(Of Bend6)
+    Private WithEvents _Bends As DataCollection(Of FeederPathSegmentNetconBend)
     ''' <summary>
     ''' Both interface properties return the one collection, so a change made through either is seen
     ''' by the other.
@@ -345,7 +345,7 @@ Public Class BendList2
         End Get
     End Property
     <CollectionItem(True, True)> _
-    Public ReadOnly Property Bends() As ISortableList(Of Bend6)
+    Public ReadOnly Property Bends() As ISortableList(Of FeederPathSegmentNetconBend)
         Get
             Return _Bends
         End Get
@@ -354,31 +354,31 @@ Public Class BendList2
 #End Region ' Children
 
 #Region "Constructors-------------------------------------------"
-    Public Sub New(ByVal parentIn As Netcon6)
+    Public Sub New(ByVal parentIn As FeederPathSegmentNetcon)
         Me.New(parentIn, True)
     End Sub
-    Public Sub New(ByVal parentIn As Netcon6, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As FeederPathSegmentNetcon, ByVal SetDefaults As Boolean)
         ParentValue = parentIn
-        ' This is likewise set before any Bend6 is created, since each Bend6 looks up "Bend" under
+        ' This is likewise set before any FeederPathSegmentNetconBend is created, since each FeederPathSegmentNetconBend looks up "Bend" under
         ' this schema.
         SchemaValue = ParentValue.Schema.Children("Bends")
 
-        _Bends = New DataCollection(Of Bend6)(Me, "Bend")
+        _Bends = New DataCollection(Of FeederPathSegmentNetconBend)(Me, "Bend")
         If SetDefaults Then
             ' With defaults on, a new list starts with two bends, each with default Index and
             ' Position.
-            _Bends.Add(New Bend6(Me, SetDefaults))
-            _Bends.Add(New Bend6(Me, SetDefaults))
+            _Bends.Add(New FeederPathSegmentNetconBend(Me, SetDefaults))
+            _Bends.Add(New FeederPathSegmentNetconBend(Me, SetDefaults))
         End If
     End Sub
     ''' <summary>
     ''' The copy starts with an empty bend collection; AddChild fills it.
     ''' </summary>
-    Public Sub New(ByVal parentIn As Netcon6, ByVal itemToClone As BendList2)
+    Public Sub New(ByVal parentIn As FeederPathSegmentNetcon, ByVal itemToClone As FeederPathSegmentNetconBends)
         ParentValue = parentIn
         SchemaValue = itemToClone.Schema
 
-        _Bends = New DataCollection(Of Bend6)(Me, itemToClone._Bends.Schema)
+        _Bends = New DataCollection(Of FeederPathSegmentNetconBend)(Me, itemToClone._Bends.Schema)
     End Sub
 #End Region ' Constructors
 
@@ -394,7 +394,7 @@ Public Class BendList2
     ''' Finally even if a bend's Dispose throws.
     ''' </summary>
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
-        Dim enumInstance As IEnumerator(Of Bend6) = Nothing
+        Dim enumInstance As IEnumerator(Of FeederPathSegmentNetconBend) = Nothing
         If Not disposedValue Then
             If disposing Then
                 Try
@@ -423,25 +423,25 @@ Public Class BendList2
 #Region "IModelObject Methods-------------------------------------"
     ''' <summary>
     ''' The result shares this list's schema and is filled by AddChild with a copy of every bend.
-    ''' Parent must be a Netcon6.
+    ''' Parent must be a FeederPathSegmentNetcon.
     ''' </summary>
     Public Function Merge(ByVal Parent As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim ParentAsSpecificType As Netcon6 = CType(Parent, Netcon6)
-        Dim ResultAsSpecificType As BendList2 = _
-            New BendList2(ParentAsSpecificType, Me)
+        Dim ParentAsSpecificType As FeederPathSegmentNetcon = CType(Parent, FeederPathSegmentNetcon)
+        Dim ResultAsSpecificType As FeederPathSegmentNetconBends = _
+            New FeederPathSegmentNetconBends(ParentAsSpecificType, Me)
         ResultAsSpecificType.AddChild(Me)
         Return ResultAsSpecificType
     End Function
     Public Sub AddChild(ByVal itemToImplement As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim item As BendList2 = CType(itemToImplement, BendList2)
+        Dim item As FeederPathSegmentNetconBends = CType(itemToImplement, FeederPathSegmentNetconBends)
         ' This replaces the list rather than appending to it: the existing bends are removed, then
         ' each bend of item is copied in. item must not be this list, because the Clear would
         ' empty it before the loop runs.
         _Bends.Clear()
-        For Each child As Bend6 In item._Bends
+        For Each child As FeederPathSegmentNetconBend In item._Bends
             ' Merge gives each copy this list as its parent, so the copies are not shared with
             ' item.
-            _Bends.Add(CType(child.Merge(Me), Bend6))
+            _Bends.Add(CType(child.Merge(Me), FeederPathSegmentNetconBend))
         Next
     End Sub
 #End Region ' IModelObject Methods
@@ -457,7 +457,7 @@ Public Class BendList2
         For Each BendsNode As XmlNode In XmlNodeIn.SelectNodes("Bend")
             ' This is built with SetDefaults False, so an Index or Position missing from the
             ' element gets no default value.
-            Dim ChildVariable As New Bend6(Me, False)
+            Dim ChildVariable As New FeederPathSegmentNetconBend(Me, False)
             ChildVariable.WriteXml(BendsNode)
             _Bends.Add(ChildVariable)
         Next
@@ -465,7 +465,7 @@ Public Class BendList2
     Public Sub WriteText(ByVal streamWriterIn As System.IO.StreamWriter) Implements IModelObject.WriteText
         If PermittedTrafficChecker.IsSchemaPermitted(Me, SchemaValue) Then
             streamWriterIn.WriteLine("<Bends>")
-            For Each childVariable As Bend6 In _Bends
+            For Each childVariable As FeederPathSegmentNetconBend In _Bends
                 childVariable.WriteText(streamWriterIn)
             Next
             streamWriterIn.WriteLine("</Bends>")
@@ -475,7 +475,7 @@ Public Class BendList2
 
 #Region "Child Events-------------------------------------------"
     ''' <summary>
-    ''' Bend changes are passed up with the original sender, so Netcon6 listeners receive the Bend6
+    ''' Bend changes are passed up with the original sender, so FeederPathSegmentNetcon listeners receive the FeederPathSegmentNetconBend
     ''' or field that changed.
     ''' </summary>
     Private Sub Child_DataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _Bends.DataChangedEvent
@@ -485,7 +485,7 @@ Public Class BendList2
 #End Region ' Auto-Generated Code-------------------------------- DO NOT MODIFY by hand
 
 End Class
-Public Class Bend6
+Public Class FeederPathSegmentNetconBend
     Implements IDisposable, IModelObject, Framework.DataModel.IHasIndex, IMembershipItem, IBend2, TRANSYTDataModel.TRANSYTData.IBend
 #Region "Auto-Generated Code-------------------------------- DO NOT MODIFY by hand"
 
@@ -494,9 +494,9 @@ Public Class Bend6
 #End Region
 
 #Region "Construction/Destruction Methods-----------------------"
-    Private ParentValue As BendList2
+    Private ParentValue As FeederPathSegmentNetconBends
 #Region "Parent"
-    Public ReadOnly Property Parent() As BendList2
+    Public ReadOnly Property Parent() As FeederPathSegmentNetconBends
         Get
             Return ParentValue
         End Get
@@ -553,10 +553,10 @@ Public Class Bend6
 #End Region ' Attributes
 
 #Region "Constructors-------------------------------------------"
-    Public Sub New(ByVal parentIn As BendList2)
+    Public Sub New(ByVal parentIn As FeederPathSegmentNetconBends)
         Me.New(parentIn, True)
     End Sub
-    Public Sub New(ByVal parentIn As BendList2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As FeederPathSegmentNetconBends, ByVal SetDefaults As Boolean)
         ParentValue = parentIn
         SchemaValue = ParentValue.Schema.Children("Bend")
 
@@ -570,7 +570,7 @@ Public Class Bend6
     ''' <summary>
     ''' Field values are not copied here; Merge calls AddChild afterwards.
     ''' </summary>
-    Public Sub New(ByVal parentIn As BendList2, ByVal itemToClone As Bend6)
+    Public Sub New(ByVal parentIn As FeederPathSegmentNetconBends, ByVal itemToClone As FeederPathSegmentNetconBend)
         ParentValue = parentIn
         SchemaValue = itemToClone.Schema
 
@@ -611,17 +611,17 @@ Public Class Bend6
 #Region "IModelObject Methods-------------------------------------"
     ''' <summary>
     ''' The result shares this bend's schema, and AddChild then copies Index and Position. Parent
-    ''' must be a BendList2.
+    ''' must be a FeederPathSegmentNetconBends.
     ''' </summary>
     Public Function Merge(ByVal Parent As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim ParentAsSpecificType As BendList2 = CType(Parent, BendList2)
-        Dim ResultAsSpecificType As Bend6 = _
-            New Bend6(ParentAsSpecificType, Me)
+        Dim ParentAsSpecificType As FeederPathSegmentNetconBends = CType(Parent, FeederPathSegmentNetconBends)
+        Dim ResultAsSpecificType As FeederPathSegmentNetconBend = _
+            New FeederPathSegmentNetconBend(ParentAsSpecificType, Me)
         ResultAsSpecificType.AddChild(Me)
         Return ResultAsSpecificType
     End Function
     Public Sub AddChild(ByVal itemToImplement As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim item As Bend6 = CType(itemToImplement, Bend6)
+        Dim item As FeederPathSegmentNetconBend = CType(itemToImplement, FeederPathSegmentNetconBend)
         _AttIndex.CopyFrom(item._AttIndex)
         _Position.CopyFrom(item._Position)
     End Sub

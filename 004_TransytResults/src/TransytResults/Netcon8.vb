@@ -7,17 +7,17 @@ Imports Framework.DataModel.Types
 
 Namespace TransytResults
 
-    Public Class Netcon8
+    Public Class EntryLinkLaneNetcon
         Implements IDisposable
         Implements IModelObject
         Implements IMovementSettings
 
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-        Dim _Parent As Lane5
+        Dim _Parent As EntryLinkLane
         Private ReadOnly _Schema As SchemaElement
 
-        Private WithEvents _Bends As BendCollection3
+        Private WithEvents _Bends As EntryLinkLaneNetconBends
         Private WithEvents _LeftUserMovement As BoolDataItem
         Private WithEvents _AheadUserMovement As BoolDataItem
         Private WithEvents _RightUserMovement As BoolDataItem
@@ -26,7 +26,7 @@ Namespace TransytResults
 
         Private _IsDisposed As Boolean
 
-        Public ReadOnly Property Parent() As Lane5
+        Public ReadOnly Property Parent() As EntryLinkLane
             Get
                 Return _Parent
             End Get
@@ -53,7 +53,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property Bends() As BendCollection3
+        <CollectionItem(True, False)> Public ReadOnly Property Bends() As EntryLinkLaneNetconBends
             Get
                 Return _Bends
             End Get
@@ -93,14 +93,14 @@ Namespace TransytResults
         End Property
 
         ''' <remarks>Constructor for new instances</remarks>
-        Public Sub New(ByVal parentIn As Lane5)
+        Public Sub New(ByVal parentIn As EntryLinkLane)
             ' This always applies defaults. Use the two-argument form with False when the values
-            ' will be loaded straight after, as BendCollection3.WriteXml does for bends.
+            ' will be loaded straight after, as EntryLinkLaneNetconBends.WriteXml does for bends.
             Me.New(parentIn, True)
         End Sub
 
         ''' <remarks>Constructor for new instances</remarks>
-        Public Sub New(ByVal parentIn As Lane5, ByVal SetDefaults As Boolean)
+        Public Sub New(ByVal parentIn As EntryLinkLane, ByVal SetDefaults As Boolean)
             _Parent = parentIn
             ' The schema is looked up by element name under the parent's schema, so parentIn must
             ' not be Nothing here.
@@ -108,7 +108,7 @@ Namespace TransytResults
 
             ' SetDefaults is passed on. With True the new Netcon starts with two default bends;
             ' with False its bend list starts empty and the five switches are not defaulted.
-            _Bends = New BendCollection3(Me, SetDefaults)
+            _Bends = New EntryLinkLaneNetconBends(Me, SetDefaults)
             _LeftUserMovement = New BoolDataItem(Me, "LeftUserMovement")
             _AheadUserMovement = New BoolDataItem(Me, "AheadUserMovement")
             _RightUserMovement = New BoolDataItem(Me, "RightUserMovement")
@@ -126,13 +126,13 @@ Namespace TransytResults
         End Sub
 
         ''' <remarks>Constructor for cloned instances</remarks>
-        Public Sub New(ByVal parentIn As Lane5, ByVal itemToClone As Netcon8)
+        Public Sub New(ByVal parentIn As EntryLinkLane, ByVal itemToClone As EntryLinkLaneNetcon)
             ' Only schemas are taken from itemToClone here, not values, and parentIn is never
             ' read. A caller that wants the data must follow with AddChild, as Merge does.
             _Parent = parentIn
             _Schema = itemToClone.Schema
 
-            _Bends = New BendCollection3(Me, itemToClone._Bends)
+            _Bends = New EntryLinkLaneNetconBends(Me, itemToClone._Bends)
 
             'clone attributes
             _LeftUserMovement = New BoolDataItem(Me, itemToClone._LeftUserMovement.Schema)
@@ -216,16 +216,16 @@ Namespace TransytResults
         ''' <summary>
         ''' This makes a copy under a new parent. The clone constructor builds empty items that
         ''' share this object's schemas, and AddChild then copies the values across. parentIn must
-        ''' be a Lane5 or Nothing, otherwise DirectCast throws InvalidCastException.
+        ''' be a EntryLinkLane or Nothing, otherwise DirectCast throws InvalidCastException.
         ''' </summary>
         Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-            Dim returnValue As New Netcon8(DirectCast(parentIn, Lane5), Me)
+            Dim returnValue As New EntryLinkLaneNetcon(DirectCast(parentIn, EntryLinkLane), Me)
             returnValue.AddChild(Me)
             Return returnValue
         End Function
 
         Public Sub AddChild(ByVal newObject As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim source As Netcon8 = DirectCast(newObject, Netcon8)
+            Dim source As EntryLinkLaneNetcon = DirectCast(newObject, EntryLinkLaneNetcon)
             ' The bends are replaced, not merged, so the target ends up with exactly the source's
             ' bends.
             _Bends.AddChild(source._Bends)
@@ -332,7 +332,7 @@ Namespace TransytResults
 
     End Class
 
-    Public Class BendCollection3
+    Public Class EntryLinkLaneNetconBends
         Implements IDisposable
         Implements IModelObject
         Implements IBendList
@@ -340,14 +340,14 @@ Namespace TransytResults
 
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-        Private _Parent As Netcon8
+        Private _Parent As EntryLinkLaneNetcon
         Private ReadOnly _Schema As SchemaElement
 
-        Private WithEvents _Bends As DataCollection(Of Bend9)
+        Private WithEvents _Bends As DataCollection(Of EntryLinkLaneNetconBend)
 
         Private _IsDisposed As Boolean
 
-        Public ReadOnly Property Parent() As Netcon8
+        Public ReadOnly Property Parent() As EntryLinkLaneNetcon
             Get
                 Return _Parent
             End Get
@@ -384,45 +384,45 @@ Namespace TransytResults
         ''' <summary>
         '''The collection of bend items
         ''' </summary>
-        <CollectionItem(True, True)> Public ReadOnly Property Bends() As ISortableList(Of Bend9)
+        <CollectionItem(True, True)> Public ReadOnly Property Bends() As ISortableList(Of EntryLinkLaneNetconBend)
             Get
                 Return _Bends
             End Get
         End Property
 
         ''' <remarks>Constructor for new instances</remarks>
-        Public Sub New(ByVal parentIn As Netcon8)
+        Public Sub New(ByVal parentIn As EntryLinkLaneNetcon)
             ' This always adds the two default bends. Pass False when the list will be filled from
             ' XML or by AddChild.
             Me.New(parentIn, True)
         End Sub
 
         ''' <remarks>Constructor for new instances</remarks>
-        Public Sub New(ByVal parentIn As Netcon8, ByVal SetDefaults As Boolean)
+        Public Sub New(ByVal parentIn As EntryLinkLaneNetcon, ByVal SetDefaults As Boolean)
             _Parent = parentIn
             _Schema = _Parent.Schema.Children("Bends")
-            _Bends = New DataCollection(Of Bend9)(Me, "Bend")
+            _Bends = New DataCollection(Of EntryLinkLaneNetconBend)(Me, "Bend")
 
             ' Defaults mean exactly two bends, each given its own schema defaults. Nothing here
             ' gives them distinct Index values.
             If SetDefaults Then
                 'add defaults to this list
-                Dim NewObject As Bend9
-                NewObject = New Bend9(Me, SetDefaults)
+                Dim NewObject As EntryLinkLaneNetconBend
+                NewObject = New EntryLinkLaneNetconBend(Me, SetDefaults)
                 _Bends.Add(NewObject)
 
-                NewObject = New Bend9(Me, SetDefaults)
+                NewObject = New EntryLinkLaneNetconBend(Me, SetDefaults)
                 _Bends.Add(NewObject)
             End If
         End Sub
 
         ''' <remarks>Constructor for cloned instances</remarks>
-        Public Sub New(ByVal parentIn As Netcon8, ByVal itemToClone As BendCollection3)
+        Public Sub New(ByVal parentIn As EntryLinkLaneNetcon, ByVal itemToClone As EntryLinkLaneNetconBends)
             ' The list starts empty whatever itemToClone holds. Bends arrive only through
             ' AddChild.
             _Parent = parentIn
             _Schema = itemToClone.Schema
-            _Bends = New DataCollection(Of Bend9)(Me, itemToClone._Bends.Schema)
+            _Bends = New DataCollection(Of EntryLinkLaneNetconBend)(Me, itemToClone._Bends.Schema)
         End Sub
 
         Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
@@ -447,7 +447,7 @@ Namespace TransytResults
                     ' Dispose managed resources.
 
                     'Dispose children
-                    For Each ListItem As Bend9 In _Bends
+                    For Each ListItem As EntryLinkLaneNetconBend In _Bends
                         ' Each bend is disposed before the list is cleared. Clearing alone would
                         ' drop the references without disposing them.
                         ListItem.Dispose()
@@ -479,25 +479,25 @@ Namespace TransytResults
         End Sub
 
         Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-            Dim returnValue As New BendCollection3(DirectCast(parentIn, Netcon8), Me)
+            Dim returnValue As New EntryLinkLaneNetconBends(DirectCast(parentIn, EntryLinkLaneNetcon), Me)
             returnValue.AddChild(Me)
             Return returnValue
         End Function
 
         ''' <summary>
-        ''' This replaces rather than appends. Afterwards the list holds one new Bend9 per source
+        ''' This replaces rather than appends. Afterwards the list holds one new EntryLinkLaneNetconBend per source
         ''' bend, in source order, each owned by this collection. The source list is only read.
         ''' </summary>
         Public Sub AddChild(ByVal newObject As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim source As BendCollection3 = DirectCast(newObject, BendCollection3)
+            Dim source As EntryLinkLaneNetconBends = DirectCast(newObject, EntryLinkLaneNetconBends)
             'Clear List
             _Bends.Clear()
             'add cloned
-            For Each clonedBend As Bend9 In source._Bends
+            For Each clonedBend As EntryLinkLaneNetconBend In source._Bends
                 ' Merge gives each bend a fresh copy whose Parent is Me. Adding the source bend
                 ' itself would leave its Parent pointing at the source collection, because Parent
                 ' is fixed at construction.
-                _Bends.Add(DirectCast(clonedBend.Merge(Me), Bend9))
+                _Bends.Add(DirectCast(clonedBend.Merge(Me), EntryLinkLaneNetconBend))
             Next
         End Sub
 
@@ -509,11 +509,11 @@ Namespace TransytResults
             'clear list
             _Bends.Clear()
             For Each innerNode As System.Xml.XmlNode In outerXMLNode.SelectNodes("Bend")
-                Dim NewObject As Bend9
+                Dim NewObject As EntryLinkLaneNetconBend
                 ' Each bend is built without defaults, so a Bend element lacking the Index
                 ' attribute or the Position element leaves that field unset rather than taking its
                 ' schema default.
-                NewObject = New Bend9(Me, False)
+                NewObject = New EntryLinkLaneNetconBend(Me, False)
                 NewObject.WriteXml(innerNode)
                 _Bends.Add(NewObject)
             Next
@@ -525,7 +525,7 @@ Namespace TransytResults
             ' 
             If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
                 writer.WriteLine("<Bends>")
-                For Each ListItem As Bend9 In _Bends
+                For Each ListItem As EntryLinkLaneNetconBend In _Bends
                     ListItem.WriteText(writer)
                 Next
                 writer.WriteLine("</Bends>")
@@ -543,7 +543,7 @@ Namespace TransytResults
 
     End Class
 
-    Public Class Bend9
+    Public Class EntryLinkLaneNetconBend
         Implements IDisposable
         Implements IModelObject
         Implements Framework.DataModel.IHasIndex
@@ -553,7 +553,7 @@ Namespace TransytResults
 
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-        Private _Parent As BendCollection3
+        Private _Parent As EntryLinkLaneNetconBends
         Private ReadOnly _Schema As SchemaElement
 
         Private _InCollection As Boolean = False
@@ -563,7 +563,7 @@ Namespace TransytResults
 
         Private _IsDisposed As Boolean
 
-        Public ReadOnly Property Parent() As BendCollection3
+        Public ReadOnly Property Parent() As EntryLinkLaneNetconBends
             Get
                 Return _Parent
             End Get
@@ -607,12 +607,12 @@ Namespace TransytResults
         End Property
 
         ''' <remarks>Constructor for new instances</remarks>
-        Public Sub New(ByVal parentIn As BendCollection3)
+        Public Sub New(ByVal parentIn As EntryLinkLaneNetconBends)
             Me.New(parentIn, True)
         End Sub
 
         ''' <remarks>Constructor for new instances</remarks>
-        Public Sub New(ByVal parentIn As BendCollection3, ByVal SetDefaults As Boolean)
+        Public Sub New(ByVal parentIn As EntryLinkLaneNetconBends, ByVal SetDefaults As Boolean)
             _Parent = parentIn
             _Schema = _Parent.Schema.Children("Bend")
 
@@ -627,7 +627,7 @@ Namespace TransytResults
         End Sub
 
         ''' <remarks>Constructor for cloned instances</remarks>
-        Public Sub New(ByVal parentIn As BendCollection3, ByVal itemToClone As Bend9)
+        Public Sub New(ByVal parentIn As EntryLinkLaneNetconBends, ByVal itemToClone As EntryLinkLaneNetconBend)
             ' Index and Position take only their schemas from itemToClone. They stay unset until
             ' AddChild copies the values.
             _Parent = parentIn
@@ -662,7 +662,7 @@ Namespace TransytResults
                     _AttIndex.Dispose()
                     _AttIndex = Nothing
                     _Position.Dispose()
-                    ' After this, Index and Position return Nothing, so Bend9 must not be written
+                    ' After this, Index and Position return Nothing, so EntryLinkLaneNetconBend must not be written
                     ' or merged once disposed.
                     _Position = Nothing
 
@@ -690,14 +690,14 @@ Namespace TransytResults
         End Sub
 
         Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-            Dim returnValue As New Bend9(DirectCast(parentIn, BendCollection3), Me)
+            Dim returnValue As New EntryLinkLaneNetconBend(DirectCast(parentIn, EntryLinkLaneNetconBends), Me)
             returnValue.AddChild(Me)
             Return returnValue
         End Function
 
         Public Sub AddChild(ByVal newObject As IHierarchyNode) Implements IHierarchyNode.AddChild
             'populate attributes
-            Dim source As Bend9 = DirectCast(newObject, Bend9)
+            Dim source As EntryLinkLaneNetconBend = DirectCast(newObject, EntryLinkLaneNetconBend)
             ' This copies the values into the existing fields, so the WithEvents handlers stay
             ' attached to the same objects.
             _AttIndex.CopyFrom(source._AttIndex)

@@ -6,7 +6,7 @@ Imports System.Xml
 
 Namespace TransytResults
 ''' <summary>
-''' Ordered list of bend points for one Netcon3. The same collection is exposed through three
+''' Ordered list of bend points for one PathSegmentLaneNetcon. The same collection is exposed through three
 ''' interfaces.
 ''' </summary>
 Public Class NetconBends
@@ -16,8 +16,8 @@ Public Class NetconBends
   Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 #End Region
 
-  Private mParent As Netcon3
-  Public ReadOnly Property Parent() As Netcon3
+  Private mParent As PathSegmentLaneNetcon
+  Public ReadOnly Property Parent() As PathSegmentLaneNetcon
     Get
       Return mParent
     End Get
@@ -59,7 +59,7 @@ Public Class NetconBends
 
 #Region " Constructors "
 
-  Public Sub New(ByVal parentIn As Netcon3)
+  Public Sub New(ByVal parentIn As PathSegmentLaneNetcon)
     Me.New(parentIn, True)
   End Sub
 
@@ -67,7 +67,7 @@ Public Class NetconBends
   ''' mSchema must be set before any NetconBend is made, since each one looks up "Bend" under it.
   ''' With SetDefaults a new list holds two default bends; without it the list is empty.
   ''' </summary>
-  Public Sub New(ByVal parentIn As Netcon3, ByVal SetDefaults As Boolean)
+  Public Sub New(ByVal parentIn As PathSegmentLaneNetcon, ByVal SetDefaults As Boolean)
     mParent = parentIn
     mSchema = mParent.Schema.Children("Bends")
     _Bends = New Core.DataCollection(Of NetconBend)(Me, "Bend")
@@ -81,7 +81,7 @@ Public Class NetconBends
   ''' <summary>
   ''' Only the schema is cloned. The list starts empty and is filled by AddChild.
   ''' </summary>
-  Public Sub New(ByVal parentIn As Netcon3, ByVal itemToClone As NetconBends)
+  Public Sub New(ByVal parentIn As PathSegmentLaneNetcon, ByVal itemToClone As NetconBends)
     mParent = parentIn
     mSchema = itemToClone.Schema
     _Bends = New Core.DataCollection(Of NetconBend)(Me, itemToClone._Bends.Schema)
@@ -128,7 +128,7 @@ Public Class NetconBends
 #End Region
 
     Public Function Merge(ByVal newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim parentNetcon As Netcon3 = CType(newParent, Netcon3)
+        Dim parentNetcon As PathSegmentLaneNetcon = CType(newParent, PathSegmentLaneNetcon)
         Dim copy As New NetconBends(parentNetcon, Me)
 
         copy.AddChild(Me)

@@ -33,14 +33,14 @@ Public Class NetconNode
 	End Property
 	
 	
-	Private WithEvents _Bends As BendList4
+	Private WithEvents _Bends As EntryLinkNetconBends
     Private ReadOnly Property IMovementSettings_Bends() As IBendCollection Implements IMovementSettings.Bends
         Get
             Return _Bends
         End Get
     End Property
     <Core.CollectionItemAttribute(True, False)>
-    Public ReadOnly Property Bends() As BendList4
+    Public ReadOnly Property Bends() As EntryLinkNetconBends
         Get
             Return _Bends
         End Get
@@ -89,12 +89,12 @@ Public Class NetconNode
         MyBase.New()
         m_Parent = parentIn
         ' The schema is looked up by the child name "Netcon" on the parent's schema, so parentIn
-        ' must not be Nothing. It must be set before the bend list is created, because BendList4's
+        ' must not be Nothing. It must be set before the bend list is created, because EntryLinkNetconBends's
         ' constructor reads this node's Schema.
         m_Schema = m_Parent.Schema.Children("Netcon")
 
         '	Create sub properties
-        _Bends = New BendList4(Me, SetDefaults)
+        _Bends = New EntryLinkNetconBends(Me, SetDefaults)
         _LeftUserMovement = New DataTypes.BoolDataItem(Me, "LeftUserMovement")
         _AheadUserMovement = New DataTypes.BoolDataItem(Me, "AheadUserMovement")
         _RightUserMovement = New DataTypes.BoolDataItem(Me, "RightUserMovement")
@@ -123,7 +123,7 @@ Public Class NetconNode
         m_Schema = itemToClone.Schema
 
         '	Create sub properties
-        _Bends = New BendList4(Me, itemToClone._Bends)
+        _Bends = New EntryLinkNetconBends(Me, itemToClone._Bends)
 		_LeftUserMovement = New DataTypes.BoolDataItem(Me, itemToClone._LeftUserMovement.Schema)
 		_AheadUserMovement = New DataTypes.BoolDataItem(Me, itemToClone._AheadUserMovement.Schema)
 		_RightUserMovement = New DataTypes.BoolDataItem(Me, itemToClone._RightUserMovement.Schema)

@@ -32,7 +32,7 @@ Namespace TransytResults
         Public Sub New(ByVal parentIn As SourceItem3, ByVal SetDefaults As Boolean)
             Me.m_Parent = parentIn
             Me.m_Schema = Me.m_Parent.Schema.Children("Netcon")
-            Me._Bends = New BendCollection4(Me, SetDefaults)
+            Me._Bends = New ExitLinkSourceNetconBends(Me, SetDefaults)
             Me._UFS = New DoubleField(Me, "UFS")
             Me._BezierStrPos = New MetaVector(Me, "BezierStrPos")
             Me._BezierStrProjection = New MetaVector(Me, "BezierStrProjection")
@@ -54,7 +54,7 @@ Namespace TransytResults
         Public Sub New(ByVal parentIn As SourceItem3, ByVal itemToClone As NetconSettings)
             Me.m_Parent = parentIn
             Me.m_Schema = itemToClone.Schema
-            Me._Bends = New BendCollection4(Me, itemToClone._Bends)
+            Me._Bends = New ExitLinkSourceNetconBends(Me, itemToClone._Bends)
             Me._UFS = New DoubleField(Me, itemToClone._UFS.Schema)
             Me._BezierStrPos = New MetaVector(Me, itemToClone._BezierStrPos.Schema)
             Me._BezierStrProjection = New MetaVector(Me, itemToClone._BezierStrProjection.Schema)
@@ -85,11 +85,11 @@ Namespace TransytResults
         End Property
 #End Region
 #Region " Properties used in serialisation"
-#Region "member variable BendCollection4 Bends"
-        Private WithEvents _Bends As BendCollection4
+#Region "member variable ExitLinkSourceNetconBends Bends"
+        Private WithEvents _Bends As ExitLinkSourceNetconBends
         ''' <summary>
         ''' ILinkGeometry sees the bends as IBendCollection. The public Bends property returns the
-        ''' same object as BendCollection4.
+        ''' same object as ExitLinkSourceNetconBends.
         ''' </summary>
         Private ReadOnly Property ILinkGeometry_Bends() As IBendCollection Implements ILinkGeometry.Bends
             Get
@@ -97,7 +97,7 @@ Namespace TransytResults
             End Get
         End Property
         <CollectionItem(True, False)> _
-        Public ReadOnly Property Bends() As BendCollection4
+        Public ReadOnly Property Bends() As ExitLinkSourceNetconBends
             Get
                 Return Me._Bends
             End Get

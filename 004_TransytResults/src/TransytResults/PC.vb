@@ -35,7 +35,7 @@ Namespace TransytResults
     End Property
 
 
-    Private WithEvents _Bends As NetconBends4
+    Private WithEvents _Bends As CrossingConnectorNetconBends
 
     Private ReadOnly Property ILinkGeometry_Bends() As IBendCollection Implements ILinkGeometry.Bends
       Get
@@ -44,7 +44,7 @@ Namespace TransytResults
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Bends() As NetconBends4
+    Public ReadOnly Property Bends() As CrossingConnectorNetconBends
       Get
         Return _Bends
       End Get
@@ -105,17 +105,17 @@ Namespace TransytResults
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector, ByVal SetDefaults As Boolean)
       m_Parent = parentIn
       ' The parent must not be Nothing and its schema must have a "Netcon" child. This must run
-      ' before the bends are created, because NetconBends4 reads its schema from this object's
+      ' before the bends are created, because CrossingConnectorNetconBends reads its schema from this object's
       ' Schema.
       m_Schema = m_Parent.Schema.Children("Netcon")
-      _Bends = New NetconBends4(Me, SetDefaults)
+      _Bends = New CrossingConnectorNetconBends(Me, SetDefaults)
       _UFS = New DataTypes.DoubleField(Me, "UFS")
       _BezierStrPos = New Framework.DataModel.Types.MetaVector(Me, "BezierStrPos")
       _BezierStrProjection = New Framework.DataModel.Types.MetaVector(Me, "BezierStrProjection")
       _BezierEndPos = New Framework.DataModel.Types.MetaVector(Me, "BezierEndPos")
       _BezierEndProjection = New Framework.DataModel.Types.MetaVector(Me, "BezierEndProjection")
       ' Defaults for the bends are not applied here. They follow from the SetDefaults flag passed
-      ' to NetconBends4 above.
+      ' to CrossingConnectorNetconBends above.
       If SetDefaults = True Then
         Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UFS)
         Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierStrPos)
@@ -133,7 +133,7 @@ Namespace TransytResults
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector, ByVal itemToClone As PedestrianNetcon)
       m_Parent = parentIn
       m_Schema = itemToClone.Schema
-      _Bends = New NetconBends4(Me, itemToClone._Bends)
+      _Bends = New CrossingConnectorNetconBends(Me, itemToClone._Bends)
       _UFS = New DataTypes.DoubleField(Me, itemToClone._UFS.Schema)
       _BezierStrPos = New Framework.DataModel.Types.MetaVector(Me, itemToClone._BezierStrPos.Schema)
       _BezierStrProjection = New Framework.DataModel.Types.MetaVector(Me, itemToClone._BezierStrProjection.Schema)
@@ -300,7 +300,7 @@ Namespace TransytResults
   ''' Ordered list of bend points for a PedestrianNetcon. The same list is exposed through both bend
   ''' interfaces.
   ''' </summary>
-  Public Class NetconBends4
+  Public Class CrossingConnectorNetconBends
     Implements System.IDisposable, Core.IModelObject, BendContracts.IBendList, IBendCollection
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -319,7 +319,7 @@ Namespace TransytResults
 
     Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 
-    Private WithEvents _Bends As Core.DataCollection(Of NetconBend3)
+    Private WithEvents _Bends As Core.DataCollection(Of CrossingConnectorNetconBend)
     Private ReadOnly Property IBendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
       Get
         Return _Bends
@@ -331,7 +331,7 @@ Namespace TransytResults
       End Get
     End Property
     <Core.CollectionItem(True, True)>
-    Public ReadOnly Property Bends() As Core.ISortableList(Of NetconBend3)
+    Public ReadOnly Property Bends() As Core.ISortableList(Of CrossingConnectorNetconBend)
       Get
         Return _Bends
       End Get
@@ -350,20 +350,20 @@ Namespace TransytResults
       ' Reads the parent's Schema, so the parent must have its schema set before this constructor
       ' runs.
       Schema = m_Parent.Schema.Children("Bends")
-      _Bends = New Core.DataCollection(Of NetconBend3)(Me, "Bend")
+      _Bends = New Core.DataCollection(Of CrossingConnectorNetconBend)(Me, "Bend")
       If SetDefaults Then
-        _Bends.Add(New NetconBend3(Me, SetDefaults))
-        _Bends.Add(New NetconBend3(Me, SetDefaults))
+        _Bends.Add(New CrossingConnectorNetconBend(Me, SetDefaults))
+        _Bends.Add(New CrossingConnectorNetconBend(Me, SetDefaults))
       End If
     End Sub
 
     ''' <summary>
     ''' Clone constructor: the list starts empty and is filled by AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As PedestrianNetcon, ByVal itemToClone As NetconBends4)
+    Public Sub New(ByVal parentIn As PedestrianNetcon, ByVal itemToClone As CrossingConnectorNetconBends)
       m_Parent = parentIn
       Schema = itemToClone.Schema
-      _Bends = New Core.DataCollection(Of NetconBend3)(Me, itemToClone._Bends.Schema)
+      _Bends = New Core.DataCollection(Of CrossingConnectorNetconBend)(Me, itemToClone._Bends.Schema)
     End Sub
 
     Private _bDisposedValue As Boolean
@@ -395,7 +395,7 @@ Namespace TransytResults
 
 #Region "Copy Constructor Implementation"
     Public Function Merge(ByVal ParentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-      Dim aClone As New NetconBends4(CType(ParentIn, PedestrianNetcon), Me)
+      Dim aClone As New CrossingConnectorNetconBends(CType(ParentIn, PedestrianNetcon), Me)
       aClone.AddChild(Me)
       Return aClone
     End Function
@@ -405,11 +405,11 @@ Namespace TransytResults
     ''' existing bends and 3 source bends leave 3 bends, all owned by this list.
     ''' </summary>
     Public Sub AddChild(ByVal interfaceIn As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-      Dim NewNcn As NetconBends4 = CType(interfaceIn, NetconBends4)
+      Dim NewNcn As CrossingConnectorNetconBends = CType(interfaceIn, CrossingConnectorNetconBends)
       _Bends.Clear()
-      Dim Net As NetconBend3
+      Dim Net As CrossingConnectorNetconBend
       For Each Item In NewNcn._Bends
-        Net = CType(Item.Merge(Me), NetconBend3)
+        Net = CType(Item.Merge(Me), CrossingConnectorNetconBend)
         _Bends.Add(Net)
       Next
     End Sub
@@ -426,7 +426,7 @@ Namespace TransytResults
       For Each n In xmlNode.SelectNodes("Bend")
         ' Defaults are not applied, so an Index or Position missing from the XML leaves that field
         ' unset rather than defaulted.
-        Dim bend As New NetconBend3(Me, False)
+        Dim bend As New CrossingConnectorNetconBend(Me, False)
         bend.WriteXml(n)
         _Bends.Add(bend)
       Next
@@ -459,14 +459,14 @@ Namespace TransytResults
   ''' <summary>
   ''' A single bend point: an Index, written as an XML attribute, and a Position vector.
   ''' </summary>
-  Public Class NetconBend3
+  Public Class CrossingConnectorNetconBend
     Implements System.IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IBend2,
     TRANSYTDataModel.TRANSYTData.IBend
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
-    Private m_Parent As NetconBends4
-    Public ReadOnly Property Parent() As NetconBends4
+    Private m_Parent As CrossingConnectorNetconBends
+    Public ReadOnly Property Parent() As CrossingConnectorNetconBends
       Get
         Return m_Parent
       End Get
@@ -507,10 +507,10 @@ Namespace TransytResults
       End Get
     End Property
 
-    Public Sub New(ByVal parentIn As NetconBends4)
+    Public Sub New(ByVal parentIn As CrossingConnectorNetconBends)
       Me.New(parentIn, True)
     End Sub
-    Public Sub New(ByVal parentIn As NetconBends4, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As CrossingConnectorNetconBends, ByVal SetDefaults As Boolean)
       m_Parent = parentIn
       ' The parent must not be Nothing, and its schema must have a "Bend" child.
       Schema = Me.Parent.Schema.Children("Bend")
@@ -525,7 +525,7 @@ Namespace TransytResults
     ''' <summary>
     ''' Copies only the schemas. The Index and Position values come from AddChild, as done by Merge.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetconBends4, ByVal itemToClone As NetconBend3)
+    Public Sub New(ByVal parentIn As CrossingConnectorNetconBends, ByVal itemToClone As CrossingConnectorNetconBend)
       m_Parent = parentIn
       Schema = itemToClone.Schema
       _AttIndex = New DataTypes.ResultIntField(Me, itemToClone._AttIndex.Schema)
@@ -559,13 +559,13 @@ Namespace TransytResults
 
 #Region "Copy Constructor Implementation"
     Public Function Merge(ByVal ParentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-      Dim aClone As New NetconBend3(CType(ParentIn, NetconBends4), Me)
+      Dim aClone As New CrossingConnectorNetconBend(CType(ParentIn, CrossingConnectorNetconBends), Me)
       aClone.AddChild(Me)
       Return aClone
     End Function
 
     Public Sub AddChild(ByVal interfaceIn As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-      Dim NewNcn As NetconBend3 = CType(interfaceIn, NetconBend3)
+      Dim NewNcn As CrossingConnectorNetconBend = CType(interfaceIn, CrossingConnectorNetconBend)
       _AttIndex.CopyFrom(NewNcn._AttIndex)
       _Position.CopyFrom(NewNcn._Position)
     End Sub

@@ -34,7 +34,7 @@ Public Class PathSegmentLanes
     End Get
   End Property
 
-  Private WithEvents _Lanes As Core.UniqueIdCollection(Of Lane2)
+  Private WithEvents _Lanes As Core.UniqueIdCollection(Of PathSegmentLane)
 
   Private ReadOnly Property ILaneOwner_Lane() As Core.ISchemaEnumerable(Of ILane) Implements ILaneOwner.Lane
     Get
@@ -43,7 +43,7 @@ Public Class PathSegmentLanes
   End Property
 
   <Core.CollectionItem(True, True)> _
-  Public ReadOnly Property Lanes() As Core.IUniqueIndexed(Of Lane2)
+  Public ReadOnly Property Lanes() As Core.IUniqueIndexed(Of PathSegmentLane)
     Get
       Return _Lanes
     End Get
@@ -63,10 +63,10 @@ Public Class PathSegmentLanes
     Me.m_parent = parentIn
     Me.m_schema = m_parent.Schema.Children("Lanes")
 
-    _Lanes = New Core.UniqueIdCollection(Of Lane2)(Me, "Lane")
+    _Lanes = New Core.UniqueIdCollection(Of PathSegmentLane)(Me, "Lane")
 
     If SetDefaults Then
-      Me._Lanes.Add(New Lane2(Me, SetDefaults))
+      Me._Lanes.Add(New PathSegmentLane(Me, SetDefaults))
     End If
 
   End Sub
@@ -78,7 +78,7 @@ Public Class PathSegmentLanes
   Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment, ByVal itemToClone As PathSegmentLanes)
     Me.m_parent = parentIn
     Me.m_schema = itemToClone.Schema
-    _Lanes = New Core.UniqueIdCollection(Of Lane2)(Me, itemToClone._Lanes.Schema)
+    _Lanes = New Core.UniqueIdCollection(Of PathSegmentLane)(Me, itemToClone._Lanes.Schema)
   End Sub
 
   Private m_isDisposed As Boolean
@@ -148,7 +148,7 @@ Public Class PathSegmentLanes
     _Lanes.Clear()
 
     For Each childElement As XmlNode In node.SelectNodes("Lane")
-      Dim item As New Lane2(Me, False)
+      Dim item As New PathSegmentLane(Me, False)
       item.WriteXml(childElement)
       _Lanes.Add(item)
     Next

@@ -73,7 +73,7 @@ Public Class SourceItem2
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
         ' Child items
-        _Netcon            = New NetconData2(Me, SetDefaults)
+        _Netcon            = New EntryLinkSourceNetcon(Me, SetDefaults)
 
         ' Use the default values in the schema to fill in values
         If SetDefaults Then
@@ -127,7 +127,7 @@ Public Class SourceItem2
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
 
         ' Child items
-        _Netcon = New NetconData2(Me, itemToClone._Netcon)
+        _Netcon = New EntryLinkSourceNetcon(Me, itemToClone._Netcon)
 
     End Sub
 
@@ -608,14 +608,14 @@ Public Class SourceItem2
     ''' <summary>
     ''' This is zero or one Netcon objects.
     ''' </summary>
-    Private WithEvents _Netcon As NetconData2
+    Private WithEvents _Netcon As EntryLinkSourceNetcon
     Private ReadOnly Property ILinkSource_Netcon As ILinkGeometry Implements ILinkSource.Netcon
         Get
             Return _Netcon
         End Get
     End Property
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Netcon As NetconData2
+    Public ReadOnly Property Netcon As EntryLinkSourceNetcon
         Get
             Return _Netcon
         End Get

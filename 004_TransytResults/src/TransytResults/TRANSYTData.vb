@@ -5,14 +5,14 @@ Namespace TransytResults
 
 
 ''' <summary>
-''' Ordered list of Bend2 items owned by a Netcon2, using the parent's "Bends" schema. It is written
+''' Ordered list of PathSegmentSourceNetconBend items owned by a PathSegmentSourceNetcon, using the parent's "Bends" schema. It is written
 ''' out as a &lt;Bends&gt; element with one &lt;Bend&gt; per item, in list order.
 ''' </summary>
 Public Class BendCollection
   Implements IDisposable, Core.IModelObject, BendContracts.IBendList, IBendCollection
 
   Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
-  Public ReadOnly Property Parent As Netcon2
+  Public ReadOnly Property Parent As PathSegmentSourceNetcon
     Get
       Return parentField
     End Get
@@ -22,8 +22,8 @@ Public Class BendCollection
       Return parentField
     End Get
   End Property
-  Private parentField As Netcon2
-  Private WithEvents _Bends As Core.DataCollection(Of Bend2)
+  Private parentField As PathSegmentSourceNetcon
+  Private WithEvents _Bends As Core.DataCollection(Of PathSegmentSourceNetconBend)
   Private ReadOnly Property IBendList_Bend As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
     Get
       Return _Bends
@@ -34,26 +34,26 @@ Public Class BendCollection
       Return _Bends
     End Get
   End Property
-  <Core.CollectionItem(True, True)> Public ReadOnly Property Bends As Core.ISortableList(Of Bend2)
+  <Core.CollectionItem(True, True)> Public ReadOnly Property Bends As Core.ISortableList(Of PathSegmentSourceNetconBend)
     Get
       Return _Bends
     End Get
   End Property
-  Public Sub New(parentIn As Netcon2)
+  Public Sub New(parentIn As PathSegmentSourceNetcon)
     Me.New(parentIn, True)
   End Sub
 
-  Public Sub New(parentIn As Netcon2, SetDefaults As Boolean)
+  Public Sub New(parentIn As PathSegmentSourceNetcon, SetDefaults As Boolean)
     parentField = parentIn
-    ' The parent's Schema must already be set, which is why Netcon2 assigns its schema before
+    ' The parent's Schema must already be set, which is why PathSegmentSourceNetcon assigns its schema before
     ' building this collection.
     schemaField = parentField.Schema.Children("Bends")
-    _Bends = New Core.DataCollection(Of Bend2)(Me, "Bend")
+    _Bends = New Core.DataCollection(Of PathSegmentSourceNetconBend)(Me, "Bend")
     ' A new default link gets exactly two bends, each with default Index and Position. For
     ' example, New BendCollection(link) has Bends.Count = 2.
     If SetDefaults Then
-      _Bends.Add(New Bend2(Me, SetDefaults))
-      _Bends.Add(New Bend2(Me, SetDefaults))
+      _Bends.Add(New PathSegmentSourceNetconBend(Me, SetDefaults))
+      _Bends.Add(New PathSegmentSourceNetconBend(Me, SetDefaults))
     End If
   End Sub
 
@@ -61,10 +61,10 @@ Public Class BendCollection
   ''' Clone constructor: the list starts empty and only the item schema is shared. Merge fills the
   ''' list through AddChild.
   ''' </summary>
-  Public Sub New(parentIn As Netcon2, itemToClone As BendCollection)
+  Public Sub New(parentIn As PathSegmentSourceNetcon, itemToClone As BendCollection)
     parentField = parentIn
     schemaField = itemToClone.Schema
-    _Bends = New Core.DataCollection(Of Bend2)(Me, itemToClone._Bends.Schema)
+    _Bends = New Core.DataCollection(Of PathSegmentSourceNetconBend)(Me, itemToClone._Bends.Schema)
   End Sub
 
   Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
@@ -85,7 +85,7 @@ Public Class BendCollection
     If Not isDisposedField Then
       If disposing Then
         ' The collection owns its bends, so each one is disposed before the list is cleared.
-        For Each obj As Bend2 In _Bends
+        For Each obj As PathSegmentSourceNetconBend In _Bends
           obj.Dispose()
         Next
         _Bends.Clear()
@@ -101,7 +101,7 @@ Public Class BendCollection
     GC.SuppressFinalize(Me)
   End Sub
   Public Function Merge(parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-    Dim newParent As Netcon2 = DirectCast(parentIn, Netcon2)
+    Dim newParent As PathSegmentSourceNetcon = DirectCast(parentIn, PathSegmentSourceNetcon)
     Dim copy As BendCollection = New BendCollection(newParent, Me)
     copy.AddChild(Me)
     Return copy
@@ -109,27 +109,27 @@ Public Class BendCollection
 
   ''' <summary>
   ''' This replaces the contents. Each source bend is merged with this collection as its parent,
-  ''' which gives a new Bend2 with copied values rather than a shared one. An empty source leaves
+  ''' which gives a new PathSegmentSourceNetconBend with copied values rather than a shared one. An empty source leaves
   ''' this list empty.
   ''' </summary>
   Public Sub AddChild(source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
     Dim typedSource As BendCollection = DirectCast(source, BendCollection)
     _Bends.Clear()
-    For Each thisBend As Bend2 In typedSource._Bends
-      _Bends.Add(DirectCast(thisBend.Merge(Me), Bend2))
+    For Each thisBend As PathSegmentSourceNetconBend In typedSource._Bends
+      _Bends.Add(DirectCast(thisBend.Merge(Me), PathSegmentSourceNetconBend))
     Next
   End Sub
 
   ''' <summary>
   ''' This reads the &lt;Bend&gt; children of node in document order and replaces the current list.
-  ''' Unlike the other fields in Netcon2, a node with no Bend children leaves the list empty.
+  ''' Unlike the other fields in PathSegmentSourceNetcon, a node with no Bend children leaves the list empty.
   ''' </summary>
   Public Sub WriteXml(node As Xml.XmlNode) Implements Core.IModelObject.WriteXml
     _Bends.Clear()
     For Each thisNode As Xml.XmlNode In node.SelectNodes("Bend")
       ' Built without defaults, so an Index or Position missing from the XML stays unset instead
       ' of taking a default.
-      Dim thisBend As New Bend2(Me, False)
+      Dim thisBend As New PathSegmentSourceNetconBend(Me, False)
       thisBend.WriteXml(thisNode)
       _Bends.Add(thisBend)
     Next
@@ -138,7 +138,7 @@ Public Class BendCollection
   Public Sub WriteText(writer As IO.StreamWriter) Implements Core.IModelObject.WriteText
     If PermittedTrafficChecker.IsSchemaPermitted(Me, schemaField) Then
       writer.WriteLine("<Bends>")
-      For Each thisItem As Bend2 In _Bends
+      For Each thisItem As PathSegmentSourceNetconBend In _Bends
         thisItem.WriteText(writer)
       Next
       writer.WriteLine("</Bends>")
@@ -158,7 +158,7 @@ End Class
 ''' One bend point of a link: an Index attribute and a Position vector, using the "Bend" schema of
 ''' its collection.
 ''' </summary>
-Public Class Bend2
+Public Class PathSegmentSourceNetconBend
   Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IBend2, TRANSYTDataModel.TRANSYTData.IBend
 
   Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -222,7 +222,7 @@ Public Class Bend2
   ''' <summary>
   ''' Clone constructor: this copies only the schemas. The values come from AddChild during Merge.
   ''' </summary>
-  Public Sub New(parentIn As BendCollection, itemToClone As Bend2)
+  Public Sub New(parentIn As BendCollection, itemToClone As PathSegmentSourceNetconBend)
     parentField = parentIn
     schemaField = itemToClone.Schema
     _AttIndex = New DataTypes.ResultIntField(Me, itemToClone._AttIndex.Schema)
@@ -253,18 +253,18 @@ Public Class Bend2
     GC.SuppressFinalize(Me)
   End Sub
   ''' <summary>
-  ''' Returns a new Bend2 under parentIn with this bend's values, and leaves this bend unchanged.
+  ''' Returns a new PathSegmentSourceNetconBend under parentIn with this bend's values, and leaves this bend unchanged.
   ''' parentIn must be a BendCollection.
   ''' </summary>
   Public Function Merge(parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
     Dim newParent As BendCollection = DirectCast(parentIn, BendCollection)
-    Dim copy As Bend2 = New Bend2(newParent, Me)
+    Dim copy As PathSegmentSourceNetconBend = New PathSegmentSourceNetconBend(newParent, Me)
     copy.AddChild(Me)
     Return copy
   End Function
 
   Public Sub AddChild(source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-    Dim typedSource As Bend2 = DirectCast(source, Bend2)
+    Dim typedSource As PathSegmentSourceNetconBend = DirectCast(source, PathSegmentSourceNetconBend)
     _AttIndex.CopyFrom(typedSource._AttIndex)
     _Position.CopyFrom(typedSource._Position)
   End Sub

@@ -5,7 +5,7 @@ Namespace TransytResults
 ''' Holds the results under an exit link: five movement flags and a bend list. Its layout matches
 ''' the Netcon element written by WriteText, with Bends first.
 ''' </summary>
-Public Class Netcon9
+Public Class ExitLinkNetcon
 Implements IDisposable, Core.IModelObject, IMovementSettings
 Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 Private m_Parent As TRANSYTDataModel.TRANSYTData.ExitLink
@@ -25,13 +25,13 @@ Get
 Return m_Schema
 End Get
 End Property
-Private WithEvents _Bends As BendList5
+Private WithEvents _Bends As ExitLinkNetconBends
 Private ReadOnly Property IMovementSettings_Bends() As IBendCollection Implements IMovementSettings.Bends
 Get
 Return _Bends
 End Get
 End Property
-<Core.CollectionItem(True, False)> Public ReadOnly Property Bends() As BendList5
+<Core.CollectionItem(True, False)> Public ReadOnly Property Bends() As ExitLinkNetconBends
 Get
 Return _Bends
 End Get
@@ -74,7 +74,7 @@ Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.ExitLink, ByVal Se
 m_Parent = parentIn
 ' The parent must not be Nothing, because its schema is read to find the Netcon child schema.
 m_Schema = m_Parent.Schema.Children("Netcon")
-Me._Bends = New BendList5(Me, SetDefaults)
+Me._Bends = New ExitLinkNetconBends(Me, SetDefaults)
 Me._LeftUserMovement = New DataTypes.BoolDataItem(Me, "LeftUserMovement")
 Me._AheadUserMovement = New DataTypes.BoolDataItem(Me, "AheadUserMovement")
 Me._RightUserMovement = New DataTypes.BoolDataItem(Me, "RightUserMovement")
@@ -92,10 +92,10 @@ End Sub
 ''' This copies only the schemas, not the values, and the bend list starts empty. Callers such as
 ''' Merge must follow it with AddChild.
 ''' </summary>
-Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.ExitLink, ByVal itemToClone As Netcon9)
+Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.ExitLink, ByVal itemToClone As ExitLinkNetcon)
 m_Parent = parentIn
 m_Schema = itemToClone.Schema
-Me._Bends = New BendList5(Me, itemToClone._Bends)
+Me._Bends = New ExitLinkNetconBends(Me, itemToClone._Bends)
 Me._LeftUserMovement = New DataTypes.BoolDataItem(Me, itemToClone._LeftUserMovement.Schema)
 Me._AheadUserMovement = New DataTypes.BoolDataItem(Me, itemToClone._AheadUserMovement.Schema)
 Me._RightUserMovement = New DataTypes.BoolDataItem(Me, itemToClone._RightUserMovement.Schema)
@@ -141,15 +141,15 @@ Dim tParent As TRANSYTDataModel.TRANSYTData.ExitLink = DirectCast(Parent, TRANSY
 ' A copy is built for the new parent in two steps. The cloning constructor creates empty items
 ' from the source schemas, then AddChild copies the values. Without the AddChild call the result
 ' would have no values and no bends.
-Dim NewItem As New Netcon9(tParent, Me)
+Dim NewItem As New ExitLinkNetcon(tParent, Me)
 NewItem.AddChild(Me)
 Return NewItem
 End Function
 
 Public Sub AddChild(ByVal ItemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-' This throws InvalidCastException if the item is not a Netcon9, and Merge fails the same way for
+' This throws InvalidCastException if the item is not a ExitLinkNetcon, and Merge fails the same way for
 ' a parent that is not an ExitLink.
-Dim typedItem As Netcon9 = DirectCast(ItemToCopy, Netcon9)
+Dim typedItem As ExitLinkNetcon = DirectCast(ItemToCopy, ExitLinkNetcon)
 
 Me._Bends.AddChild(typedItem._Bends)
 Me._LeftUserMovement.CopyFrom(typedItem._LeftUserMovement)
@@ -249,14 +249,14 @@ End Sub
 End Class
 
 ''' <summary>
-''' An ordered collection of bends belonging to one Netcon9. Both bend interfaces return this same
+''' An ordered collection of bends belonging to one ExitLinkNetcon. Both bend interfaces return this same
 ''' underlying collection.
 ''' </summary>
-Public Class BendList5
+Public Class ExitLinkNetconBends
 Implements IDisposable, Core.IModelObject, BendContracts.IBendList, IBendCollection
 Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
-Private m_Parent As Netcon9
-Public ReadOnly Property Parent() As Netcon9
+Private m_Parent As ExitLinkNetcon
+Public ReadOnly Property Parent() As ExitLinkNetcon
 Get
 Return m_Parent
 End Get
@@ -272,7 +272,7 @@ Get
 Return m_Schema
 End Get
 End Property
-Private WithEvents _Bends As Core.DataCollection(Of Bend11)
+Private WithEvents _Bends As Core.DataCollection(Of ExitLinkNetconBend)
 
 Private ReadOnly Property IBendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
 Get
@@ -286,31 +286,31 @@ Return _Bends
 End Get
 End Property
 
-<Core.CollectionItem(True, True)> Public ReadOnly Property Bends() As Core.ISortableList(Of Bend11)
+<Core.CollectionItem(True, True)> Public ReadOnly Property Bends() As Core.ISortableList(Of ExitLinkNetconBend)
 Get
 Return _Bends
 End Get
 End Property
 
-Public Sub New(ByVal parentIn As Netcon9)
+Public Sub New(ByVal parentIn As ExitLinkNetcon)
 Me.New(parentIn, True)
 End Sub
-Public Sub New(ByVal parentIn As Netcon9, ByVal SetDefaults As Boolean)
+Public Sub New(ByVal parentIn As ExitLinkNetcon, ByVal SetDefaults As Boolean)
 MyBase.New()
 m_Parent = parentIn
 m_Schema = m_Parent.Schema.Children("Bends")
-Me._Bends = New Core.DataCollection(Of Bend11)(Me, "Bend")
+Me._Bends = New Core.DataCollection(Of ExitLinkNetconBend)(Me, "Bend")
 ' A new list with defaults holds two default bends. With SetDefaults False it is empty.
 If SetDefaults Then
-Me._Bends.Add(New Bend11(Me, SetDefaults))
-Me._Bends.Add(New Bend11(Me, SetDefaults))
+Me._Bends.Add(New ExitLinkNetconBend(Me, SetDefaults))
+Me._Bends.Add(New ExitLinkNetconBend(Me, SetDefaults))
 End If
 End Sub
-Public Sub New(ByVal parentIn As Netcon9, ByVal itemToClone As BendList5)
+Public Sub New(ByVal parentIn As ExitLinkNetcon, ByVal itemToClone As ExitLinkNetconBends)
 m_Parent = parentIn
 m_Schema = itemToClone.Schema
 ' The collection starts empty; AddChild fills it.
-Me._Bends = New Core.DataCollection(Of Bend11)(Me, itemToClone._Bends.Schema)
+Me._Bends = New Core.DataCollection(Of ExitLinkNetconBend)(Me, itemToClone._Bends.Schema)
 End Sub
 Private m_IsDisposed As Boolean
 Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
@@ -321,7 +321,7 @@ End Property
 Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
 If Not (Me.m_IsDisposed) Then
 If (disposing) Then
-Dim itemToDispose As Bend11
+Dim itemToDispose As ExitLinkNetconBend
 ' Each bend is disposed before the collection is cleared, so disposing the list also disposes the
 ' bends it holds.
 For Each itemToDispose In Me._Bends
@@ -339,24 +339,24 @@ Me.Dispose(True)
 GC.SuppressFinalize(Me)
 End Sub
 Public Function Merge(ByVal Parent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-Dim tParent As Netcon9 = DirectCast(Parent, Netcon9)
+Dim tParent As ExitLinkNetcon = DirectCast(Parent, ExitLinkNetcon)
 
-Dim NewItem As New BendList5(tParent, Me)
+Dim NewItem As New ExitLinkNetconBends(tParent, Me)
 NewItem.AddChild(Me)
 Return NewItem
 End Function
 
 Public Sub AddChild(ByVal ItemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-Dim typedItem As BendList5 = DirectCast(ItemToCopy, BendList5)
+Dim typedItem As ExitLinkNetconBends = DirectCast(ItemToCopy, ExitLinkNetconBends)
 
 ' Clearing first means copying onto a list that already has bends replaces them instead of
 ' appending.
 Me._Bends.Clear()
-Dim itemToLoad As Bend11
+Dim itemToLoad As ExitLinkNetconBend
 For Each itemToLoad In typedItem._Bends
 ' Each bend is merged with this list as its parent, so the copies belong here and not to the
 ' source list.
-Me._Bends.Add(DirectCast(itemToLoad.Merge(Me), Bend11))
+Me._Bends.Add(DirectCast(itemToLoad.Merge(Me), ExitLinkNetconBend))
 Next
 End Sub
 
@@ -375,7 +375,7 @@ Dim num As Integer = 0
 Do While (num < count)
 xmlNode = xmlNodeList(num)
 ' Each bend is created without defaults, so only the values present in the XML are set.
-Dim itemToLoad As New Bend11(Me, False)
+Dim itemToLoad As New ExitLinkNetconBend(Me, False)
 itemToLoad.WriteXml(xmlNode)
 Me._Bends.Add(itemToLoad)
 num += 1
@@ -383,7 +383,7 @@ Loop
 End Sub
 
 Public Sub WriteText(ByVal streamWriter_0 As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
-Dim itemToSave As Bend11
+Dim itemToSave As ExitLinkNetconBend
 
 If PermittedTrafficChecker.IsSchemaPermitted(Me, Me.m_Schema) Then
 streamWriter_0.WriteLine("<Bends>")
@@ -403,11 +403,11 @@ End Class
 ''' A single bend point with an index and a position. A new one made without defaults has neither
 ''' value set until loaded or copied.
 ''' </summary>
-Public Class Bend11
+Public Class ExitLinkNetconBend
 Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IBend2, TRANSYTDataModel.TRANSYTData.IBend
 Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
-Private m_Parent As BendList5
-Public ReadOnly Property Parent() As BendList5
+Private m_Parent As ExitLinkNetconBends
+Public ReadOnly Property Parent() As ExitLinkNetconBends
 Get
 Return m_Parent
 End Get
@@ -447,10 +447,10 @@ Return _Position
 End Get
 End Property
 
-Public Sub New(ByVal parentIn As BendList5)
+Public Sub New(ByVal parentIn As ExitLinkNetconBends)
 Me.New(parentIn, True)
 End Sub
-Public Sub New(ByVal parentIn As BendList5, ByVal SetDefaults As Boolean)
+Public Sub New(ByVal parentIn As ExitLinkNetconBends, ByVal SetDefaults As Boolean)
 MyBase.New()
 m_Parent = parentIn
 m_Schema = m_Parent.Schema.Children("Bend")
@@ -462,7 +462,7 @@ Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttIndex)
 Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Position)
 End If
 End Sub
-Public Sub New(ByVal parentIn As BendList5, ByVal itemToClone As Bend11)
+Public Sub New(ByVal parentIn As ExitLinkNetconBends, ByVal itemToClone As ExitLinkNetconBend)
 MyBase.New()
 m_Parent = parentIn
 m_Schema = itemToClone.Schema
@@ -492,15 +492,15 @@ Me.Dispose(True)
 GC.SuppressFinalize(Me)
 End Sub
 Public Function Merge(ByVal Parent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-Dim tParent As BendList5 = DirectCast(Parent, BendList5)
+Dim tParent As ExitLinkNetconBends = DirectCast(Parent, ExitLinkNetconBends)
 
-Dim NewItem As New Bend11(tParent, Me)
+Dim NewItem As New ExitLinkNetconBend(tParent, Me)
 NewItem.AddChild(Me)
 Return NewItem
 End Function
 
 Public Sub AddChild(ByVal ItemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-Dim typedItem As Bend11 = DirectCast(ItemToCopy, Bend11)
+Dim typedItem As ExitLinkNetconBend = DirectCast(ItemToCopy, ExitLinkNetconBend)
 
 Me._AttIndex.CopyFrom(typedItem._AttIndex)
 Me._Position.CopyFrom(typedItem._Position)

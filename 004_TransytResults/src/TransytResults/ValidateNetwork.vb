@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' One node of the signal network: an ordered bend collection plus five movement flags. It bubbles
 ''' every child change up through its own DataChangedEvent.
 ''' </summary>
-Public Class Netcon4
+Public Class PathSegmentNetcon
   Implements System.IDisposable
   Implements Core.IModelObject
   Implements IMovementSettings
@@ -31,7 +31,7 @@ Public Class Netcon4
 
 #Region "Properties"
 
-  Private WithEvents _Bends As BendCollection2
+  Private WithEvents _Bends As PathSegmentNetconBends
   Private ReadOnly Property Bends_Base() As IBendCollection Implements IMovementSettings.Bends
     Get
       Return Me._Bends
@@ -42,7 +42,7 @@ Public Class Netcon4
   ''' bends of the node
   ''' </summary>
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property Bends() As BendCollection2
+  Public ReadOnly Property Bends() As PathSegmentNetconBends
     Get
       Return Me._Bends
     End Get
@@ -113,14 +113,14 @@ Public Class Netcon4
 
   ''' <summary>
   ''' Assignment order matters here. myParent must be set before the schema lookup, and mySchema
-  ''' must be set before BendCollection2 is built, because that constructor reads this object's
+  ''' must be set before PathSegmentNetconBends is built, because that constructor reads this object's
   ''' Schema. The parent's schema must contain a child named "Netcon".
   ''' </summary>
   Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment, ByVal SetDefaults As Boolean)
     Me.myParent = parentIn
     Me.mySchema = Me.myParent.Schema.Children.Item("Netcon")
     ' SetDefaults is passed down, so a default node also gets default bends.
-    Me._Bends = New BendCollection2(Me, SetDefaults)
+    Me._Bends = New PathSegmentNetconBends(Me, SetDefaults)
     Me._LeftUserMovement = New DataTypes.BoolDataItem(Me, "LeftUserMovement")
     Me._AheadUserMovement = New DataTypes.BoolDataItem(Me, "AheadUserMovement")
     Me._RightUserMovement = New DataTypes.BoolDataItem(Me, "RightUserMovement")
@@ -144,10 +144,10 @@ Public Class Netcon4
   ''' </summary>
   Public Sub New( _
      ByVal parentIn As TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment, _
-     ByVal itemToClone As Netcon4)
+     ByVal itemToClone As PathSegmentNetcon)
     Me.myParent = parentIn
     Me.mySchema = itemToClone.Schema
-    Me._Bends = New BendCollection2(Me, itemToClone._Bends)
+    Me._Bends = New PathSegmentNetconBends(Me, itemToClone._Bends)
     Me._LeftUserMovement = New DataTypes.BoolDataItem(Me, itemToClone._LeftUserMovement.Schema)
     Me._AheadUserMovement = New DataTypes.BoolDataItem(Me, itemToClone._AheadUserMovement.Schema)
     Me._RightUserMovement = New DataTypes.BoolDataItem(Me, itemToClone._RightUserMovement.Schema)
@@ -221,7 +221,7 @@ Public Class Netcon4
   ''' </summary>
   Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
     Dim parent As TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment = CType(parentIn, TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment)
-    Dim returnObject As New Netcon4(parent, Me)
+    Dim returnObject As New PathSegmentNetcon(parent, Me)
     Call returnObject.AddChild(Me)
     Return returnObject
   End Function
@@ -229,10 +229,10 @@ Public Class Netcon4
   ''' <summary>
   ''' Copies values from itemToCopy into the items this object already owns. The items must exist,
   ''' so this is only valid after a constructor and before Dispose. It throws if itemToCopy is not a
-  ''' Netcon4.
+  ''' PathSegmentNetcon.
   ''' </summary>
   Public Sub AddChild(ByVal itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-    With CType(itemToCopy, Netcon4)
+    With CType(itemToCopy, PathSegmentNetcon)
       Me._Bends.AddChild(._Bends)
       Me._LeftUserMovement.CopyFrom(._LeftUserMovement)
       Me._AheadUserMovement.CopyFrom(._AheadUserMovement)
@@ -331,10 +331,10 @@ Public Class Netcon4
 End Class
 
 ''' <summary>
-''' Ordered list of bends for one Netcon4. The same list is exposed through IBendList,
+''' Ordered list of bends for one PathSegmentNetcon. The same list is exposed through IBendList,
 ''' IBendCollection and Bends.
 ''' </summary>
-Public Class BendCollection2
+Public Class PathSegmentNetconBends
   Implements System.IDisposable
   Implements Core.IModelObject
   Implements BendContracts.IBendList
@@ -342,8 +342,8 @@ Public Class BendCollection2
 
   Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
-  Private myParent As Netcon4
-  Public ReadOnly Property Parent() As Netcon4
+  Private myParent As PathSegmentNetcon
+  Public ReadOnly Property Parent() As PathSegmentNetcon
     Get
       Parent = Me.myParent
     End Get
@@ -361,7 +361,7 @@ Public Class BendCollection2
     End Get
   End Property
 
-  Private WithEvents _Bends As Core.DataCollection(Of Bend3)
+  Private WithEvents _Bends As Core.DataCollection(Of PathSegmentNetconBend)
 
   Private ReadOnly Property BendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
     Get
@@ -379,7 +379,7 @@ Public Class BendCollection2
   ''' list of bends
   ''' </summary>
   <Core.CollectionItem(True, True)> _
-  Public ReadOnly Property Bends() As Core.ISortableList(Of Bend3)
+  Public ReadOnly Property Bends() As Core.ISortableList(Of PathSegmentNetconBend)
     Get
       Return Me._Bends
     End Get
@@ -387,24 +387,24 @@ Public Class BendCollection2
 
 #Region "Constructors and initalisation"
 
-  Public Sub New(ByVal parentIn As Netcon4)
+  Public Sub New(ByVal parentIn As PathSegmentNetcon)
     Me.New(parentIn, True)
   End Sub
 
   ''' <summary>
   ''' myParent must be set before the lookup. The parent schema must contain "Bends".
   ''' </summary>
-  Public Sub New(ByVal parentIn As Netcon4, ByVal SetDefaults As Boolean)
+  Public Sub New(ByVal parentIn As PathSegmentNetcon, ByVal SetDefaults As Boolean)
     Me.myParent = parentIn
     Me.mySchema = Me.myParent.Schema.Children.Item("Bends")
 
-    Me._Bends = New Core.DataCollection(Of Bend3)(Me, "Bend")
+    Me._Bends = New Core.DataCollection(Of PathSegmentNetconBend)(Me, "Bend")
 
     ' A default collection always starts with two bends. Without defaults it starts empty.
     If SetDefaults Then
       'Instantiate two bends
-      Call Me._Bends.Add(New Bend3(Me, SetDefaults))
-      Call Me._Bends.Add(New Bend3(Me, SetDefaults))
+      Call Me._Bends.Add(New PathSegmentNetconBend(Me, SetDefaults))
+      Call Me._Bends.Add(New PathSegmentNetconBend(Me, SetDefaults))
     End If
 
   End Sub
@@ -413,11 +413,11 @@ Public Class BendCollection2
   ''' Starts with an empty bend list. Bends are added afterwards by AddChild.
   ''' </summary>
   Public Sub New( _
-     ByVal parentIn As Netcon4, _
-     ByVal itemToClone As BendCollection2)
+     ByVal parentIn As PathSegmentNetcon, _
+     ByVal itemToClone As PathSegmentNetconBends)
     Me.myParent = parentIn
     Me.mySchema = itemToClone.Schema
-    Me._Bends = New Core.DataCollection(Of Bend3)(Me, itemToClone._Bends.Schema)
+    Me._Bends = New Core.DataCollection(Of PathSegmentNetconBend)(Me, itemToClone._Bends.Schema)
   End Sub
 
 #End Region
@@ -438,7 +438,7 @@ Public Class BendCollection2
     ' undisposed.
     If Not Me.myDisposed Then
       If disposing Then
-        For Each bend As Bend3 In Me._Bends
+        For Each bend As PathSegmentNetconBend In Me._Bends
           bend.Dispose()
         Next
         Me._Bends.Clear()
@@ -456,8 +456,8 @@ Public Class BendCollection2
   End Sub
 
   Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-    Dim parent As Netcon4 = CType(parentIn, Netcon4)
-    Dim returnObject As New BendCollection2(parent, Me)
+    Dim parent As PathSegmentNetcon = CType(parentIn, PathSegmentNetcon)
+    Dim returnObject As New PathSegmentNetconBends(parent, Me)
     Call returnObject.AddChild(Me)
     Return returnObject
   End Function
@@ -467,10 +467,10 @@ Public Class BendCollection2
   ''' this collection, and the source order is kept.
   ''' </summary>
   Public Sub AddChild(ByVal itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-    With CType(itemToCopy, BendCollection2)
+    With CType(itemToCopy, PathSegmentNetconBends)
       Me._Bends.Clear()
-      For Each item As Bend3 In ._Bends
-        Call Me._Bends.Add(CType(item.Merge(Me), Bend3))
+      For Each item As PathSegmentNetconBend In ._Bends
+        Call Me._Bends.Add(CType(item.Merge(Me), PathSegmentNetconBend))
       Next
     End With
   End Sub
@@ -485,7 +485,7 @@ Public Class BendCollection2
     For Each xmlA2 As System.Xml.XmlNode In xmlNode.SelectNodes("Bend")
       ' SetDefaults is False so that values missing from the XML are not filled with defaults
       ' before loading.
-      Dim bend As Bend3 = New Bend3(Me, False)
+      Dim bend As PathSegmentNetconBend = New PathSegmentNetconBend(Me, False)
       bend.WriteXml(xmlA2)
       Me._Bends.Add(bend)
     Next
@@ -494,7 +494,7 @@ Public Class BendCollection2
   Public Sub WriteText(ByVal streamWriter As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
     If PermittedTrafficChecker.IsSchemaPermitted(Me, Me.Schema) Then
       streamWriter.WriteLine("<Bends>")
-      For Each item As Bend3 In Me._Bends
+      For Each item As PathSegmentNetconBend In Me._Bends
         item.WriteText(streamWriter)
       Next
       streamWriter.WriteLine("</Bends>")
@@ -514,7 +514,7 @@ End Class
 ''' One bend, holding an index and a position. Its schema comes from the parent collection's "Bend"
 ''' child.
 ''' </summary>
-Public Class Bend3
+Public Class PathSegmentNetconBend
   Implements System.IDisposable
   Implements Core.IModelObject
   Implements Framework.DataModel.IHasIndex
@@ -524,8 +524,8 @@ Public Class Bend3
 
   Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
-  Private myParent As BendCollection2
-  Public ReadOnly Property Parent() As BendCollection2
+  Private myParent As PathSegmentNetconBends
+  Public ReadOnly Property Parent() As PathSegmentNetconBends
     Get
       Parent = Me.myParent
     End Get
@@ -580,14 +580,14 @@ Public Class Bend3
 
 #Region "Constructors and initalisation"
 
-  Public Sub New(ByVal parentIn As BendCollection2)
+  Public Sub New(ByVal parentIn As PathSegmentNetconBends)
     Me.New(parentIn, True)
   End Sub
 
   ''' <summary>
   ''' The parent schema must contain a child named "Bend".
   ''' </summary>
-  Public Sub New(ByVal parentIn As BendCollection2, ByVal SetDefaults As Boolean)
+  Public Sub New(ByVal parentIn As PathSegmentNetconBends, ByVal SetDefaults As Boolean)
     Me.myParent = parentIn
     Me.mySchema = Me.myParent.Schema.Children.Item("Bend")
     Me._AttIndex = New DataTypes.ResultIntField(Me, "Index")
@@ -603,7 +603,7 @@ Public Class Bend3
   ''' <summary>
   ''' Shares the schemas of itemToClone but not its values. Merge copies the values with AddChild.
   ''' </summary>
-  Public Sub New(ByVal parentIn As BendCollection2, ByVal itemToClone As Bend3)
+  Public Sub New(ByVal parentIn As PathSegmentNetconBends, ByVal itemToClone As PathSegmentNetconBend)
     Me.myParent = parentIn
     Me.mySchema = itemToClone.Schema
     Me._AttIndex = New DataTypes.ResultIntField(Me, itemToClone._AttIndex.Schema)
@@ -645,14 +645,14 @@ Public Class Bend3
   End Sub
 
   Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-    Dim parent As BendCollection2 = CType(parentIn, BendCollection2)
-    Dim returnObject As New Bend3(parent, Me)
+    Dim parent As PathSegmentNetconBends = CType(parentIn, PathSegmentNetconBends)
+    Dim returnObject As New PathSegmentNetconBend(parent, Me)
     Call returnObject.AddChild(Me)
     Return returnObject
   End Function
 
   Public Sub AddChild(ByVal itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-    With CType(itemToCopy, Bend3)
+    With CType(itemToCopy, PathSegmentNetconBend)
       Me._AttIndex.CopyFrom(._AttIndex)
       Me._Position.CopyFrom(._Position)
     End With

@@ -17,7 +17,7 @@ Public Class PathSegmentFlares
 #Region "Private members"
 	Dim _Parent As TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment
 	Private ReadOnly _Schema As SchemaModel.SchemaElement
-	Private WithEvents _Flares As Core.DataCollection(Of Flare2)
+	Private WithEvents _Flares As Core.DataCollection(Of PathSegmentFlare)
 
 	Private _isdisposed As Boolean = False
 #End Region
@@ -52,7 +52,7 @@ Public Class PathSegmentFlares
 	End Property 'Flare
 
 	<Core.CollectionItem(True, True)> _
-	Public ReadOnly Property Flares() As Core.ISortableList(Of Flare2)
+	Public ReadOnly Property Flares() As Core.ISortableList(Of PathSegmentFlare)
 		Get
 			Return _Flares
 		End Get
@@ -70,7 +70,7 @@ Public Class PathSegmentFlares
 	Public Sub New(parentIn As TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment, SetDefaults As Boolean)
 		_Parent = parentIn
 		_Schema = _Parent.Schema.Children("Flares")
-		_Flares = New Core.DataCollection(Of Flare2)(Me, "Flare")
+		_Flares = New Core.DataCollection(Of PathSegmentFlare)(Me, "Flare")
 	End Sub
 
 
@@ -81,7 +81,7 @@ Public Class PathSegmentFlares
 	Public Sub New(parentIn As TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment, itemToClone As PathSegmentFlares)
 		_Parent = parentIn
 		_Schema = itemToClone.Schema
-		_Flares = New Core.DataCollection(Of Flare2)(Me, itemToClone._Flares.Schema)
+		_Flares = New Core.DataCollection(Of PathSegmentFlare)(Me, itemToClone._Flares.Schema)
 	End Sub
 #End Region
 
@@ -150,7 +150,7 @@ Public Class PathSegmentFlares
 		For Each vChildToClone In itemToCloneFrom._Flares
 			' Each child is merged with this list as its parent, so the copies never point back at
 			' the source list.
-			_Flares.Add(CType(vChildToClone.Merge(Me), Flare2))
+			_Flares.Add(CType(vChildToClone.Merge(Me), PathSegmentFlare))
 		Next
 
 	End Sub 'AddChild
@@ -166,7 +166,7 @@ Public Class PathSegmentFlares
 		For Each vChildNode As XmlNode In nodeIn.SelectNodes("Flare")
 			' Defaults are skipped because each field is then filled from the XML. A field whose
 			' element is missing keeps its constructed state, not its default.
-			Dim newChild As New Flare2(Me, False)
+			Dim newChild As New PathSegmentFlare(Me, False)
 			newChild.WriteXml(vChildNode)
 			_Flares.Add(newChild)
 		Next
@@ -206,7 +206,7 @@ End Class 'Flares
 ''' <summary>
 ''' One flare lane. It has eight fields, and each field change is raised again on this object.
 ''' </summary>
-Public Class Flare2
+Public Class PathSegmentFlare
 	Implements IDisposable
 	Implements Core.IModelObject
 	Implements Framework.DataModel.IHasIndex
@@ -361,7 +361,7 @@ Public Class Flare2
 	''' This builds empty fields on the source's schemas. Merge copies the values afterwards through
 	''' AddChild.
 	''' </summary>
-	Public Sub New(parentIn As PathSegmentFlares, itemToClone As Flare2)
+	Public Sub New(parentIn As PathSegmentFlares, itemToClone As PathSegmentFlare)
 		_Parent = parentIn
 		_Schema = itemToClone.Schema
 		_AttIndex = New DataTypes.ResultIntField(Me, itemToClone._AttIndex.Schema)
@@ -434,16 +434,16 @@ Public Class Flare2
 	Public Function Merge(parentToCloneTo As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
 		Dim parentAS = CType(parentToCloneTo, PathSegmentFlares)
 
-		Dim copy As New Flare2(parentAS, Me)
+		Dim copy As New PathSegmentFlare(parentAS, Me)
 		copy.AddChild(Me)
 		Return copy
 	End Function 'Merge
 
 	''' <summary>
-	''' fromItem must be a Flare2, or CType throws.
+	''' fromItem must be a PathSegmentFlare, or CType throws.
 	''' </summary>
 	Public Sub AddChild(fromItem As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-		Dim itemToCloneFrom As Flare2 = CType(fromItem, Flare2)
+		Dim itemToCloneFrom As PathSegmentFlare = CType(fromItem, PathSegmentFlare)
 
 		_AttIndex.CopyFrom(itemToCloneFrom._AttIndex)
 		_Description.CopyFrom(itemToCloneFrom._Description)

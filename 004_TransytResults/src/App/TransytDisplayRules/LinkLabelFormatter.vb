@@ -167,7 +167,7 @@ Namespace App.TransytDisplayRules
                 End Select
             End If
 
-            If TypeOf interface3_0 Is TransytResults.LinkLaneSet Or TypeOf interface3_0 Is TransytResults.Lane4 Then
+            If TypeOf interface3_0 Is TransytResults.LinkLaneSet Or TypeOf interface3_0 Is TransytResults.LinkLane Then
 
                 ' This assigns the visibility directly instead of only hiding, so it can make a
                 ' hidden section visible again. It is visible only when the link is not minor

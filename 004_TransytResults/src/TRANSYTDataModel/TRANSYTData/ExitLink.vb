@@ -54,9 +54,9 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _GiveWayData As GiveWayRecord
         Private WithEvents _WalkOnRedData As WalkOnRedItem
         Private WithEvents _Sources As ExitLinkSources
-        Private WithEvents _Flares As FlareCollection2
+        Private WithEvents _Flares As ExitLinkFlares
         Private WithEvents _Lanes As ExitLinkLanes
-        Private WithEvents _Netcon As Netcon9
+        Private WithEvents _Netcon As ExitLinkNetcon
         ''' <summary>
         ''' Each entry is one result set. The list is written as repeated Results elements.
         ''' </summary>
@@ -310,7 +310,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property Flares As FlareCollection2
+        Public ReadOnly Property Flares As ExitLinkFlares
             Get
                 Return _Flares
             End Get
@@ -336,7 +336,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property Netcon As Netcon9
+        Public ReadOnly Property Netcon As ExitLinkNetcon
             Get
                 Return _Netcon
             End Get
@@ -412,9 +412,9 @@ Namespace TRANSYTDataModel.TRANSYTData
             _GiveWayData = New GiveWayRecord(Me, SetDefaults)
             _WalkOnRedData = New WalkOnRedItem(Me, SetDefaults)
             _Sources = New ExitLinkSources(Me, SetDefaults)
-            _Flares = New FlareCollection2(Me, SetDefaults)
+            _Flares = New ExitLinkFlares(Me, SetDefaults)
             _Lanes = New ExitLinkLanes(Me, SetDefaults)
-            _Netcon = New Netcon9(Me, SetDefaults)
+            _Netcon = New ExitLinkNetcon(Me, SetDefaults)
             ' The element name is "Results", which is what WriteXml selects and WriteText writes
             ' per entry.
             _Resultss = New TimeSegmentCollection(Of ExitLinkResults)(Me, "Results")
@@ -481,9 +481,9 @@ Namespace TRANSYTDataModel.TRANSYTData
             _GiveWayData = New GiveWayRecord(Me, itemToClone._GiveWayData)
             _WalkOnRedData = New WalkOnRedItem(Me, itemToClone._WalkOnRedData)
             _Sources = New ExitLinkSources(Me, itemToClone._Sources)
-            _Flares = New FlareCollection2(Me, itemToClone._Flares)
+            _Flares = New ExitLinkFlares(Me, itemToClone._Flares)
             _Lanes = New ExitLinkLanes(Me, itemToClone._Lanes)
-            _Netcon = New Netcon9(Me, itemToClone._Netcon)
+            _Netcon = New ExitLinkNetcon(Me, itemToClone._Netcon)
             ' Starts empty. AddChild fills it from the source.
             _Resultss = New TimeSegmentCollection(Of ExitLinkResults)(Me, itemToClone._Resultss.Schema)
             _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)

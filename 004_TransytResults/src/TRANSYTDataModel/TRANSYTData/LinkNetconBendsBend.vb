@@ -18,14 +18,14 @@ Public Class LinkNetconBendsBend
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-    Private _parent As NetconBends2
+    Private _parent As LinkNetconBends
     Private ReadOnly _schema As SchemaElement
     Private _isInCollection As Boolean
     Private WithEvents _AttIndex As ResultIntField
     Private WithEvents _Position As MetaVector
     Private _disposed As Boolean
 
-    Public ReadOnly Property Parent As NetconBends2
+    Public ReadOnly Property Parent As LinkNetconBends
         Get
             Return _parent
         End Get
@@ -66,11 +66,11 @@ Public Class LinkNetconBendsBend
         End Get
     End Property
 
-    Public Sub New(parentIn As NetconBends2)
+    Public Sub New(parentIn As LinkNetconBends)
         Me.New(parentIn, True)
     End Sub
 
-    Public Sub New(parentIn As NetconBends2, SetDefaults As Boolean)
+    Public Sub New(parentIn As LinkNetconBends, SetDefaults As Boolean)
         ' Each bend starts outside any collection, and only the IsInCollection setter changes
         ' this.
         _isInCollection = False
@@ -87,7 +87,7 @@ Public Class LinkNetconBendsBend
     ''' <summary>
     ''' Copies schemas only. Merge copies the index and position values through AddChild.
     ''' </summary>
-    Public Sub New(parentIn As NetconBends2, itemToClone As LinkNetconBendsBend)
+    Public Sub New(parentIn As LinkNetconBends, itemToClone As LinkNetconBendsBend)
         _isInCollection = False
         _parent = parentIn
         _schema = itemToClone.Schema
@@ -124,7 +124,7 @@ Public Class LinkNetconBendsBend
     End Sub
 
     Public Function Merge(parentObject As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim newParent As NetconBends2 = DirectCast(parentObject, NetconBends2)
+        Dim newParent As LinkNetconBends = DirectCast(parentObject, LinkNetconBends)
         Dim copy As New LinkNetconBendsBend(newParent, Me)
         copy.AddChild(Me)
         Return copy

@@ -194,9 +194,9 @@ Public Class ODMatrix
 	End Get
 	End Property
 
-	Private WithEvents _Netcon As NetconElement3
+	Private WithEvents _Netcon As OdMatrixNetcon
 	<CollectionItem(True, False)>
-	Public ReadOnly Property Netcon() As NetconElement3
+	Public ReadOnly Property Netcon() As OdMatrixNetcon
 	Get
 		Return _Netcon
 	End Get
@@ -301,7 +301,7 @@ Public Class ODMatrix
 		_Locations = New OdMatrixLocationSet(Me, SetDefaults)
 		_Paths = New OdMatrixPaths(Me, SetDefaults)
 		_FlowMatrix = New TransytResults.FlowMatrix(Me, SetDefaults)
-		_Netcon = New NetconElement3(Me, SetDefaults)
+		_Netcon = New OdMatrixNetcon(Me, SetDefaults)
 		' DemandSetDataGroup is built by name like a scalar item, not with SetDefaults, and gets
 		' no InitializeFieldValue call either.
 		_DemandSetDataGroup = New DataTypes.DemandSetNode( _
@@ -401,7 +401,7 @@ Public Class ODMatrix
 		_Locations = New OdMatrixLocationSet(Me, itemToClone._Locations)
 		_Paths = New OdMatrixPaths(Me, itemToClone._Paths)
 		_FlowMatrix = New TransytResults.FlowMatrix(Me, itemToClone._FlowMatrix)
-		_Netcon = New NetconElement3(Me, itemToClone._Netcon)
+		_Netcon = New OdMatrixNetcon(Me, itemToClone._Netcon)
 		_DemandSetDataGroup = New DataTypes.DemandSetNode( _
 			Me, _
 			itemToClone._DemandSetDataGroup.Schema)

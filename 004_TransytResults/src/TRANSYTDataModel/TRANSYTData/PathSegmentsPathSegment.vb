@@ -320,14 +320,14 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
 
-        Private WithEvents _Netcon As Netcon4
+        Private WithEvents _Netcon As PathSegmentNetcon
         Private ReadOnly Property NetconA1() As IMovementSettings Implements ILink.Netcon
             Get
                 Return (_Netcon)
             End Get
         End Property
         <CollectionItem(True, False)>
-        Public ReadOnly Property Netcon() As Netcon4
+        Public ReadOnly Property Netcon() As PathSegmentNetcon
             Get
                 Return (_Netcon)
             End Get
@@ -415,7 +415,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Sources = New PathSegmentsPathSegmentSources(Me, SetDefaults)
             _Flares = New PathSegmentFlares(Me, SetDefaults)
             _Lanes = New PathSegmentLanes(Me, SetDefaults)
-            _Netcon = New Netcon4(Me, SetDefaults)
+            _Netcon = New PathSegmentNetcon(Me, SetDefaults)
             _Resultss = New TimeSegmentCollection(Of PathSegmentResults)(Me, "Results")
             _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
             _ResultSetDataGroup = New ResultSetField(Me, "ResultSetDataGroup")
@@ -489,7 +489,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Sources = New PathSegmentsPathSegmentSources(Me, itemToClone._Sources)
             _Flares = New PathSegmentFlares(Me, itemToClone._Flares)
             _Lanes = New PathSegmentLanes(Me, itemToClone._Lanes)
-            _Netcon = New Netcon4(Me, itemToClone._Netcon)
+            _Netcon = New PathSegmentNetcon(Me, itemToClone._Netcon)
             _Resultss = New TimeSegmentCollection(Of PathSegmentResults)(Me, itemToClone._Resultss.Schema)
             _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
             _ResultSetDataGroup = New ResultSetField(Me, itemToClone._ResultSetDataGroup.Schema)
@@ -1050,7 +1050,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Public Function GetResult(index As Integer) As PathSegmentResults
             Return Me.Resultss.GetItemByTimeSegment(index)
         End Function
-        Public Function GetFlare(index As Integer) As Flare2
+        Public Function GetFlare(index As Integer) As PathSegmentFlare
             Return Me.Flares.Flares(index)
         End Function
     End Class

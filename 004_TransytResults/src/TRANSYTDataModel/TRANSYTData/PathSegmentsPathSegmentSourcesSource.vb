@@ -51,7 +51,7 @@ Public Class PathSegmentsPathSegmentSourcesSource
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode Implements ILinkSource.DemandSetDataGroup
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Netcon As TransytResults.Netcon2
+    Public ReadOnly Property Netcon As TransytResults.PathSegmentSourceNetcon
     Private ReadOnly Property ILinkSource_Netcon As TransytResults.ILinkGeometry Implements ILinkSource.Netcon
         Get
             Return _Netcon
@@ -94,7 +94,7 @@ Public Class PathSegmentsPathSegmentSourcesSource
         _ProfileType = New TransytResults.ProfileTypeSetting(Me, "ProfileType")
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
-        _Netcon = New TransytResults.Netcon2(Me, SetDefaults)
+        _Netcon = New TransytResults.PathSegmentSourceNetcon(Me, SetDefaults)
         _Flowss = New Core.TimeSegmentCollection(Of TransytResults.PathSegmentFlows)(Me, "Flows")
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Index)
@@ -133,7 +133,7 @@ Public Class PathSegmentsPathSegmentSourcesSource
         _ProfileType = New TransytResults.ProfileTypeSetting(Me, itemToClone._ProfileType.Schema)
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
-        _Netcon = New TransytResults.Netcon2(Me, itemToClone._Netcon)
+        _Netcon = New TransytResults.PathSegmentSourceNetcon(Me, itemToClone._Netcon)
         _Flowss = New Core.TimeSegmentCollection(Of TransytResults.PathSegmentFlows)(Me, itemToClone._Flowss.Schema)
         HookChildren()
     End Sub

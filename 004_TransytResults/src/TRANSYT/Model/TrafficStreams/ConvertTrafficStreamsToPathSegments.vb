@@ -322,7 +322,7 @@ Public Class ConvertTrafficStreamsToPathSegments
         End If
 
         For Each ts2 In newTrafficStream.Flares.Flares
-            Dim aflare = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of Flare2)(dataFileTransyt, mainFeederPathSegment.Flares, True, False)
+            Dim aflare = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of PathSegmentFlare)(dataFileTransyt, mainFeederPathSegment.Flares, True, False)
             aflare.Description.Value = ts2.Description.Value
             aflare.EffectiveStorage.Value = ts2.EffectiveStorage.Value
             aflare.SaturationFlow.Value = ts2.SaturationFlow.Value

@@ -70,8 +70,8 @@ Partial Class frmLinkData
 
     Private Sub OpenLaneItem(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDelLanes.Click
         If Not _selectionHolder Is Nothing Then
-            Dim objLane As Lane4
-            objLane = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of Lane4)(dataFile)
+            Dim objLane As LinkLane
+            objLane = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of LinkLane)(dataFile)
             ' This is the same ownership test as for conflicts: a lane selected under another link
             ' is left alone.
             If Not objLane Is Nothing AndAlso objLane.Parent.Parent.Equals(_selectionHolder.DataNode) Then

@@ -3,7 +3,7 @@ Namespace TransytResults
 	''' One lane in a link's lane set. Each field is a data node owned by this lane, and every
 	''' node's change notice is passed on through DataChangedEvent.
 	''' </summary>
-	Public Class Lane4
+	Public Class LinkLane
 		Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Core.INamedItem, Core.IUniquelyIdentified, ILane
 
 #Region "Constructors, Disposers etc."
@@ -13,7 +13,7 @@ Namespace TransytResults
 
 		''' <summary>
 		''' _Parent must be assigned before _Schema, because the schema is the "Lane" child of the
-		''' parent's schema. A Nothing parent throws here. SetDefaults is also passed to Netcon7,
+		''' parent's schema. A Nothing parent throws here. SetDefaults is also passed to LinkLaneNetcon,
 		''' but AnalysisSetDataGroup never has defaults applied.
 		''' </summary>
 		Public Sub New(ByVal parentIn As LinkLaneSet, ByVal SetDefaults As Boolean)
@@ -31,7 +31,7 @@ Namespace TransytResults
 			_TurningRadius = New DataTypes.DistanceNode(DirectCast(Me, Core.IModelObject), "TurningRadius")
 			_NearsideLane = New DataTypes.BoolDataItem(DirectCast(Me, Core.IModelObject), "NearsideLane")
 			_SaturationFlow = New DataTypes.FlowPcuNode(DirectCast(Me, Core.IModelObject), "SaturationFlow")
-			_Netcon = New Netcon7(Me, SetDefaults)
+			_Netcon = New LinkLaneNetcon(Me, SetDefaults)
 			_AnalysisSetDataGroup = New DataTypes.SimpleDataItem(DirectCast(Me, Core.IModelObject), "AnalysisSetDataGroup")
 
 			If SetDefaults Then
@@ -51,7 +51,7 @@ Namespace TransytResults
 		''' Only the schemas are copied here, not the values. Merge fills in the values afterwards
 		''' through AddChild. The schema comes from itemToClone rather than from parentIn.
 		''' </summary>
-		Public Sub New(ByVal parentIn As LinkLaneSet, ByVal itemToClone As Lane4)
+		Public Sub New(ByVal parentIn As LinkLaneSet, ByVal itemToClone As LinkLane)
 			MyBase.New()
 
 			_Parent = parentIn
@@ -66,7 +66,7 @@ Namespace TransytResults
 			_TurningRadius = New DataTypes.DistanceNode(DirectCast(Me, Core.IModelObject), itemToClone._TurningRadius.Schema)
 			_NearsideLane = New DataTypes.BoolDataItem(DirectCast(Me, Core.IModelObject), itemToClone._NearsideLane.Schema)
 			_SaturationFlow = New DataTypes.FlowPcuNode(DirectCast(Me, Core.IModelObject), itemToClone._SaturationFlow.Schema)
-			_Netcon = New Netcon7(Me, itemToClone._Netcon)
+			_Netcon = New LinkLaneNetcon(Me, itemToClone._Netcon)
 			_AnalysisSetDataGroup = New DataTypes.SimpleDataItem(DirectCast(Me, Core.IModelObject), itemToClone._AnalysisSetDataGroup.Schema)
 
 		End Sub
@@ -157,7 +157,7 @@ Namespace TransytResults
 		Private WithEvents _TurningRadius As DataTypes.DistanceNode
 		Private WithEvents _NearsideLane As DataTypes.BoolDataItem
 		Private WithEvents _SaturationFlow As DataTypes.FlowPcuNode
-		Private WithEvents _Netcon As Netcon7
+		Private WithEvents _Netcon As LinkLaneNetcon
 		Private WithEvents _AnalysisSetDataGroup As DataTypes.SimpleDataItem
 
 		Private ReadOnly _Schema As SchemaModel.SchemaElement
@@ -183,18 +183,18 @@ Namespace TransytResults
 		''' </summary>
 		Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
 			' Default implementation cloning an object:
-			Dim newitem As New Lane4(DirectCast(parentIn, LinkLaneSet), Me)
+			Dim newitem As New LinkLane(DirectCast(parentIn, LinkLaneSet), Me)
 			newitem.AddChild(Me)
 			Return newitem
 		End Function
 
 		''' <summary>
-		''' itemToCopy must be a Lane4. The ID, name, description, Netcon and analysis group are
+		''' itemToCopy must be a LinkLane. The ID, name, description, Netcon and analysis group are
 		''' merged with AddChild. The numeric, distance, flag and flow nodes take their value with
 		''' CopyFrom.
 		''' </summary>
 		Public Sub AddChild(ByVal itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-			Dim typedItem As Lane4 = DirectCast(itemToCopy, Lane4)
+			Dim typedItem As LinkLane = DirectCast(itemToCopy, LinkLane)
 			_ID.CopyFrom(typedItem._ID)
 			_Name.CopyFrom(typedItem._Name)
 			_Description.CopyFrom(typedItem._Description)
@@ -428,7 +428,7 @@ Namespace TransytResults
 
 		''' <summary>
 		''' This exposes Netcon through ILane as IMovementSettings. The public Netcon property
-		''' returns the same object typed as Netcon7.
+		''' returns the same object typed as LinkLaneNetcon.
 		''' </summary>
 		Private ReadOnly Property ILane_Netcon() As IMovementSettings Implements ILane.Netcon
 			Get
@@ -436,7 +436,7 @@ Namespace TransytResults
 			End Get
 		End Property
 
-		<Core.CollectionItem(True, False)> Public ReadOnly Property Netcon() As Netcon7
+		<Core.CollectionItem(True, False)> Public ReadOnly Property Netcon() As LinkLaneNetcon
 			Get
 				Return _Netcon
 			End Get

@@ -9,7 +9,7 @@ Namespace TransytResults
 ''' One lane of a path segment. Each field is a separate data item owned by this lane, and a change
 ''' to any of them is raised again as this lane's DataChangedEvent.
 ''' </summary>
-Public Class Lane2
+Public Class PathSegmentLane
   Implements Core.IModelObject, Core.IMembershipItem, Core.INamedItem, Core.IUniquelyIdentified, ILane
   Implements IDisposable
 
@@ -129,10 +129,10 @@ Public Class Lane2
     End Get
   End Property
 
-  Private WithEvents _Netcon As Netcon3
+  Private WithEvents _Netcon As PathSegmentLaneNetcon
 
   ''' <summary>
-  ''' Gives ILane the same Netcon3 instance, seen as IMovementSettings.
+  ''' Gives ILane the same PathSegmentLaneNetcon instance, seen as IMovementSettings.
   ''' </summary>
   Private ReadOnly Property ILane_Netcon() As IMovementSettings Implements ILane.Netcon
     Get
@@ -141,7 +141,7 @@ Public Class Lane2
   End Property
 
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property Netcon() As Netcon3
+  Public ReadOnly Property Netcon() As PathSegmentLaneNetcon
     Get
       Return Me._Netcon
     End Get
@@ -179,9 +179,9 @@ Public Class Lane2
     _TurningRadius = New DistanceNode(Me, "TurningRadius")
     _NearsideLane = New BoolDataItem(Me, "NearsideLane")
     _SaturationFlow = New FlowPcuNode(Me, "SaturationFlow")
-    ' Netcon3 takes SetDefaults directly and applies its own defaults, so it is not listed in the
+    ' PathSegmentLaneNetcon takes SetDefaults directly and applies its own defaults, so it is not listed in the
     ' InitializeFieldValue block.
-    _Netcon = New Netcon3(Me, SetDefaults)
+    _Netcon = New PathSegmentLaneNetcon(Me, SetDefaults)
     _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
 
     ' AnalysisSetDataGroup is never given defaults here. It stays at whatever SimpleDataItem
@@ -214,7 +214,7 @@ Public Class Lane2
   ''' Each child is rebuilt from the source's schema only, so the values start empty. AddChild
   ''' copies the values afterwards, as Merge does.
   ''' </summary>
-  Public Sub New(ByVal parentIn As PathSegmentLanes, ByVal itemToClone As Lane2)
+  Public Sub New(ByVal parentIn As PathSegmentLanes, ByVal itemToClone As PathSegmentLane)
     Me.m_parent = parentIn
     Me.m_schema = itemToClone.Schema
     _ID = New Framework.DataModel.Types.MetaUniqueID(Me, itemToClone._ID.Schema)
@@ -226,7 +226,7 @@ Public Class Lane2
     _TurningRadius = New DistanceNode(Me, itemToClone._TurningRadius.Schema)
     _NearsideLane = New BoolDataItem(Me, itemToClone._NearsideLane.Schema)
     _SaturationFlow = New FlowPcuNode(Me, itemToClone._SaturationFlow.Schema)
-    _Netcon = New Netcon3(Me, itemToClone._Netcon)
+    _Netcon = New PathSegmentLaneNetcon(Me, itemToClone._Netcon)
     _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
   End Sub
 
@@ -313,18 +313,18 @@ Public Class Lane2
   ''' AddChild.
   ''' </summary>
   Public Function Merge(ByVal parentOb As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-    Dim ob As New Lane2(parentOb, Me)
+    Dim ob As New PathSegmentLane(parentOb, Me)
     ob.AddChild(Me)
     Return ob
   End Function
 
   ''' <summary>
-  ''' itemToCloneIn is converted to Lane2, so any other node type fails at this line. Identity,
+  ''' itemToCloneIn is converted to PathSegmentLane, so any other node type fails at this line. Identity,
   ''' text, Netcon and AnalysisSetDataGroup are copied through AddChild, while the numeric,
   ''' distance, flow and bool nodes use CopyFrom.
   ''' </summary>
   Public Sub AddChild(ByVal itemToCloneIn As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-    Dim itemToClone As Lane2 = itemToCloneIn
+    Dim itemToClone As PathSegmentLane = itemToCloneIn
     _ID.CopyFrom(itemToClone._ID)
     _Name.CopyFrom(itemToClone._Name)
     _Description.CopyFrom(itemToClone._Description)

@@ -13,7 +13,7 @@ Namespace TransytResults
 ''' Holds the ordered list of bend points for one connector, using the parent's "Bends" schema
 ''' child, and exposes the list through both bend interfaces.
 ''' </summary>
-Public Class NetconBends3
+Public Class ExitLinkLaneNetconBends
     Implements System.IDisposable
     Implements IModelObject
     Implements IBendList
@@ -21,8 +21,8 @@ Public Class NetconBends3
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-    Private m_Parent As NetconElement2
-    Public ReadOnly Property Parent() As NetconElement2
+    Private m_Parent As ExitLinkLaneNetcon
+    Public ReadOnly Property Parent() As ExitLinkLaneNetcon
         Get
             Return m_Parent
         End Get
@@ -41,7 +41,7 @@ Public Class NetconBends3
         End Get
     End Property
 
-    Private WithEvents _Bends As DataCollection(Of NetconBend2)
+    Private WithEvents _Bends As DataCollection(Of ExitLinkLaneNetconBend)
     Private ReadOnly Property IBendList_Bend() As ISchemaEnumerable(Of IBend2) Implements IBendList.Bend
         Get
             Return _Bends
@@ -53,37 +53,37 @@ Public Class NetconBends3
         End Get
     End Property
     <CollectionItem(True, True)> _
-    Public ReadOnly Property Bends() As ISortableList(Of NetconBend2)
+    Public ReadOnly Property Bends() As ISortableList(Of ExitLinkLaneNetconBend)
         Get
             Return _Bends
         End Get
     End Property
 
-    Public Sub New(ByVal parentIn As NetconElement2)
+    Public Sub New(ByVal parentIn As ExitLinkLaneNetcon)
         Me.New(parentIn, True)
     End Sub
     ''' <summary>
     ''' With defaults, the list starts with two defaulted bends. Without them, it starts empty.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetconElement2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As ExitLinkLaneNetcon, ByVal SetDefaults As Boolean)
         m_Parent = parentIn
         m_Schema = m_Parent.Schema.Children("Bends")
 
-        _Bends = New DataCollection(Of NetconBend2)(Me, "Bend")
+        _Bends = New DataCollection(Of ExitLinkLaneNetconBend)(Me, "Bend")
         'initialize element properties
         If SetDefaults Then
-            _Bends.Add(New NetconBend2(Me, SetDefaults))
-            _Bends.Add(New NetconBend2(Me, SetDefaults))
+            _Bends.Add(New ExitLinkLaneNetconBend(Me, SetDefaults))
+            _Bends.Add(New ExitLinkLaneNetconBend(Me, SetDefaults))
         End If
     End Sub
     ''' <summary>
     ''' The clone gets the collection schema but no bends. Merge fills them through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetconElement2, ByVal itemToClone As NetconBends3)
+    Public Sub New(ByVal parentIn As ExitLinkLaneNetcon, ByVal itemToClone As ExitLinkLaneNetconBends)
         m_Parent = parentIn
         m_Schema = itemToClone.Schema
 
-        _Bends = New DataCollection(Of NetconBend2)(Me, itemToClone._Bends.Schema)
+        _Bends = New DataCollection(Of ExitLinkLaneNetconBend)(Me, itemToClone._Bends.Schema)
     End Sub
     Private m_IsDisposed As Boolean
     Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
@@ -96,7 +96,7 @@ Public Class NetconBends3
             If disposing Then
                 ' Each bend is disposed before the list is cleared, because the list itself does
                 ' not dispose its members here.
-                For Each member As NetconBend2 In _Bends
+                For Each member As ExitLinkLaneNetconBend In _Bends
                     member.Dispose()
                 Next
                 _Bends.Clear()
@@ -113,8 +113,8 @@ Public Class NetconBends3
     End Sub
 
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim parent2 As NetconElement2 = DirectCast(parentIn, NetconElement2)
-        Dim temp As NetconBends3 = New NetconBends3(parent2, Me)
+        Dim parent2 As ExitLinkLaneNetcon = DirectCast(parentIn, ExitLinkLaneNetcon)
+        Dim temp As ExitLinkLaneNetconBends = New ExitLinkLaneNetconBends(parent2, Me)
         temp.AddChild(Me)
         Return temp
     End Function
@@ -124,10 +124,10 @@ Public Class NetconBends3
     ''' source leaves this list empty.
     ''' </summary>
     Public Sub AddChild(ByVal source As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim val As NetconBends3 = DirectCast(source, NetconBends3)
+        Dim val As ExitLinkLaneNetconBends = DirectCast(source, ExitLinkLaneNetconBends)
         _Bends.Clear()
-        For Each member As NetconBend2 In val._Bends
-            _Bends.Add(DirectCast(member.Merge(Me), NetconBend2))
+        For Each member As ExitLinkLaneNetconBend In val._Bends
+            _Bends.Add(DirectCast(member.Merge(Me), ExitLinkLaneNetconBend))
         Next member
     End Sub
 
@@ -139,7 +139,7 @@ Public Class NetconBends3
         _Bends.Clear()
         For Each node As XmlNode In parentNode.SelectNodes("Bend")
             ' These bends are created without defaults, so values absent from the XML stay unset.
-            Dim item As NetconBend2 = New NetconBend2(Me, False)
+            Dim item As ExitLinkLaneNetconBend = New ExitLinkLaneNetconBend(Me, False)
             item.WriteXml(node)
             _Bends.Add(item)
         Next node
@@ -153,7 +153,7 @@ Public Class NetconBends3
             Return
         End If
         writer.WriteLine("<Bends>")
-        For Each member As NetconBend2 In _Bends
+        For Each member As ExitLinkLaneNetconBend In _Bends
             member.WriteText(writer)
         Next
 

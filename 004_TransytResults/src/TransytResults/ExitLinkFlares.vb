@@ -4,10 +4,10 @@ Imports SchemaModel
 
 Namespace TransytResults
 ''' <summary>
-''' Holds the flares of an ExitLink and passes their change notices upward. It owns its Flare5 items
+''' Holds the flares of an ExitLink and passes their change notices upward. It owns its ExitLinkFlare items
 ''' and disposes them along with itself.
 ''' </summary>
-Public Class FlareCollection2
+Public Class ExitLinkFlares
     Implements IDisposable
     Implements IModelObject
     Implements IFlareList
@@ -38,13 +38,13 @@ Public Class FlareCollection2
 
 #Region "Child collections"
     <CollectionItem(True, True)> _
-    Public ReadOnly Property Flares As ISortableList(Of Flare5)
+    Public ReadOnly Property Flares As ISortableList(Of ExitLinkFlare)
         Get
             Return _Flares
         End Get
     End Property
 
-    Private WithEvents _Flares As DataCollection(Of Flare5)
+    Private WithEvents _Flares As DataCollection(Of ExitLinkFlare)
 
     Private ReadOnly Property __Flare As ISchemaEnumerable(Of IFlare) _
       Implements IFlareList.Flare
@@ -68,21 +68,21 @@ Public Class FlareCollection2
         _Schema = _Parent.Schema.Children.Item("Flares")
 
         'Setup collection
-        _Flares = New DataCollection(Of Flare5)(Me, "Flare")
+        _Flares = New DataCollection(Of ExitLinkFlare)(Me, "Flare")
 
     End Sub
 
     ''' <summary>
     ''' Builds an empty collection with the source's schemas. Merge fills it through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.ExitLink, ByVal itemToClone As FlareCollection2)
+    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.ExitLink, ByVal itemToClone As ExitLinkFlares)
 
         'Standard template stuff
         _Parent = parentIn
         _Schema = itemToClone.Schema
 
         'Setup collections
-        _Flares = New DataCollection(Of Flare5)(Me, itemToClone._Flares.Schema)
+        _Flares = New DataCollection(Of ExitLinkFlare)(Me, itemToClone._Flares.Schema)
 
     End Sub
 #End Region
@@ -125,7 +125,7 @@ Public Class FlareCollection2
 
         ' parentIn must convert to ExitLink, or the conversion fails.
         Dim parentInToUse As TRANSYTDataModel.TRANSYTData.ExitLink = parentIn
-        Dim newClass As New FlareCollection2(parentInToUse, Me)
+        Dim newClass As New ExitLinkFlares(parentInToUse, Me)
         newClass.AddChild(Me)
         Return newClass
 
@@ -133,13 +133,13 @@ Public Class FlareCollection2
 
     Public Sub AddChild(ByVal itemToCopy As IHierarchyNode) Implements IHierarchyNode.AddChild
 
-        Dim itemToCopyFrom As FlareCollection2 = itemToCopy
+        Dim itemToCopyFrom As ExitLinkFlares = itemToCopy
 
         ' The flares held are cleared first, so the copy replaces them.
         _Flares.Clear()
         For Each item In itemToCopyFrom._Flares
             ' Each flare is merged with this collection as its parent.
-            _Flares.Add(CType(item.Merge(Me), Flare5))
+            _Flares.Add(CType(item.Merge(Me), ExitLinkFlare))
         Next
 
     End Sub
@@ -147,11 +147,11 @@ Public Class FlareCollection2
     Public Sub WriteXml(ByVal xmlFragmentIn As System.Xml.XmlNode) Implements IModelObject.WriteXml
 
         _Flares.Clear()
-        ' Loads from the node: each Flare child becomes a Flare5 built without defaults; the
+        ' Loads from the node: each Flare child becomes a ExitLinkFlare built without defaults; the
         ' flares held before are cleared first.
         For Each currentXMLNode As System.Xml.XmlNode In xmlFragmentIn.SelectNodes("Flare")
 
-            Dim newClass As New Flare5(Me, False)
+            Dim newClass As New ExitLinkFlare(Me, False)
             newClass.WriteXml(currentXMLNode)
             _Flares.Add(newClass)
 

@@ -11,7 +11,7 @@ Namespace TransytResults
     ''' Each value is a child node held WithEvents, so its changes are passed on through
     ''' DataChangedEvent.
     ''' </summary>
-    Public Class Flare3
+    Public Class FeederPathSegmentFlare
         Implements IDisposable, IModelObject, Framework.DataModel.IHasIndex, IMembershipItem, IFlare
 
 #Region " Events "
@@ -158,7 +158,7 @@ Namespace TransytResults
         ''' Clone constructor. It takes only the schema elements from itemToClone and builds fresh
         ''' fields. Merge calls AddChild right after this to copy the values.
         ''' </summary>
-        Public Sub New(ByVal parentIn As FlareGroup, ByVal itemToClone As Flare3)
+        Public Sub New(ByVal parentIn As FlareGroup, ByVal itemToClone As FeederPathSegmentFlare)
             IsInCollection = False
 
             _Parent = parentIn
@@ -241,16 +241,16 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(ByVal parent As IModelObject) As IModelObject Implements IModelObject.Merge
             Dim o As FlareGroup = DirectCast(parent, FlareGroup)
-            Dim newItem As New Flare3(o, Me)
+            Dim newItem As New FeederPathSegmentFlare(o, Me)
             newItem.AddChild(Me)
             Return newItem
         End Function
         ''' <summary>
-        ''' sourceItem must be a Flare3. Every field except AnalysisSetDataGroup is copied with
+        ''' sourceItem must be a FeederPathSegmentFlare. Every field except AnalysisSetDataGroup is copied with
         ''' CopyFrom; that group is taken in through its own AddChild.
         ''' </summary>
         Public Sub AddChild(ByVal sourceItem As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim strongTypedSourceItem As Flare3 = DirectCast(sourceItem, Flare3)
+            Dim strongTypedSourceItem As FeederPathSegmentFlare = DirectCast(sourceItem, FeederPathSegmentFlare)
 
             _AttIndex.CopyFrom(strongTypedSourceItem._AttIndex)
             _Description.CopyFrom(strongTypedSourceItem._Description)

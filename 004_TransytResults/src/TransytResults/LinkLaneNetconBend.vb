@@ -3,17 +3,17 @@ Imports System.IO
 
 Namespace TransytResults
 ''' <summary>
-''' Item Bend in an item of class BendList3
+''' Item Bend in an item of class LinkLaneNetconBends
 ''' </summary>
 ''' <remarks></remarks>
-Public Class Bend7
+Public Class LinkLaneNetconBend
     Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IBend2, TRANSYTDataModel.TRANSYTData.IBend
 
     ''' <summary>
     ''' One bend point of a connector. It has an integer Index, stored as an XML attribute, and a
     ''' Position vector, stored as a child element.
     ''' </summary>
-    Private m_Parent As BendList3
+    Private m_Parent As LinkLaneNetconBends
     Private ReadOnly m_Schema As SchemaModel.SchemaElement
     Private WithEvents _AttIndex As DataTypes.ResultIntField
     Private WithEvents _Position As Framework.DataModel.Types.MetaVector
@@ -21,7 +21,7 @@ Public Class Bend7
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
-    Public ReadOnly Property Parent() As BendList3
+    Public ReadOnly Property Parent() As LinkLaneNetconBends
         Get
             Return m_Parent
         End Get
@@ -59,12 +59,12 @@ Public Class Bend7
     End Property
 
     ' item constructor 
-    Public Sub New(ByVal parentIn As BendList3)
+    Public Sub New(ByVal parentIn As LinkLaneNetconBends)
         Call Me.New(parentIn, True)
     End Sub
 
     ' item constructor 
-    Public Sub New(ByVal parentIn As BendList3, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As LinkLaneNetconBends, ByVal SetDefaults As Boolean)
         m_Parent = parentIn
         m_Schema = m_Parent.Schema.Children("Bend")
         ' The field is named "Index" to match the XML attribute that WriteXml reads as "@Index"
@@ -78,7 +78,7 @@ Public Class Bend7
     End Sub
 
     ' item clone constructor 
-    Public Sub New(ByVal parentIn As BendList3, ByVal itemToClone As Bend7)
+    Public Sub New(ByVal parentIn As LinkLaneNetconBends, ByVal itemToClone As LinkLaneNetconBend)
         m_Parent = parentIn
         m_Schema = itemToClone.Schema
         ' Copies only the schemas. Merge copies the Index and Position values through AddChild.
@@ -133,12 +133,12 @@ Public Class Bend7
     ''' <summary>
     ''' Create a new instance of Bend which is a clone of this one
     ''' </summary>
-    ''' <param name="parentIn">The BendList3 instance which will be the parent of the new instance. May or may not be the same as the original instance parent - depending on circumstances.</param>
+    ''' <param name="parentIn">The LinkLaneNetconBends instance which will be the parent of the new instance. May or may not be the same as the original instance parent - depending on circumstances.</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim ParentCast As BendList3 = DirectCast(parentIn, BendList3)
-        Dim NewCopy As New Bend7(ParentCast, Me)
+        Dim ParentCast As LinkLaneNetconBends = DirectCast(parentIn, LinkLaneNetconBends)
+        Dim NewCopy As New LinkLaneNetconBend(ParentCast, Me)
         NewCopy.AddChild(Me)
         Return NewCopy
     End Function
@@ -149,9 +149,9 @@ Public Class Bend7
     ''' <param name="itemToCopy"></param>
     ''' <remarks></remarks>
     Public Sub AddChild(ByVal itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim CastItem As Bend7 = DirectCast(itemToCopy, Bend7)
+        Dim CastItem As LinkLaneNetconBend = DirectCast(itemToCopy, LinkLaneNetconBend)
         ' Overwrites both values from the source. Throws InvalidCastException if itemToCopy is not
-        ' a Bend7.
+        ' a LinkLaneNetconBend.
         _AttIndex.CopyFrom(CastItem._AttIndex)
         _Position.CopyFrom(CastItem._Position)
     End Sub
@@ -203,13 +203,13 @@ Public Class Bend7
     End Sub
 
     ''' <summary>
-    ''' Forwards field changes upward with the original sender. BendList3 and then Netcon7 pass them
+    ''' Forwards field changes upward with the original sender. LinkLaneNetconBends and then LinkLaneNetcon pass them
     ''' on unchanged.
     ''' </summary>
     Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _AttIndex.DataChangedEvent, _Position.DataChangedEvent
         RaiseEvent DataChangedEvent(sender, args)
     End Sub
 
-End Class 'Bend7
+End Class 'LinkLaneNetconBend
 
 End Namespace

@@ -11,7 +11,7 @@ Namespace TransytResults
     ''' Holds the network position of an ODMatrix as a single Position vector. Changes to it are
     ''' re-raised to listeners of this object.
     ''' </summary>
-    Public Class NetconElement3
+    Public Class OdMatrixNetcon
         Implements IDisposable, IModelObject, INetconItem
 
 #Region "Data Members"
@@ -73,7 +73,7 @@ Namespace TransytResults
         ''' Creates Position on the source's schema without its value; Merge copies the value
         ''' through AddChild.
         ''' </summary>
-        Public Sub New(ByVal parentIn As ODMatrix, ByVal itemToClone As NetconElement3)
+        Public Sub New(ByVal parentIn As ODMatrix, ByVal itemToClone As OdMatrixNetcon)
             mParent = parentIn
             mSchema = itemToClone.Schema
             _Position = New MetaVector(Me, itemToClone._Position.Schema)
@@ -110,13 +110,13 @@ Namespace TransytResults
 #Region "Persistence"
         Public Function Merge(ByVal newParentObject As IModelObject) As IModelObject Implements IModelObject.Merge
             Dim newParent As ODMatrix = DirectCast(newParentObject, ODMatrix)
-            Dim newItem As NetconElement3 = New NetconElement3(newParent, Me)
+            Dim newItem As OdMatrixNetcon = New OdMatrixNetcon(newParent, Me)
             newItem.AddChild(Me)
             Return newItem
         End Function
 
         Public Sub AddChild(ByVal source As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim other As NetconElement3 = DirectCast(source, NetconElement3)
+            Dim other As OdMatrixNetcon = DirectCast(source, OdMatrixNetcon)
             _Position.CopyFrom(other._Position)
         End Sub
 

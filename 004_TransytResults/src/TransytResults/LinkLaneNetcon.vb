@@ -3,19 +3,19 @@ Imports System.IO
 
 Namespace TransytResults
 ''' <summary>
-''' Item Netcon in an item of class Lane4
+''' Item Netcon in an item of class LinkLane
 ''' </summary>
 ''' <remarks></remarks>
-Public Class Netcon7
+Public Class LinkLaneNetcon
     Implements IDisposable, Core.IModelObject, IMovementSettings
 
     ''' <summary>
     ''' Data for one lane connector: its bend list plus five flag items. Every child is created by
     ''' the constructors and stays in place until Dispose, which sets them all to Nothing.
     ''' </summary>
-    Private m_Parent As Lane4
+    Private m_Parent As LinkLane
     Private ReadOnly m_Schema As SchemaModel.SchemaElement
-    Private WithEvents _Bends As BendList3
+    Private WithEvents _Bends As LinkLaneNetconBends
     Private WithEvents _LeftUserMovement As DataTypes.BoolDataItem
     Private WithEvents _AheadUserMovement As DataTypes.BoolDataItem
     Private WithEvents _RightUserMovement As DataTypes.BoolDataItem
@@ -25,7 +25,7 @@ Public Class Netcon7
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
-    Public ReadOnly Property Parent() As Lane4
+    Public ReadOnly Property Parent() As LinkLane
         Get
             Return m_Parent
         End Get
@@ -50,7 +50,7 @@ Public Class Netcon7
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Bends() As BendList3
+    Public ReadOnly Property Bends() As LinkLaneNetconBends
         Get
             Return _Bends
         End Get
@@ -92,19 +92,19 @@ Public Class Netcon7
     End Property
 
     ' item constructor 
-    Public Sub New(ByVal parentIn As Lane4)
+    Public Sub New(ByVal parentIn As LinkLane)
         Call Me.New(parentIn, True)
     End Sub
 
     ' item constructor 
-    Public Sub New(ByVal parentIn As Lane4, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As LinkLane, ByVal SetDefaults As Boolean)
         m_Parent = parentIn
         ' Requires a non-null parent whose schema has a "Netcon" child. Otherwise this line throws
         ' before any child exists.
         m_Schema = m_Parent.Schema.Children("Netcon")
         ' SetDefaults is passed down, so a default connector starts with two default bends. With
         ' False the bend list starts empty.
-        _Bends = New BendList3(Me, SetDefaults)
+        _Bends = New LinkLaneNetconBends(Me, SetDefaults)
         _LeftUserMovement = New DataTypes.BoolDataItem(Me, "LeftUserMovement")
         _AheadUserMovement = New DataTypes.BoolDataItem(Me, "AheadUserMovement")
         _RightUserMovement = New DataTypes.BoolDataItem(Me, "RightUserMovement")
@@ -122,13 +122,13 @@ Public Class Netcon7
     End Sub
 
     ' item clone constructor 
-    Public Sub New(ByVal parentIn As Lane4, ByVal itemToClone As Netcon7)
+    Public Sub New(ByVal parentIn As LinkLane, ByVal itemToClone As LinkLaneNetcon)
         m_Parent = parentIn
         ' The clone constructor only builds the same structure on the same schemas. It copies no
         ' values and leaves the bend list empty. Merge fills it by calling AddChild straight
         ' afterwards.
         m_Schema = itemToClone.Schema
-        _Bends = New BendList3(Me, itemToClone._Bends)
+        _Bends = New LinkLaneNetconBends(Me, itemToClone._Bends)
         _LeftUserMovement = New DataTypes.BoolDataItem(Me, itemToClone._LeftUserMovement.Schema)
         _AheadUserMovement = New DataTypes.BoolDataItem(Me, itemToClone._AheadUserMovement.Schema)
         _RightUserMovement = New DataTypes.BoolDataItem(Me, itemToClone._RightUserMovement.Schema)
@@ -192,14 +192,14 @@ Public Class Netcon7
     ''' <summary>
     ''' Create a new instance of Netcon which is a clone of this one
     ''' </summary>
-    ''' <param name="parentIn">The Lane4 instance which will be the parent of the new instance. May or may not be the same as the original instance parent.</param>
+    ''' <param name="parentIn">The LinkLane instance which will be the parent of the new instance. May or may not be the same as the original instance parent.</param>
     ''' <returns></returns>
     ''' <remarks>Used when copying all or part of a network</remarks>
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        ' Throws InvalidCastException if parentIn is not a Lane4. The copy is built against that
-        ' parent's schema-independent clone constructor, so it works for any Lane4.
-        Dim ParentCast As Lane4 = DirectCast(parentIn, Lane4)
-        Dim NewCopy As New Netcon7(ParentCast, Me)
+        ' Throws InvalidCastException if parentIn is not a LinkLane. The copy is built against that
+        ' parent's schema-independent clone constructor, so it works for any LinkLane.
+        Dim ParentCast As LinkLane = DirectCast(parentIn, LinkLane)
+        Dim NewCopy As New LinkLaneNetcon(ParentCast, Me)
         ' Construction and copying are two steps: the clone constructor makes empty children, and
         ' AddChild then copies the bends and flag values into them.
         NewCopy.AddChild(Me)
@@ -214,7 +214,7 @@ Public Class Netcon7
     Public Sub AddChild(ByVal itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         ' Overwrites rather than appends. The bend list is cleared and refilled, and each flag
         ' takes the source value. Throws InvalidCastException for any other node type.
-        Dim CastItem As Netcon7 = DirectCast(itemToCopy, Netcon7)
+        Dim CastItem As LinkLaneNetcon = DirectCast(itemToCopy, LinkLaneNetcon)
         _Bends.AddChild(CastItem._Bends)
         _LeftUserMovement.CopyFrom(CastItem._LeftUserMovement)
         _AheadUserMovement.CopyFrom(CastItem._AheadUserMovement)
@@ -316,10 +316,10 @@ Public Class Netcon7
 
     ''' <summary>
     ''' Forwards each child change with the original sender, so listeners can see which leaf
-    ''' changed. Bend changes arrive here already forwarded through BendList3.
+    ''' changed. Bend changes arrive here already forwarded through LinkLaneNetconBends.
     ''' </summary>
     Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _Bends.DataChangedEvent, _LeftUserMovement.DataChangedEvent, _AheadUserMovement.DataChangedEvent, _RightUserMovement.DataChangedEvent, _AutoSetUserMovements.DataChangedEvent, _ShowPedDoubleHead.DataChangedEvent
         RaiseEvent DataChangedEvent(sender, args)
     End Sub
-End Class 'Netcon7
+End Class 'LinkLaneNetcon
 End Namespace

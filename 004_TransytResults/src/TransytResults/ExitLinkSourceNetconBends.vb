@@ -7,9 +7,9 @@ Imports BendContracts
 Namespace TransytResults
 ''' <summary>
 ''' Holds the ordered bends of a NetconSettings and passes their change notices upward. It owns its
-''' Bend10 items, so disposing the collection disposes each bend.
+''' ExitLinkSourceNetconBend items, so disposing the collection disposes each bend.
 ''' </summary>
-Public Class BendCollection4
+Public Class ExitLinkSourceNetconBends
     Implements IDisposable
     Implements IModelObject
     Implements IBendList
@@ -41,13 +41,13 @@ Public Class BendCollection4
 
 #Region "Child collections"
     <CollectionItem(True, True)> _
-    Public ReadOnly Property Bends As ISortableList(Of Bend10)
+    Public ReadOnly Property Bends As ISortableList(Of ExitLinkSourceNetconBend)
         Get
             Return _Bends
         End Get
     End Property
 
-    Private WithEvents _Bends As DataCollection(Of Bend10)
+    Private WithEvents _Bends As DataCollection(Of ExitLinkSourceNetconBend)
 
     ''' <summary>
     ''' Both interface views and Bends return the same list, so an item added through one is seen
@@ -82,14 +82,14 @@ Public Class BendCollection4
         _Schema = _Parent.Schema.Children.Item("Bends")
 
         'Setup collection
-        _Bends = New DataCollection(Of Bend10)(Me, "Bend")
+        _Bends = New DataCollection(Of ExitLinkSourceNetconBend)(Me, "Bend")
 
         'Do defaults if needed
         If SetDefaults Then
             ' A collection built with defaults starts with two bends, each with its own defaults
             ' applied.
-            _Bends.Add(New Bend10(Me, SetDefaults))
-            _Bends.Add(New Bend10(Me, SetDefaults))
+            _Bends.Add(New ExitLinkSourceNetconBend(Me, SetDefaults))
+            _Bends.Add(New ExitLinkSourceNetconBend(Me, SetDefaults))
         End If
 
     End Sub
@@ -98,14 +98,14 @@ Public Class BendCollection4
     ''' Builds an empty collection that shares the source's schemas. Merge then copies the bends in
     ''' through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetconSettings, ByVal itemToClone As BendCollection4)
+    Public Sub New(ByVal parentIn As NetconSettings, ByVal itemToClone As ExitLinkSourceNetconBends)
 
         'Standard template stuff
         _Parent = parentIn
         _Schema = itemToClone.Schema
 
         'Setup collections
-        _Bends = New DataCollection(Of Bend10)(Me, itemToClone._Bends.Schema)
+        _Bends = New DataCollection(Of ExitLinkSourceNetconBend)(Me, itemToClone._Bends.Schema)
 
     End Sub
 #End Region
@@ -149,7 +149,7 @@ Public Class BendCollection4
         Dim parentInToUse As NetconSettings = parentIn
         ' Deep copy under a new parent. parentIn must convert to NetconSettings, or the conversion
         ' fails.
-        Dim newClass As New BendCollection4(parentInToUse, Me)
+        Dim newClass As New ExitLinkSourceNetconBends(parentInToUse, Me)
         newClass.AddChild(Me)
         Return newClass
 
@@ -157,14 +157,14 @@ Public Class BendCollection4
 
     Public Sub AddChild(ByVal itemToCopy As IHierarchyNode) Implements IHierarchyNode.AddChild
 
-        Dim itemToCopyFrom As BendCollection4 = itemToCopy
+        Dim itemToCopyFrom As ExitLinkSourceNetconBends = itemToCopy
 
         ' The bends held are cleared first, so the copy replaces them.
         _Bends.Clear()
         For Each item In itemToCopyFrom._Bends
             ' Each bend is merged with this collection as its parent, so the copies point here
             ' rather than at the source.
-            _Bends.Add(CType(item.Merge(Me), Bend10))
+            _Bends.Add(CType(item.Merge(Me), ExitLinkSourceNetconBend))
         Next
 
     End Sub
@@ -172,11 +172,11 @@ Public Class BendCollection4
     Public Sub WriteXml(ByVal xmlFragmentIn As System.Xml.XmlNode) Implements IModelObject.WriteXml
 
         _Bends.Clear()
-        ' Loads from the node: each Bend child becomes a Bend10 built without defaults. The bends
+        ' Loads from the node: each Bend child becomes a ExitLinkSourceNetconBend built without defaults. The bends
         ' held before (the defaults included) are cleared first.
         For Each currentXMLNode As System.Xml.XmlNode In xmlFragmentIn.SelectNodes("Bend")
 
-            Dim newClass As New Bend10(Me, False)
+            Dim newClass As New ExitLinkSourceNetconBend(Me, False)
             newClass.WriteXml(currentXMLNode)
             _Bends.Add(newClass)
 

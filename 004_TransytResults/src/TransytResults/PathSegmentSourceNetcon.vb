@@ -8,7 +8,7 @@ Namespace TransytResults
 ''' and end points of the curve with their projections, and UFS. It is written out as a
 ''' &lt;Netcon&gt; element.
 ''' </summary>
-Public Class Netcon2
+Public Class PathSegmentSourceNetcon
   Implements IDisposable, Core.IModelObject, ILinkGeometry
 
   Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -97,7 +97,7 @@ Public Class Netcon2
   ''' Clone constructor: this shares only the schemas of itemToClone and copies no values, so the
   ''' bend list starts empty. Merge fills it afterwards through AddChild.
   ''' </summary>
-  Public Sub New(parentIn As TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegmentSourcesSource, itemToClone As Netcon2)
+  Public Sub New(parentIn As TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegmentSourcesSource, itemToClone As PathSegmentSourceNetcon)
     parentField = parentIn
     schemaField = itemToClone.Schema
     _Bends = New BendCollection(Me, itemToClone._Bends)
@@ -159,17 +159,17 @@ Public Class Netcon2
   ''' </summary>
   Public Function Merge(parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
     Dim newParent As TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegmentSourcesSource = DirectCast(parentIn, TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegmentSourcesSource)
-    Dim copy As Netcon2 = New Netcon2(newParent, Me)
+    Dim copy As PathSegmentSourceNetcon = New PathSegmentSourceNetcon(newParent, Me)
     copy.AddChild(Me)
     Return copy
   End Function
 
   ''' <summary>
   ''' This replaces the values rather than adding to them. Every field is overwritten from source,
-  ''' and the bend list is cleared and rebuilt. source must be a Netcon2.
+  ''' and the bend list is cleared and rebuilt. source must be a PathSegmentSourceNetcon.
   ''' </summary>
   Public Sub AddChild(source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-    Dim typedSource As Netcon2 = DirectCast(source, Netcon2)
+    Dim typedSource As PathSegmentSourceNetcon = DirectCast(source, PathSegmentSourceNetcon)
     _Bends.AddChild(typedSource._Bends)
     _UFS.CopyFrom(typedSource._UFS)
     _BezierStrPos.CopyFrom(typedSource._BezierStrPos)

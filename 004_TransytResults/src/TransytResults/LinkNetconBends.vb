@@ -9,7 +9,7 @@ Namespace TransytResults
 ''' <summary>
 ''' Ordered list of bend points for one link connection.
 ''' </summary>
-Public Class NetconBends2
+Public Class LinkNetconBends
     Implements IDisposable, IModelObject, IBendList, IBendCollection
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
@@ -78,7 +78,7 @@ Public Class NetconBends2
         End If
     End Sub
 
-    Public Sub New(parentIn As LinkNetcon, itemToClone As NetconBends2)
+    Public Sub New(parentIn As LinkNetcon, itemToClone As LinkNetconBends)
         _parent = parentIn
         _schema = itemToClone.Schema
         ' Only the schema is copied here; the list is filled by AddChild during Merge.
@@ -115,7 +115,7 @@ Public Class NetconBends2
 
     Public Function Merge(parentObject As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim newParent As LinkNetcon = DirectCast(parentObject, LinkNetcon)
-        Dim copy As New NetconBends2(newParent, Me)
+        Dim copy As New LinkNetconBends(newParent, Me)
         copy.AddChild(Me)
         Return copy
     End Function
@@ -125,7 +125,7 @@ Public Class NetconBends2
     ''' order with this list as its parent.
     ''' </summary>
     Public Sub AddChild(node As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim source As NetconBends2 = DirectCast(node, NetconBends2)
+        Dim source As LinkNetconBends = DirectCast(node, LinkNetconBends)
         _Bends.Clear()
         For Each bend As LinkNetconBendsBend In source._Bends
             _Bends.Add(DirectCast(bend.Merge(Me), LinkNetconBendsBend))

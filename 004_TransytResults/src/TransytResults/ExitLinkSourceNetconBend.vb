@@ -8,10 +8,10 @@ Imports Utilities
 
 Namespace TransytResults
 ''' <summary>
-''' One bend point of a link, made of an Index and a Position. It is owned by a BendCollection4,
+''' One bend point of a link, made of an Index and a Position. It is owned by a ExitLinkSourceNetconBends,
 ''' which disposes it.
 ''' </summary>
-Public Class Bend10
+Public Class ExitLinkSourceNetconBend
     Implements IDisposable
     Implements IModelObject
     Implements Framework.DataModel.IHasIndex
@@ -20,8 +20,8 @@ Public Class Bend10
     Implements TRANSYTDataModel.TRANSYTData.IBend
 
 #Region "Parent linkages"
-    Private _Parent As BendCollection4
-    Public ReadOnly Property Parent As BendCollection4
+    Private _Parent As ExitLinkSourceNetconBends
+    Public ReadOnly Property Parent As ExitLinkSourceNetconBends
         Get
             Return _Parent
         End Get
@@ -81,11 +81,11 @@ Public Class Bend10
 #End Region
 
 #Region "Constructor & clone"
-    Public Sub New(ByVal parentIn As BendCollection4)
+    Public Sub New(ByVal parentIn As ExitLinkSourceNetconBends)
         Me.New(parentIn, True)
     End Sub
 
-    Public Sub New(ByVal parentIn As BendCollection4, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As ExitLinkSourceNetconBends, ByVal SetDefaults As Boolean)
 
         'Standard template stuff
         _Parent = parentIn
@@ -111,7 +111,7 @@ Public Class Bend10
     ''' New field objects are created with the source's schemas. Their values are copied afterwards
     ''' by AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As BendCollection4, ByVal itemToClone As Bend10)
+    Public Sub New(ByVal parentIn As ExitLinkSourceNetconBends, ByVal itemToClone As ExitLinkSourceNetconBend)
 
         'Standard template stuff
         _Parent = parentIn
@@ -159,10 +159,10 @@ Public Class Bend10
 #Region "Populate"
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
 
-        ' parentIn must convert to BendCollection4. The copy gets its own new field objects,
+        ' parentIn must convert to ExitLinkSourceNetconBends. The copy gets its own new field objects,
         ' filled from this bend's values.
-        Dim parentInToUse As BendCollection4 = parentIn
-        Dim newClass As New Bend10(parentInToUse, Me)
+        Dim parentInToUse As ExitLinkSourceNetconBends = parentIn
+        Dim newClass As New ExitLinkSourceNetconBend(parentInToUse, Me)
         newClass.AddChild(Me)
         Return newClass
 
@@ -170,7 +170,7 @@ Public Class Bend10
 
     Public Sub AddChild(ByVal itemToCopy As IHierarchyNode) Implements IHierarchyNode.AddChild
 
-        Dim itemToCopyFrom As Bend10 = itemToCopy
+        Dim itemToCopyFrom As ExitLinkSourceNetconBend = itemToCopy
 
         'Copy the attributes
         _AttIndex.CopyFrom(itemToCopyFrom._AttIndex)

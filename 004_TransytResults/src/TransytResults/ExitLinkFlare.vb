@@ -8,16 +8,16 @@ Imports Utilities
 
 Namespace TransytResults
 ''' <summary>
-''' One flare (short lane) of an exit link, owned by a FlareCollection2. Each field raises
+''' One flare (short lane) of an exit link, owned by a ExitLinkFlares. Each field raises
 ''' DataChangedEvent, and the flare passes it on to its listeners.
 ''' </summary>
-Public Class Flare5
+Public Class ExitLinkFlare
     Implements IModelObject, IHierarchyNode, Framework.DataModel.IHasIndex, IMembershipItem, IDisposable, IFlare
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-    Private _parent As FlareCollection2
-    Public ReadOnly Property Parent() As FlareCollection2
+    Private _parent As ExitLinkFlares
+    Public ReadOnly Property Parent() As ExitLinkFlares
         Get
             Return _parent
         End Get
@@ -103,7 +103,7 @@ Public Class Flare5
         End Get
     End Property
 
-    Public Sub New(ByVal parentIn As FlareCollection2)
+    Public Sub New(ByVal parentIn As ExitLinkFlares)
         Me.New(parentIn, True)
     End Sub
 
@@ -112,7 +112,7 @@ Public Class Flare5
     ''' must not be Nothing and must already have its Schema. Every field is created before any
     ''' default is applied.
     ''' </summary>
-    Public Sub New(ByVal parentIn As FlareCollection2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As ExitLinkFlares, ByVal SetDefaults As Boolean)
         MyBase.New()
 
         _parent = parentIn
@@ -144,7 +144,7 @@ Public Class Flare5
     ''' Clone constructor: it builds empty fields that reuse the source's schema elements but copies
     ''' no values and applies no defaults. Merge fills the values afterwards through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As FlareCollection2, ByVal itemToClone As Flare5)
+    Public Sub New(ByVal parentIn As ExitLinkFlares, ByVal itemToClone As ExitLinkFlare)
         MyBase.New()
 
         _parent = parentIn
@@ -206,24 +206,24 @@ Public Class Flare5
     End Sub
 
     ''' <summary>
-    ''' parentObject is converted implicitly to FlareCollection2, so any other type fails at runtime
+    ''' parentObject is converted implicitly to ExitLinkFlares, so any other type fails at runtime
     ''' with an invalid cast. The clone is built first and then filled from this flare.
     ''' </summary>
     Public Function Merge(ByVal parentObject As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim parentCollection As FlareCollection2 = parentObject
-        Dim clone As Flare5 = New Flare5(parentCollection, Me)
+        Dim parentCollection As ExitLinkFlares = parentObject
+        Dim clone As ExitLinkFlare = New ExitLinkFlare(parentCollection, Me)
         DirectCast(clone, IHierarchyNode).AddChild(Me)
         Return (clone)
     End Function
 
 
     ''' <summary>
-    ''' source is converted to Flare5 and its values are copied into this flare field by field.
+    ''' source is converted to ExitLinkFlare and its values are copied into this flare field by field.
     ''' Description and AnalysisSetDataGroup go through AddChild, while the scalar fields use
     ''' CopyFrom.
     ''' </summary>
     Public Sub AddChild(ByVal source As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim sourceFlare As Flare5 = source
+        Dim sourceFlare As ExitLinkFlare = source
         _AttIndex.CopyFrom(sourceFlare._AttIndex)
         _Description.CopyFrom(sourceFlare._Description)
         _SaturationFlow.CopyFrom(sourceFlare._SaturationFlow)

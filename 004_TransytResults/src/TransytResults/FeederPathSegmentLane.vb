@@ -10,7 +10,7 @@ Namespace TransytResults
 ''' One lane of a lane group. Each value lives in its own child node, and changes in any child are
 ''' re-raised through DataChangedEvent.
 ''' </summary>
-Public Class Lane3
+Public Class FeederPathSegmentLane
     Implements IDisposable, IModelObject, IMembershipItem, INamedItem, IUniquelyIdentified, ILane
 
 
@@ -132,14 +132,14 @@ Public Class Lane3
 
 #Region "Child Netcon Collection"
 
-    Private WithEvents _Netcon As Netcon5
+    Private WithEvents _Netcon As FeederPathSegmentLaneNetcon
     Private ReadOnly Property ILane_Netcon() As IMovementSettings Implements ILane.Netcon
         Get
             Return _Netcon
         End Get
     End Property
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Netcon() As Netcon5
+    Public ReadOnly Property Netcon() As FeederPathSegmentLaneNetcon
         Get
             Return _Netcon
         End Get
@@ -183,9 +183,9 @@ Public Class Lane3
         _TurningRadius = New DistanceNode(Me, "TurningRadius")
         _NearsideLane = New BoolDataItem(Me, "NearsideLane")
         _SaturationFlow = New FlowPcuNode(Me, "SaturationFlow")
-        ' Netcon5 is given SetDefaults itself, so it applies or skips its own defaults and needs
+        ' FeederPathSegmentLaneNetcon is given SetDefaults itself, so it applies or skips its own defaults and needs
         ' no InitializeFieldValue call below.
-        _Netcon = New Netcon5(Me, SetDefaults)
+        _Netcon = New FeederPathSegmentLaneNetcon(Me, SetDefaults)
         _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
         ' When SetDefaults is False the value nodes are built but left unset, for callers that
         ' fill them afterwards, for example from XML.
@@ -207,7 +207,7 @@ Public Class Lane3
     ''' Builds empty nodes that share the source's schemas but not its values. Values come from a
     ''' later AddChild, as Merge does.
     ''' </summary>
-    Public Sub New(ByVal parentIn As LaneGroup, ByVal itemToClone As Lane3)
+    Public Sub New(ByVal parentIn As LaneGroup, ByVal itemToClone As FeederPathSegmentLane)
         parentValue = parentIn
         schemaValue = itemToClone.Schema
         _ID = New Framework.DataModel.Types.MetaUniqueID(Me, itemToClone._ID.Schema)
@@ -219,8 +219,8 @@ Public Class Lane3
         _TurningRadius = New DistanceNode(Me, itemToClone._TurningRadius.Schema)
         _NearsideLane = New BoolDataItem(Me, itemToClone._NearsideLane.Schema)
         _SaturationFlow = New FlowPcuNode(Me, itemToClone._SaturationFlow.Schema)
-        ' Netcon5 is passed the source Netcon itself, not just its schema.
-        _Netcon = New Netcon5(Me, itemToClone._Netcon)
+        ' FeederPathSegmentLaneNetcon is passed the source Netcon itself, not just its schema.
+        _Netcon = New FeederPathSegmentLaneNetcon(Me, itemToClone._Netcon)
         _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
     End Sub
 
@@ -288,18 +288,18 @@ Public Class Lane3
     ''' </summary>
     Public Function Merge(ByVal newParent As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim parentGroup As LaneGroup = DirectCast(newParent, LaneGroup)
-        Dim copy As Lane3 = New Lane3(parentGroup, Me)
+        Dim copy As FeederPathSegmentLane = New FeederPathSegmentLane(parentGroup, Me)
         copy.AddChild(Me)
         Return copy
     End Function
 
     ''' <summary>
-    ''' source must be a Lane3 or DirectCast throws. Identity and text children and the child groups
+    ''' source must be a FeederPathSegmentLane or DirectCast throws. Identity and text children and the child groups
     ''' merge through AddChild, while numeric and flag nodes take the source's values through
     ''' CopyFrom.
     ''' </summary>
     Public Sub AddChild(ByVal source As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim other As Lane3 = DirectCast(source, Lane3)
+        Dim other As FeederPathSegmentLane = DirectCast(source, FeederPathSegmentLane)
         _ID.CopyFrom(other._ID)
         _Name.CopyFrom(other._Name)
         _Description.CopyFrom(other._Description)

@@ -8,7 +8,7 @@ Namespace TransytResults
 ''' One bend point on a link, with an Index and a Position. Changes to either field are raised again
 ''' as this bend's DataChanged.
 ''' </summary>
-Public Class Bend8
+Public Class EntryLinkSourceNetconBend
     Implements IDisposable, IModelObject, Framework.DataModel.IHasIndex, IMembershipItem, BendContracts.IBend2, TRANSYTDataModel.TRANSYTData.IBend
 
     Private _ParentIn As BendContainer
@@ -79,7 +79,7 @@ Public Class Bend8
     ''' This copy constructor creates new fields with the source's schemas but no values. AddChild
     ''' copies the values in.
     ''' </summary>
-    Public Sub New(ByVal parentIn As BendContainer, ByVal itemToClone As Bend8)
+    Public Sub New(ByVal parentIn As BendContainer, ByVal itemToClone As EntryLinkSourceNetconBend)
         _ParentIn = parentIn
         _Schema = itemToClone.Schema
         _AttIndex = New DataTypes.ResultIntField(Me, itemToClone._AttIndex.Schema)
@@ -117,7 +117,7 @@ Public Class Bend8
     ''' </summary>
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim NewParent As BendContainer = CType(parentIn, BendContainer)
-        Dim NewCopy As New Bend8(NewParent, Me)
+        Dim NewCopy As New EntryLinkSourceNetconBend(NewParent, Me)
         NewCopy.AddChild(Me)
         Return NewCopy
     End Function
@@ -126,7 +126,7 @@ Public Class Bend8
     ''' events on the copy are raised by the copy.
     ''' </summary>
     Public Sub AddChild(ByVal cloneSourceIn As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim cloneSource As Bend8 = CType(cloneSourceIn, Bend8)
+        Dim cloneSource As EntryLinkSourceNetconBend = CType(cloneSourceIn, EntryLinkSourceNetconBend)
         _AttIndex.CopyFrom(cloneSource._AttIndex)
         _Position.CopyFrom(cloneSource._Position)
     End Sub

@@ -9,7 +9,7 @@ Namespace TransytResults
     '-------------------------------------------------------------------------------------------
     '--------------------------------Netcon--------------------------------
     '-------------------------------------------------------------------------------------------
-    Public Class NetconData2
+    Public Class EntryLinkSourceNetcon
         Implements IDisposable, IModelObject, ILinkGeometry
 
         Private _Parent As SourceItem2 'adds parent reference to item
@@ -84,7 +84,7 @@ Namespace TransytResults
         ''' but no values, and the bend container is built from itemToClone's container. Merge then
         ''' calls AddChild to take the values over.
         ''' </summary>
-        Sub New(parentIn As SourceItem2, itemToClone As NetconData2)
+        Sub New(parentIn As SourceItem2, itemToClone As EntryLinkSourceNetcon)
             _Parent = parentIn
             _Schema = itemToClone.Schema
 
@@ -107,7 +107,7 @@ Namespace TransytResults
             Dim newParent As SourceItem2 = parentIn
             ' Structure first, then values. AddChild copies the bends and every attribute value
             ' into the new object; dropping it would return an object without this item's values.
-            Dim NewObject As New NetconData2(newParent, Me)
+            Dim NewObject As New EntryLinkSourceNetcon(newParent, Me)
             NewObject.AddChild(Me)
             Return NewObject
         End Function
@@ -115,11 +115,11 @@ Namespace TransytResults
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         ''' <summary>
-        ''' Copies bends and attribute values from another NetconData2. Any other type fails the
+        ''' Copies bends and attribute values from another EntryLinkSourceNetcon. Any other type fails the
         ''' conversion with InvalidCastException.
         ''' </summary>
         Public Sub AddChild(itemToCloneFrom As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim FromObject As NetconData2 = itemToCloneFrom
+            Dim FromObject As EntryLinkSourceNetcon = itemToCloneFrom
             Me._Bends.AddChild(FromObject._Bends)
             Me._UFS.CopyFrom(FromObject._UFS)
             Me._BezierStrPos.CopyFrom(FromObject._BezierStrPos)

@@ -6,7 +6,7 @@ Namespace TransytResults
 ''' Ordered list of BendItem under a NetconNode. Its schema is the parent's "Bends" child, and items
 ''' use the "Bend" element name.
 ''' </summary>
-Public Class BendList4
+Public Class EntryLinkNetconBends
 	Implements System.IDisposable
 	Implements Core.IModelObject
 	Implements BendContracts.IBendList
@@ -76,7 +76,7 @@ Public Class BendList4
     End Sub
 
     '	Attach to parent and Schema
-    Public Sub New(ByVal parentIn As NetconNode, ByVal itemToClone As BendList4)
+    Public Sub New(ByVal parentIn As NetconNode, ByVal itemToClone As EntryLinkNetconBends)
 		MyBase.New()
 		m_Parent = parentIn
 		m_Schema = itemToClone.Schema
@@ -114,7 +114,7 @@ Public Class BendList4
 	
 	Public Function Merge(ByVal newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
 		Dim objParent As NetconNode = CType(newParent, NetconNode)
-		Dim dm As BendList4 = New BendList4(objParent, Me)
+		Dim dm As EntryLinkNetconBends = New EntryLinkNetconBends(objParent, Me)
         dm.AddChild(Me)
         Return dm
     End Function
@@ -124,7 +124,7 @@ Public Class BendList4
     ''' leaves it empty. Every source item is deep-copied with this list as parent.
     ''' </summary>
     Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim bendsinkSourceDM As BendList4 = CType(source, BendList4)
+        Dim bendsinkSourceDM As EntryLinkNetconBends = CType(source, EntryLinkNetconBends)
 		
 		'	Remove existing items in this data model
 		_Bends.Clear()

@@ -13,7 +13,7 @@ Namespace TransytResults
     ''' One flare's result values, owned by a FlareContainer. Every field is a child node whose
     ''' change events are passed on to this flare's listeners.
     ''' </summary>
-    Public Class Flare4
+    Public Class EntryLinkFlare
 
 #Region "Class Interfaces"
         Implements IDisposable
@@ -209,7 +209,7 @@ Namespace TransytResults
         ''' Initializes a new instance of the Flare class
         ''' </summary>
         Public Sub New(parentIn As FlareContainer,
-               ByVal itemToClone As Flare4)
+               ByVal itemToClone As EntryLinkFlare)
 
             ' Clone constructor: it builds empty fields that share the source's schemas but copies
             ' no values. Merge fills them in with AddChild.
@@ -306,7 +306,7 @@ Namespace TransytResults
             Dim p As FlareContainer = CType(parentItem, FlareContainer)
             ' The constructor only copies schemas. Without the AddChild call the copy would hold
             ' empty fields.
-            Dim copy As New Flare4(p, Me)
+            Dim copy As New EntryLinkFlare(p, Me)
             copy.AddChild(Me)
             Return copy
         End Function
@@ -318,8 +318,8 @@ Namespace TransytResults
         ''' <param name="newData">The Flare object to copy data from</param>
 
         Public Sub AddChild(ByVal newData As IHierarchyNode) Implements IHierarchyNode.AddChild
-            ' Throws InvalidCastException if newData is not a Flare4.
-            Dim c As Flare4 = CType(newData, Flare4)
+            ' Throws InvalidCastException if newData is not a EntryLinkFlare.
+            Dim c As EntryLinkFlare = CType(newData, EntryLinkFlare)
             _AttIndex.CopyFrom(c._AttIndex)
             ' Description and AnalysisSetDataGroup copy through AddChild; the other fields use
             ' CopyFrom.

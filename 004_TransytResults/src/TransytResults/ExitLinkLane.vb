@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' One lane under an ExitLinkLanes parent. Each value is held in its own child node, and every
 ''' change notice from those nodes is raised again from this lane.
 ''' </summary>
-Public Class Lane6
+Public Class ExitLinkLane
     Implements System.IDisposable
     Implements Core.IModelObject
     Implements Core.IMembershipItem
@@ -134,9 +134,9 @@ Public Class Lane6
         End Get
     End Property
 
-    Private WithEvents _Netcon As NetconElement2
+    Private WithEvents _Netcon As ExitLinkLaneNetcon
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property Netcon() As NetconElement2
+    Public ReadOnly Property Netcon() As ExitLinkLaneNetcon
         Get
             Return _Netcon
         End Get
@@ -190,7 +190,7 @@ Public Class Lane6
         _NearsideLane = New DataTypes.BoolDataItem(Me, "NearsideLane")
         _SaturationFlow = New DataTypes.FlowPcuNode(Me, "SaturationFlow")
         ' Netcon receives SetDefaults directly instead of going through InitializeFieldValue below.
-        _Netcon = New NetconElement2(Me, SetDefaults)
+        _Netcon = New ExitLinkLaneNetcon(Me, SetDefaults)
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
 
 #End Region
@@ -215,7 +215,7 @@ Public Class Lane6
     ''' Creates empty child nodes that share the source's schemas. No values are copied here; Merge
     ''' calls AddChild afterwards for that.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ExitLinkLanes, ByVal itemToClone As Lane6)
+    Public Sub New(ByVal parentIn As ExitLinkLanes, ByVal itemToClone As ExitLinkLane)
         _Parent = parentIn
         ' The schema comes from the source lane rather than from parentIn, so a clone keeps the
         ' source schema under any parent.
@@ -232,7 +232,7 @@ Public Class Lane6
         _TurningRadius = New DataTypes.DistanceNode(Me, itemToClone._TurningRadius.Schema)
         _NearsideLane = New DataTypes.BoolDataItem(Me, itemToClone._NearsideLane.Schema)
         _SaturationFlow = New DataTypes.FlowPcuNode(Me, itemToClone._SaturationFlow.Schema)
-        _Netcon = New NetconElement2(Me, itemToClone._Netcon)
+        _Netcon = New ExitLinkLaneNetcon(Me, itemToClone._Netcon)
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
 
 #End Region
@@ -305,7 +305,7 @@ Public Class Lane6
     ''' </summary>
     Public Function Merge(ByVal parent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
         Dim ParentTyped As ExitLinkLanes = parent
-        Dim ret As New Lane6(ParentTyped, Me)
+        Dim ret As New ExitLinkLane(ParentTyped, Me)
         ' The clone constructor only builds empty nodes, so AddChild must run next to bring this
         ' lane's values into ret.
         ret.AddChild(Me)
@@ -313,10 +313,10 @@ Public Class Lane6
     End Function
 
     ''' <summary>
-    ''' source must be a Lane6. Each child is merged from the matching child of source.
+    ''' source must be a ExitLinkLane. Each child is merged from the matching child of source.
     ''' </summary>
     Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim sourceTyped As Lane6 = source
+        Dim sourceTyped As ExitLinkLane = source
         Me._ID.CopyFrom(sourceTyped._ID)
         Me._Name.CopyFrom(sourceTyped._Name)
         Me._Description.CopyFrom(sourceTyped._Description)

@@ -6,15 +6,15 @@ Namespace TransytResults
 ''' Stored movement settings for one lane: the bend list plus five flags. Every child is created
 ''' with this object as owner, and its change events are passed on upward.
 ''' </summary>
-Public Class Netcon3
+Public Class PathSegmentLaneNetcon
   Implements Core.IModelObject, IDisposable, IMovementSettings
 
 #Region " Events "
   Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 #End Region
 
-  Private mParent As Lane2
-  Public ReadOnly Property Parent() As Lane2
+  Private mParent As PathSegmentLane
+  Public ReadOnly Property Parent() As PathSegmentLane
     Get
       Return mParent
     End Get
@@ -89,7 +89,7 @@ Public Class Netcon3
 
 #Region " Constructors "
 
-  Public Sub New(ByVal parentIn As Lane2)
+  Public Sub New(ByVal parentIn As PathSegmentLane)
     Me.New(parentIn, True)
   End Sub
 
@@ -98,7 +98,7 @@ Public Class Netcon3
   ''' under this object's schema. With SetDefaults False the flags get no defaults and the bend list
   ''' starts empty, so the caller must fill them, for example from XML.
   ''' </summary>
-  Public Sub New(ByVal parentIn As Lane2, ByVal SetDefaults As Boolean)
+  Public Sub New(ByVal parentIn As PathSegmentLane, ByVal SetDefaults As Boolean)
     mParent = parentIn
     mSchema = mParent.Schema.Children("Netcon")
     _Bends = New NetconBends(Me, SetDefaults)
@@ -122,7 +122,7 @@ Public Class Netcon3
   ''' Only schemas are taken from itemToClone, not values, and the bend list starts empty. The
   ''' values arrive through AddChild, as Merge does.
   ''' </summary>
-  Public Sub New(ByVal parentIn As Lane2, ByVal itemToClone As Netcon3)
+  Public Sub New(ByVal parentIn As PathSegmentLane, ByVal itemToClone As PathSegmentLaneNetcon)
     mParent = parentIn
     mSchema = itemToClone.Schema
     _Bends = New NetconBends(Me, itemToClone._Bends)
@@ -183,12 +183,12 @@ Public Class Netcon3
 #End Region
 
     ''' <summary>
-    ''' newParent must be a Lane2, or the cast throws InvalidCastException. The copy gets its own
+    ''' newParent must be a PathSegmentLane, or the cast throws InvalidCastException. The copy gets its own
     ''' bend list, each bend merged from this object's bends.
     ''' </summary>
     Public Function Merge(ByVal newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim parentLane As Lane2 = CType(newParent, Lane2)
-        Dim copy As New Netcon3(parentLane, Me)
+        Dim parentLane As PathSegmentLane = CType(newParent, PathSegmentLane)
+        Dim copy As New PathSegmentLaneNetcon(parentLane, Me)
 
         copy.AddChild(Me)
 
@@ -196,11 +196,11 @@ Public Class Netcon3
     End Function
 
     ''' <summary>
-    ''' source must be a Netcon3. This replaces the whole bend list with copies of the source's
+    ''' source must be a PathSegmentLaneNetcon. This replaces the whole bend list with copies of the source's
     ''' bends and takes all five flags from it.
     ''' </summary>
     Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim sourceNetcon As Netcon3 = CType(source, Netcon3)
+        Dim sourceNetcon As PathSegmentLaneNetcon = CType(source, PathSegmentLaneNetcon)
         _Bends.AddChild(sourceNetcon._Bends)
         _LeftUserMovement.CopyFrom(sourceNetcon._LeftUserMovement)
         _AheadUserMovement.CopyFrom(sourceNetcon._AheadUserMovement)

@@ -13,7 +13,7 @@ Namespace TransytResults
 ''' One bend point of a connector, with an integer Index and a Position vector, using the "Bend"
 ''' schema under the bend list.
 ''' </summary>
-Public Class NetconBend2
+Public Class ExitLinkLaneNetconBend
     Implements System.IDisposable
     Implements IModelObject
     Implements Framework.DataModel.IHasIndex
@@ -23,8 +23,8 @@ Public Class NetconBend2
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-    Private m_Parent As NetconBends3
-    Public ReadOnly Property Parent() As NetconBends3
+    Private m_Parent As ExitLinkLaneNetconBends
+    Public ReadOnly Property Parent() As ExitLinkLaneNetconBends
         Get
             Return m_Parent
         End Get
@@ -72,14 +72,14 @@ Public Class NetconBend2
         End Get
     End Property
 
-    Public Sub New(ByVal parentIn As NetconBends3)
+    Public Sub New(ByVal parentIn As ExitLinkLaneNetconBends)
         Me.New(parentIn, True)
     End Sub
     ''' <summary>
     ''' With SetDefaults False, Index and Position keep whatever the field types start with until
     ''' they are loaded or copied.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetconBends3, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As ExitLinkLaneNetconBends, ByVal SetDefaults As Boolean)
         m_Parent = parentIn
         m_Schema = m_Parent.Schema.Children("Bend")
 
@@ -99,7 +99,7 @@ Public Class NetconBend2
     ''' <summary>
     ''' Only the schemas are copied here. Values arrive through AddChild when called from Merge.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetconBends3, ByVal itemToClone As NetconBend2)
+    Public Sub New(ByVal parentIn As ExitLinkLaneNetconBends, ByVal itemToClone As ExitLinkLaneNetconBend)
         m_Parent = parentIn
         m_Schema = itemToClone.Schema
 
@@ -133,18 +133,18 @@ Public Class NetconBend2
     End Sub
 
     ''' <summary>
-    ''' parentIn must be a NetconBends3. The result is a separate copy, and this bend is left
+    ''' parentIn must be a ExitLinkLaneNetconBends. The result is a separate copy, and this bend is left
     ''' unchanged.
     ''' </summary>
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim parent2 As NetconBends3 = DirectCast(parentIn, NetconBends3)
-        Dim temp As NetconBend2 = New NetconBend2(parent2, Me)
+        Dim parent2 As ExitLinkLaneNetconBends = DirectCast(parentIn, ExitLinkLaneNetconBends)
+        Dim temp As ExitLinkLaneNetconBend = New ExitLinkLaneNetconBend(parent2, Me)
         temp.AddChild(Me)
         Return temp
     End Function
 
     Public Sub AddChild(ByVal source As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim val As NetconBend2 = DirectCast(source, NetconBend2)
+        Dim val As ExitLinkLaneNetconBend = DirectCast(source, ExitLinkLaneNetconBend)
         _AttIndex.CopyFrom(val._AttIndex)
         _Position.CopyFrom(val._Position)
     End Sub

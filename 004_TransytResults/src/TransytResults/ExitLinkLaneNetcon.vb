@@ -10,18 +10,18 @@ Imports TRANSYTDataModel.TRANSYTData
 
 Namespace TransytResults
 ''' <summary>
-''' Connector node under a Lane6, bound to the parent's "Netcon" schema child. It holds the bend
+''' Connector node under a ExitLinkLane, bound to the parent's "Netcon" schema child. It holds the bend
 ''' list and five flag items, and re-raises their change events as its own.
 ''' </summary>
-Public Class NetconElement2
+Public Class ExitLinkLaneNetcon
     Implements System.IDisposable
     Implements IModelObject
     Implements IMovementSettings
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-    Private m_Parent As Lane6
-    Public ReadOnly Property Parent() As Lane6
+    Private m_Parent As ExitLinkLane
+    Public ReadOnly Property Parent() As ExitLinkLane
         Get
             Return m_Parent
         End Get
@@ -40,14 +40,14 @@ Public Class NetconElement2
         End Get
     End Property
 
-    Private WithEvents _Bends As NetconBends3
+    Private WithEvents _Bends As ExitLinkLaneNetconBends
     Private ReadOnly Property IMovementSettings_Bends() As IBendCollection Implements IMovementSettings.Bends
         Get
             Return _Bends
         End Get
     End Property
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Bends() As NetconBends3
+    Public ReadOnly Property Bends() As ExitLinkLaneNetconBends
         Get
             Return _Bends
         End Get
@@ -93,14 +93,14 @@ Public Class NetconElement2
         End Get
     End Property
 
-    Public Sub New(ByVal parentIn As Lane6)
+    Public Sub New(ByVal parentIn As ExitLinkLane)
         Me.New(parentIn, True)
     End Sub
     ''' <summary>
     ''' With SetDefaults False, the flags and the bend list start unset and empty, which suits
     ''' callers that fill them afterwards from XML or a copy.
     ''' </summary>
-    Public Sub New(ByVal parentIn As Lane6, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As ExitLinkLane, ByVal SetDefaults As Boolean)
         m_Parent = parentIn
         ' The parent must already have a schema with a "Netcon" child, because the lookup is by
         ' name and runs before any child item is built.
@@ -108,7 +108,7 @@ Public Class NetconElement2
 
         ' SetDefaults is passed on, so a defaulted connector also gets the bend list's two default
         ' bends.
-        _Bends = New NetconBends3(Me, SetDefaults)
+        _Bends = New ExitLinkLaneNetconBends(Me, SetDefaults)
 
         _LeftUserMovement = New BoolDataItem(Me, "LeftUserMovement")
 
@@ -138,11 +138,11 @@ Public Class NetconElement2
     ''' This copies only the schemas, not the values, and the bend list starts empty. Merge relies
     ''' on this and fills the values afterwards through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As Lane6, ByVal itemToClone As NetconElement2)
+    Public Sub New(ByVal parentIn As ExitLinkLane, ByVal itemToClone As ExitLinkLaneNetcon)
         m_Parent = parentIn
         m_Schema = itemToClone.Schema
 
-        _Bends = New NetconBends3(Me, itemToClone._Bends)
+        _Bends = New ExitLinkLaneNetconBends(Me, itemToClone._Bends)
         _LeftUserMovement = New BoolDataItem(Me, itemToClone._LeftUserMovement.Schema)
         _AheadUserMovement = New BoolDataItem(Me, itemToClone._AheadUserMovement.Schema)
         _RightUserMovement = New BoolDataItem(Me, itemToClone._RightUserMovement.Schema)
@@ -194,22 +194,22 @@ Public Class NetconElement2
     End Sub
 
     ''' <summary>
-    ''' Builds a copy under parentIn without touching this instance. parentIn must be a Lane6, or
+    ''' Builds a copy under parentIn without touching this instance. parentIn must be a ExitLinkLane, or
     ''' DirectCast throws InvalidCastException.
     ''' </summary>
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim parent2 As Lane6 = DirectCast(parentIn, Lane6)
-        Dim temp As NetconElement2 = New NetconElement2(parent2, Me)
+        Dim parent2 As ExitLinkLane = DirectCast(parentIn, ExitLinkLane)
+        Dim temp As ExitLinkLaneNetcon = New ExitLinkLaneNetcon(parent2, Me)
         temp.AddChild(Me)
         Return temp
     End Function
 
     ''' <summary>
-    ''' Takes all values from source, which must be a NetconElement2. The bend list is replaced with
+    ''' Takes all values from source, which must be a ExitLinkLaneNetcon. The bend list is replaced with
     ''' copies of source's bends rather than appended to.
     ''' </summary>
     Public Sub AddChild(ByVal source As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim val As NetconElement2 = DirectCast(source, NetconElement2)
+        Dim val As ExitLinkLaneNetcon = DirectCast(source, ExitLinkLaneNetcon)
         _Bends.AddChild(val._Bends)
         _LeftUserMovement.CopyFrom(val._LeftUserMovement)
         _AheadUserMovement.CopyFrom(val._AheadUserMovement)

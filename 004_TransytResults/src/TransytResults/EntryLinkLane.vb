@@ -13,7 +13,7 @@ Namespace TransytResults
 ''' One lane of a junction results model. Each field is a schema-bound node owned by this lane, and
 ''' change notices from every field are forwarded through DataChangedEvent.
 ''' </summary>
-Public Class Lane5
+Public Class EntryLinkLane
     Implements IDisposable, IModelObject, IMembershipItem, INamedItem, IUniquelyIdentified, ILane
 
 #Region " Object-specific events "
@@ -179,9 +179,9 @@ Public Class Lane5
 #End Region
 
 #Region " Netcon "
-    Private WithEvents _Netcon As Netcon8
+    Private WithEvents _Netcon As EntryLinkLaneNetcon
     ''' <summary>
-    ''' Exposes the Netcon8 instance through ILane as IMovementSettings; this is the same object
+    ''' Exposes the EntryLinkLaneNetcon instance through ILane as IMovementSettings; this is the same object
     ''' returned by the public Netcon property.
     ''' </summary>
     Private ReadOnly Property laneNetcon() As IMovementSettings Implements ILane.Netcon
@@ -190,7 +190,7 @@ Public Class Lane5
         End Get
     End Property
 
-    <CollectionItem(True, False)> Public ReadOnly Property Netcon() As Netcon8
+    <CollectionItem(True, False)> Public ReadOnly Property Netcon() As EntryLinkLaneNetcon
         Get
             Return Me._Netcon
         End Get
@@ -231,9 +231,9 @@ Public Class Lane5
         _TurningRadius = New DistanceNode(Me, "TurningRadius")
         _NearsideLane = New BoolDataItem(Me, "NearsideLane")
         _SaturationFlow = New FlowPcuNode(Me, "SaturationFlow")
-        ' Netcon8 receives SetDefaults itself, which is why it is absent from the defaults block
+        ' EntryLinkLaneNetcon receives SetDefaults itself, which is why it is absent from the defaults block
         ' below.
-        _Netcon = New Netcon8(Me, SetDefaults)
+        _Netcon = New EntryLinkLaneNetcon(Me, SetDefaults)
         _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
 
 
@@ -258,7 +258,7 @@ Public Class Lane5
     ''' This constructor copies schemas only, not values. The new lane points at the same schema
     ''' objects as itemToClone, and values arrive later through AddChild, as Merge does.
     ''' </summary>
-    Public Sub New(ByVal parentIn As LaneList, ByVal itemToClone As Lane5)
+    Public Sub New(ByVal parentIn As LaneList, ByVal itemToClone As EntryLinkLane)
         m_Parent = parentIn
         schemaObject = itemToClone.Schema
 
@@ -272,9 +272,9 @@ Public Class Lane5
         _TurningRadius = New DistanceNode(Me, itemToClone._TurningRadius.Schema)
         _NearsideLane = New BoolDataItem(Me, itemToClone._NearsideLane.Schema)
         _SaturationFlow = New FlowPcuNode(Me, itemToClone._SaturationFlow.Schema)
-        ' Netcon8 is handed the source Netcon rather than its schema, so it sets up its own
+        ' EntryLinkLaneNetcon is handed the source Netcon rather than its schema, so it sets up its own
         ' sub-items from that object.
-        _Netcon = New Netcon8(Me, itemToClone._Netcon)
+        _Netcon = New EntryLinkLaneNetcon(Me, itemToClone._Netcon)
         _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
 
     End Sub
@@ -345,7 +345,7 @@ Public Class Lane5
     Public Function Merge(ByVal newParent As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim newParentCasted As LaneList
         newParentCasted = CType(newParent, LaneList)
-        Dim newObject As New Lane5(newParentCasted, Me)
+        Dim newObject As New EntryLinkLane(newParentCasted, Me)
 
         ' The values are copied from Me into the new object, not the other way round.
         newObject.AddChild(Me)
@@ -357,13 +357,13 @@ Public Class Lane5
 
 #Region " CopyFrom "
     ''' <summary>
-    ''' item must be a Lane5, or the CType throws InvalidCastException. Meta and grouping items
+    ''' item must be a EntryLinkLane, or the CType throws InvalidCastException. Meta and grouping items
     ''' merge through AddChild, while the numeric, distance, flow and boolean nodes take their
     ''' values through CopyFrom.
     ''' </summary>
     Public Sub AddChild(ByVal item As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim itemTyped As Lane5
-        itemTyped = CType(item, Lane5)
+        Dim itemTyped As EntryLinkLane
+        itemTyped = CType(item, EntryLinkLane)
 
         Me._ID.CopyFrom(itemTyped._ID)
         Me._Name.CopyFrom(itemTyped._Name)
