@@ -45,7 +45,7 @@ Namespace NetworkModel
                     For Each ps As TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment In ts.PathSegments.PathSegments
                         allLinks_.Add(CType(ps, TRANSYTDataModel.TRANSYTData.ILink)) ' save this link to list of links
                     Next
-                    For Each ps As TransytResults.Link2 In ts.PathSegmentsFeeder.PathSegments
+                    For Each ps As TransytResults.FeederPathSegment In ts.PathSegmentsFeeder.PathSegments
                         allLinks_.Add(ps) ' save this link to list of links
                     Next
                 Next

@@ -675,7 +675,7 @@ Partial Friend Class SignalModelBuilder
                 Dim all_valid_conflicts As New List(Of WalkOnRedConflict)
 
 
-                For Each conflict As TransytResults.IConflict2 In target_link.WalkOnRedData.Conflict
+                For Each conflict As TransytResults.IWalkOnRedConflict In target_link.WalkOnRedData.Conflict
                     Dim conflictid As String = conflict.Description.Value
                     Dim deltasmax As New Cpdm.Units.Duration(conflict.VehicleClearanceTime.Value, Cpdm.Units.Kind.Seconds)
                     Dim vehflowmax As FrameworkModelUnits.Flow.UnitFlowPCU = conflict.VehicleSaturationFlow.Value

@@ -62,7 +62,7 @@ Partial Public Class SignalizedNetwork
     ''' </summary>
     Friend Shared Function GetLinkId(ByVal link As ILink) As String
         Dim linkId As String = DirectCast(link, Core.IUniquelyIdentified).UniqueID.Value
-        If TypeOf link Is PathSegmentsPathSegment Or TypeOf link Is TransytResults.Link2 Then
+        If TypeOf link Is PathSegmentsPathSegment Or TypeOf link Is TransytResults.FeederPathSegment Then
             Dim stream As New ArmTrafficStreamId(GetTrafficStreamId(Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TrafficStream)(link)))
             Return ArmTrafficStreamId.BuildThreePartId(stream.Arm, stream.TrafficStream, linkId)
         End If
@@ -75,9 +75,9 @@ Partial Public Class SignalizedNetwork
     ''' itself.
     ''' </summary>
     Friend Shared Function GetStoplineId(ByVal link As ILink) As String
-        If TypeOf link Is PathSegmentsPathSegment Or TypeOf link Is TransytResults.Link2 Then
+        If TypeOf link Is PathSegmentsPathSegment Or TypeOf link Is TransytResults.FeederPathSegment Then
             Dim stream As New ArmTrafficStreamId(GetTrafficStreamId(Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TrafficStream)(link)))
-            Return ArmTrafficStreamId.BuildFeederId(stream.Arm, stream.TrafficStream, TypeOf link Is TransytResults.Link2)
+            Return ArmTrafficStreamId.BuildFeederId(stream.Arm, stream.TrafficStream, TypeOf link Is TransytResults.FeederPathSegment)
         End If
         If link.IsMinorShared.Value AndAlso link.MajorLink.Value <> "" Then
             Return link.MajorLink.Value

@@ -41,14 +41,14 @@ Public Class ConflictCollection
     Public ReadOnly Property PedestrianImpaired As DataTypes.DoubleField Implements IConflictOwner.PedestrianImpaired
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode
-    Private WithEvents _Conflicts As Core.DataCollection(Of Conflict2)
+    Private WithEvents _Conflicts As Core.DataCollection(Of PathSegmentWalkOnRedConflict)
     <Core.CollectionItem(True, True)>
-    Public ReadOnly Property Conflicts As Core.ISortableList(Of Conflict2)
+    Public ReadOnly Property Conflicts As Core.ISortableList(Of PathSegmentWalkOnRedConflict)
         Get
             Return _Conflicts
         End Get
     End Property
-    Private ReadOnly Property ConflictInterface As Core.ISchemaEnumerable(Of IConflict2) Implements IConflictOwner.Conflict
+    Private ReadOnly Property ConflictInterface As Core.ISchemaEnumerable(Of IWalkOnRedConflict) Implements IConflictOwner.Conflict
         Get
             Return _Conflicts
         End Get
@@ -74,7 +74,7 @@ Public Class ConflictCollection
         _PedestrianOver60 = New DataTypes.DoubleField(Me, "PedestrianOver60")
         _PedestrianImpaired = New DataTypes.DoubleField(Me, "PedestrianImpaired")
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
-        _Conflicts = New Core.DataCollection(Of Conflict2)(Me, "Conflict")
+        _Conflicts = New Core.DataCollection(Of PathSegmentWalkOnRedConflict)(Me, "Conflict")
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianTrafficDirection)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianLookDirection)
@@ -85,7 +85,7 @@ Public Class ConflictCollection
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianUnder18s)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianOver60)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianImpaired)
-            _Conflicts.Add(New Conflict2(Me, SetDefaults))
+            _Conflicts.Add(New PathSegmentWalkOnRedConflict(Me, SetDefaults))
         End If
         HookChildren()
     End Sub
@@ -106,7 +106,7 @@ Public Class ConflictCollection
         _PedestrianOver60 = New DataTypes.DoubleField(Me, itemToClone._PedestrianOver60.Schema)
         _PedestrianImpaired = New DataTypes.DoubleField(Me, itemToClone._PedestrianImpaired.Schema)
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
-        _Conflicts = New Core.DataCollection(Of Conflict2)(Me, itemToClone._Conflicts.Schema)
+        _Conflicts = New Core.DataCollection(Of PathSegmentWalkOnRedConflict)(Me, itemToClone._Conflicts.Schema)
         HookChildren()
     End Sub
 
@@ -127,7 +127,7 @@ Public Class ConflictCollection
                 RemoveHandler child.DataChangedEvent, AddressOf OnChildDataChanged
                 DirectCast(child, IDisposable).Dispose()
             Next
-            For Each childItem As Conflict2 In _Conflicts
+            For Each childItem As PathSegmentWalkOnRedConflict In _Conflicts
                 childItem.Dispose()
             Next
             Conflicts.Clear()
@@ -158,8 +158,8 @@ Public Class ConflictCollection
             myLeaves(index).AddChild(theirLeaves(index))
         Next
         Conflicts.Clear()
-        For Each childItem As Conflict2 In dataToClone._Conflicts
-            _Conflicts.Add(DirectCast(childItem.Merge(Me), Conflict2))
+        For Each childItem As PathSegmentWalkOnRedConflict In dataToClone._Conflicts
+            _Conflicts.Add(DirectCast(childItem.Merge(Me), PathSegmentWalkOnRedConflict))
         Next
     End Sub
 
@@ -176,7 +176,7 @@ Public Class ConflictCollection
         Next
         Conflicts.Clear()
         For Each childNode As System.Xml.XmlNode In sourceNode.SelectNodes("Conflict")
-            Dim childItem As New Conflict2(Me, False)
+            Dim childItem As New PathSegmentWalkOnRedConflict(Me, False)
             childItem.WriteXml(childNode)
             _Conflicts.Add(childItem)
         Next
@@ -197,7 +197,7 @@ Public Class ConflictCollection
                 writer.Write("<" & LeafNames(index) & ">" & dataString & "</" & LeafNames(index) & ">")
             End If
         Next
-        For Each childItem As Conflict2 In _Conflicts
+        For Each childItem As PathSegmentWalkOnRedConflict In _Conflicts
             childItem.WriteText(writer)
         Next
         writer.WriteLine("</WalkOnRedData>")

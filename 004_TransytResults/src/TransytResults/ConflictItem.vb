@@ -30,8 +30,8 @@ Public Class ConflictItem
 	    End Get
 	End Property
 	#End Region
-	Private myParent As GiveWayData2
-	Public ReadOnly Property Parent() As GiveWayData2
+	Private myParent As PathSegmentGiveWayData
+	Public ReadOnly Property Parent() As PathSegmentGiveWayData
 	    Get
 	        Return Me.myParent
 	    End Get
@@ -145,14 +145,14 @@ Public Class ConflictItem
 	''' <summary>
 	''' This builds a new record with defaults applied.
 	''' </summary>
-	Public Sub New(ByVal parentIn As GiveWayData2)
+	Public Sub New(ByVal parentIn As PathSegmentGiveWayData)
 	    Me.New(parentIn, True)
 	End Sub
 	''' <summary>
 	''' Pass SetDefaults False when values will be loaded straight afterwards, so defaults are not
 	''' applied and then overwritten.
 	''' </summary>
-	Public Sub New(ByVal parentIn As GiveWayData2, ByVal SetDefaults As Boolean)
+	Public Sub New(ByVal parentIn As PathSegmentGiveWayData, ByVal SetDefaults As Boolean)
 	    Me.myParent = parentIn
 	    ' The parent's schema must have a "Conflict" child. Field nodes below look up their own
 	    ' schema by name under this one, so the names passed to them must match the schema.
@@ -191,7 +191,7 @@ Public Class ConflictItem
 	''' This reuses itemToClone's schema objects but copies no values and applies no defaults.
 	''' Values arrive only when AddChild is called, as Merge does.
 	''' </summary>
-	Public Sub New(ByVal parentIn As GiveWayData2, ByVal itemToClone As ConflictItem)
+	Public Sub New(ByVal parentIn As PathSegmentGiveWayData, ByVal itemToClone As ConflictItem)
 	    Me.myParent = parentIn
 	    Me.mSchema = itemToClone.Schema()
 	    '### Properties
@@ -280,9 +280,9 @@ Public Class ConflictItem
 #Region "IModelObject Methods"
 	Public Function Merge(ByVal parentin As IModelObject) As IModelObject Implements IModelObject.Merge
 	    ' The clone constructor only rebuilds empty field nodes on the same schema. AddChild then
-	    ' copies the values across. parentin must be a GiveWayData2, or CType throws
+	    ' copies the values across. parentin must be a PathSegmentGiveWayData, or CType throws
 	    ' InvalidCastException.
-	    Dim newItem As New ConflictItem(CType(parentin, GiveWayData2), Me)
+	    Dim newItem As New ConflictItem(CType(parentin, PathSegmentGiveWayData), Me)
 	    ' This must run after construction, because the fields it copies into are created by the
 	    ' constructor.
 	    newItem.AddChild(Me)

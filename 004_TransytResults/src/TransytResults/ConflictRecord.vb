@@ -12,7 +12,7 @@ Imports SchemaModel
 
 Namespace TransytResults
 	''' <summary>
-	''' One conflict record held under a WalkOnRedData2 parent. Its schema is the parent schema's
+	''' One conflict record held under a FeederPathSegmentWalkOnRedData parent. Its schema is the parent schema's
 	''' "Conflict" child, and every field is created with this record as owner.
 	''' </summary>
 	Public Class ConflictRecord
@@ -20,14 +20,14 @@ Namespace TransytResults
 		Implements IModelObject
 		Implements IHasIndex
 		Implements IMembershipItem
-		Implements IConflict2
+		Implements IWalkOnRedConflict
 
 
 #Region "Private Members"
 
 		Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-		Private m_Parent As WalkOnRedData2
+		Private m_Parent As FeederPathSegmentWalkOnRedData
 		Private ReadOnly m_Schema As SchemaElement
 		Private m_InCollection As Boolean = False
 
@@ -35,7 +35,7 @@ Namespace TransytResults
 
 #Region "Attribute Data Items"
 
-		Public ReadOnly Property Parent() As WalkOnRedData2
+		Public ReadOnly Property Parent() As FeederPathSegmentWalkOnRedData
 			Get
 				Return m_Parent
 			End Get
@@ -72,7 +72,7 @@ Namespace TransytResults
 
 		Private WithEvents _Description As Types.MetaString
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property Description() As Types.MetaString Implements IConflict2.Description
+		Public ReadOnly Property Description() As Types.MetaString Implements IWalkOnRedConflict.Description
 			Get
 				Return _Description
 			End Get
@@ -80,7 +80,7 @@ Namespace TransytResults
 
 		Private WithEvents _ControllingType As ControllingTypeSetting
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property ControllingType() As ControllingTypeSetting Implements IConflict2.ControllingType
+		Public ReadOnly Property ControllingType() As ControllingTypeSetting Implements IWalkOnRedConflict.ControllingType
 			Get
 				Return _ControllingType
 			End Get
@@ -88,7 +88,7 @@ Namespace TransytResults
 
 		Private WithEvents _ControllingLink As Types.MetaString
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property ControllingLink() As Types.MetaString Implements IConflict2.ControllingLink
+		Public ReadOnly Property ControllingLink() As Types.MetaString Implements IWalkOnRedConflict.ControllingLink
 			Get
 				Return _ControllingLink
 			End Get
@@ -96,7 +96,7 @@ Namespace TransytResults
 
 		Private WithEvents _ControllingTrafficStream As Types.MetaString
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property ControllingTrafficStream() As Types.MetaString Implements IConflict2.ControllingTrafficStream
+		Public ReadOnly Property ControllingTrafficStream() As Types.MetaString Implements IWalkOnRedConflict.ControllingTrafficStream
 			Get
 				Return _ControllingTrafficStream
 			End Get
@@ -104,7 +104,7 @@ Namespace TransytResults
 
 		Private WithEvents _PedestrianTrafficDirection As FirstVehicleDirectionSetting
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IConflict2.PedestrianTrafficDirection
+		Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IWalkOnRedConflict.PedestrianTrafficDirection
 			Get
 				Return _PedestrianTrafficDirection
 			End Get
@@ -112,7 +112,7 @@ Namespace TransytResults
 
 		Private WithEvents _VehicleSaturationFlow As FlowPcuNode
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property VehicleSaturationFlow() As FlowPcuNode Implements IConflict2.VehicleSaturationFlow
+		Public ReadOnly Property VehicleSaturationFlow() As FlowPcuNode Implements IWalkOnRedConflict.VehicleSaturationFlow
 			Get
 				Return _VehicleSaturationFlow
 			End Get
@@ -120,7 +120,7 @@ Namespace TransytResults
 
 		Private WithEvents _VehicleClearanceTime As DoubleField
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property VehicleClearanceTime() As DoubleField Implements IConflict2.VehicleClearanceTime
+		Public ReadOnly Property VehicleClearanceTime() As DoubleField Implements IWalkOnRedConflict.VehicleClearanceTime
 			Get
 				Return _VehicleClearanceTime
 			End Get
@@ -138,14 +138,14 @@ Namespace TransytResults
 
 #Region "Construction"
 
-		Public Sub New(ByVal parentIn As WalkOnRedData2)
+		Public Sub New(ByVal parentIn As FeederPathSegmentWalkOnRedData)
 			Me.New(parentIn, True)
 		End Sub
 		''' <summary>
 		''' The parent must be non-null and its schema must have a "Conflict" child, because the
 		''' schema lookup dereferences both.
 		''' </summary>
-		Public Sub New(ByVal parentIn As WalkOnRedData2, ByVal SetDefaults As Boolean)
+		Public Sub New(ByVal parentIn As FeederPathSegmentWalkOnRedData, ByVal SetDefaults As Boolean)
 
 			' parent constructor variables
 			m_Parent = parentIn
@@ -179,7 +179,7 @@ Namespace TransytResults
 		''' Builds an empty twin that shares the source's schema objects but copies no values. Merge
 		''' fills the values afterwards through AddChild.
 		''' </summary>
-		Public Sub New(ByVal parentIn As WalkOnRedData2, ByVal itemToClone As ConflictRecord)
+		Public Sub New(ByVal parentIn As FeederPathSegmentWalkOnRedData, ByVal itemToClone As ConflictRecord)
 
 			' parent constructor variables
 			m_Parent = parentIn
@@ -257,11 +257,11 @@ Namespace TransytResults
 
 		''' <summary>
 		''' Builds the copy in two steps, structure under the new parent first, then values from
-		''' this record. parentIn must be a WalkOnRedData2, or DirectCast throws
+		''' this record. parentIn must be a FeederPathSegmentWalkOnRedData, or DirectCast throws
 		''' InvalidCastException.
 		''' </summary>
 		Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-			Dim newParent As WalkOnRedData2 = DirectCast(parentIn, WalkOnRedData2)
+			Dim newParent As FeederPathSegmentWalkOnRedData = DirectCast(parentIn, FeederPathSegmentWalkOnRedData)
 			Dim newClone As New ConflictRecord(newParent, Me)
 			newClone.AddChild(Me)
 			Return newClone

@@ -281,13 +281,13 @@ Namespace TransytResults
 
             Dim entryLinkLookup As New Dictionary(Of String, EntryLink)
             Dim exitLinkLookup As New Dictionary(Of String, ExitLink)
-            Dim exitLinkenterLinkSource As New Dictionary(Of ExitLink, List(Of SourceItem2))
+            Dim exitLinkenterLinkSource As New Dictionary(Of ExitLink, List(Of EntryLinkSourcesSource))
 
-            Dim entryLinkSources As New Dictionary(Of EntryLink, List(Of SourceItem3))
-            Dim entryLinkenterLinkSource As New Dictionary(Of EntryLink, List(Of SourceItem2))
+            Dim entryLinkSources As New Dictionary(Of EntryLink, List(Of ExitLinkSourcesSource))
+            Dim entryLinkenterLinkSource As New Dictionary(Of EntryLink, List(Of EntryLinkSourcesSource))
 
 
-            Dim exitLinkSources As New Dictionary(Of ExitLink, List(Of SourceItem3))
+            Dim exitLinkSources As New Dictionary(Of ExitLink, List(Of ExitLinkSourcesSource))
 
             For Each pedCrossing In data.Network.PedestrianCrossings.PedestrianCrossings
                 For Each crossing In pedCrossing.Sides
@@ -303,14 +303,14 @@ Namespace TransytResults
 
 
                     ' Throws if the same ExitLink object belongs to two sides.
-                    exitLinkenterLinkSource.Add(crossing.ExitLink, New List(Of SourceItem2))
+                    exitLinkenterLinkSource.Add(crossing.ExitLink, New List(Of EntryLinkSourcesSource))
 
                     ' Throws if the same EntryLink object belongs to two sides.
-                    entryLinkSources.Add(crossing.EntryLink, New List(Of SourceItem3))
-                    entryLinkenterLinkSource.Add(crossing.EntryLink, New List(Of SourceItem2))
+                    entryLinkSources.Add(crossing.EntryLink, New List(Of ExitLinkSourcesSource))
+                    entryLinkenterLinkSource.Add(crossing.EntryLink, New List(Of EntryLinkSourcesSource))
 
 
-                    exitLinkSources.Add(crossing.ExitLink, New List(Of SourceItem3))
+                    exitLinkSources.Add(crossing.ExitLink, New List(Of ExitLinkSourcesSource))
 
                     ' Throws if a crossing link object is already registered as a network link or
                     ' stream.

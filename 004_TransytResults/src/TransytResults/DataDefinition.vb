@@ -12,7 +12,7 @@ Namespace TransytResults
 #Region "Advanced"
 
     ''' <summary>
-    ''' Advanced section of a LinkFlowSet2. It holds one MetaCSV of detectors and passes the item's
+    ''' Advanced section of a EntryLinkFlowSet. It holds one MetaCSV of detectors and passes the item's
     ''' change events up to its own listeners.
     ''' </summary>
     Public Class DetectorSettings
@@ -20,12 +20,12 @@ Namespace TransytResults
 
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-        Private _parent As LinkFlowSet2
+        Private _parent As EntryLinkFlowSet
         Private ReadOnly _schema As SchemaElement
         Private WithEvents _Detectors As MetaCSV
         Private _disposed As Boolean
 
-        Public ReadOnly Property Parent As LinkFlowSet2
+        Public ReadOnly Property Parent As EntryLinkFlowSet
             Get
                 Return _parent
             End Get
@@ -50,7 +50,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public Sub New(parentIn As LinkFlowSet2)
+        Public Sub New(parentIn As EntryLinkFlowSet)
             Me.New(parentIn, True)
         End Sub
 
@@ -59,7 +59,7 @@ Namespace TransytResults
         ''' takes its schema from there. With SetDefaults False, the detectors are left as MetaCSV
         ''' constructs them.
         ''' </summary>
-        Public Sub New(parentIn As LinkFlowSet2, SetDefaults As Boolean)
+        Public Sub New(parentIn As EntryLinkFlowSet, SetDefaults As Boolean)
             _parent = parentIn
             _schema = _parent.Schema.Children("Advanced")
             _Detectors = New MetaCSV(Me, "Detectors")
@@ -72,7 +72,7 @@ Namespace TransytResults
         ''' Clone constructor: it builds a new item from the source's schema but copies no values.
         ''' Merge copies the values straight afterwards through AddChild.
         ''' </summary>
-        Public Sub New(parentIn As LinkFlowSet2, itemToClone As DetectorSettings)
+        Public Sub New(parentIn As EntryLinkFlowSet, itemToClone As DetectorSettings)
             _parent = parentIn
             _schema = itemToClone.Schema
             _Detectors = New MetaCSV(Me, itemToClone._Detectors.Schema)
@@ -105,11 +105,11 @@ Namespace TransytResults
         End Sub
 
         ''' <summary>
-        ''' newParent must be a LinkFlowSet2, or CType throws InvalidCastException. The copy takes
+        ''' newParent must be a EntryLinkFlowSet, or CType throws InvalidCastException. The copy takes
         ''' this section's schema instead of looking it up under the new parent.
         ''' </summary>
         Public Function Merge(newParent As IModelObject) As IModelObject Implements IModelObject.Merge
-            Dim parentSet As LinkFlowSet2 = CType(newParent, LinkFlowSet2)
+            Dim parentSet As EntryLinkFlowSet = CType(newParent, EntryLinkFlowSet)
             Dim copy As New DetectorSettings(parentSet, Me)
             copy.AddChild(Me)
             Return copy
@@ -169,7 +169,7 @@ Namespace TransytResults
     ''' Signals section of an EntryLink. It holds the controller stream, the phase, and an optional
     ''' second phase with its enable flag, and forwards change events from all four.
     ''' </summary>
-    Public Class SignalSettings3
+    Public Class EntryLinkSignalSettings
         Implements IDisposable, IModelObject, ISignalSettings
 
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
@@ -255,7 +255,7 @@ Namespace TransytResults
         ''' Builds the four items from the source's schemas without their values. Merge then fills
         ''' them in through AddChild.
         ''' </summary>
-        Public Sub New(parentIn As EntryLink, itemToClone As SignalSettings3)
+        Public Sub New(parentIn As EntryLink, itemToClone As EntryLinkSignalSettings)
             _parent = parentIn
             _schema = itemToClone.Schema
             _ControllerStream = New MetaString(Me, itemToClone._ControllerStream.Schema)
@@ -301,17 +301,17 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(newParent As IModelObject) As IModelObject Implements IModelObject.Merge
             Dim parentLink As EntryLink = CType(newParent, EntryLink)
-            Dim copy As New SignalSettings3(parentLink, Me)
+            Dim copy As New EntryLinkSignalSettings(parentLink, Me)
             copy.AddChild(Me)
             Return copy
         End Function
 
         ''' <summary>
         ''' Copies all four values, including Phase2 whether Phase2Enabled is set or not. source
-        ''' must be a SignalSettings3.
+        ''' must be a EntryLinkSignalSettings.
         ''' </summary>
         Public Sub AddChild(source As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim other As SignalSettings3 = CType(source, SignalSettings3)
+            Dim other As EntryLinkSignalSettings = CType(source, EntryLinkSignalSettings)
             _ControllerStream.CopyFrom(other._ControllerStream)
             _Phase.CopyFrom(other._Phase)
             _Phase2Enabled.CopyFrom(other._Phase2Enabled)

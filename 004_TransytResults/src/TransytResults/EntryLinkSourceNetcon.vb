@@ -12,8 +12,8 @@ Namespace TransytResults
     Public Class EntryLinkSourceNetcon
         Implements IDisposable, IModelObject, ILinkGeometry
 
-        Private _Parent As SourceItem2 'adds parent reference to item
-        ReadOnly Property Parent As SourceItem2
+        Private _Parent As EntryLinkSourcesSource 'adds parent reference to item
+        ReadOnly Property Parent As EntryLinkSourcesSource
             Get
                 Parent = _Parent
             End Get
@@ -39,7 +39,7 @@ Namespace TransytResults
         Private WithEvents _BezierEndPos As MetaVector
         Private WithEvents _BezierEndProjection As MetaVector
 
-        Sub New(parentIn As SourceItem2)
+        Sub New(parentIn As EntryLinkSourcesSource)
             ' Creates the item with defaults applied, the same as passing SetDefaults = True.
             Me.New(parentIn, True)
         End Sub
@@ -49,7 +49,7 @@ Namespace TransytResults
         ''' also handed on to the bend container, so the same flag governs the bends and the
         ''' attribute defaults below.
         ''' </summary>
-        Sub New(parentIn As SourceItem2, SetDefaults As Boolean)
+        Sub New(parentIn As EntryLinkSourcesSource, SetDefaults As Boolean)
             _Parent = parentIn
             'assign schema
             _Schema = _Parent.Schema.Children.Item("Netcon")
@@ -84,7 +84,7 @@ Namespace TransytResults
         ''' but no values, and the bend container is built from itemToClone's container. Merge then
         ''' calls AddChild to take the values over.
         ''' </summary>
-        Sub New(parentIn As SourceItem2, itemToClone As EntryLinkSourceNetcon)
+        Sub New(parentIn As EntryLinkSourcesSource, itemToClone As EntryLinkSourceNetcon)
             _Parent = parentIn
             _Schema = itemToClone.Schema
 
@@ -102,9 +102,9 @@ Namespace TransytResults
 
         'implement interface
         Public Function Merge(parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-            ' parentIn must be a SourceItem2. Any other type makes this conversion throw
+            ' parentIn must be a EntryLinkSourcesSource. Any other type makes this conversion throw
             ' InvalidCastException.
-            Dim newParent As SourceItem2 = parentIn
+            Dim newParent As EntryLinkSourcesSource = parentIn
             ' Structure first, then values. AddChild copies the bends and every attribute value
             ' into the new object; dropping it would return an object without this item's values.
             Dim NewObject As New EntryLinkSourceNetcon(newParent, Me)

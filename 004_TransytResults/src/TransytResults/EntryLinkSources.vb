@@ -28,8 +28,8 @@ Namespace TransytResults
             _Schema = _Parent.Schema.Children("Sources")
 
             ' SetDefaults is passed only to Entry, and the Sources collection always starts empty.
-            Me._Entry = New TrafficEntry2(Me, SetDefaults)
-            Me._Sources = New DataCollection(Of SourceItem2)(Me, "Source")
+            Me._Entry = New EntryLinkSourcesEntry(Me, SetDefaults)
+            Me._Sources = New DataCollection(Of EntryLinkSourcesSource)(Me, "Source")
         End Sub
 
         ''' <summary>
@@ -40,10 +40,10 @@ Namespace TransytResults
             _Parent = parentIn
             _Schema = itemToClone.Schema
 
-            ' Entry is built by TrafficEntry2's clone constructor, while Sources starts empty with
+            ' Entry is built by EntryLinkSourcesEntry's clone constructor, while Sources starts empty with
             ' the source's schema until AddChild fills it.
-            Me._Entry = New TrafficEntry2(Me, itemToClone._Entry)
-            Me._Sources = New DataCollection(Of SourceItem2)(Me, itemToClone._Sources.Schema)
+            Me._Entry = New EntryLinkSourcesEntry(Me, itemToClone._Entry)
+            Me._Sources = New DataCollection(Of EntryLinkSourcesSource)(Me, itemToClone._Sources.Schema)
         End Sub
 
         ''' <summary>
@@ -62,7 +62,7 @@ Namespace TransytResults
                     Me._Entry.Dispose() : Me._Entry = Nothing
 
                     ' Each source is disposed before the list is cleared and released.
-                    For Each Item As SourceItem2 In _Sources
+                    For Each Item As EntryLinkSourcesSource In _Sources
                         Item.Dispose()
                     Next Item
                     _Sources.Clear()
@@ -127,7 +127,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Property storage.
         ''' </summary>
-        Private WithEvents _Entry As TrafficEntry2
+        Private WithEvents _Entry As EntryLinkSourcesEntry
 
         Private ReadOnly Property ILinkSources_Entry() As IEntry Implements ILinkSources.Entry
             Get
@@ -136,7 +136,7 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property Entry() As TrafficEntry2
+        Public ReadOnly Property Entry() As EntryLinkSourcesEntry
             Get
                 Return _Entry
             End Get
@@ -145,7 +145,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Property storage.
         ''' </summary>
-        Private WithEvents _Sources As DataCollection(Of SourceItem2)
+        Private WithEvents _Sources As DataCollection(Of EntryLinkSourcesSource)
 
         Private ReadOnly Property ILinkSources_Source() As ISchemaEnumerable(Of TRANSYTDataModel.TRANSYTData.ILinkSource) Implements ILinkSources.Source
             Get
@@ -154,7 +154,7 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, True)> _
-        Public ReadOnly Property Sources() As ISortableList(Of SourceItem2)
+        Public ReadOnly Property Sources() As ISortableList(Of EntryLinkSourcesSource)
             Get
                 Return _Sources
             End Get
@@ -178,8 +178,8 @@ Namespace TransytResults
             ' Existing items are dropped before copying, and each added item is the result of
             ' Merge with this object as its parent.
             Me._Sources.Clear()
-            For Each Item As SourceItem2 In CopyFrom._Sources
-                Me._Sources.Add(CType(Item.Merge(Me), SourceItem2))
+            For Each Item As EntryLinkSourcesSource In CopyFrom._Sources
+                Me._Sources.Add(CType(Item.Merge(Me), EntryLinkSourcesSource))
             Next Item
         End Sub
 
@@ -200,13 +200,13 @@ Namespace TransytResults
             End If
 
             ' Try to get the information of each of my items from the file (if present).
-            Dim ItemSources As SourceItem2
+            Dim ItemSources As EntryLinkSourcesSource
             Me._Sources.Clear()
             nodeMembers = Node.SelectNodes("Source")
             For Each nodeMember In nodeMembers
                 ' Items are created without defaults, so any value absent from a Source element
                 ' stays as constructed. Items are added in document order.
-                ItemSources = New SourceItem2(Me, False)
+                ItemSources = New EntryLinkSourcesSource(Me, False)
                 ItemSources.WriteXml(nodeMember)
                 Me._Sources.Add(ItemSources)
             Next
@@ -220,7 +220,7 @@ Namespace TransytResults
                 ' Entry is always written before the sources, which follow in list order. Nothing
                 ' is written when the schema is not permitted.
                 Me._Entry.WriteText(streamWriter)
-                For Each Item As SourceItem2 In _Sources
+                For Each Item As EntryLinkSourcesSource In _Sources
                     Item.WriteText(streamWriter)
                 Next
                 streamWriter.WriteLine("</Sources>")

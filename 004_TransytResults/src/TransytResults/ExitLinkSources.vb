@@ -12,8 +12,8 @@ Namespace TransytResults
 
         Private m__Parent As TRANSYTDataModel.TRANSYTData.ExitLink
         Private ReadOnly m__Schema As SchemaModel.SchemaElement
-        Private WithEvents _Entry As TrafficEntry3
-        Private WithEvents _Sources As Core.DataCollection(Of SourceItem3)
+        Private WithEvents _Entry As ExitLinkSourcesEntry
+        Private WithEvents _Sources As Core.DataCollection(Of ExitLinkSourcesSource)
         Private m__IsDisposed As Boolean
 
         Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -44,7 +44,7 @@ Namespace TransytResults
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property Entry() As TrafficEntry3
+        Public ReadOnly Property Entry() As ExitLinkSourcesEntry
             Get
                 Return _Entry
             End Get
@@ -52,7 +52,7 @@ Namespace TransytResults
 
         ''' <summary>
         ''' The same list is exposed here as ILinkSource items for the interface, and as a sortable
-        ''' list of SourceItem3 below.
+        ''' list of ExitLinkSourcesSource below.
         ''' </summary>
         Private ReadOnly Property ILinkSources_Source() As Core.ISchemaEnumerable(Of TRANSYTDataModel.TRANSYTData.ILinkSource) Implements ILinkSources.Source
             Get
@@ -61,7 +61,7 @@ Namespace TransytResults
         End Property
 
         <Core.CollectionItem(True, True)>
-        Public ReadOnly Property Sources() As Core.ISortableList(Of SourceItem3)
+        Public ReadOnly Property Sources() As Core.ISortableList(Of ExitLinkSourcesSource)
             Get
                 Return _Sources
             End Get
@@ -79,8 +79,8 @@ Namespace TransytResults
             MyBase.New()
             m__Parent = parentIn
             m__Schema = m__Parent.Schema.Children("Sources")
-            Me._Entry = New TrafficEntry3(Me, SetDefaults)
-            Me._Sources = New Core.DataCollection(Of SourceItem3)(CType(Me, Core.IModelObject), "Source")
+            Me._Entry = New ExitLinkSourcesEntry(Me, SetDefaults)
+            Me._Sources = New Core.DataCollection(Of ExitLinkSourcesSource)(CType(Me, Core.IModelObject), "Source")
         End Sub
 
         Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.ExitLink, ByVal itemToClone As ExitLinkSources)
@@ -89,8 +89,8 @@ Namespace TransytResults
             m__Schema = itemToClone.Schema
             ' The entry is copied through its own clone constructor. The list is created empty
             ' with the same schema, and Merge fills it.
-            Me._Entry = New TrafficEntry3(Me, itemToClone._Entry)
-            Me._Sources = New Core.DataCollection(Of SourceItem3)(CType(Me, Core.IModelObject), itemToClone._Sources.Schema)
+            Me._Entry = New ExitLinkSourcesEntry(Me, itemToClone._Entry)
+            Me._Sources = New Core.DataCollection(Of ExitLinkSourcesSource)(CType(Me, Core.IModelObject), itemToClone._Sources.Schema)
         End Sub
 
         Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
@@ -106,7 +106,7 @@ Namespace TransytResults
                     Me._Entry = Nothing
                     ' Sources are disposed before Clear, because the list can no longer reach them
                     ' afterwards.
-                    For Each source As SourceItem3 In Me._Sources
+                    For Each source As ExitLinkSourcesSource In Me._Sources
                         source.Dispose()
                     Next
                     Me._Sources.Clear()
@@ -136,8 +136,8 @@ Namespace TransytResults
             ' with Me as parent, so this object holds its own new items in the same order rather
             ' than shared ones.
             Me._Sources.Clear()
-            For Each item As SourceItem3 In itemToCopy._Sources
-                Me._Sources.Add(CType(item.Merge(Me), SourceItem3))
+            For Each item As ExitLinkSourcesSource In itemToCopy._Sources
+                Me._Sources.Add(CType(item.Merge(Me), ExitLinkSourcesSource))
             Next
         End Sub
 
@@ -151,8 +151,8 @@ Namespace TransytResults
             Me._Sources.Clear()
             For Each source_node As XmlNode In xmlNode.SelectNodes("Source")
                 ' Built without defaults, so a field missing from the Source element stays as the
-                ' SourceItem3 constructor leaves it.
-                Dim newSource As New SourceItem3(Me, False)
+                ' ExitLinkSourcesSource constructor leaves it.
+                Dim newSource As New ExitLinkSourcesSource(Me, False)
                 newSource.WriteXml(source_node)
                 Me._Sources.Add(newSource)
             Next
@@ -164,7 +164,7 @@ Namespace TransytResults
             If PermittedTrafficChecker.IsSchemaPermitted(Me, m__Schema) Then
                 streamWriter.WriteLine("<Sources>")
                 Me._Entry.WriteText(streamWriter)
-                For Each source As SourceItem3 In Me._Sources
+                For Each source As ExitLinkSourcesSource In Me._Sources
                     source.WriteText(streamWriter)
                 Next
                 streamWriter.WriteLine("</Sources>")

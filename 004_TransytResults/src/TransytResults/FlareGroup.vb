@@ -1,6 +1,6 @@
 Namespace TransytResults
   ''' <summary>
-  ''' Holds a Link2's lane flares as FeederPathSegmentFlare items and re-raises changes inside them as its own
+  ''' Holds a FeederPathSegment's lane flares as FeederPathSegmentFlare items and re-raises changes inside them as its own
   ''' DataChanged event.
   ''' </summary>
   Public Class FlareGroup : Implements IDisposable, Core.IModelObject, IFlareList
@@ -9,14 +9,14 @@ Namespace TransytResults
 #End Region 'Occurences
 #Region "Constructors"
 
-    Public Sub New(ByVal parentIn As Link2)
+    Public Sub New(ByVal parentIn As FeederPathSegment)
       Me.New(parentIn, True)
     End Sub
     ''' <summary>
     ''' A new group starts with no flares whatever SetDefaults is. The parent schema must have a
     ''' "Flares" child.
     ''' </summary>
-    Public Sub New(ByVal parentIn As Link2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As FeederPathSegment, ByVal SetDefaults As Boolean)
       parentM = parentIn
       _Schema = Parent.Schema.Children("Flares")
       Me._Flares = New Core.DataCollection(Of FeederPathSegmentFlare)(Me, "Flare")
@@ -24,16 +24,16 @@ Namespace TransytResults
     ''' <summary>
     ''' Only the schemas are copied here. The flares are added by AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As Link2, ByVal itemToClone As FlareGroup)
+    Public Sub New(ByVal parentIn As FeederPathSegment, ByVal itemToClone As FlareGroup)
       parentM = parentIn
       _Schema = itemToClone.Schema
       Me._Flares = New Core.DataCollection(Of FeederPathSegmentFlare)(Me, itemToClone._Flares.Schema)
     End Sub
 #End Region 'Constructors
 #Region "Ancestors"
-    Private parentM As Link2
+    Private parentM As FeederPathSegment
 
-    Public ReadOnly Property Parent() As Link2
+    Public ReadOnly Property Parent() As FeederPathSegment
       Get
         Return parentM
       End Get
@@ -118,10 +118,10 @@ Namespace TransytResults
 #Region "IClonable Support"
 
     ''' <summary>
-    ''' newParent must be a Link2, or DirectCast throws.
+    ''' newParent must be a FeederPathSegment, or DirectCast throws.
     ''' </summary>
     Public Function Merge(ByVal newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-      Dim parentLink As Link2 = DirectCast(newParent, Link2)
+      Dim parentLink As FeederPathSegment = DirectCast(newParent, FeederPathSegment)
       Dim result As New FlareGroup(parentLink, Me)
       result.AddChild(Me)
       Return result

@@ -11,8 +11,8 @@ Namespace TransytResults
     Public Class FlowCollection
         Implements IDisposable, IModelObject, IMembershipItem, ITimeSegmentItem, IFlowInput
 
-        Private _Parent As SourceItem2 'adds parent reference to item
-        ReadOnly Property Parent As SourceItem2
+        Private _Parent As EntryLinkSourcesSource 'adds parent reference to item
+        ReadOnly Property Parent As EntryLinkSourcesSource
             Get
                 Parent = _Parent
             End Get
@@ -53,7 +53,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Creates the item with schema defaults applied, the same as passing SetDefaults = True.
         ''' </summary>
-        Sub New(parentIn As SourceItem2)
+        Sub New(parentIn As EntryLinkSourcesSource)
             Me.New(parentIn, True)
         End Sub
 
@@ -63,7 +63,7 @@ Namespace TransytResults
         ''' the element names read in WriteXml and written in WriteText, so a rename has to be made
         ''' in all three places.
         ''' </summary>
-        Sub New(parentIn As SourceItem2, SetDefaults As Boolean)
+        Sub New(parentIn As EntryLinkSourcesSource, SetDefaults As Boolean)
             _Parent = parentIn
 
             'assign schema
@@ -107,7 +107,7 @@ Namespace TransytResults
         ''' field in itemToClone, but no values are copied here. Unlike the other constructor,
         ''' parentIn is not dereferenced, and the schema comes from itemToClone.
         ''' </summary>
-        Sub New(parentIn As SourceItem2, itemToClone As FlowCollection)
+        Sub New(parentIn As EntryLinkSourcesSource, itemToClone As FlowCollection)
             _Parent = parentIn
             _Schema = itemToClone.Schema
 
@@ -136,9 +136,9 @@ Namespace TransytResults
 
         'implement interface
         Public Function Merge(parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-            ' parentIn must be a SourceItem2. Any other type makes this conversion throw
+            ' parentIn must be a EntryLinkSourcesSource. Any other type makes this conversion throw
             ' InvalidCastException.
-            Dim newParent As SourceItem2 = parentIn
+            Dim newParent As EntryLinkSourcesSource = parentIn
             ' Structure first, then values. The new object is built with matching schemas, and
             ' AddChild then copies this item's values into it. Without the AddChild call the
             ' returned object would hold none of this item's values.

@@ -6,7 +6,7 @@ Imports SchemaModel
 Imports Utilities
 Namespace TransytResults
     ''' <summary>
-    ''' Data record for one time segment's flows under a SourceItem3 parent. It holds the segment
+    ''' Data record for one time segment's flows under a ExitLinkSourcesSource parent. It holds the segment
     ''' number, three flow totals, a PCU factor and a demand-set group, and passes every child
     ''' change up through DataChangedEvent.
     ''' </summary>
@@ -18,19 +18,19 @@ Namespace TransytResults
         Implements IFlowInput
 #Region " Member Variables"
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
-        Private m_Parent As SourceItem3
+        Private m_Parent As ExitLinkSourcesSource
         Private ReadOnly m_Schema As SchemaElement
         Private m_IsInCollection As Boolean = False
 #End Region
 #Region " Constructors/Destructors"
-        Public Sub New(ByVal parentIn As SourceItem3)
+        Public Sub New(ByVal parentIn As ExitLinkSourcesSource)
             Me.New(parentIn, True)
         End Sub
         ''' <summary>
         ''' The parent must not be Nothing, and its schema must have a "Flows" child, because the
         ''' schema is looked up from the parent before any field is created.
         ''' </summary>
-        Public Sub New(ByVal parentIn As SourceItem3, ByVal SetDefaults As Boolean)
+        Public Sub New(ByVal parentIn As ExitLinkSourcesSource, ByVal SetDefaults As Boolean)
             Me.m_Parent = parentIn
             ' m_Parent has to be assigned first, because the schema lookup goes through it.
             Me.m_Schema = Me.m_Parent.Schema.Children("Flows")
@@ -55,7 +55,7 @@ Namespace TransytResults
         ''' itemToClone but copies no values and applies no defaults. Merge fills the values
         ''' afterwards through AddChild.
         ''' </summary>
-        Public Sub New(ByVal parentIn As SourceItem3, ByVal itemToClone As FlowSet)
+        Public Sub New(ByVal parentIn As ExitLinkSourcesSource, ByVal itemToClone As FlowSet)
             Me.m_Parent = parentIn
             Me.m_Schema = itemToClone.Schema
             Me._AttTimeSegment = New ReportedIntField(Me, itemToClone._AttTimeSegment.Schema)
@@ -72,7 +72,7 @@ Namespace TransytResults
                 Return Me.m_IsDisposed
             End Get
         End Property
-        Public ReadOnly Property Parent() As SourceItem3
+        Public ReadOnly Property Parent() As ExitLinkSourcesSource
             Get
                 Return Me.m_Parent
             End Get
@@ -194,12 +194,12 @@ Namespace TransytResults
 #End Region
 #Region " Create copy"
         ''' <summary>
-        ''' parentIn is converted implicitly to SourceItem3, so any other parent type throws
+        ''' parentIn is converted implicitly to ExitLinkSourcesSource, so any other parent type throws
         ''' InvalidCastException. The copy takes two steps: the clone constructor creates the
         ''' structure, then AddChild copies the values.
         ''' </summary>
         Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-            Dim parentCast As SourceItem3 = parentIn
+            Dim parentCast As ExitLinkSourcesSource = parentIn
             Dim newClone As New FlowSet(parentCast, Me)
             newClone.AddChild(Me)
             Return newClone

@@ -17,9 +17,9 @@ Namespace TransytResults
 		Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 		' Runtime link back to the parent object.
-		Private myparent As Link2
+		Private myparent As FeederPathSegment
 
-		Public ReadOnly Property Parent() As Link2
+		Public ReadOnly Property Parent() As FeederPathSegment
 			Get
 				Return Me.myparent
 			End Get
@@ -83,11 +83,11 @@ Namespace TransytResults
 
 		Private myIsDisposed As Boolean
 
-		Public Sub New(ByVal parentIn As Link2)
+		Public Sub New(ByVal parentIn As FeederPathSegment)
 			Me.New(parentIn, True)
 		End Sub
 
-		Public Sub New(ByVal parentIn As Link2, ByVal SetDefaults As Boolean)
+		Public Sub New(ByVal parentIn As FeederPathSegment, ByVal SetDefaults As Boolean)
 			Me.myparent = parentIn
 			' The schema is looked up from the parent, so parentIn must not be Nothing and must
 			' already have its schema.
@@ -105,7 +105,7 @@ Namespace TransytResults
 			End If
 		End Sub
 
-		Public Sub New(ByVal parentIn As Link2, ByVal itemToClone As FlowProfile)
+		Public Sub New(ByVal parentIn As FeederPathSegment, ByVal itemToClone As FlowProfile)
 			Me.myparent = parentIn
 			' A copy reuses the source's schema objects instead of looking them up from the new
 			' parent.
@@ -156,7 +156,7 @@ Namespace TransytResults
 
 		' Creates a new copy of an existing data item.
 		Public Function Merge(ByVal cloneParent As IModelObject) As IModelObject Implements IModelObject.Merge
-			Dim newParent As Link2 = DirectCast(cloneParent, Link2)
+			Dim newParent As FeederPathSegment = DirectCast(cloneParent, FeederPathSegment)
 			Dim newItem As New FlowProfile(newParent, Me)
 			' The constructor copies only the structure; this call copies the values, so these two
 			' steps must stay in this order.

@@ -64,14 +64,14 @@ Public Class GiveWayRecord
         _VisibilityRestrictedBy = New VisibilityRestrictedByType(Me, "VisibilityRestrictedBy")
         _VisibilityRestrictedByLink = New Framework.DataModel.Types.MetaString(Me, "VisibilityRestrictedByLink")
         _VisibilityRestrictedByTrafficStream = New Framework.DataModel.Types.MetaString(Me, "VisibilityRestrictedByTrafficStream")
-        _Conflicts = New Core.DataCollection(Of ConflictItem3)(Me, "Conflict")
+        _Conflicts = New Core.DataCollection(Of ExitLinkGiveWayConflict)(Me, "Conflict")
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
         ' With SetDefaults False no conflict is added and no field gets a default, so a caller can
         ' fill the record afterwards. AnalysisSetDataGroup gets no default in either case.
         If SetDefaults Then
             ' A new record with defaults starts with exactly one conflict, itself built with
             ' defaults.
-            _Conflicts.Add(New ConflictItem3(Me, SetDefaults))
+            _Conflicts.Add(New ExitLinkGiveWayConflict(Me, SetDefaults))
             Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SameAsMajorLink)
             Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOpposed)
             Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_OpposedByConflict1Only)
@@ -109,7 +109,7 @@ Public Class GiveWayRecord
         _VisibilityRestrictedBy = New VisibilityRestrictedByType(Me, ItemToClone._VisibilityRestrictedBy.Schema)
         _VisibilityRestrictedByLink = New Framework.DataModel.Types.MetaString(Me, ItemToClone._VisibilityRestrictedByLink.Schema)
         _VisibilityRestrictedByTrafficStream = New Framework.DataModel.Types.MetaString(Me, ItemToClone._VisibilityRestrictedByTrafficStream.Schema)
-        _Conflicts = New Core.DataCollection(Of ConflictItem3)(Me, ItemToClone._Conflicts.Schema)
+        _Conflicts = New Core.DataCollection(Of ExitLinkGiveWayConflict)(Me, ItemToClone._Conflicts.Schema)
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, ItemToClone._AnalysisSetDataGroup.Schema)
     End Sub
 
@@ -162,7 +162,7 @@ Public Class GiveWayRecord
                 _VisibilityRestrictedByTrafficStream.Dispose()
                 _VisibilityRestrictedByTrafficStream = Nothing
                 ' Each conflict is disposed before the list is cleared and dropped.
-                For Each child As ConflictItem3 In _Conflicts
+                For Each child As ExitLinkGiveWayConflict In _Conflicts
                     child.Dispose()
                 Next
                 _Conflicts.Clear()
@@ -224,10 +224,10 @@ Public Class GiveWayRecord
         _VisibilityRestrictedByTrafficStream.CopyFrom(RefItemCast._VisibilityRestrictedByTrafficStream)
         ' Clearing first means a repeated call replaces the conflicts instead of adding to them.
         ' Each conflict is merged with Me as its new parent, so this record holds its own
-        ' ConflictItem3 instances and shares none with the source.
+        ' ExitLinkGiveWayConflict instances and shares none with the source.
         _Conflicts.Clear()
-        For Each child As ConflictItem3 In RefItemCast._Conflicts
-            _Conflicts.Add(CType(child.Merge(Me), ConflictItem3))
+        For Each child As ExitLinkGiveWayConflict In RefItemCast._Conflicts
+            _Conflicts.Add(CType(child.Merge(Me), ExitLinkGiveWayConflict))
         Next
         _AnalysisSetDataGroup.AddChild(RefItemCast._AnalysisSetDataGroup)
     End Sub
@@ -279,7 +279,7 @@ Public Class GiveWayRecord
         _Conflicts.Clear()
         XmlNodeList = xmlNodeIn.SelectNodes("Conflict")
         For Each XmlNodeTemp In XmlNodeList
-            Dim newConflict As New ConflictItem3(Me, False)
+            Dim newConflict As New ExitLinkGiveWayConflict(Me, False)
             newConflict.WriteXml(XmlNodeTemp)
             _Conflicts.Add(newConflict)
         Next
@@ -381,7 +381,7 @@ Public Class GiveWayRecord
             End If
             ' WriteXml reads conflicts back only from child elements named Conflict, found with
             ' SelectNodes.
-            For Each TheConflict As ConflictItem3 In _Conflicts
+            For Each TheConflict As ExitLinkGiveWayConflict In _Conflicts
                 TheConflict.WriteText(writer)
             Next
             stringTemp = _AnalysisSetDataGroup.GetXmlText()
@@ -508,7 +508,7 @@ Public Class GiveWayRecord
         End Get
     End Property
 
-    Private WithEvents _Conflicts As Core.DataCollection(Of ConflictItem3)
+    Private WithEvents _Conflicts As Core.DataCollection(Of ExitLinkGiveWayConflict)
     ''' <summary>
     ''' This is the same collection as Conflicts, seen through IConflictHolder as IConflict items.
     ''' </summary>
@@ -520,7 +520,7 @@ Public Class GiveWayRecord
     End Property
 
     <Core.CollectionItem(True, True)> _
-    Public ReadOnly Property Conflicts() As Core.ISortableList(Of ConflictItem3)
+    Public ReadOnly Property Conflicts() As Core.ISortableList(Of ExitLinkGiveWayConflict)
         Get
             Return _Conflicts
         End Get

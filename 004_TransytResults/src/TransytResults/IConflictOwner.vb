@@ -20,7 +20,7 @@ Namespace TransytResults
         ReadOnly Property PedestrianUnder18s As DoubleField
         ReadOnly Property PedestrianOver60 As DoubleField
         ReadOnly Property PedestrianImpaired As DoubleField
-        ReadOnly Property Conflict As ISchemaEnumerable(Of IConflict2)
+        ReadOnly Property Conflict As ISchemaEnumerable(Of IWalkOnRedConflict)
 
     End Interface
 

@@ -5,7 +5,7 @@ Imports SchemaModel
 
 Namespace TransytResults
     ''' <summary>
-    ''' The lanes of one Link2, held under the schema element "Lanes". Changes in any lane are
+    ''' The lanes of one FeederPathSegment, held under the schema element "Lanes". Changes in any lane are
     ''' passed on through DataChangedEvent.
     ''' </summary>
     Public Class LaneGroup
@@ -19,12 +19,12 @@ Namespace TransytResults
 
 #Region " Parent & Children "
 
-        Public ReadOnly Property Parent() As Link2
+        Public ReadOnly Property Parent() As FeederPathSegment
             Get
                 Return _Parent
             End Get
         End Property
-        Private _Parent As Link2
+        Private _Parent As FeederPathSegment
         Private ReadOnly Property IHierarchyNode_Parent() As IModelObject Implements IHierarchyNode.Parent
             Get
                 Return _Parent
@@ -58,10 +58,10 @@ Namespace TransytResults
 
 #Region " Constructors "
 
-        Public Sub New(ByVal parentIn As Link2)
+        Public Sub New(ByVal parentIn As FeederPathSegment)
             Me.New(parentIn, True)
         End Sub
-        Public Sub New(ByVal parentIn As Link2, ByVal SetDefaults As Boolean)
+        Public Sub New(ByVal parentIn As FeederPathSegment, ByVal SetDefaults As Boolean)
             _Parent = parentIn
             _Schema = _Parent.Schema.Children("Lanes")
             _Lanes = New UniqueIdCollection(Of FeederPathSegmentLane)(Me, "Lane")
@@ -76,7 +76,7 @@ Namespace TransytResults
         ''' Clone constructor. It leaves the collection empty and reuses only the schema; Merge
         ''' fills it through AddChild.
         ''' </summary>
-        Public Sub New(ByVal parentIn As Link2, ByVal itemToClone As LaneGroup)
+        Public Sub New(ByVal parentIn As FeederPathSegment, ByVal itemToClone As LaneGroup)
             _Parent = parentIn
             _Schema = itemToClone.Schema
             _Lanes = New UniqueIdCollection(Of FeederPathSegmentLane)(Me, itemToClone._Lanes.Schema)
@@ -128,7 +128,7 @@ Namespace TransytResults
 #Region " CopyFrom "
 
         Public Function Merge(ByVal parent As IModelObject) As IModelObject Implements IModelObject.Merge
-            Dim o As Link2 = DirectCast(parent, Link2)
+            Dim o As FeederPathSegment = DirectCast(parent, FeederPathSegment)
             Dim newObject As New LaneGroup(o, Me)
             newObject.AddChild(Me)
             Return newObject

@@ -8,7 +8,7 @@ Imports SchemaModel
 Namespace TransytResults
 
 ''' <summary>
-''' Modelling settings for one Link2, held as a fixed set of child data items. Adding a field means
+''' Modelling settings for one FeederPathSegment, held as a fixed set of child data items. Adding a field means
 ''' touching both constructors, Dispose, AddChild, WriteXml, WriteText and the Handles list of
 ''' OnItemDataChanged. If one of these is missed, that field will not be cloned, saved, loaded or
 ''' reported as changed.
@@ -18,20 +18,20 @@ Public Class ModellingSettings
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-    Public ReadOnly Property Parent As Link2
+    Public ReadOnly Property Parent As FeederPathSegment
         Get
             Return _Parent
         End Get
     End Property
     ''' <summary>
-    ''' Gives the same Link2 as Parent, typed as IModelObject for the hierarchy interface.
+    ''' Gives the same FeederPathSegment as Parent, typed as IModelObject for the hierarchy interface.
     ''' </summary>
     Private ReadOnly Property IHierarchyNode_Parent As IModelObject Implements IHierarchyNode.Parent
         Get
             Return _Parent
         End Get
     End Property
-    Private _Parent As Link2
+    Private _Parent As FeederPathSegment
 
     Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
 
@@ -219,7 +219,7 @@ Public Class ModellingSettings
     ''' <summary>
     ''' Builds the settings with every child set to its default value.
     ''' </summary>
-    Public Sub New(ByVal parentIN As Link2)
+    Public Sub New(ByVal parentIN As FeederPathSegment)
         Me.New(parentIN, True)
     End Sub
 
@@ -227,7 +227,7 @@ Public Class ModellingSettings
     ''' parentIN must not be Nothing, and its schema must have a "Modelling" child. This constructor
     ''' reads both before any child item is created.
     ''' </summary>
-    Public Sub New(ByVal parentIN As Link2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIN As FeederPathSegment, ByVal SetDefaults As Boolean)
         _Parent = parentIN
 
         _Schema = _Parent.Schema.Children("Modelling")
@@ -298,7 +298,7 @@ Public Class ModellingSettings
     ''' fills the values in afterwards through AddChild. The schema comes from itemToClone rather
     ''' than being looked up again under parentIN.
     ''' </summary>
-    Public Sub New(ByVal parentIN As Link2, ByVal itemToClone As ModellingSettings)
+    Public Sub New(ByVal parentIN As FeederPathSegment, ByVal itemToClone As ModellingSettings)
         ' clone constructor
         _Parent = parentIN
         _Schema = itemToClone.Schema
@@ -413,11 +413,11 @@ Public Class ModellingSettings
 
     ''' <summary>
     ''' Returns a new instance under parentIn that holds this instance's values in freshly created
-    ''' children. The result shares no child objects with this instance. parentIn must be a Link2,
+    ''' children. The result shares no child objects with this instance. parentIn must be a FeederPathSegment,
     ''' otherwise CType throws an InvalidCastException.
     ''' </summary>
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim NewModellingIn As New ModellingSettings(CType(parentIn, Link2), Me)
+        Dim NewModellingIn As New ModellingSettings(CType(parentIn, FeederPathSegment), Me)
 
         ' Copies this instance's values into the new one. The clone constructor only set up the
         ' schemas.

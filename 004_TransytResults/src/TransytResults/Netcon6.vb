@@ -16,9 +16,9 @@ Public Class FeederPathSegmentNetcon
 #End Region
 
 #Region "Construction/Destruction Methods-----------------------"
-    Private ParentValue As Link2
+    Private ParentValue As FeederPathSegment
 #Region "Parent"
-    Public ReadOnly Property Parent() As Link2
+    Public ReadOnly Property Parent() As FeederPathSegment
         Get
             Return ParentValue
         End Get
@@ -108,10 +108,10 @@ Public Class FeederPathSegmentNetcon
 #End Region ' Children
 
 #Region "Constructors-------------------------------------------"
-    Public Sub New(ByVal parentIn As Link2)
+    Public Sub New(ByVal parentIn As FeederPathSegment)
         Me.New(parentIn, True)
     End Sub
-    Public Sub New(ByVal parentIn As Link2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As FeederPathSegment, ByVal SetDefaults As Boolean)
         ParentValue = parentIn
         ' SchemaValue must be set before the children are built, because the FeederPathSegmentNetconBends constructor
         ' reads this object's Schema to find "Bends". parentIn must not be Nothing.
@@ -136,7 +136,7 @@ Public Class FeederPathSegmentNetcon
     ''' Only the schema is taken from itemToClone. The bends start empty and the flags hold no
     ''' copied values until AddChild runs, as Merge does.
     ''' </summary>
-    Public Sub New(ByVal parentIn As Link2, ByVal itemToClone As FeederPathSegmentNetcon)
+    Public Sub New(ByVal parentIn As FeederPathSegment, ByVal itemToClone As FeederPathSegmentNetcon)
         ParentValue = parentIn
         SchemaValue = itemToClone.Schema
 
@@ -190,11 +190,11 @@ Public Class FeederPathSegmentNetcon
 #Region "IModelObject Methods-------------------------------------"
     ''' <summary>
     ''' This builds a new instance under Parent that shares this object's schema, then copies the
-    ''' values across with AddChild. Parent must be a Link2, or the CType throws
+    ''' values across with AddChild. Parent must be a FeederPathSegment, or the CType throws
     ''' InvalidCastException.
     ''' </summary>
     Public Function Merge(ByVal Parent As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim ParentAsSpecificType As Link2 = CType(Parent, Link2)
+        Dim ParentAsSpecificType As FeederPathSegment = CType(Parent, FeederPathSegment)
         Dim ResultAsSpecificType As FeederPathSegmentNetcon = _
             New FeederPathSegmentNetcon(ParentAsSpecificType, Me)
         ResultAsSpecificType.AddChild(Me)

@@ -7,7 +7,7 @@ Imports Utilities
 Imports Framework.DataModel.Types
 Namespace TransytResults
     ''' <summary>
-    ''' Shape record for a link under a SourceItem3 parent. It holds a bend collection, the UFS
+    ''' Shape record for a link under a ExitLinkSourcesSource parent. It holds a bend collection, the UFS
     ''' value and four Bezier vectors: start and end positions with their projections. Child changes
     ''' are passed up through DataChangedEvent.
     ''' </summary>
@@ -17,11 +17,11 @@ Namespace TransytResults
         Implements ILinkGeometry
 #Region " Member Variables"
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
-        Private m_Parent As SourceItem3
+        Private m_Parent As ExitLinkSourcesSource
         Private ReadOnly m_Schema As SchemaElement
 #End Region
 #Region " Constructors/Destructors"
-        Public Sub New(ByVal parentIn As SourceItem3)
+        Public Sub New(ByVal parentIn As ExitLinkSourcesSource)
             Me.New(parentIn, True)
         End Sub
         ''' <summary>
@@ -29,7 +29,7 @@ Namespace TransytResults
         ''' collection receives SetDefaults directly instead of going through InitializeFieldValue like the
         ''' other fields.
         ''' </summary>
-        Public Sub New(ByVal parentIn As SourceItem3, ByVal SetDefaults As Boolean)
+        Public Sub New(ByVal parentIn As ExitLinkSourcesSource, ByVal SetDefaults As Boolean)
             Me.m_Parent = parentIn
             Me.m_Schema = Me.m_Parent.Schema.Children("Netcon")
             Me._Bends = New ExitLinkSourceNetconBends(Me, SetDefaults)
@@ -51,7 +51,7 @@ Namespace TransytResults
         ''' other fields get only the source schema elements. Merge copies the values afterwards
         ''' through AddChild.
         ''' </summary>
-        Public Sub New(ByVal parentIn As SourceItem3, ByVal itemToClone As NetconSettings)
+        Public Sub New(ByVal parentIn As ExitLinkSourcesSource, ByVal itemToClone As NetconSettings)
             Me.m_Parent = parentIn
             Me.m_Schema = itemToClone.Schema
             Me._Bends = New ExitLinkSourceNetconBends(Me, itemToClone._Bends)
@@ -68,7 +68,7 @@ Namespace TransytResults
                 Return Me.m_IsDisposed
             End Get
         End Property
-        Public ReadOnly Property Parent() As SourceItem3
+        Public ReadOnly Property Parent() As ExitLinkSourcesSource
             Get
                 Return Me.m_Parent
             End Get
@@ -185,12 +185,12 @@ Namespace TransytResults
 #End Region
 #Region " Create copy"
         ''' <summary>
-        ''' parentIn is converted implicitly to SourceItem3, so any other parent type throws
+        ''' parentIn is converted implicitly to ExitLinkSourcesSource, so any other parent type throws
         ''' InvalidCastException. The clone constructor creates the structure first, then AddChild
         ''' copies the values.
         ''' </summary>
         Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-            Dim parentCast As SourceItem3 = parentIn
+            Dim parentCast As ExitLinkSourcesSource = parentIn
             Dim newClone As New NetconSettings(parentCast, Me)
             newClone.AddChild(Me)
             Return newClone

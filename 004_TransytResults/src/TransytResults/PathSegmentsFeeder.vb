@@ -29,7 +29,7 @@ Public Class PathSegmentsFeeder
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStream, ByVal SetDefaults As Boolean)
         ParentTrafficStream = parentIn
         m_ProtoTypeNode = ParentTrafficStream.Schema.Children("PathSegmentsFeeder")
-        _PathSegments = New Core.UniqueIdCollection(Of Link2)(Me, "PathSegment")
+        _PathSegments = New Core.UniqueIdCollection(Of FeederPathSegment)(Me, "PathSegment")
     End Sub
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStream, ByVal itemToClone As PathSegmentsFeeder)
         ParentTrafficStream = parentIn
@@ -37,20 +37,20 @@ Public Class PathSegmentsFeeder
 
         ' Takes the schema and the collection schema from the source but copies no items. Merge
         ' fills them afterwards through AddChild.
-        _PathSegments = New Core.UniqueIdCollection(Of Link2)(Me, itemToClone._PathSegments.Schema)
+        _PathSegments = New Core.UniqueIdCollection(Of FeederPathSegment)(Me, itemToClone._PathSegments.Schema)
     End Sub
 
     Private ParentTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream
     Dim m_ProtoTypeNode As SchemaModel.SchemaElement
 
-    Private WithEvents _PathSegments As Core.UniqueIdCollection(Of Link2)
+    Private WithEvents _PathSegments As Core.UniqueIdCollection(Of FeederPathSegment)
     Private ReadOnly Property PathSegment As Core.ISchemaEnumerable(Of TRANSYTDataModel.TRANSYTData.ILink) Implements IPathSegmentList.PathSegment
         Get
             Return _PathSegments
         End Get
     End Property
     <Core.CollectionItem(True, True)>
-    Public ReadOnly Property PathSegments As Core.IUniqueIndexed(Of Link2)
+    Public ReadOnly Property PathSegments As Core.IUniqueIndexed(Of FeederPathSegment)
         Get
             Return _PathSegments
         End Get
@@ -67,7 +67,7 @@ Public Class PathSegmentsFeeder
         ' A second call, or a call with disposing False, only sets the flag. Each segment is
         ' disposed before the collection is released.
         If Not disposedValue AndAlso (disposing) Then
-            For Each PathSegment As Link2 In _PathSegments
+            For Each PathSegment As FeederPathSegment In _PathSegments
                 PathSegment.Dispose()
             Next
             _PathSegments.Clear()
@@ -109,7 +109,7 @@ Public Class PathSegmentsFeeder
         _PathSegments.Clear()
 
         For Each ChildNode As System.Xml.XmlNode In node.SelectNodes("PathSegment")
-            Dim act = New Link2(Me, False)
+            Dim act = New FeederPathSegment(Me, False)
             act.WriteXml(ChildNode)
             _PathSegments.Add(act)
         Next ChildNode
@@ -118,7 +118,7 @@ Public Class PathSegmentsFeeder
         ' When the schema is not permitted, nothing is written, not even the enclosing tags.
         If Not PermittedTrafficChecker.IsSchemaPermitted(Me, m_ProtoTypeNode) Then Exit Sub
         writer.WriteLine("<PathSegmentsFeeder>")
-        For Each PathSegment As Link2 In _PathSegments
+        For Each PathSegment As FeederPathSegment In _PathSegments
             PathSegment.WriteText(writer)
         Next
         writer.WriteLine("</PathSegmentsFeeder>")
@@ -132,10 +132,10 @@ Public Class PathSegmentsFeeder
     Private Sub _PathSegments_DataChangedEvent(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _PathSegments.DataChangedEvent
         RaiseEvent DataChangedEvent(sender, e)
     End Sub
-    Public Function GetPathSegment(ByVal key As String) As Link2
+    Public Function GetPathSegment(ByVal key As String) As FeederPathSegment
         Return PathSegments(key)
     End Function
-    Public Function FindPathSegment(ByVal key As String) As Link2
+    Public Function FindPathSegment(ByVal key As String) As FeederPathSegment
         Return PathSegments(key)
     End Function
 End Class

@@ -3,13 +3,13 @@ Imports System.IO
 
 Namespace TransytResults
     ''' <summary>
-    ''' Results for one time segment under a Link2 parent. Each results section is a child object
+    ''' Results for one time segment under a FeederPathSegment parent. Each results section is a child object
     ''' whose DataChanged events are forwarded through this node.
     ''' </summary>
     Public Class ResultsNode
         Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Core.ITimeSegmentItem, TRANSYTDataModel.TRANSYTData.ILTSResults
 
-        Private m_Parent As Link2
+        Private m_Parent As FeederPathSegment
         Private ReadOnly m_Schema As SchemaModel.SchemaElement
         Private m_IsInCollection As Boolean
         Private WithEvents _AttTimeSegment As DataTypes.ReportedIntField
@@ -26,14 +26,14 @@ Namespace TransytResults
 
         Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
-        Public ReadOnly Property Parent As Link2
+        Public ReadOnly Property Parent As FeederPathSegment
             Get
                 Return m_Parent
             End Get
         End Property
 
         ''' <summary>
-        ''' Exposes the Link2 parent through IHierarchyNode. It returns Nothing after Dispose.
+        ''' Exposes the FeederPathSegment parent through IHierarchyNode. It returns Nothing after Dispose.
         ''' </summary>
         Private ReadOnly Property HierarchyParent As Core.IModelObject Implements Core.IHierarchyNode.Parent
             Get
@@ -187,11 +187,11 @@ Namespace TransytResults
         ''' <summary>
         ''' Same as passing SetDefaults True, so a new node starts with default values.
         ''' </summary>
-        Public Sub New(parentIn As Link2)
+        Public Sub New(parentIn As FeederPathSegment)
             Me.New(parentIn, True)
         End Sub
 
-        Public Sub New(parentIn As Link2, SetDefaults As Boolean)
+        Public Sub New(parentIn As FeederPathSegment, SetDefaults As Boolean)
             m_IsInCollection = False
             m_Parent = parentIn
             ' parentIn must not be Nothing, and its schema must have a "Results" child. Every
@@ -219,7 +219,7 @@ Namespace TransytResults
         ''' matching source section. The time segment gets only the source field's schema here;
         ''' Merge follows up with AddChild, which copies it through CopyFrom.
         ''' </summary>
-        Public Sub New(parentIn As Link2, itemToClone As ResultsNode)
+        Public Sub New(parentIn As FeederPathSegment, itemToClone As ResultsNode)
             ' A new copy starts outside any collection, whatever the source's membership.
             m_IsInCollection = False
             m_Parent = parentIn
@@ -286,10 +286,10 @@ Namespace TransytResults
 
         ''' <summary>
         ''' Builds a clone under the new parent, then runs AddChild against this node to bring the
-        ''' contents across. newParent must be a Link2, or DirectCast throws InvalidCastException.
+        ''' contents across. newParent must be a FeederPathSegment, or DirectCast throws InvalidCastException.
         ''' </summary>
         Public Function Merge(newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-            Dim parentLink As Link2 = DirectCast(newParent, Link2)
+            Dim parentLink As FeederPathSegment = DirectCast(newParent, FeederPathSegment)
             Dim newItem As ResultsNode = New ResultsNode(parentLink, Me)
             newItem.AddChild(Me)
             Return newItem

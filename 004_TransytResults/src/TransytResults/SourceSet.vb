@@ -10,7 +10,7 @@ Imports SchemaModel
 
 Namespace TransytResults
 	''' <summary>
-	''' Traffic sources of one Link2: a single Entry followed by a list of SourceItem children. The
+	''' Traffic sources of one FeederPathSegment: a single Entry followed by a list of SourceItem children. The
 	''' schema is the parent schema's "Sources" child.
 	''' </summary>
 	Public Class SourceSet
@@ -23,14 +23,14 @@ Namespace TransytResults
 
 		Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-		Private m_Parent As Link2
+		Private m_Parent As FeederPathSegment
 		Private ReadOnly m_Schema As SchemaElement
 
 #End Region ' Private Members
 
 #Region "Attribute Data Items"
 
-		Public ReadOnly Property Parent() As Link2
+		Public ReadOnly Property Parent() As FeederPathSegment
 			Get
 				Return m_Parent
 			End Get
@@ -78,10 +78,10 @@ Namespace TransytResults
 
 #Region "Construction"
 
-		Public Sub New(ByVal parentIn As Link2)
+		Public Sub New(ByVal parentIn As FeederPathSegment)
 			Me.New(parentIn, True)
 		End Sub
-		Public Sub New(ByVal parentIn As Link2, ByVal SetDefaults As Boolean)
+		Public Sub New(ByVal parentIn As FeederPathSegment, ByVal SetDefaults As Boolean)
 
 			' parent constructor variables
 			m_Parent = parentIn
@@ -94,7 +94,7 @@ Namespace TransytResults
 			_Sources = New DataCollection(Of SourceItem)(Me, "Source")
 
 		End Sub
-		Public Sub New(ByVal parentIn As Link2, ByVal itemToClone As SourceSet)
+		Public Sub New(ByVal parentIn As FeederPathSegment, ByVal itemToClone As SourceSet)
 
 			' parent constructor variables
 			m_Parent = parentIn
@@ -151,7 +151,7 @@ Namespace TransytResults
 #Region "Copy To"
 
 		Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-			Dim newParent As Link2 = DirectCast(parentIn, Link2)
+			Dim newParent As FeederPathSegment = DirectCast(parentIn, FeederPathSegment)
 			Dim newClone As New SourceSet(newParent, Me)
 			newClone.AddChild(Me)
 			Return newClone

@@ -100,18 +100,18 @@ Namespace TransytResults
             End Get
         End Property
 
-        Private WithEvents _Conflicts As DataCollection(Of ConflictItem4)
+        Private WithEvents _Conflicts As DataCollection(Of ExitLinkWalkOnRedConflict)
         ''' <summary>
-        ''' The same collection is exposed as IConflict2 entries for IConflictOwner and as the
+        ''' The same collection is exposed as IWalkOnRedConflict entries for IConflictOwner and as the
         ''' public sortable Conflicts list.
         ''' </summary>
-        Private ReadOnly Property ConflictOwnerConflict() As ISchemaEnumerable(Of IConflict2) Implements IConflictOwner.Conflict
+        Private ReadOnly Property ConflictOwnerConflict() As ISchemaEnumerable(Of IWalkOnRedConflict) Implements IConflictOwner.Conflict
             Get
                 Return _Conflicts
             End Get
         End Property
         <CollectionItem(True, True)> _
-        Public ReadOnly Property Conflicts() As ISortableList(Of ConflictItem4)
+        Public ReadOnly Property Conflicts() As ISortableList(Of ExitLinkWalkOnRedConflict)
             Get
                 Return _Conflicts
             End Get
@@ -149,10 +149,10 @@ Namespace TransytResults
             Me._PedestrianUnder18s = New DoubleField(Me, "PedestrianUnder18s")
             Me._PedestrianOver60 = New DoubleField(Me, "PedestrianOver60")
             Me._PedestrianImpaired = New DoubleField(Me, "PedestrianImpaired")
-            Me._Conflicts = New DataCollection(Of ConflictItem4)(Me, "Conflict")
+            Me._Conflicts = New DataCollection(Of ExitLinkWalkOnRedConflict)(Me, "Conflict")
             Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
             If SetDefaults Then
-                Me._Conflicts.Add(New ConflictItem4(Me, SetDefaults))
+                Me._Conflicts.Add(New ExitLinkWalkOnRedConflict(Me, SetDefaults))
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PedestrianTrafficDirection)
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PedestrianLookDirection)
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PedestrianCrossingStyle)
@@ -185,7 +185,7 @@ Namespace TransytResults
             Me._PedestrianUnder18s = New DoubleField(Me, itemToClone._PedestrianUnder18s.Schema)
             Me._PedestrianOver60 = New DoubleField(Me, itemToClone._PedestrianOver60.Schema)
             Me._PedestrianImpaired = New DoubleField(Me, itemToClone._PedestrianImpaired.Schema)
-            Me._Conflicts = New DataCollection(Of ConflictItem4)(Me, itemToClone._Conflicts.Schema)
+            Me._Conflicts = New DataCollection(Of ExitLinkWalkOnRedConflict)(Me, itemToClone._Conflicts.Schema)
             Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
 
         End Sub
@@ -223,7 +223,7 @@ Namespace TransytResults
                     Me._PedestrianImpaired = Nothing
                     ' Conflicts are disposed one by one before the list is cleared, because Clear
                     ' only removes them from the list.
-                    For Each item As ConflictItem4 In Me._Conflicts
+                    For Each item As ExitLinkWalkOnRedConflict In Me._Conflicts
                         item.Dispose()
                     Next
                     Me._Conflicts.Clear()
@@ -276,8 +276,8 @@ Namespace TransytResults
             ' objects.
             With Me._Conflicts
                 .Clear()
-                For Each item As ConflictItem4 In WalkOnRedData._Conflicts
-                    .Add(CType(item.Merge(Me), ConflictItem4))
+                For Each item As ExitLinkWalkOnRedConflict In WalkOnRedData._Conflicts
+                    .Add(CType(item.Merge(Me), ExitLinkWalkOnRedConflict))
                 Next
             End With
 
@@ -342,7 +342,7 @@ Namespace TransytResults
                 For Each conflictNode In list
                     ' False stops the new item from creating its own defaults before the XML
                     ' values are loaded into it.
-                    Dim item As New ConflictItem4(Me, False)
+                    Dim item As New ExitLinkWalkOnRedConflict(Me, False)
                     item.WriteXml(conflictNode)
                     .Add(item)
                 Next
@@ -428,7 +428,7 @@ Namespace TransytResults
 
             ' Each conflict writes its own element, in list order, between PedestrianImpaired and
             ' DemandSetDataGroup.
-            Dim item As ConflictItem4
+            Dim item As ExitLinkWalkOnRedConflict
             For Each item In Me._Conflicts
                 item.WriteText(writer)
             Next

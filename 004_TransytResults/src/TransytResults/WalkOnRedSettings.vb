@@ -33,7 +33,7 @@ Namespace TransytResults
         Private WithEvents _PedestrianUnder18s As DoubleField
         Private WithEvents _PedestrianOver60 As DoubleField
         Private WithEvents _PedestrianImpaired As DoubleField
-        Private WithEvents _Conflicts As DataCollection(Of Conflict4)
+        Private WithEvents _Conflicts As DataCollection(Of EntryLinkWalkOnRedConflict)
         Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 
         Public ReadOnly Property Parent As EntryLink
@@ -116,13 +116,13 @@ Namespace TransytResults
         ''' Exposes the same collection as Conflicts through IConflictOwner, so changes made through
         ''' either view affect both.
         ''' </summary>
-        Private ReadOnly Property ConflictList As ISchemaEnumerable(Of IConflict2) Implements IConflictOwner.Conflict
+        Private ReadOnly Property ConflictList As ISchemaEnumerable(Of IWalkOnRedConflict) Implements IConflictOwner.Conflict
             Get
                 Return _Conflicts
             End Get
         End Property
 
-        <CollectionItem(True, True)> Public ReadOnly Property Conflicts As ISortableList(Of Conflict4)
+        <CollectionItem(True, True)> Public ReadOnly Property Conflicts As ISortableList(Of EntryLinkWalkOnRedConflict)
             Get
                 Return _Conflicts
             End Get
@@ -157,7 +157,7 @@ Namespace TransytResults
             Me._PedestrianUnder18s = New DoubleField(Me, "PedestrianUnder18s")
             Me._PedestrianOver60 = New DoubleField(Me, "PedestrianOver60")
             Me._PedestrianImpaired = New DoubleField(Me, "PedestrianImpaired")
-            Me._Conflicts = New DataCollection(Of Conflict4)(Me, "Conflict")
+            Me._Conflicts = New DataCollection(Of EntryLinkWalkOnRedConflict)(Me, "Conflict")
 
             Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
@@ -165,7 +165,7 @@ Namespace TransytResults
             ' the conflict list stays empty, ready to be filled by loading or merging.
             If SetDefaults Then
                 ' Set Default values for sub-sections
-                _Conflicts.Add(New Conflict4(Me, SetDefaults))
+                _Conflicts.Add(New EntryLinkWalkOnRedConflict(Me, SetDefaults))
                 ' Set Default value for items
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianTrafficDirection)
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianLookDirection)
@@ -198,7 +198,7 @@ Namespace TransytResults
             Me._PedestrianUnder18s = New DoubleField(Me, itemToClone._PedestrianUnder18s.Schema)
             Me._PedestrianOver60 = New DoubleField(Me, itemToClone._PedestrianOver60.Schema)
             Me._PedestrianImpaired = New DoubleField(Me, itemToClone._PedestrianImpaired.Schema)
-            Me._Conflicts = New DataCollection(Of Conflict4)(Me, itemToClone._Conflicts.Schema)
+            Me._Conflicts = New DataCollection(Of EntryLinkWalkOnRedConflict)(Me, itemToClone._Conflicts.Schema)
             Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
             '--- Typical code for cloning data - end
         End Sub
@@ -234,7 +234,7 @@ Namespace TransytResults
                     _PedestrianImpaired = Nothing
                     ' Each conflict is disposed before the list is cleared, because Clear only
                     ' drops the references.
-                    For Each conflictsItem As Conflict4 In _Conflicts
+                    For Each conflictsItem As EntryLinkWalkOnRedConflict In _Conflicts
                         conflictsItem.Dispose()
                     Next
                     _Conflicts.Clear()
@@ -285,8 +285,8 @@ Namespace TransytResults
             ' Any existing conflicts are dropped. Each source conflict is merged with this object
             ' as its parent, so the copies belong here rather than to the source.
             _Conflicts.Clear()
-            For Each item As Conflict4 In itemTyped._Conflicts
-                _Conflicts.Add(CType(item.Merge(Me), Conflict4))
+            For Each item As EntryLinkWalkOnRedConflict In itemTyped._Conflicts
+                _Conflicts.Add(CType(item.Merge(Me), EntryLinkWalkOnRedConflict))
             Next
 
             Me._DemandSetDataGroup.AddChild(itemTyped._DemandSetDataGroup)
@@ -325,7 +325,7 @@ Namespace TransytResults
             For Each xmlNodeItem In xmlNode.SelectNodes("Conflict")
                 ' False skips defaults so the new conflict holds only what its own element
                 ' supplies.
-                Dim conflictsItem As New Conflict4(Me, False)
+                Dim conflictsItem As New EntryLinkWalkOnRedConflict(Me, False)
                 conflictsItem.WriteXml(xmlNodeItem)
                 Me._Conflicts.Add(conflictsItem)
             Next
@@ -405,7 +405,7 @@ Namespace TransytResults
 
             ' Each conflict writes its own element. They are written between PedestrianImpaired
             ' and DemandSetDataGroup, in list order.
-            For Each conflictsItem As Conflict4 In _Conflicts
+            For Each conflictsItem As EntryLinkWalkOnRedConflict In _Conflicts
                 conflictsItem.WriteText(streamWriter)
             Next
 

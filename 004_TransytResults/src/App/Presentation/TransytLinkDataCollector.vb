@@ -40,7 +40,7 @@ Namespace App.Presentation
                 For i As Integer = 0 To dataFile.TimeSegmentManager.NumberOfTimeSegments
                     If Not (i = 0 And dataFile.TimeSegmentManager.NumberOfTimeSegments = 1) Then
                         ' Pedestrian entry flows contribute TotalFlow only, with no PCUFactor.
-                        dependencies.Add(CType(dataObject, TransytResults.LinkFlowSet2)(i).TotalFlow)
+                        dependencies.Add(CType(dataObject, TransytResults.EntryLinkFlowSet)(i).TotalFlow)
 
                     End If
                 Next

@@ -62,16 +62,16 @@ Namespace Transyt.CycleTiming
                 ' The exit link is the walk across the crossing: the cruise values of its link
                 ' sources are converted over its length (CruiseSpeedConverter), as on any link.
                 side.ExitLink.Length.Value = ped_crossing.Length.Value
-                Dim exitSources As New List(Of SourceItem3)
+                Dim exitSources As New List(Of ExitLinkSourcesSource)
                 For Each otherSide As TRANSYTData.Side In ped_crossing.Sides
                     If otherSide Is side Then Continue For
                     exitSources.Add(SetLinkSource(data_file, side.ExitLink.Sources, side.ExitLink.Sources.Sources, otherSide.EntryLink.UniqueID.Value, ped_crossing.CruiseTime, ped_crossing.CruiseSpeed))
                 Next
-                For Each oldSource In New List(Of SourceItem3)(side.ExitLink.Sources.Sources)
+                For Each oldSource In New List(Of ExitLinkSourcesSource)(side.ExitLink.Sources.Sources)
                     If oldSource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link AndAlso Not exitSources.Contains(oldSource) Then side.ExitLink.Sources.Sources.Remove(oldSource)
                 Next
 
-                Dim entrySources As New List(Of SourceItem2)
+                Dim entrySources As New List(Of EntryLinkSourcesSource)
                 Dim sideKey As String = side.DisplayID.ToString()
                 If crossing_connector_dictionary.ContainsKey(sideKey) Then
                     For Each joined As KeyValuePair(Of String, TRANSYTData.PedestrianCrossingConnector) In crossing_connector_dictionary(sideKey)
@@ -83,7 +83,7 @@ Namespace Transyt.CycleTiming
                         entrySources.Add(SetLinkSource(data_file, side.EntryLink.Sources, side.EntryLink.Sources.Sources, joinedSide.ExitLink.UniqueID.Value, joined.Value.CruiseTime, joined.Value.CruiseSpeed))
                     Next
                 End If
-                For Each oldSource In New List(Of SourceItem2)(side.EntryLink.Sources.Sources)
+                For Each oldSource In New List(Of EntryLinkSourcesSource)(side.EntryLink.Sources.Sources)
                     If oldSource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link AndAlso Not entrySources.Contains(oldSource) Then side.EntryLink.Sources.Sources.Remove(oldSource)
                 Next
             Next

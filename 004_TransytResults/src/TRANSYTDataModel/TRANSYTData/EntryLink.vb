@@ -55,8 +55,8 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _IncludeInTxC As BoolDataItem
         Private WithEvents _FirstDetectorLocation As DistanceNode
         Private WithEvents _Modelling As LinkModelSettings
-        Private WithEvents _Flows As LinkFlowSet2
-        Private WithEvents _Signals As SignalSettings3
+        Private WithEvents _Flows As EntryLinkFlowSet
+        Private WithEvents _Signals As EntryLinkSignalSettings
         Private WithEvents _GiveWayData As GiveWayEntry
         Private WithEvents _WalkOnRedData As WalkOnRedSettings
         Private WithEvents _Sources As EntryLinkSources
@@ -265,7 +265,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property Flows() As LinkFlowSet2
+        Public ReadOnly Property Flows() As EntryLinkFlowSet
             Get
                 Return _Flows
             End Get
@@ -278,7 +278,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property Signals() As SignalSettings3
+        Public ReadOnly Property Signals() As EntryLinkSignalSettings
             Get
                 Return _Signals
             End Get
@@ -462,8 +462,8 @@ Namespace TRANSYTDataModel.TRANSYTData
             _IncludeInTxC = New BoolDataItem(Me, "IncludeInTxC")
             _FirstDetectorLocation = New DistanceNode(Me, "FirstDetectorLocation")
             _Modelling = New LinkModelSettings(Me, SetDefaults)
-            _Flows = New LinkFlowSet2(Me, SetDefaults)
-            _Signals = New SignalSettings3(Me, SetDefaults)
+            _Flows = New EntryLinkFlowSet(Me, SetDefaults)
+            _Signals = New EntryLinkSignalSettings(Me, SetDefaults)
             _GiveWayData = New GiveWayEntry(Me, SetDefaults)
             _WalkOnRedData = New WalkOnRedSettings(Me, SetDefaults)
             _Sources = New EntryLinkSources(Me, SetDefaults)
@@ -535,8 +535,8 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' Composite members are built from the source's matching member. Merge's AddChild then
             ' merges values into them.
             _Modelling = New LinkModelSettings(Me, itemToClone._Modelling)
-            _Flows = New LinkFlowSet2(Me, itemToClone._Flows)
-            _Signals = New SignalSettings3(Me, itemToClone._Signals)
+            _Flows = New EntryLinkFlowSet(Me, itemToClone._Flows)
+            _Signals = New EntryLinkSignalSettings(Me, itemToClone._Signals)
             _GiveWayData = New GiveWayEntry(Me, itemToClone._GiveWayData)
             _WalkOnRedData = New WalkOnRedSettings(Me, itemToClone._WalkOnRedData)
             _Sources = New EntryLinkSources(Me, itemToClone._Sources)
@@ -1040,7 +1040,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' Goes through Flows.Flowss, so it works only while Flows is set, which means not after
         ''' Dispose.
         ''' </summary>
-        Public Function GetFlow(ByVal index As Integer) As TimeSegmentFlow2
+        Public Function GetFlow(ByVal index As Integer) As EntryLinkTimeSegmentFlow
             Return Flows.Flowss(index)
         End Function
 

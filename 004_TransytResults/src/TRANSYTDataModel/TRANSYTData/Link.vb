@@ -37,7 +37,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _Flows As TransytResults.LinkFlowSet
         Private WithEvents _Signals As LinkSignals
         Private WithEvents _GiveWayData As LinkGiveWayData
-        Private WithEvents _WalkOnRedData As TransytResults.WalkOnRedData3
+        Private WithEvents _WalkOnRedData As TransytResults.LinkWalkOnRedData
         Private WithEvents _Sources As LinkSources
         Private WithEvents _Flares As TransytResults.LinkFlaresCollection
         Private WithEvents _Lanes As TransytResults.LinkLaneSet
@@ -268,7 +268,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property WalkOnRedData As TransytResults.WalkOnRedData3
+        Public ReadOnly Property WalkOnRedData As TransytResults.LinkWalkOnRedData
             Get
                 Return _WalkOnRedData
             End Get
@@ -388,7 +388,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Flows = New TransytResults.LinkFlowSet(Me, SetDefaults)
             _Signals = New LinkSignals(Me, SetDefaults)
             _GiveWayData = New LinkGiveWayData(Me, SetDefaults)
-            _WalkOnRedData = New TransytResults.WalkOnRedData3(Me, SetDefaults)
+            _WalkOnRedData = New TransytResults.LinkWalkOnRedData(Me, SetDefaults)
             _Sources = New LinkSources(Me, SetDefaults)
             _Flares = New TransytResults.LinkFlaresCollection(Me, SetDefaults)
             _Lanes = New TransytResults.LinkLaneSet(Me, SetDefaults)
@@ -456,7 +456,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Flows = New TransytResults.LinkFlowSet(Me, itemToClone._Flows)
             _Signals = New LinkSignals(Me, itemToClone._Signals)
             _GiveWayData = New LinkGiveWayData(Me, itemToClone._GiveWayData)
-            _WalkOnRedData = New TransytResults.WalkOnRedData3(Me, itemToClone._WalkOnRedData)
+            _WalkOnRedData = New TransytResults.LinkWalkOnRedData(Me, itemToClone._WalkOnRedData)
             _Sources = New LinkSources(Me, itemToClone._Sources)
             _Flares = New TransytResults.LinkFlaresCollection(Me, itemToClone._Flares)
             _Lanes = New TransytResults.LinkLaneSet(Me, itemToClone._Lanes)

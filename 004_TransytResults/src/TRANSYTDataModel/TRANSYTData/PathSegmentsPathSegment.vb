@@ -255,14 +255,14 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
 
-        Private WithEvents _GiveWayData As GiveWayData2
+        Private WithEvents _GiveWayData As PathSegmentGiveWayData
         Private ReadOnly Property GiveWayDataA1() As IConflictHolder Implements ILink.GiveWayData
             Get
                 Return (_GiveWayData)
             End Get
         End Property
         <CollectionItem(True, False)>
-        Public ReadOnly Property GiveWayData() As GiveWayData2
+        Public ReadOnly Property GiveWayData() As PathSegmentGiveWayData
             Get
                 Return (_GiveWayData)
             End Get
@@ -410,7 +410,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Modelling = New PathSegmentModelling(Me, SetDefaults)
             _Flows = New PathSegmentFlow(Me, SetDefaults)
             _Signals = New SignalSettings(Me, SetDefaults)
-            _GiveWayData = New GiveWayData2(Me, SetDefaults)
+            _GiveWayData = New PathSegmentGiveWayData(Me, SetDefaults)
             _WalkOnRedData = New ConflictCollection(Me, SetDefaults)
             _Sources = New PathSegmentsPathSegmentSources(Me, SetDefaults)
             _Flares = New PathSegmentFlares(Me, SetDefaults)
@@ -484,7 +484,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Modelling = New PathSegmentModelling(Me, itemToClone._Modelling)
             _Flows = New PathSegmentFlow(Me, itemToClone._Flows)
             _Signals = New SignalSettings(Me, itemToClone._Signals)
-            _GiveWayData = New GiveWayData2(Me, itemToClone._GiveWayData)
+            _GiveWayData = New PathSegmentGiveWayData(Me, itemToClone._GiveWayData)
             _WalkOnRedData = New ConflictCollection(Me, itemToClone._WalkOnRedData)
             _Sources = New PathSegmentsPathSegmentSources(Me, itemToClone._Sources)
             _Flares = New PathSegmentFlares(Me, itemToClone._Flares)

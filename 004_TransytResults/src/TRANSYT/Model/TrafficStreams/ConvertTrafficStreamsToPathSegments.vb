@@ -24,7 +24,7 @@ Public Class ConvertTrafficStreamsToPathSegments
     ''' </summary>
     Private Shared Sub CreateNewPathSegment(dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt, stream As TRANSYTDataModel.TRANSYTData.TrafficStream, newPathSegments As List(Of TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment), sources As List(Of String), dictPcuFlowIn As Dictionary(Of Integer, FlowRate), vehicleKind As VehicleType)
         Dim StreamPathSegments As PathSegmentsFeeder = stream.PathSegmentsFeeder
-        Dim feederPathSegment = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of Link2)(dataFileTransyt, StreamPathSegments, True, False)
+        Dim feederPathSegment = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of FeederPathSegment)(dataFileTransyt, StreamPathSegments, True, False)
 
         Dim traffStreamNameSource As ArmTrafficStreamId = stream.DisplayID
 
@@ -422,7 +422,7 @@ Public Class ConvertTrafficStreamsToPathSegments
 
             ' Give way data
             Dim prevGiveWay As TrafficStreamGiveWayData = newTrafficStream.GiveWayData
-            Dim givewayData As GiveWayData2 = mainFeederPathSegment.GiveWayData
+            Dim givewayData As PathSegmentGiveWayData = mainFeederPathSegment.GiveWayData
             mainFeederPathSegment.IsGiveWay.Value = True
             givewayData.SameAsMajorLink.Value = False
             Select Case prevGiveWay.OpposedTraffic.Value

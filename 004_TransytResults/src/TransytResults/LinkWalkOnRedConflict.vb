@@ -1,24 +1,24 @@
 Imports System.Xml
 
 Namespace TransytResults
-Public Class ConflictItem2
+Public Class LinkWalkOnRedConflict
 	Implements IDisposable
 	Implements Core.IModelObject
 	Implements Framework.DataModel.IHasIndex
 	Implements Core.IMembershipItem
-	Implements IConflict2
+	Implements IWalkOnRedConflict
 
 
 #Region "Core.IMembershipItem implementation"
 
 	Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
-	Public ReadOnly Property Parent() As WalkOnRedData3
+	Public ReadOnly Property Parent() As LinkWalkOnRedData
 		Get
 			Return _Parent
 		End Get
 	End Property
-	Private _Parent As WalkOnRedData3
+	Private _Parent As LinkWalkOnRedData
 
 	''' <summary>
 	''' This exposes the typed parent to the hierarchy interface as an IModelObject.
@@ -59,7 +59,7 @@ Public Class ConflictItem2
 
 	Private WithEvents _Description As Framework.DataModel.Types.MetaString
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString Implements IConflict2.Description
+	Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString Implements IWalkOnRedConflict.Description
 		Get
 			Return _Description
 		End Get
@@ -67,7 +67,7 @@ Public Class ConflictItem2
 
 	Private WithEvents _ControllingType As ControllingTypeSetting
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property ControllingType() As ControllingTypeSetting Implements IConflict2.ControllingType
+	Public ReadOnly Property ControllingType() As ControllingTypeSetting Implements IWalkOnRedConflict.ControllingType
 		Get
 			Return _ControllingType
 		End Get
@@ -75,7 +75,7 @@ Public Class ConflictItem2
 
 	Private WithEvents _ControllingLink As Framework.DataModel.Types.MetaString
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property ControllingLink() As Framework.DataModel.Types.MetaString Implements IConflict2.ControllingLink
+	Public ReadOnly Property ControllingLink() As Framework.DataModel.Types.MetaString Implements IWalkOnRedConflict.ControllingLink
 		Get
 			Return _ControllingLink
 		End Get
@@ -83,7 +83,7 @@ Public Class ConflictItem2
 
 	Private WithEvents _ControllingTrafficStream As Framework.DataModel.Types.MetaString
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property ControllingTrafficStream() As Framework.DataModel.Types.MetaString Implements IConflict2.ControllingTrafficStream
+	Public ReadOnly Property ControllingTrafficStream() As Framework.DataModel.Types.MetaString Implements IWalkOnRedConflict.ControllingTrafficStream
 		Get
 			Return _ControllingTrafficStream
 		End Get
@@ -91,7 +91,7 @@ Public Class ConflictItem2
 
 	Private WithEvents _PedestrianTrafficDirection As FirstVehicleDirectionSetting
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IConflict2.PedestrianTrafficDirection
+	Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IWalkOnRedConflict.PedestrianTrafficDirection
 		Get
 			Return _PedestrianTrafficDirection
 		End Get
@@ -99,7 +99,7 @@ Public Class ConflictItem2
 
 	Private WithEvents _VehicleSaturationFlow As DataTypes.FlowPcuNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property VehicleSaturationFlow() As DataTypes.FlowPcuNode Implements IConflict2.VehicleSaturationFlow
+	Public ReadOnly Property VehicleSaturationFlow() As DataTypes.FlowPcuNode Implements IWalkOnRedConflict.VehicleSaturationFlow
 		Get
 			Return _VehicleSaturationFlow
 		End Get
@@ -107,7 +107,7 @@ Public Class ConflictItem2
 
 	Private WithEvents _VehicleClearanceTime As DataTypes.DoubleField
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property VehicleClearanceTime() As DataTypes.DoubleField Implements IConflict2.VehicleClearanceTime
+	Public ReadOnly Property VehicleClearanceTime() As DataTypes.DoubleField Implements IWalkOnRedConflict.VehicleClearanceTime
 		Get
 			Return _VehicleClearanceTime
 		End Get
@@ -123,7 +123,7 @@ Public Class ConflictItem2
 
 #End Region
 
-	Public Sub New(parentIn As WalkOnRedData3)
+	Public Sub New(parentIn As LinkWalkOnRedData)
 		Me.New(parentIn, True)
 	End Sub
 
@@ -131,7 +131,7 @@ Public Class ConflictItem2
 	''' With SetDefaults False the fields stay uninitialised, which suits items that are about to be
 	''' loaded from XML.
 	''' </summary>
-	Public Sub New(parentIn As WalkOnRedData3, SetDefaults As Boolean)
+	Public Sub New(parentIn As LinkWalkOnRedData, SetDefaults As Boolean)
 
 		' Set the parent object.
 		_Parent = parentIn
@@ -169,7 +169,7 @@ Public Class ConflictItem2
 	''' creates empty fields without defaults. Values are filled in afterwards by AddChild, as Merge
 	''' does.
 	''' </summary>
-	Public Sub New(parentIn As WalkOnRedData3, itemToClone As ConflictItem2)
+	Public Sub New(parentIn As LinkWalkOnRedData, itemToClone As LinkWalkOnRedConflict)
 
 		' Set the parent object.
 		_Parent = parentIn
@@ -256,12 +256,12 @@ Public Class ConflictItem2
 #Region "Copy Function - Creates a clone of this object."
 
 	''' <summary>
-	''' Throws InvalidCastException if parentObject is not a WalkOnRedData3.
+	''' Throws InvalidCastException if parentObject is not a LinkWalkOnRedData.
 	''' </summary>
 	Public Function Merge(parentObject As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
 
 		' Create the new object.
-		Dim objCopy As New ConflictItem2(CType(parentObject, WalkOnRedData3), Me)
+		Dim objCopy As New LinkWalkOnRedConflict(CType(parentObject, LinkWalkOnRedData), Me)
 
 		' Copy the data to the new object.
 		objCopy.AddChild(Me)
@@ -272,12 +272,12 @@ Public Class ConflictItem2
 	End Function
 
 	''' <summary>
-	''' The argument must be a ConflictItem2 or the cast throws. The values are copied into this
+	''' The argument must be a LinkWalkOnRedConflict or the cast throws. The values are copied into this
 	''' item's existing fields, so the constructor must have created them first.
 	''' </summary>
 	Public Sub AddChild(objectToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
 
-		Dim itemToClone As ConflictItem2 = CType(objectToCopy, ConflictItem2)
+		Dim itemToClone As LinkWalkOnRedConflict = CType(objectToCopy, LinkWalkOnRedConflict)
 
 		_AttIndex.CopyFrom(itemToClone._AttIndex)
 		_Description.CopyFrom(itemToClone._Description)

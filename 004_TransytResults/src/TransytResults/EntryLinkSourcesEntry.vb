@@ -8,7 +8,7 @@ Imports TRANSYTDataModel.TRANSYTData
 
 Namespace TransytResults
 
-    Public Class TrafficEntry2
+    Public Class EntryLinkSourcesEntry
         Implements IModelObject
         Implements IEntry
         Implements IDisposable
@@ -69,7 +69,7 @@ Namespace TransytResults
         ''' Copies only the schemas from itemToClone, not its values, and applies no defaults.
         ''' Values are copied afterwards through AddChild, as Merge does.
         ''' </summary>
-        Public Sub New(ByVal parentIn As EntryLinkSources, ByVal itemToClone As TrafficEntry2)
+        Public Sub New(ByVal parentIn As EntryLinkSources, ByVal itemToClone As EntryLinkSourcesEntry)
             m_parent = parentIn
             m_ItemSchema = itemToClone.Schema
             Me._SourceTrafficType = New MetaEnumerationSourceTrafficType(Me, itemToClone._SourceTrafficType.Schema)
@@ -134,18 +134,18 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
             'updates objects with information from this one
-            Dim itemOut As New TrafficEntry2(CType(parentIn, EntryLinkSources), Me)
+            Dim itemOut As New EntryLinkSourcesEntry(CType(parentIn, EntryLinkSources), Me)
             ' The new entry's fields must exist before AddChild copies into them, so this has to
             ' follow construction.
             itemOut.AddChild(Me)
             Return itemOut
         End Function
         ''' <summary>
-        ''' sourceItem must be a TrafficEntry2 or the CType throws. The enumeration and the analysis
+        ''' sourceItem must be a EntryLinkSourcesEntry or the CType throws. The enumeration and the analysis
         ''' set group are copied with AddChild, the other four fields with CopyFrom.
         ''' </summary>
         Public Overloads Sub AddChild(ByVal sourceItem As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim sourceObject As TrafficEntry2 = CType(sourceItem, TrafficEntry2)
+            Dim sourceObject As EntryLinkSourcesEntry = CType(sourceItem, EntryLinkSourcesEntry)
             'copy all the fields
             _SourceTrafficType.CopyFrom(sourceObject._SourceTrafficType)
             _CruiseTime.CopyFrom(sourceObject._CruiseTime)
@@ -321,5 +321,5 @@ Namespace TransytResults
         End Property
 
 
-    End Class 'TrafficEntry2
+    End Class 'EntryLinkSourcesEntry
 End Namespace

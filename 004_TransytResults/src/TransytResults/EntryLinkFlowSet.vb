@@ -14,7 +14,7 @@ Namespace TransytResults
 ''' detector settings and the demand set. Any change in these children is raised again as this
 ''' object's DataChangedEvent.
 ''' </summary>
-Public Class LinkFlowSet2
+Public Class EntryLinkFlowSet
     Implements IDisposable, IModelObject, IFlowOwner
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
@@ -45,7 +45,7 @@ Public Class LinkFlowSet2
       End Get 
     End Property
 
-    Private WithEvents _Flowss As TimeSegmentCollection(Of TimeSegmentFlow2)
+    Private WithEvents _Flowss As TimeSegmentCollection(Of EntryLinkTimeSegmentFlow)
 
     Private ReadOnly Property Flows() As ISchemaEnumerable(Of IFlowInput) Implements IFlowOwner.Flows
         Get
@@ -53,7 +53,7 @@ Public Class LinkFlowSet2
         End Get
     End Property
 
-    <CollectionItem(True, True)> Public ReadOnly Property Flowss() As ITimeSegmentList(Of TimeSegmentFlow2)
+    <CollectionItem(True, True)> Public ReadOnly Property Flowss() As ITimeSegmentList(Of EntryLinkTimeSegmentFlow)
         Get
             Return _Flowss
         End Get
@@ -89,14 +89,14 @@ Public Class LinkFlowSet2
       _schema = Me._parent.Schema.Children("Flows")
 
       _ProfileType = New ProfileTypeSetting(Me, "ProfileType")
-      _Flowss = New TimeSegmentCollection(Of TimeSegmentFlow2)(Me, "Flows")
+      _Flowss = New TimeSegmentCollection(Of EntryLinkTimeSegmentFlow)(Me, "Flows")
       _Advanced = New DetectorSettings(Me, SetDefaults)
       _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
       ' With defaults the set starts with exactly one time segment flow. Without them Flowss stays
       ' empty, as the XML loader expects.
       If SetDefaults Then
 
-        _Flowss.Add(New TimeSegmentFlow2(Me, SetDefaults))
+        _Flowss.Add(New EntryLinkTimeSegmentFlow(Me, SetDefaults))
 
         ' Only ProfileType gets defaults here, because Advanced receives SetDefaults through its
         ' own constructor.
@@ -108,12 +108,12 @@ Public Class LinkFlowSet2
     ''' Clone constructor: it takes the schema from itemToClone, and Flowss starts empty. Merge then
     ''' calls AddChild to fill the children from the source.
     ''' </summary>
-    Public Sub New(ByVal parentIn As EntryLink, ByVal itemToClone As LinkFlowSet2)
+    Public Sub New(ByVal parentIn As EntryLink, ByVal itemToClone As EntryLinkFlowSet)
          _parent = parentIn
          _schema = itemToClone.Schema
 
          _ProfileType = New ProfileTypeSetting(Me, itemToClone._ProfileType.Schema)
-         _Flowss = New TimeSegmentCollection(Of TimeSegmentFlow2)(Me, itemToClone._Flowss.Schema)
+         _Flowss = New TimeSegmentCollection(Of EntryLinkTimeSegmentFlow)(Me, itemToClone._Flowss.Schema)
          _Advanced = New DetectorSettings(Me, itemToClone._Advanced)
          _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
     End Sub
@@ -138,7 +138,7 @@ Public Class LinkFlowSet2
 
           ' Each flow is disposed before the collection is cleared, so no disposed flow is left
           ' reachable through Flowss.
-          For Each childVar As TimeSegmentFlow2 In _Flowss
+          For Each childVar As EntryLinkTimeSegmentFlow In _Flowss
             childVar.Dispose()
           Next
           _Flowss.Clear()
@@ -169,22 +169,22 @@ Public Class LinkFlowSet2
      Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
       Dim o As EntryLink = CType(parentIn, EntryLink)
  
-      Dim _NewObject As New LinkFlowSet2(o, Me)
+      Dim _NewObject As New EntryLinkFlowSet(o, Me)
       _NewObject.AddChild(Me)
  
       Return _NewObject
      End Function
 
      Public Sub AddChild(ByVal SourceObject As IHierarchyNode) Implements IHierarchyNode.AddChild
-      Dim itemBeingCopied As LinkFlowSet2 = CType(SourceObject, LinkFlowSet2)
+      Dim itemBeingCopied As EntryLinkFlowSet = CType(SourceObject, EntryLinkFlowSet)
 
       _ProfileType.CopyFrom(itemBeingCopied._ProfileType)
 
       ' Segments are replaced, not appended. Merging each one with Me as parent makes the copies
       ' belong to this set.
       _Flowss.Clear()
-      For Each sourceChildVar As TimeSegmentFlow2 In itemBeingCopied._Flowss
-          _Flowss.Add(CType(sourceChildVar.Merge(Me), TimeSegmentFlow2))
+      For Each sourceChildVar As EntryLinkTimeSegmentFlow In itemBeingCopied._Flowss
+          _Flowss.Add(CType(sourceChildVar.Merge(Me), EntryLinkTimeSegmentFlow))
       Next
 
       _Advanced.AddChild(itemBeingCopied._Advanced)
@@ -211,7 +211,7 @@ Public Class LinkFlowSet2
       For Each flowsXmlNode As XmlNode In xmlNode.SelectNodes("Flows")
           ' SetDefaults is False so that only the values present in the XML are set. The segments
           ' keep their document order.
-          Dim newflows As New TimeSegmentFlow2(Me, False)
+          Dim newflows As New EntryLinkTimeSegmentFlow(Me, False)
           newflows.WriteXml(flowsXmlNode)
           _Flowss.Add(newflows)
       Next
@@ -248,7 +248,7 @@ Public Class LinkFlowSet2
       End If
 
       ' Each flow writes its own element and may skip itself the same way.
-      For Each childVar As TimeSegmentFlow2 In _Flowss
+      For Each childVar As EntryLinkTimeSegmentFlow In _Flowss
        childVar.WriteText(streamWriter)
       Next
       _Advanced.WriteText(streamWriter)
@@ -278,7 +278,7 @@ Public Class LinkFlowSet2
     ''' <summary>
     ''' Default property: set(i) is the same as Flowss(i).
     ''' </summary>
-    Default Public ReadOnly Property getFlowsObj(ByVal index As Integer) As TimeSegmentFlow2
+    Default Public ReadOnly Property getFlowsObj(ByVal index As Integer) As EntryLinkTimeSegmentFlow
        Get
          Return Me.Flowss(index)
        End Get

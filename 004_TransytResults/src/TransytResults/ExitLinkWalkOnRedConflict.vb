@@ -7,8 +7,8 @@ Namespace TransytResults
     ''' Holds one conflicting movement's settings under a WalkOnRedItem. Every field is a child
     ''' created with Me as owner, and this class passes on their change notices.
     ''' </summary>
-    Public Class ConflictItem4
-        Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, IConflict2
+    Public Class ExitLinkWalkOnRedConflict
+        Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, IWalkOnRedConflict
 
         Private m__Parent As WalkOnRedItem
         Private ReadOnly m__Schema As SchemaModel.SchemaElement
@@ -62,49 +62,49 @@ Namespace TransytResults
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString Implements IConflict2.Description
+        Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString Implements IWalkOnRedConflict.Description
             Get
                 Return _Description
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ControllingType() As ControllingTypeSetting Implements IConflict2.ControllingType
+        Public ReadOnly Property ControllingType() As ControllingTypeSetting Implements IWalkOnRedConflict.ControllingType
             Get
                 Return _ControllingType
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ControllingLink() As Framework.DataModel.Types.MetaString Implements IConflict2.ControllingLink
+        Public ReadOnly Property ControllingLink() As Framework.DataModel.Types.MetaString Implements IWalkOnRedConflict.ControllingLink
             Get
                 Return _ControllingLink
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ControllingTrafficStream() As Framework.DataModel.Types.MetaString Implements IConflict2.ControllingTrafficStream
+        Public ReadOnly Property ControllingTrafficStream() As Framework.DataModel.Types.MetaString Implements IWalkOnRedConflict.ControllingTrafficStream
             Get
                 Return _ControllingTrafficStream
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IConflict2.PedestrianTrafficDirection
+        Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IWalkOnRedConflict.PedestrianTrafficDirection
             Get
                 Return _PedestrianTrafficDirection
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property VehicleSaturationFlow() As DataTypes.FlowPcuNode Implements IConflict2.VehicleSaturationFlow
+        Public ReadOnly Property VehicleSaturationFlow() As DataTypes.FlowPcuNode Implements IWalkOnRedConflict.VehicleSaturationFlow
             Get
                 Return _VehicleSaturationFlow
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property VehicleClearanceTime() As DataTypes.DoubleField Implements IConflict2.VehicleClearanceTime
+        Public ReadOnly Property VehicleClearanceTime() As DataTypes.DoubleField Implements IWalkOnRedConflict.VehicleClearanceTime
             Get
                 Return _VehicleClearanceTime
             End Get
@@ -160,7 +160,7 @@ Namespace TransytResults
         ''' rather than being looked up under parentIn, so the clone keeps the source's schema even
         ''' under a different parent.
         ''' </summary>
-        Sub New(ByVal parentIn As WalkOnRedItem, ByVal itemToClone As ConflictItem4)
+        Sub New(ByVal parentIn As WalkOnRedItem, ByVal itemToClone As ExitLinkWalkOnRedConflict)
             MyBase.new()
             m__Parent = parentIn
             Me.m__Schema = itemToClone.Schema
@@ -227,17 +227,17 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(ByVal newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
             Dim parentIn As WalkOnRedItem = CType(newParent, WalkOnRedItem)
-            Dim clone_ As New ConflictItem4(parentIn, Me)
+            Dim clone_ As New ExitLinkWalkOnRedConflict(parentIn, Me)
             clone_.AddChild(Me)
             Return clone_
         End Function
 
         ''' <summary>
-        ''' itemToCopy1 must be a ConflictItem4, or the cast throws. Values are copied field by
+        ''' itemToCopy1 must be a ExitLinkWalkOnRedConflict, or the cast throws. Values are copied field by
         ''' field into this item's existing children.
         ''' </summary>
         Public Sub AddChild(ByVal itemToCopy1 As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-            Dim itemToCopy As ConflictItem4 = CType(itemToCopy1, ConflictItem4)
+            Dim itemToCopy As ExitLinkWalkOnRedConflict = CType(itemToCopy1, ExitLinkWalkOnRedConflict)
             Me._AttIndex.CopyFrom(itemToCopy._AttIndex)
             Me._Description.CopyFrom(itemToCopy._Description)
             Me._ControllingType.CopyFrom(itemToCopy._ControllingType)

@@ -10,7 +10,7 @@ Namespace TransytResults
 ''' change events of all children are forwarded through DataChangedEvent, so the owner hears of any
 ''' change without watching each child.
 ''' </summary>
-Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasIndex, IMembershipItem, IConnectable, ILinkSource
+Public Class ExitLinkSourcesSource : Implements IModelObject, Framework.DataModel.IHasIndex, IMembershipItem, IConnectable, ILinkSource
 
     Private myParent As ExitLinkSources
 #Region "ctor"
@@ -73,7 +73,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
     ''' Copies only the schemas of itemToClone, not its values. The fields start unset and the flows
     ''' collection stays empty until AddChild copies them in, as Merge does.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ExitLinkSources, ByVal itemToClone As SourceItem3)
+    Public Sub New(ByVal parentIn As ExitLinkSources, ByVal itemToClone As ExitLinkSourcesSource)
         MyBase.New()
 
         myParent = parentIn
@@ -184,16 +184,16 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
     ''' ExitLinkSources or the cast throws. This item is left unchanged.
     ''' </summary>
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim newClass As New SourceItem3(DirectCast(parentIn, ExitLinkSources), Me)
+        Dim newClass As New ExitLinkSourcesSource(DirectCast(parentIn, ExitLinkSources), Me)
         newClass.AddChild(Me)
         Return newClass
     End Function
     ''' <summary>
-    ''' Overwrites this item's values with those of other, which must be a SourceItem3 or the cast
+    ''' Overwrites this item's values with those of other, which must be a ExitLinkSourcesSource or the cast
     ''' throws.
     ''' </summary>
     Public Sub AddChild(ByVal other As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim otherClass As SourceItem3 = DirectCast(other, SourceItem3)
+        Dim otherClass As ExitLinkSourcesSource = DirectCast(other, ExitLinkSourcesSource)
 
         _AttIndex.CopyFrom(otherClass._AttIndex)
         _SourceType.CopyFrom(otherClass._SourceType)

@@ -10,14 +10,14 @@ Namespace TransytResults
     ''' One yield-point record of a link. Each value is a child node bound to the matching part of
     ''' the schema, and child changes are forwarded through DataChanged.
     ''' </summary>
-    Public Class GiveWayData3 : Implements IDisposable, IModelObject, IConflictHolder
+    Public Class FeederPathSegmentGiveWayData : Implements IDisposable, IModelObject, IConflictHolder
 
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-        Private _Parent As Link2
+        Private _Parent As FeederPathSegment
         Private ReadOnly _Schema As SchemaElement
 
-        Public ReadOnly Property Parent As Link2
+        Public ReadOnly Property Parent As FeederPathSegment
             Get
                 Return _Parent
             End Get
@@ -138,7 +138,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Private WithEvents _Conflicts As DataCollection(Of Conflict3)
+        Private WithEvents _Conflicts As DataCollection(Of FeederPathSegmentGiveWayConflict)
         ''' <summary>
         ''' Exposes the same collection instance as Conflicts, so changes made through either are
         ''' seen through both.
@@ -149,7 +149,7 @@ Namespace TransytResults
             End Get
         End Property
         <CollectionItem(True, True)>
-        Public ReadOnly Property Conflicts As ISortableList(Of Conflict3)
+        Public ReadOnly Property Conflicts As ISortableList(Of FeederPathSegmentGiveWayConflict)
             Get
                 Return _Conflicts
             End Get
@@ -167,11 +167,11 @@ Namespace TransytResults
         ''' <summary>
         ''' Builds a record with default values and one default conflict.
         ''' </summary>
-        Public Sub New(parentIn As Link2)
+        Public Sub New(parentIn As FeederPathSegment)
             Me.New(parentIn, True)
         End Sub
 
-        Public Sub New(parentIn As Link2, SetDefaults As Boolean)
+        Public Sub New(parentIn As FeederPathSegment, SetDefaults As Boolean)
 
             _Parent = parentIn
             ' The schema is the parent's "GiveWayData" child; parentIn must not be Nothing, as
@@ -191,14 +191,14 @@ Namespace TransytResults
             _VisibilityRestrictedBy = New VisibilityRestrictedByType(Me, "VisibilityRestrictedBy")
             _VisibilityRestrictedByLink = New Framework.DataModel.Types.MetaString(Me, "VisibilityRestrictedByLink")
             _VisibilityRestrictedByTrafficStream = New Framework.DataModel.Types.MetaString(Me, "VisibilityRestrictedByTrafficStream")
-            _Conflicts = New DataCollection(Of Conflict3)(Me, "Conflict")
+            _Conflicts = New DataCollection(Of FeederPathSegmentGiveWayConflict)(Me, "Conflict")
             _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
 
             ' Without defaults the record starts with no conflicts and unset values, as loading
             ' from XML expects. With defaults it gets exactly one conflict, which applies its own
             ' defaults; AnalysisSetDataGroup is not given defaults here.
             If SetDefaults = True Then
-                _Conflicts.Add(New Conflict3(Me, SetDefaults))
+                _Conflicts.Add(New FeederPathSegmentGiveWayConflict(Me, SetDefaults))
 
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(_SameAsMajorLink)
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOpposed)
@@ -223,7 +223,7 @@ Namespace TransytResults
         ''' conflict list; Merge fills in the values afterwards through AddChild. itemToClone must
         ''' not be disposed, as its fields are Nothing then and reading their Schema fails.
         ''' </summary>
-        Public Sub New(parentIn As Link2, itemToClone As GiveWayData3)
+        Public Sub New(parentIn As FeederPathSegment, itemToClone As FeederPathSegmentGiveWayData)
 
             _Parent = parentIn
             _Schema = itemToClone.Schema
@@ -243,7 +243,7 @@ Namespace TransytResults
             _VisibilityRestrictedBy = New VisibilityRestrictedByType(Me, itemToClone._VisibilityRestrictedBy.Schema)
             _VisibilityRestrictedByLink = New Framework.DataModel.Types.MetaString(Me, itemToClone._VisibilityRestrictedByLink.Schema)
             _VisibilityRestrictedByTrafficStream = New Framework.DataModel.Types.MetaString(Me, itemToClone._VisibilityRestrictedByTrafficStream.Schema)
-            _Conflicts = New DataCollection(Of Conflict3)(Me, itemToClone._Conflicts.Schema)
+            _Conflicts = New DataCollection(Of FeederPathSegmentGiveWayConflict)(Me, itemToClone._Conflicts.Schema)
             _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
 
         End Sub
@@ -310,7 +310,7 @@ Namespace TransytResults
 
                     ' Each conflict is disposed before the list is cleared; Clear alone would only
                     ' drop the references.
-                    For Each ConflictLoop As Conflict3 In _Conflicts
+                    For Each ConflictLoop As FeederPathSegmentGiveWayConflict In _Conflicts
                         ConflictLoop.Dispose()
                     Next
                     _Conflicts.Clear()
@@ -341,9 +341,9 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(Parent As IModelObject) As IModelObject Implements IModelObject.Merge
 
-            ' A Parent that is not a Link2 fails this conversion with InvalidCastException.
-            Dim ParentTyped As Link2 = Parent
-            Dim CloneTyped As GiveWayData3 = New GiveWayData3(ParentTyped, Me)
+            ' A Parent that is not a FeederPathSegment fails this conversion with InvalidCastException.
+            Dim ParentTyped As FeederPathSegment = Parent
+            Dim CloneTyped As FeederPathSegmentGiveWayData = New FeederPathSegmentGiveWayData(ParentTyped, Me)
 
             CloneTyped.AddChild(Me)
 
@@ -353,11 +353,11 @@ Namespace TransytResults
 
         ''' <summary>
         ''' Despite its name, this overwrites this object's values with those of DataObjectIn, which
-        ''' must be a GiveWayData3; any other type fails the conversion with InvalidCastException.
+        ''' must be a FeederPathSegmentGiveWayData; any other type fails the conversion with InvalidCastException.
         ''' </summary>
         Public Sub AddChild(DataObjectIn As IHierarchyNode) Implements IHierarchyNode.AddChild
 
-            Dim DataObjectTyped As GiveWayData3 = DataObjectIn
+            Dim DataObjectTyped As FeederPathSegmentGiveWayData = DataObjectIn
 
             _SameAsMajorLink.CopyFrom(DataObjectTyped._SameAsMajorLink)
             _PercentageOpposed.CopyFrom(DataObjectTyped._PercentageOpposed)
@@ -377,7 +377,7 @@ Namespace TransytResults
             ' duplicates. Each source conflict is merged with Me as parent, so the copies belong
             ' to this object, not to the source.
             _Conflicts.Clear()
-            For Each ConflictLoop As Conflict3 In DataObjectTyped._Conflicts
+            For Each ConflictLoop As FeederPathSegmentGiveWayConflict In DataObjectTyped._Conflicts
                 _Conflicts.Add(ConflictLoop.Merge(Me))
             Next
             _AnalysisSetDataGroup.AddChild(DataObjectTyped._AnalysisSetDataGroup)
@@ -416,7 +416,7 @@ Namespace TransytResults
             For Each XMLNodeLoop As XmlNode In XMLNodeIn.SelectNodes("Conflict")
                 ' SetDefaults is False so each conflict holds only what its own XML supplies, and
                 ' no default conflict is created along the way.
-                Dim ConflictLoop As Conflict3 = New Conflict3(Me, False)
+                Dim ConflictLoop As FeederPathSegmentGiveWayConflict = New FeederPathSegmentGiveWayConflict(Me, False)
                 ConflictLoop.WriteXml(XMLNodeLoop)
                 _Conflicts.Add(ConflictLoop)
             Next
@@ -534,7 +534,7 @@ Namespace TransytResults
 
                 ' Conflicts are written after VisibilityRestrictedByTrafficStream and before
                 ' AnalysisSetDataGroup; each conflict writes its own element.
-                For Each ConflictLoop As Conflict3 In _Conflicts
+                For Each ConflictLoop As FeederPathSegmentGiveWayConflict In _Conflicts
                     ConflictLoop.WriteText(StreamWriter)
                 Next
                 Dim GiveWayData_AnalysisSetDataGroupString As String = _AnalysisSetDataGroup.GetXmlText()

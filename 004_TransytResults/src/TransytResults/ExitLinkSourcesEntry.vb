@@ -11,7 +11,7 @@ Namespace TransytResults
 ''' One entry per source traffic type on a link's exit. Each field is a child node owned by this
 ''' entry, and its changes are re-raised through DataChanged.
 ''' </summary>
-Public Class TrafficEntry3
+Public Class ExitLinkSourcesEntry
   Implements IDisposable
   Implements IModelObject
   Implements IEntry
@@ -118,7 +118,7 @@ Public Class TrafficEntry3
   ''' This only rebuilds the fields on the source's schemas. No values are copied here; Merge does
   ''' that through AddChild. itemToClone must not be disposed, because Dispose clears its fields.
   ''' </summary>
-  Public Sub New(ByVal parentIn As ExitLinkSources, ByVal itemToClone As TrafficEntry3)
+  Public Sub New(ByVal parentIn As ExitLinkSources, ByVal itemToClone As ExitLinkSourcesEntry)
     _parent = parentIn
     _schema = itemToClone.Schema
     _SourceTrafficType = New MetaEnumerationSourceTrafficType(Me, itemToClone._SourceTrafficType.Schema)
@@ -166,14 +166,14 @@ Public Class TrafficEntry3
   Public Function Merge(ByVal newParent As IModelObject) As IModelObject Implements IModelObject.Merge
     ' The copy is attached to newParent, not to this entry's parent. A newParent that is not an
     ' ExitLinkSources fails the cast.
-    Dim item As TrafficEntry3 = New TrafficEntry3(CType(newParent, ExitLinkSources), Me)
+    Dim item As ExitLinkSourcesEntry = New ExitLinkSourcesEntry(CType(newParent, ExitLinkSources), Me)
     item.AddChild(Me)
     Return item
   End Function
 
   Public Sub AddChild(ByVal source As IHierarchyNode) Implements IHierarchyNode.AddChild
-    ' The source must be a TrafficEntry3, or the cast throws.
-    Dim other As TrafficEntry3 = CType(source, TrafficEntry3)
+    ' The source must be a ExitLinkSourcesEntry, or the cast throws.
+    Dim other As ExitLinkSourcesEntry = CType(source, ExitLinkSourcesEntry)
     ' The source traffic type and analysis-set group are taken through AddChild. The four numeric
     ' fields use CopyFrom.
     _SourceTrafficType.CopyFrom(other._SourceTrafficType)

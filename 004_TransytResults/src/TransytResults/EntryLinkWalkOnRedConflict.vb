@@ -6,8 +6,8 @@ Imports SchemaModel
 Imports Utilities
 
 Namespace TransytResults
-    Public Class Conflict4
-        Implements IDisposable, IModelObject, Framework.DataModel.IHasIndex, IMembershipItem, IConflict2
+    Public Class EntryLinkWalkOnRedConflict
+        Implements IDisposable, IModelObject, Framework.DataModel.IHasIndex, IMembershipItem, IWalkOnRedConflict
 
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
@@ -58,7 +58,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Constructor.
         ''' </summary>
-        Public Sub New(ByVal parentIn As WalkOnRedSettings, ByVal itemToClone As Conflict4)
+        Public Sub New(ByVal parentIn As WalkOnRedSettings, ByVal itemToClone As EntryLinkWalkOnRedConflict)
             MyBase.New()
             _Parent = parentIn
             ' The schema is taken from the item being cloned rather than looked up under parentIn.
@@ -122,7 +122,7 @@ Namespace TransytResults
             ' The clone constructor only builds empty members bound to the same schemas, and the
             ' values are copied by AddChild on the next line, so a full copy needs both steps. The
             ' cast throws unless parent is a WalkOnRedSettings or Nothing.
-            Dim theClone As New Conflict4(CType(parent, WalkOnRedSettings), Me)
+            Dim theClone As New EntryLinkWalkOnRedConflict(CType(parent, WalkOnRedSettings), Me)
             theClone.AddChild(Me)
             Return theClone
         End Function
@@ -188,7 +188,7 @@ Namespace TransytResults
         ''' </summary>
         Private WithEvents _Description As Framework.DataModel.Types.MetaString
         <CollectionItem(True, False)> _
-        Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString Implements IConflict2.Description
+        Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString Implements IWalkOnRedConflict.Description
             Get
                 Return _Description
             End Get
@@ -199,7 +199,7 @@ Namespace TransytResults
         ''' </summary>
         Private WithEvents _ControllingType As ControllingTypeSetting
         <CollectionItem(True, False)> _
-        Public ReadOnly Property ControllingType() As ControllingTypeSetting Implements IConflict2.ControllingType
+        Public ReadOnly Property ControllingType() As ControllingTypeSetting Implements IWalkOnRedConflict.ControllingType
             Get
                 Return _ControllingType
             End Get
@@ -210,7 +210,7 @@ Namespace TransytResults
         ''' </summary>
         Private WithEvents _ControllingLink As Framework.DataModel.Types.MetaString
         <CollectionItem(True, False)> _
-        Public ReadOnly Property ControllingLink() As Framework.DataModel.Types.MetaString Implements IConflict2.ControllingLink
+        Public ReadOnly Property ControllingLink() As Framework.DataModel.Types.MetaString Implements IWalkOnRedConflict.ControllingLink
             Get
                 Return _ControllingLink
             End Get
@@ -221,7 +221,7 @@ Namespace TransytResults
         ''' </summary>
         Private WithEvents _ControllingTrafficStream As Framework.DataModel.Types.MetaString
         <CollectionItem(True, False)> _
-        Public ReadOnly Property ControllingTrafficStream() As Framework.DataModel.Types.MetaString Implements IConflict2.ControllingTrafficStream
+        Public ReadOnly Property ControllingTrafficStream() As Framework.DataModel.Types.MetaString Implements IWalkOnRedConflict.ControllingTrafficStream
             Get
                 Return _ControllingTrafficStream
             End Get
@@ -232,7 +232,7 @@ Namespace TransytResults
         ''' </summary>
         Private WithEvents _PedestrianTrafficDirection As FirstVehicleDirectionSetting
         <CollectionItem(True, False)> _
-        Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IConflict2.PedestrianTrafficDirection
+        Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IWalkOnRedConflict.PedestrianTrafficDirection
             Get
                 Return _PedestrianTrafficDirection
             End Get
@@ -243,7 +243,7 @@ Namespace TransytResults
         ''' </summary>
         Private WithEvents _VehicleSaturationFlow As FlowPcuNode
         <CollectionItem(True, False)> _
-        Public ReadOnly Property VehicleSaturationFlow() As FlowPcuNode Implements IConflict2.VehicleSaturationFlow
+        Public ReadOnly Property VehicleSaturationFlow() As FlowPcuNode Implements IWalkOnRedConflict.VehicleSaturationFlow
             Get
                 Return _VehicleSaturationFlow
             End Get
@@ -254,7 +254,7 @@ Namespace TransytResults
         ''' </summary>
         Private WithEvents _VehicleClearanceTime As DoubleField
         <CollectionItem(True, False)> _
-        Public ReadOnly Property VehicleClearanceTime() As DoubleField Implements IConflict2.VehicleClearanceTime
+        Public ReadOnly Property VehicleClearanceTime() As DoubleField Implements IWalkOnRedConflict.VehicleClearanceTime
             Get
                 Return _VehicleClearanceTime
             End Get
@@ -282,12 +282,12 @@ Namespace TransytResults
         ''' </summary>
         Public Sub AddChild(ByVal CopyFromIn As IHierarchyNode) Implements IHierarchyNode.AddChild
             ' Get the item whose values we are to copy.
-            Dim CopyFrom As Conflict4 = CType(CopyFromIn, Conflict4)
+            Dim CopyFrom As EntryLinkWalkOnRedConflict = CType(CopyFromIn, EntryLinkWalkOnRedConflict)
 
             ' Iterate over my (destination) items copying from the corresponding items from the 'CopyFrom' object.
             Me._AttIndex.CopyFrom(CopyFrom._AttIndex)
             ' Plain fields copy with CopyFrom, while the setting, flow and data group members copy
-            ' through AddChild. If CopyFromIn is not a Conflict4 the cast above throws
+            ' through AddChild. If CopyFromIn is not a EntryLinkWalkOnRedConflict the cast above throws
             ' InvalidCastException. If CopyFromIn is Nothing, the first member access fails.
             Me._Description.CopyFrom(CopyFrom._Description)
             Me._ControllingType.CopyFrom(CopyFrom._ControllingType)

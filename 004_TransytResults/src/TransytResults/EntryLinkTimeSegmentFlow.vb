@@ -12,13 +12,13 @@ Namespace TransytResults
 ''' Flow data for one time segment: the time segment number written as an attribute, the total flow
 ''' with its PCU and vehicle forms, the PCU factor and the demand set.
 ''' </summary>
-Public Class TimeSegmentFlow2
+Public Class EntryLinkTimeSegmentFlow
     Implements IDisposable, IModelObject, IMembershipItem, ITimeSegmentItem, IFlowInput
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-    Private _parent As LinkFlowSet2
-    Public ReadOnly Property Parent() As LinkFlowSet2
+    Private _parent As EntryLinkFlowSet
+    Public ReadOnly Property Parent() As EntryLinkFlowSet
        Get 
          Return _parent
        End Get 
@@ -93,11 +93,11 @@ Public Class TimeSegmentFlow2
       End Get 
     End Property
 
-    Public Sub New(ByVal parentIn As LinkFlowSet2)
+    Public Sub New(ByVal parentIn As EntryLinkFlowSet)
       Me.New(parentIn, True)
     End Sub
 
-    Public Sub New(ByVal parentIn As LinkFlowSet2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As EntryLinkFlowSet, ByVal SetDefaults As Boolean)
       _parent = parentIn
       ' The parent's schema is itself its own "Flows" child, so this resolves a "Flows" element
       ' nested inside the set's "Flows" element.
@@ -125,7 +125,7 @@ Public Class TimeSegmentFlow2
     ''' Clone constructor: only the schemas are taken from itemToClone. AddChild, called from Merge,
     ''' copies the values.
     ''' </summary>
-    Public Sub New(ByVal parentIn As LinkFlowSet2, ByVal itemToClone As TimeSegmentFlow2)
+    Public Sub New(ByVal parentIn As EntryLinkFlowSet, ByVal itemToClone As EntryLinkTimeSegmentFlow)
          _parent = parentIn
          _schema = itemToClone.Schema
 
@@ -183,20 +183,20 @@ Public Class TimeSegmentFlow2
     End Sub
 
      ''' <summary>
-     ''' parentIn must be a LinkFlowSet2, or CType throws. The copy is attached to that set, not to
+     ''' parentIn must be a EntryLinkFlowSet, or CType throws. The copy is attached to that set, not to
      ''' this item's parent.
      ''' </summary>
      Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-      Dim o As LinkFlowSet2 = CType(parentIn, LinkFlowSet2)
+      Dim o As EntryLinkFlowSet = CType(parentIn, EntryLinkFlowSet)
  
-      Dim _NewObject As New TimeSegmentFlow2(o, Me)
+      Dim _NewObject As New EntryLinkTimeSegmentFlow(o, Me)
       _NewObject.AddChild(Me)
  
       Return _NewObject
      End Function
 
      Public Sub AddChild(ByVal SourceObject As IHierarchyNode) Implements IHierarchyNode.AddChild
-      Dim itemBeingCopied As TimeSegmentFlow2 = CType(SourceObject, TimeSegmentFlow2)
+      Dim itemBeingCopied As EntryLinkTimeSegmentFlow = CType(SourceObject, EntryLinkTimeSegmentFlow)
 
       ' The value fields are copied with CopyFrom. The demand set is a node, so it goes through
       ' AddChild like the other hierarchy children.

@@ -5,8 +5,8 @@ Namespace TransytResults
     ''' One signal conflict inside a ConflictCollection. Each field raises its own change event,
     ''' which this class passes up to its owner.
     ''' </summary>
-    Public Class Conflict2
-        Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex, IConflict2
+    Public Class PathSegmentWalkOnRedConflict
+        Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex, IWalkOnRedConflict
 
 
         Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -76,7 +76,7 @@ Namespace TransytResults
         Private WithEvents _Description As Types.MetaString
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property Description() As Types.MetaString Implements IConflict2.Description
+        Public ReadOnly Property Description() As Types.MetaString Implements IWalkOnRedConflict.Description
             Get
                 Return _Description
             End Get
@@ -85,7 +85,7 @@ Namespace TransytResults
         Private WithEvents _ControllingType As ControllingTypeSetting
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ControllingType() As ControllingTypeSetting Implements IConflict2.ControllingType
+        Public ReadOnly Property ControllingType() As ControllingTypeSetting Implements IWalkOnRedConflict.ControllingType
             Get
                 Return _ControllingType
             End Get
@@ -94,7 +94,7 @@ Namespace TransytResults
         Private WithEvents _ControllingLink As Types.MetaString
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ControllingLink() As Types.MetaString Implements IConflict2.ControllingLink
+        Public ReadOnly Property ControllingLink() As Types.MetaString Implements IWalkOnRedConflict.ControllingLink
             Get
                 Return _ControllingLink
             End Get
@@ -103,7 +103,7 @@ Namespace TransytResults
         Private WithEvents _ControllingTrafficStream As Types.MetaString
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ControllingTrafficStream() As Types.MetaString Implements IConflict2.ControllingTrafficStream
+        Public ReadOnly Property ControllingTrafficStream() As Types.MetaString Implements IWalkOnRedConflict.ControllingTrafficStream
             Get
                 Return _ControllingTrafficStream
             End Get
@@ -112,7 +112,7 @@ Namespace TransytResults
         Private WithEvents _PedestrianTrafficDirection As FirstVehicleDirectionSetting
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IConflict2.PedestrianTrafficDirection
+        Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IWalkOnRedConflict.PedestrianTrafficDirection
             Get
                 Return _PedestrianTrafficDirection
             End Get
@@ -121,7 +121,7 @@ Namespace TransytResults
         Private WithEvents _VehicleSaturationFlow As DataTypes.FlowPcuNode
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property VehicleSaturationFlow() As DataTypes.FlowPcuNode Implements IConflict2.VehicleSaturationFlow
+        Public ReadOnly Property VehicleSaturationFlow() As DataTypes.FlowPcuNode Implements IWalkOnRedConflict.VehicleSaturationFlow
             Get
                 Return _VehicleSaturationFlow
             End Get
@@ -130,7 +130,7 @@ Namespace TransytResults
         Private WithEvents _VehicleClearanceTime As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property VehicleClearanceTime() As DataTypes.DoubleField Implements IConflict2.VehicleClearanceTime
+        Public ReadOnly Property VehicleClearanceTime() As DataTypes.DoubleField Implements IWalkOnRedConflict.VehicleClearanceTime
             Get
                 Return _VehicleClearanceTime
             End Get
@@ -193,7 +193,7 @@ Namespace TransytResults
         ''' itemToClone, but no values are copied. Merge fills them in afterwards through AddChild.
         ''' Fields built here get no InitializeFieldValue.
         ''' </summary>
-        Public Sub New(parentIn As ConflictCollection, itemToClone As Conflict2)
+        Public Sub New(parentIn As ConflictCollection, itemToClone As PathSegmentWalkOnRedConflict)
 
             _Parent = parentIn
 
@@ -271,18 +271,18 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
             Dim _parentTyped As ConflictCollection = CType(parentIn, ConflictCollection)
-            Dim _Item As New Conflict2(_parentTyped, Me)
+            Dim _Item As New PathSegmentWalkOnRedConflict(_parentTyped, Me)
             _Item.AddChild(Me) ' deliberately readonly properties copied in schema-ed constructor.
             Return _Item
         End Function
 
         ''' <summary>
-        ''' Copies every field value from source, which must be a Conflict2, or the cast throws.
+        ''' Copies every field value from source, which must be a PathSegmentWalkOnRedConflict, or the cast throws.
         ''' Plain value fields use CopyFrom, while the setting and data-group fields use their own
         ''' AddChild. Parent and IsInCollection are not copied.
         ''' </summary>
         Public Sub AddChild(source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-            Dim _itemTyped As Conflict2 = CType(source, Conflict2)
+            Dim _itemTyped As PathSegmentWalkOnRedConflict = CType(source, PathSegmentWalkOnRedConflict)
             _AttIndex.CopyFrom(_itemTyped._AttIndex)
             _Description.CopyFrom(_itemTyped._Description)
             _ControllingType.CopyFrom(_itemTyped._ControllingType)

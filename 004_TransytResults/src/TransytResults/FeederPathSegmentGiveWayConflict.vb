@@ -8,7 +8,7 @@ Namespace TransytResults
   ''' change events are passed on through DataChangedEvent. The class loads from XML nodes, writes
   ''' XML text, and builds copies through Merge.
   ''' </summary>
-  Public Class Conflict3
+  Public Class FeederPathSegmentGiveWayConflict
     Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, IConflict
 
     ''' <summary>
@@ -22,7 +22,7 @@ Namespace TransytResults
     ''' <summary>
     ''' Cleared in Dispose, so Parent returns Nothing once the conflict has been disposed.
     ''' </summary>
-    Private _parent As GiveWayData3
+    Private _parent As FeederPathSegmentGiveWayData
     Private ReadOnly _schema As SchemaModel.SchemaElement
     ''' <summary>
     ''' A plain flag with no checks. Changing it here does not add the conflict to, or remove it
@@ -110,7 +110,7 @@ Namespace TransytResults
 
 #End Region
 
-    Public ReadOnly Property Parent As GiveWayData3
+    Public ReadOnly Property Parent As FeederPathSegmentGiveWayData
       Get
         Return _parent
       End Get
@@ -234,7 +234,7 @@ Namespace TransytResults
     ''' <summary>
     ''' Builds a conflict with every default applied.
     ''' </summary>
-    Public Sub New(parentIn As GiveWayData3)
+    Public Sub New(parentIn As FeederPathSegmentGiveWayData)
       Me.New(parentIn, True)
     End Sub
 
@@ -242,7 +242,7 @@ Namespace TransytResults
     ''' parentIn must not be Nothing, because its schema is read at once. The element schema is
     ''' found by the child name "Conflict".
     ''' </summary>
-    Public Sub New(parentIn As GiveWayData3, SetDefaults As Boolean)
+    Public Sub New(parentIn As FeederPathSegmentGiveWayData, SetDefaults As Boolean)
       _parent = parentIn
       _schema = _parent.Schema.Children("Conflict")
       _AttIndex = New DataTypes.ResultIntField(Me, "Index")
@@ -280,7 +280,7 @@ Namespace TransytResults
     ''' Creates empty fields that share the schemas of itemToClone. No values are copied here and no
     ''' defaults are applied, so callers such as Merge must fill the values afterwards.
     ''' </summary>
-    Public Sub New(parentIn As GiveWayData3, itemToClone As Conflict3)
+    Public Sub New(parentIn As FeederPathSegmentGiveWayData, itemToClone As FeederPathSegmentGiveWayConflict)
       _parent = parentIn
       _schema = itemToClone.Schema
       _AttIndex = New DataTypes.ResultIntField(Me, itemToClone._AttIndex.Schema)
@@ -352,12 +352,12 @@ Namespace TransytResults
     End Sub
 
     ''' <summary>
-    ''' newParentItem must be a GiveWayData3, or CType throws InvalidCastException. Returns a new
+    ''' newParentItem must be a FeederPathSegmentGiveWayData, or CType throws InvalidCastException. Returns a new
     ''' conflict under that parent, and this instance is left unchanged.
     ''' </summary>
     Public Function Merge(newParentItem As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-      Dim newParent As GiveWayData3 = CType(newParentItem, GiveWayData3)
-      Dim newItem As New Conflict3(newParent, Me)
+      Dim newParent As FeederPathSegmentGiveWayData = CType(newParentItem, FeederPathSegmentGiveWayData)
+      Dim newItem As New FeederPathSegmentGiveWayConflict(newParent, Me)
       ' The new item must first have its own field objects from the clone constructor. Only then
       ' can the values be copied into them.
       newItem.AddChild(Me)
@@ -365,10 +365,10 @@ Namespace TransytResults
     End Function
 
     ''' <summary>
-    ''' sourceNode must be a Conflict3, or CType throws InvalidCastException.
+    ''' sourceNode must be a FeederPathSegmentGiveWayConflict, or CType throws InvalidCastException.
     ''' </summary>
     Public Sub AddChild(sourceNode As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-      Dim source As Conflict3 = CType(sourceNode, Conflict3)
+      Dim source As FeederPathSegmentGiveWayConflict = CType(sourceNode, FeederPathSegmentGiveWayConflict)
       ' Scalar fields copy their value with CopyFrom. String, node and group fields take the
       ' source through AddChild.
       _AttIndex.CopyFrom(source._AttIndex)

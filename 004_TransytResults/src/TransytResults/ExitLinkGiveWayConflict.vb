@@ -3,7 +3,7 @@ Namespace TransytResults
     ''' One give-way conflict held under a GiveWayRecord. Each value is a typed member node whose
     ''' own change events are forwarded by this item.
     ''' </summary>
-    Public Class ConflictItem3
+    Public Class ExitLinkGiveWayConflict
         Implements System.IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, IConflict
 
         ''' <summary>
@@ -212,7 +212,7 @@ Namespace TransytResults
         ''' Creates empty members that share the schema of itemToClone but copy none of its values.
         ''' Merge fills the values afterwards through AddChild.
         ''' </summary>
-        Public Sub New(parentIn As GiveWayRecord, itemToClone As ConflictItem3)
+        Public Sub New(parentIn As GiveWayRecord, itemToClone As ExitLinkGiveWayConflict)
 
             _parent = parentIn
 
@@ -302,7 +302,7 @@ Namespace TransytResults
         Public Function Merge(Parent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
 
             Dim ParentConverted = DirectCast(Parent, GiveWayRecord)
-            Dim newObj As ConflictItem3 = New ConflictItem3(ParentConverted, Me)
+            Dim newObj As ExitLinkGiveWayConflict = New ExitLinkGiveWayConflict(ParentConverted, Me)
             ' The clone constructor only shapes the members, so the values are copied in this
             ' separate step.
             newObj.AddChild(Me)
@@ -313,11 +313,11 @@ Namespace TransytResults
 
         ''' <summary>
         ''' Overwrites every value in this item with the values from source, despite the name.
-        ''' Source must be a ConflictItem3, or the cast throws InvalidCastException.
+        ''' Source must be a ExitLinkGiveWayConflict, or the cast throws InvalidCastException.
         ''' </summary>
         Public Sub AddChild(source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
 
-            Dim copyFrom As ConflictItem3 = DirectCast(source, ConflictItem3)
+            Dim copyFrom As ExitLinkGiveWayConflict = DirectCast(source, ExitLinkGiveWayConflict)
 
             _AttIndex.CopyFrom(copyFrom._AttIndex)
             _Description.CopyFrom(copyFrom._Description)

@@ -10,7 +10,7 @@ Namespace TransytResults
     ''' Holds the give-way settings of one path segment as child nodes that are each owned by this
     ''' object. Every child's change is re-raised to the owner through DataChangedEvent.
     ''' </summary>
-    Public Class GiveWayData2
+    Public Class PathSegmentGiveWayData
         Implements IDisposable, IModelObject, IConflictHolder
 
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
@@ -242,7 +242,7 @@ Namespace TransytResults
         ''' are applied. Values arrive through AddChild, as Merge does. The new object belongs to
         ''' parentIn, not to itemToClone's parent.
         ''' </summary>
-        Public Sub New(parentIn As PathSegmentsPathSegment, itemToClone As GiveWayData2)
+        Public Sub New(parentIn As PathSegmentsPathSegment, itemToClone As PathSegmentGiveWayData)
             MyBase.New()
             _parent = parentIn
 
@@ -336,18 +336,18 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(newParent As IModelObject) As IModelObject Implements IModelObject.Merge
             Dim parentIn As PathSegmentsPathSegment = DirectCast(newParent, PathSegmentsPathSegment)
-            Dim result As New GiveWayData2(parentIn, Me)
+            Dim result As New PathSegmentGiveWayData(parentIn, Me)
             result.AddChild(Me)
             Return result
         End Function
 
         ''' <summary>
-        ''' Copies every value from source, which must be a GiveWayData2, or DirectCast throws
+        ''' Copies every value from source, which must be a PathSegmentGiveWayData, or DirectCast throws
         ''' InvalidCastException. Scalar fields are copied in place. Conflicts are rebuilt so the
         ''' copies belong to this object rather than to source.
         ''' </summary>
         Public Sub AddChild(source As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim itemToClone As GiveWayData2 = DirectCast(source, GiveWayData2)
+            Dim itemToClone As PathSegmentGiveWayData = DirectCast(source, PathSegmentGiveWayData)
             _SameAsMajorLink.CopyFrom(itemToClone._SameAsMajorLink)
             _PercentageOpposed.CopyFrom(itemToClone._PercentageOpposed)
             _OpposedByConflict1Only.CopyFrom(itemToClone._OpposedByConflict1Only)

@@ -12,15 +12,15 @@ Namespace TransytResults
 ''' <summary>
 ''' Container for Walk on Red Data for a node
 ''' </summary>
-Public Class WalkOnRedData2
+Public Class FeederPathSegmentWalkOnRedData
 	Implements IDisposable, IModelObject, IConflictOwner
 
-	Private _parent As Link2
+	Private _parent As FeederPathSegment
 
 	''' <summary>
 	''' Parent of this object
 	''' </summary>
-	Public ReadOnly Property Parent As Link2
+	Public ReadOnly Property Parent As FeederPathSegment
 		Get
 			Return _parent
 		End Get
@@ -124,7 +124,7 @@ Public Class WalkOnRedData2
 	''' <summary>
 	''' Exposes the same collection as Conflicts, typed for IConflictOwner.
 	''' </summary>
-	Private ReadOnly Property ConflictOwner_Conflict As ISchemaEnumerable(Of IConflict2) Implements IConflictOwner.Conflict
+	Private ReadOnly Property ConflictOwner_Conflict As ISchemaEnumerable(Of IWalkOnRedConflict) Implements IConflictOwner.Conflict
 		Get
 			Return _Conflicts
 		End Get
@@ -146,12 +146,12 @@ Public Class WalkOnRedData2
 		End Get
 	End Property
 
-	Public Sub New(parentIn As Link2)
+	Public Sub New(parentIn As FeederPathSegment)
 		' Defaults are applied unless the caller asks otherwise.
 		Me.New(parentIn, True)
 	End Sub
 
-	Public Sub New(parentIn As Link2, SetDefaults As Boolean)
+	Public Sub New(parentIn As FeederPathSegment, SetDefaults As Boolean)
 		_parent = parentIn
 
 		' parentIn must not be Nothing, and its schema must hold a WalkOnRedData child.
@@ -190,7 +190,7 @@ Public Class WalkOnRedData2
 	''' Copies only the schema of each child, not its values, and adds no conflict records. Merge
 	''' follows this with AddChild to copy the data.
 	''' </summary>
-	Public Sub New(parentIn As Link2, itemToClone As WalkOnRedData2)
+	Public Sub New(parentIn As FeederPathSegment, itemToClone As FeederPathSegmentWalkOnRedData)
 		_parent = parentIn
 
 		Schema = itemToClone.Schema
@@ -284,7 +284,7 @@ Public Class WalkOnRedData2
 		Public Function Merge(newParent As IModelObject) As IModelObject Implements IModelObject.Merge
 			' Built with the cloning constructor so no defaults are applied, then filled from this
 			' instance.
-			Dim n = New WalkOnRedData2(DirectCast(newParent, Link2), Me)
+			Dim n = New FeederPathSegmentWalkOnRedData(DirectCast(newParent, FeederPathSegment), Me)
 			n.AddChild(Me)
 			Return n
 		End Function
@@ -293,8 +293,8 @@ Public Class WalkOnRedData2
 		''' Copy all properties from another object to this one
 		''' </summary>
 		Public Sub AddChild(Source As IHierarchyNode) Implements IHierarchyNode.AddChild
-			' Source must be a WalkOnRedData2, or DirectCast throws InvalidCastException.
-			Dim nDataforPedestrianCrossing As WalkOnRedData2 = DirectCast(Source, WalkOnRedData2)
+			' Source must be a FeederPathSegmentWalkOnRedData, or DirectCast throws InvalidCastException.
+			Dim nDataforPedestrianCrossing As FeederPathSegmentWalkOnRedData = DirectCast(Source, FeederPathSegmentWalkOnRedData)
 
 			_PedestrianTrafficDirection.CopyFrom(nDataforPedestrianCrossing._PedestrianTrafficDirection)
 			_PedestrianLookDirection.CopyFrom(nDataforPedestrianCrossing._PedestrianLookDirection)

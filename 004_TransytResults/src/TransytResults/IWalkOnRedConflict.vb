@@ -8,7 +8,7 @@ Namespace TransytResults
     ''' <summary>
     ''' Indexed walk-on-red conflict between a controlling side and crossing pedestrians.
     ''' </summary>
-    Public Interface IConflict2
+    Public Interface IWalkOnRedConflict
         Inherits IModelObject
         Inherits Framework.DataModel.IHasIndex
 

@@ -4,7 +4,7 @@ Namespace TransytResults
 	''' Lane-level walk-on-red settings. Every child node is created with this object as its owner,
 	''' and any change in a child is re-raised through DataChanged.
 	''' </summary>
-	Public Class WalkOnRedData3
+	Public Class LinkWalkOnRedData
 		Implements System.IDisposable, Core.IModelObject, IConflictOwner
 
 		Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -20,7 +20,7 @@ Namespace TransytResults
 		Private WithEvents _PedestrianUnder18s As DataTypes.DoubleField
 		Private WithEvents _PedestrianOver60 As DataTypes.DoubleField
 		Private WithEvents _PedestrianImpaired As DataTypes.DoubleField
-		Private WithEvents _Conflicts As Core.DataCollection(Of ConflictItem2)
+		Private WithEvents _Conflicts As Core.DataCollection(Of LinkWalkOnRedConflict)
 		Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 		Private m_IsDisposed As Boolean
 
@@ -111,14 +111,14 @@ Namespace TransytResults
 		''' <summary>
 		''' This is the same collection as Conflicts, exposed through IConflictOwner.
 		''' </summary>
-		Private ReadOnly Property IConflictOwner_Conflict() As Core.ISchemaEnumerable(Of IConflict2) Implements IConflictOwner.Conflict
+		Private ReadOnly Property IConflictOwner_Conflict() As Core.ISchemaEnumerable(Of IWalkOnRedConflict) Implements IConflictOwner.Conflict
 			Get
 				Return _Conflicts
 			End Get
 		End Property
 
 		<Core.CollectionItem(True, True)>
-		Public ReadOnly Property Conflicts() As Core.ISortableList(Of ConflictItem2)
+		Public ReadOnly Property Conflicts() As Core.ISortableList(Of LinkWalkOnRedConflict)
 			Get
 				Return _Conflicts
 			End Get
@@ -156,13 +156,13 @@ Namespace TransytResults
 			_PedestrianUnder18s = New DataTypes.DoubleField(Me, "PedestrianUnder18s")
 			_PedestrianOver60 = New DataTypes.DoubleField(Me, "PedestrianOver60")
 			_PedestrianImpaired = New DataTypes.DoubleField(Me, "PedestrianImpaired")
-			_Conflicts = New Core.DataCollection(Of ConflictItem2)(Me, "Conflict")
+			_Conflicts = New Core.DataCollection(Of LinkWalkOnRedConflict)(Me, "Conflict")
 			_DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
 			If SetDefaults Then
 				' A defaulted record starts with exactly one conflict, which is itself built with
 				' defaults.
-				_Conflicts.Add(New ConflictItem2(Me, SetDefaults))
+				_Conflicts.Add(New LinkWalkOnRedConflict(Me, SetDefaults))
 
 				' DemandSetDataGroup is not given defaults here and keeps the state its
 				' constructor gave it.
@@ -183,7 +183,7 @@ Namespace TransytResults
 		''' Only schema references are taken from itemToClone. Values and conflicts stay empty here
 		''' and are filled afterwards by AddChild, as Merge does.
 		''' </summary>
-		Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.Link, ByVal itemToClone As WalkOnRedData3)
+		Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.Link, ByVal itemToClone As LinkWalkOnRedData)
 			m_Link = parentIn
 			m_Schema = itemToClone.Schema
 			_PedestrianTrafficDirection = New FirstVehicleDirectionSetting(Me, itemToClone._PedestrianTrafficDirection.Schema)
@@ -195,7 +195,7 @@ Namespace TransytResults
 			_PedestrianUnder18s = New DataTypes.DoubleField(Me, itemToClone._PedestrianUnder18s.Schema)
 			_PedestrianOver60 = New DataTypes.DoubleField(Me, itemToClone._PedestrianOver60.Schema)
 			_PedestrianImpaired = New DataTypes.DoubleField(Me, itemToClone._PedestrianImpaired.Schema)
-			_Conflicts = New Core.DataCollection(Of ConflictItem2)(Me, itemToClone._Conflicts.Schema)
+			_Conflicts = New Core.DataCollection(Of LinkWalkOnRedConflict)(Me, itemToClone._Conflicts.Schema)
 			_DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
 
 		End Sub
@@ -259,18 +259,18 @@ Namespace TransytResults
 		''' copies the values. parent must be a Link, or the cast throws.
 		''' </summary>
 		Public Function Merge(ByVal parent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-			Dim clone As New WalkOnRedData3(CType(parent, TRANSYTDataModel.TRANSYTData.Link), Me)
+			Dim clone As New LinkWalkOnRedData(CType(parent, TRANSYTDataModel.TRANSYTData.Link), Me)
 			clone.AddChild(Me)
 			Return clone
 		End Function
 
 		''' <summary>
-		''' itemToCopy must be a WalkOnRedData3, or the cast throws. Conflicts are replaced, not
+		''' itemToCopy must be a LinkWalkOnRedData, or the cast throws. Conflicts are replaced, not
 		''' appended: the list is cleared and each source conflict is merged with this object as its
 		''' owner.
 		''' </summary>
 		Public Sub AddChild(ByVal itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-			Dim copySource = CType(itemToCopy, WalkOnRedData3)
+			Dim copySource = CType(itemToCopy, LinkWalkOnRedData)
 
 			_PedestrianTrafficDirection.CopyFrom(copySource._PedestrianTrafficDirection)
 			_PedestrianLookDirection.CopyFrom(copySource._PedestrianLookDirection)
@@ -283,7 +283,7 @@ Namespace TransytResults
 			_PedestrianImpaired.CopyFrom(copySource._PedestrianImpaired)
 			_Conflicts.Clear()
 			For Each WalkOnRedDataConflict In copySource._Conflicts
-				_Conflicts.Add(CType(WalkOnRedDataConflict.Merge(Me), ConflictItem2))
+				_Conflicts.Add(CType(WalkOnRedDataConflict.Merge(Me), LinkWalkOnRedConflict))
 			Next
 			_DemandSetDataGroup.AddChild(copySource._DemandSetDataGroup)
 
@@ -316,7 +316,7 @@ Namespace TransytResults
 			_Conflicts.Clear()
 			For Each WalkOnRedDataConflictNode As System.Xml.XmlNode In xmlNode.SelectNodes("Conflict")
 				' False skips defaults, so the conflict holds only what its XML node provides.
-				Dim WalkOnRedDataConflict As New ConflictItem2(Me, False)
+				Dim WalkOnRedDataConflict As New LinkWalkOnRedConflict(Me, False)
 				WalkOnRedDataConflict.WriteXml(WalkOnRedDataConflictNode)
 				_Conflicts.Add(WalkOnRedDataConflict)
 			Next

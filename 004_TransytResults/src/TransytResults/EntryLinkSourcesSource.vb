@@ -8,7 +8,7 @@ Imports TRANSYTDataModel.TRANSYTData
 Namespace TransytResults
 
 
-Public Class SourceItem2
+Public Class EntryLinkSourcesSource
     Implements IDisposable
     Implements Core.IModelObject
     Implements Framework.DataModel.IHasIndex
@@ -102,7 +102,7 @@ Public Class SourceItem2
     ''' no defaults and leaves Flowss empty. Only Netcon is built from the other item's Netcon, and
     ''' the rest is filled by AddChild.
     ''' </summary>
-    Public Sub New(parentIn As EntryLinkSources, itemToClone As SourceItem2)
+    Public Sub New(parentIn As EntryLinkSources, itemToClone As EntryLinkSourcesSource)
         ' Context
         _Parent = parentIn
         Schema = itemToClone.Schema
@@ -208,7 +208,7 @@ Public Class SourceItem2
     ''' </summary>
     Public Function Merge(ChildParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
         Dim parentIn As EntryLinkSources = CType(ChildParent, EntryLinkSources)
-        Dim itemNew As New SourceItem2(parentIn, Me)
+        Dim itemNew As New EntryLinkSourcesSource(parentIn, Me)
         itemNew.AddChild(Me)
         Return itemNew
     End Function
@@ -217,8 +217,8 @@ Public Class SourceItem2
     ''' Make this like the given Source.
     ''' </summary>
     Public Sub AddChild(toCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        ' Throws if toCopy is not a SourceItem2.
-        Dim source As SourceItem2 = CType(toCopy, SourceItem2)
+        ' Throws if toCopy is not a EntryLinkSourcesSource.
+        Dim source As EntryLinkSourcesSource = CType(toCopy, EntryLinkSourcesSource)
         _AttIndex.CopyFrom(source._AttIndex)
         _SourceType.CopyFrom(source._SourceType)
         _SourceLink.CopyFrom(source._SourceLink)

@@ -12,7 +12,7 @@ Namespace TransytResults
 ''' It owns every child item below: it creates, copies, loads, writes and disposes them, and passes
 ''' their change events on.
 ''' </summary>
-Public Class Link2
+Public Class FeederPathSegment
     Implements IDisposable, IModelObject, IMembershipItem, INamedItem, IUniquelyIdentified, TRANSYTDataModel.TRANSYTData.ILink
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
@@ -47,9 +47,9 @@ Public Class Link2
     Private WithEvents _FirstDetectorLocation As DistanceNode
     Private WithEvents _Modelling As ModellingSettings
     Private WithEvents _Flows As FlowProfile
-    Private WithEvents _Signals As SignalSettings2
-    Private WithEvents _GiveWayData As GiveWayData3
-    Private WithEvents _WalkOnRedData As WalkOnRedData2
+    Private WithEvents _Signals As FeederPathSegmentSignalSettings
+    Private WithEvents _GiveWayData As FeederPathSegmentGiveWayData
+    Private WithEvents _WalkOnRedData As FeederPathSegmentWalkOnRedData
     Private WithEvents _Sources As SourceSet
     Private WithEvents _Flares As FlareGroup
     Private WithEvents _Lanes As LaneGroup
@@ -256,7 +256,7 @@ Public Class Link2
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Signals As SignalSettings2
+    Public ReadOnly Property Signals As FeederPathSegmentSignalSettings
         Get
             Return Me._Signals
         End Get
@@ -269,7 +269,7 @@ Public Class Link2
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property GiveWayData As GiveWayData3
+    Public ReadOnly Property GiveWayData As FeederPathSegmentGiveWayData
         Get
             Return Me._GiveWayData
         End Get
@@ -282,7 +282,7 @@ Public Class Link2
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property WalkOnRedData As WalkOnRedData2
+    Public ReadOnly Property WalkOnRedData As FeederPathSegmentWalkOnRedData
         Get
             Return Me._WalkOnRedData
         End Get
@@ -409,9 +409,9 @@ Public Class Link2
         ' InitializeFieldValue below covers only the leaf items.
         Me._Modelling = New ModellingSettings(Me, SetDefaults)
         Me._Flows = New FlowProfile(Me, SetDefaults)
-        Me._Signals = New SignalSettings2(Me, SetDefaults)
-        Me._GiveWayData = New GiveWayData3(Me, SetDefaults)
-        Me._WalkOnRedData = New WalkOnRedData2(Me, SetDefaults)
+        Me._Signals = New FeederPathSegmentSignalSettings(Me, SetDefaults)
+        Me._GiveWayData = New FeederPathSegmentGiveWayData(Me, SetDefaults)
+        Me._WalkOnRedData = New FeederPathSegmentWalkOnRedData(Me, SetDefaults)
         Me._Sources = New SourceSet(Me, SetDefaults)
         Me._Flares = New FlareGroup(Me, SetDefaults)
         Me._Lanes = New LaneGroup(Me, SetDefaults)
@@ -455,7 +455,7 @@ Public Class Link2
     ''' the results list stays empty; Merge fills both through AddChild. The schema comes from
     ''' itemToClone, not from parentIn.
     ''' </summary>
-    Public Sub New(ByVal parentIn As PathSegmentsFeeder, ByVal itemToClone As Link2)
+    Public Sub New(ByVal parentIn As PathSegmentsFeeder, ByVal itemToClone As FeederPathSegment)
 
         Me.m_parent = parentIn
         Me.m_schema = itemToClone.Schema
@@ -481,9 +481,9 @@ Public Class Link2
         Me._FirstDetectorLocation = New DistanceNode(Me, itemToClone._FirstDetectorLocation.Schema)
         Me._Modelling = New ModellingSettings(Me, itemToClone._Modelling)
         Me._Flows = New FlowProfile(Me, itemToClone._Flows)
-        Me._Signals = New SignalSettings2(Me, itemToClone._Signals)
-        Me._GiveWayData = New GiveWayData3(Me, itemToClone._GiveWayData)
-        Me._WalkOnRedData = New WalkOnRedData2(Me, itemToClone._WalkOnRedData)
+        Me._Signals = New FeederPathSegmentSignalSettings(Me, itemToClone._Signals)
+        Me._GiveWayData = New FeederPathSegmentGiveWayData(Me, itemToClone._GiveWayData)
+        Me._WalkOnRedData = New FeederPathSegmentWalkOnRedData(Me, itemToClone._WalkOnRedData)
         Me._Sources = New SourceSet(Me, itemToClone._Sources)
         Me._Flares = New FlareGroup(Me, itemToClone._Flares)
         Me._Lanes = New LaneGroup(Me, itemToClone._Lanes)
@@ -600,7 +600,7 @@ Public Class Link2
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
 
         Dim parentSegments As PathSegmentsFeeder = CType(parentIn, PathSegmentsFeeder)
-        Dim itemToReturn As New Link2(parentSegments, Me)
+        Dim itemToReturn As New FeederPathSegment(parentSegments, Me)
         itemToReturn.AddChild(Me)
 
         Return itemToReturn
@@ -608,13 +608,13 @@ Public Class Link2
     End Function
 
     ''' <summary>
-    ''' Copies all values from itemToCopyFrom, which must be a Link2 or the cast throws
+    ''' Copies all values from itemToCopyFrom, which must be a FeederPathSegment or the cast throws
     ''' InvalidCastException. Boolean items copy through CopyFrom; all other children go through
     ''' AddChild.
     ''' </summary>
     Public Sub AddChild(ByVal itemToCopyFrom As IHierarchyNode) Implements IHierarchyNode.AddChild
 
-        Dim copyFromObject As Link2 = CType(itemToCopyFrom, Link2)
+        Dim copyFromObject As FeederPathSegment = CType(itemToCopyFrom, FeederPathSegment)
 
         Me._ID.CopyFrom(copyFromObject._ID)
         Me._Name.CopyFrom(copyFromObject._Name)
@@ -1041,9 +1041,9 @@ Public Class Link2
     ''' Returns Nothing unless IsMinorShared is True. Otherwise it looks up the segment named by
     ''' MajorLink in the parent, and the result of that lookup is returned as is.
     ''' </summary>
-    Public ReadOnly Property MajorLinkObj As Link2
+    Public ReadOnly Property MajorLinkObj As FeederPathSegment
         Get
-            Dim majorLinkToReturn As Link2
+            Dim majorLinkToReturn As FeederPathSegment
 
             If Me.IsMinorShared.Value <> True Then
                 majorLinkToReturn = Nothing

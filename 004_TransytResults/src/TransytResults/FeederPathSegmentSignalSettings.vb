@@ -17,14 +17,14 @@ Namespace TransytResults
 ''' Signal settings under a link's "Signals" schema element: controller stream, phase, and an
 ''' optional second phase with its on/off flag.
 ''' </summary>
-Public Class SignalSettings2
+Public Class FeederPathSegmentSignalSettings
     Implements IDisposable
     Implements IModelObject
     Implements ISignalSettings
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-    Private m_Parent As Link2
-    Public ReadOnly Property Parent() As Link2
+    Private m_Parent As FeederPathSegment
+    Public ReadOnly Property Parent() As FeederPathSegment
         Get
             Return m_Parent
         End Get
@@ -81,10 +81,10 @@ Public Class SignalSettings2
 #End Region
 
 
-    Public Sub New(parentIn As Link2)
+    Public Sub New(parentIn As FeederPathSegment)
         Me.New(parentIn, True)
     End Sub
-    Public Sub New(parentIn As Link2, SetDefaults As Boolean)
+    Public Sub New(parentIn As FeederPathSegment, SetDefaults As Boolean)
 
         m_Parent = parentIn
 
@@ -110,7 +110,7 @@ Public Class SignalSettings2
     ''' Clone constructor: builds each item from the schema of itemToClone's matching item and
     ''' applies no defaults. Merge fills in the values afterwards through AddChild.
     ''' </summary>
-    Public Sub New(parentIn As Link2, itemToClone As SignalSettings2)
+    Public Sub New(parentIn As FeederPathSegment, itemToClone As FeederPathSegmentSignalSettings)
 
         m_Parent = parentIn
         m_Schema = itemToClone.Schema
@@ -170,21 +170,21 @@ Public Class SignalSettings2
 
 
     ''' <summary>
-    ''' parentIn must be a Link2, else CType throws InvalidCastException. Building first and then
+    ''' parentIn must be a FeederPathSegment, else CType throws InvalidCastException. Building first and then
     ''' calling AddChild gives a copy attached to parentIn that holds Me's values.
     ''' </summary>
     Public Function Merge(parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim Parameter As New SignalSettings2(CType(parentIn, Link2), Me)
+        Dim Parameter As New FeederPathSegmentSignalSettings(CType(parentIn, FeederPathSegment), Me)
         Parameter.AddChild(Me)
         Return Parameter
     End Function
 
     ''' <summary>
-    ''' rhsParameter must be a SignalSettings2, else CType throws InvalidCastException. All four
+    ''' rhsParameter must be a FeederPathSegmentSignalSettings, else CType throws InvalidCastException. All four
     ''' items are copied, Phase2 included even when Phase2Enabled is off.
     ''' </summary>
     Public Sub AddChild(rhsParameter As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim rhs As SignalSettings2 = CType(rhsParameter, SignalSettings2)
+        Dim rhs As FeederPathSegmentSignalSettings = CType(rhsParameter, FeederPathSegmentSignalSettings)
 
         _ControllerStream.CopyFrom(rhs._ControllerStream)
         _Phase.CopyFrom(rhs._Phase)
