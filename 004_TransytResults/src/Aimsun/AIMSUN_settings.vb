@@ -30,7 +30,7 @@ Partial Friend Class AIMSUN_settings
     End Sub
 
     Private Sub RefreshScreenData()
-        Dim runSettings As TransytResults.RunSettings2 = dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.AIMSUN.RunSettings
+        Dim runSettings As TransytResults.AimsunRunSettings = dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.AIMSUN.RunSettings
 
 
         PopulateResultGrid()

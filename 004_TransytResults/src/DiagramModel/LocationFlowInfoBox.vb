@@ -37,7 +37,7 @@ Namespace DiagramModel
                     ' Flow elements are matched on both the from-location and the to-location ID.
                     Dim flowElements = LocalLocation.ParentLocalMatrix.xDataNodeItemOdMatrix.FlowMatrix.Flowelements.Where(Function(value1) value1.FromLocation.Value = currentFromLocation And value1.ToLocation.Value = currentToLocation)
                     ' The first matching element's results for the current time segment are used.
-                    Dim flowsAndResults As FlowsAndResults2 = flowElements.Select(Function(value1) value1.FlowsAndResultss(currentTimeSegment)).FirstOrDefault()
+                    Dim flowsAndResults As OdMatrixFlowResult = flowElements.Select(Function(value1) value1.FlowsAndResultss(currentTimeSegment)).FirstOrDefault()
 
                     Dim normalFlowPCU As FlowPcuNode = flowsAndResults.NormalFlowPCU
                     Dim busFlowPCU As FlowPcuNode = flowsAndResults.BusFlowPCU

@@ -79,7 +79,7 @@ Namespace FlowAccessors
             Dim hasRestrictedFlow As Boolean = item.HasRestrictedFlow.Value
             Dim isGiveWay As Boolean = item.IsGiveWay.Value
 
-            Dim typeOfVehicleInServiceLocal As VehicleInServiceSetting2.VehicleInServiceType = item.Modelling.Advanced.TypeOfVehicleInService.Value
+            Dim typeOfVehicleInServiceLocal As LinkVehicleInServiceSetting.VehicleInServiceType = item.Modelling.Advanced.TypeOfVehicleInService.Value
             ' Only the Included state counts as in service; any other inclusion state becomes
             ' False.
             Dim vehicleInServiceLocal As Boolean = item.Modelling.Advanced.VehicleInService.Value = VehicleInServiceInclusionSetting.InclusionState.Included
@@ -185,7 +185,7 @@ Namespace FlowAccessors
             Dim hasRestrictedFlow As Boolean = item.HasRestrictedFlow.Value
             Dim isGiveWay As Boolean = item.IsGiveWay.Value
 
-            Dim typeOfVehicleInServiceLocal As VehicleInServiceSetting2.VehicleInServiceType = item.Modelling.Advanced.TypeOfVehicleInService.Value
+            Dim typeOfVehicleInServiceLocal As LinkVehicleInServiceSetting.VehicleInServiceType = item.Modelling.Advanced.TypeOfVehicleInService.Value
             Dim vehicleInServiceLocal As Boolean = item.Modelling.Advanced.VehicleInService.Value = VehicleInServiceInclusionSetting.InclusionState.Included
 
             Return ModelledParameters.IsVehicleInService(vehicleInServiceGlobal, typeOfVehicleInServiceLocal, vehicleInServiceLocal, isSignalControlled, hasRestrictedFlow, isGiveWay)

@@ -515,7 +515,7 @@ Namespace FlowOverlay
                 Exit Sub
             End If
 
-            Dim newLabel = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of Label15)(labels)
+            Dim newLabel = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of NetconLabelItem)(labels)
             Dim xA = New PositionVector(newLabel.A, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             Dim xB = New PositionVector(newLabel.B, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             ' The half-width of the new label grows with camera height, with a minimum of 10
@@ -532,7 +532,7 @@ Namespace FlowOverlay
             ' Cancel.
             If result.Length <> 0 Then
                 newLabel.Description.Value = result
-                DataModelUtilities.UtilDataModelModification.AttachNode(Of Label15)(NetconData.DataFile, newLabel, False, True, False, True)
+                DataModelUtilities.UtilDataModelModification.AttachNode(Of NetconLabelItem)(NetconData.DataFile, newLabel, False, True, False, True)
             End If
         End Sub
 
@@ -1284,7 +1284,7 @@ Namespace FlowOverlay
                 newLink.IsSignalControlled.Value = isSignalControlled
                 newLink.HasRestrictedFlow.Value = hasRestrictedFlow
                 ' TrafficType is set only for pedestrian links; other links keep the default.
-                If isPedestrian Then newLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian
+                If isPedestrian Then newLink.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Pedestrian
                 newLink.IsGiveWay.Value = isGiveWay
 
                 If GlobalSettings.ShowNodeLabels Then

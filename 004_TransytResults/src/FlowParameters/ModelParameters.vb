@@ -54,7 +54,7 @@ Friend Class LinkModelParameters
         Dim isSignalControlled As Boolean = link.IsSignalControlled.Value
         Dim hasRestrictedFlow As Boolean = link.HasRestrictedFlow.Value
         Dim isGiveWay As Boolean = link.IsGiveWay.Value
-        Dim vehicleInServiceType As TransytResults.VehicleInServiceSetting2.VehicleInServiceType = link.Modelling.Advanced.TypeOfVehicleInService.Value
+        Dim vehicleInServiceType As TransytResults.LinkVehicleInServiceSetting.VehicleInServiceType = link.Modelling.Advanced.TypeOfVehicleInService.Value
         Dim inclusion As TransytResults.VehicleInServiceInclusionSetting.InclusionState = link.Modelling.Advanced.VehicleInService.Value
         ' Only the Included state counts as included; every other inclusion value gives False.
         Dim isIncluded As Boolean = inclusion = TransytResults.VehicleInServiceInclusionSetting.InclusionState.Included
@@ -182,7 +182,7 @@ Friend Class TrafficStreamParameters
         Dim isSignalControlled As Boolean = trafficStream.IsSignalControlled.Value
         Dim hasRestrictedFlow As Boolean = trafficStream.HasRestrictedFlow.Value
         Dim isGiveWay As Boolean = trafficStream.IsGiveWay.Value
-        Dim vehicleInServiceType As TransytResults.VehicleInServiceSetting2.VehicleInServiceType = trafficStream.Modelling.Advanced.TypeOfVehicleInService.Value
+        Dim vehicleInServiceType As TransytResults.LinkVehicleInServiceSetting.VehicleInServiceType = trafficStream.Modelling.Advanced.TypeOfVehicleInService.Value
         Dim inclusion As TransytResults.VehicleInServiceInclusionSetting.InclusionState = trafficStream.Modelling.Advanced.VehicleInService.Value
         ' Only the Included state counts as included; every other inclusion value gives False.
         Dim isIncluded As Boolean = inclusion = TransytResults.VehicleInServiceInclusionSetting.InclusionState.Included

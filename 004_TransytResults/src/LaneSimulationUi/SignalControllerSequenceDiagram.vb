@@ -224,7 +224,7 @@ Namespace LaneSimulationUi
             Dim HasAheadUserMovement = link.Netcon.AheadUserMovementShouldShow
             Dim HasRightUserMovement = link.Netcon.RightUserMovement.Value
             ' Lane numbers are taken into account for every traffic type except pedestrian.
-            Dim ConsiderLaneNo = link.TrafficType.Value <> TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian
+            Dim ConsiderLaneNo = link.TrafficType.Value <> TransytResults.LinkTrafficTypeSetting.TrafficType.Pedestrian
             ' Minor shared links are drawn thin when minor links are hidden, or when there is no
             ' stage to draw against.
             Dim DrawAsThin = link.IsMinorShared.Value And (Me.MinorLinksDisplay = Framework.Utilities.App_Options.enumStageSequenceMinorLinks.Hidden Or stage Is Nothing)

@@ -167,7 +167,7 @@ Partial Friend Class SignalModelBuilder
                            link.HasRestrictedFlow.Value,
                            link.IsSignalControlled.Value,
                            link.IsGiveWay.Value,
-                           link.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian,
+                           link.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.Pedestrian,
                            storage,
                            link.Length.Value,
                            modelling.Advanced.InitialQueue.Value,

@@ -609,7 +609,7 @@ Partial Friend Class SignalModelBuilder
         Dim walk_on_red_data As PedestrianCrossingInfo = Nothing
 
         ' Test for construction of pedestrian data
-        If target_link.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian Then 'Pedestrian
+        If target_link.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.Pedestrian Then 'Pedestrian
             ' Pedestrian links that do not allow walking on red get no crossing data, so
             ' walk_on_red_data stays Nothing.
             If target_link.AllowWalkOnRed.Value Then ' Does not need to be updated though, therefore skip if not true

@@ -140,7 +140,7 @@ Friend Class TransytOutlineRules
 		If TypeOf modelObject Is NetworkResultsPedestrianSummary Then
 			section.VisibleInReport = dataFileTransyt.HasPedestrianCrossingsOrLinks()
 		End If
-		If TypeOf modelObject Is ReportSections3 Or TypeOf modelObject Is ReportStyleSettings Then
+		If TypeOf modelObject Is ReportSectionSettings Or TypeOf modelObject Is ReportStyleSettings Then
 			section.VisibleInReport = False
 		End If
 		If TypeOf modelObject Is CrossRoadSlopeAndIntercept Then

@@ -10,7 +10,7 @@ Friend Class TransytModelBuilder
         'OPTIMISER CONFIG
         Dim config As SignalPlan
 
-        Dim optOptions As TransytResults.NetworkOptions2 = data.Network.NetworkOptions
+        Dim optOptions As TransytResults.NetworkOptionsSection = data.Network.NetworkOptions
         Dim displaceMinBounds As Integer = optOptions.SignalsOptions.StartDisplacement.Value
         Dim displaceMaxBounds As Integer = optOptions.SignalsOptions.EndDisplacement.Value
         Dim minimumBrokenPenalty As Double = optOptions.SignalsOptions.Advanced.PhaseMinimumBrokenPenalty.Value

@@ -6,10 +6,10 @@ Imports TransytResults
 Namespace TRANSYTDataModel
 Partial Public Module ReportPartialHelpers
 
-    Public Function ResolveVehicleCategory(ByVal vehicleFuelResult As IFlowAndResult2, ByVal vehicleType As Utilities.VehicleType) As DoubleField
+    Public Function ResolveVehicleCategory(ByVal vehicleFuelResult As IFlowMatrixFlowAndResult, ByVal vehicleType As Utilities.VehicleType) As DoubleField
         Dim odourResult As DoubleField
 
-        ' Any implementation other than AssignmentFlowResult is cast to FlowsAndResults2, so
+        ' Any implementation other than AssignmentFlowResult is cast to OdMatrixFlowResult, so
         ' another implementing type throws InvalidCastException, and Nothing fails on the GetFlow
         ' call.
         If TypeOf vehicleFuelResult Is AssignmentFlowResult Then
@@ -17,7 +17,7 @@ Partial Public Module ReportPartialHelpers
             ' first.
             odourResult = DirectCast(vehicleFuelResult, AssignmentFlowResult).GetFlow(vehicleType)
         Else
-            odourResult = DirectCast(vehicleFuelResult, FlowsAndResults2).GetFlow(vehicleType)
+            odourResult = DirectCast(vehicleFuelResult, OdMatrixFlowResult).GetFlow(vehicleType)
         End If
 
         Return odourResult

@@ -110,20 +110,20 @@ Friend Class TddController
     End Function
 
     Private Function MatchesTrafficMode(ByVal link As Link) As Boolean
-        Dim wanted As TransytResults.TrafficTypeSetting2.TrafficType
+        Dim wanted As TransytResults.LinkTrafficTypeSetting.TrafficType
         Select Case TrafficMode
             Case Orientation2.Up
-                wanted = TransytResults.TrafficTypeSetting2.TrafficType.Normal
+                wanted = TransytResults.LinkTrafficTypeSetting.TrafficType.Normal
             Case Orientation2.Down
-                wanted = TransytResults.TrafficTypeSetting2.TrafficType.Bus
+                wanted = TransytResults.LinkTrafficTypeSetting.TrafficType.Bus
             Case Orientation2.Left
-                wanted = TransytResults.TrafficTypeSetting2.TrafficType.Tram
+                wanted = TransytResults.LinkTrafficTypeSetting.TrafficType.Tram
             Case Orientation2.Right
-                wanted = TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian
+                wanted = TransytResults.LinkTrafficTypeSetting.TrafficType.Pedestrian
             Case Else
                 Return True
         End Select
-        Return link.TrafficType.Value = wanted OrElse link.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.BySource
+        Return link.TrafficType.Value = wanted OrElse link.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.BySource
     End Function
 
 End Class

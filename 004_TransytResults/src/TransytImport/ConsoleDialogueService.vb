@@ -40,13 +40,13 @@ Friend Class ConsoleDialogueService
             If linkIn.Sources.Sources.Count = 0 Then
                 Select Case linkIn.Sources.Entry.SourceTrafficType.Value
                     Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Normal
-                        linkIn.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Normal
+                        linkIn.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.Normal
                     Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
-                        linkIn.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Bus
+                        linkIn.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.Bus
                     Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Trams
-                        linkIn.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Tram
+                        linkIn.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.Tram
                     Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Pedestrian
-                        linkIn.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian
+                        linkIn.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.Pedestrian
                     Case Else
                         ' An unknown type aborts the whole conversion; links already handled keep
                         ' their new type.
@@ -77,13 +77,13 @@ Friend Class ConsoleDialogueService
                 ' Only a single shared type is applied; mixing types, such as Normal with Bus,
                 ' leaves TrafficType as it was.
                 If hasNormal = True And hasBus = False And hasTram = False And hasPedestrian = False Then
-                    linkIn.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Normal
+                    linkIn.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.Normal
                 ElseIf hasNormal = False And hasBus = True And hasTram = False And hasPedestrian = False Then
-                    linkIn.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Bus
+                    linkIn.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.Bus
                 ElseIf hasNormal = False And hasBus = False And hasTram = True And hasPedestrian = False Then
-                    linkIn.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Tram
+                    linkIn.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.Tram
                 ElseIf hasNormal = False And hasBus = False And hasTram = False And hasPedestrian = True Then
-                    linkIn.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian
+                    linkIn.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.Pedestrian
                 End If
 
 

@@ -357,13 +357,13 @@ Namespace TransytImport
             End If
         End Function
 
-        Friend Function GetOrAddLabel(index As Integer) As TransytResults.Label15
-            Dim label As TransytResults.Label15 = _dataFile.TransytData.Netcon.Labels.GetLabel(index)
+        Friend Function GetOrAddLabel(index As Integer) As TransytResults.NetconLabelItem
+            Dim label As TransytResults.NetconLabelItem = _dataFile.TransytData.Netcon.Labels.GetLabel(index)
             If label IsNot Nothing Then
                 Return label
             Else
                 Dim workingLabels As TransytResults.LabelList = _dataFile.TransytData.Netcon.Labels
-                Dim newLabel As New TransytResults.Label15(workingLabels)
+                Dim newLabel As New TransytResults.NetconLabelItem(workingLabels)
                 newLabel.Index.Value = index
                 workingLabels.Labels.Add(newLabel)
 
@@ -472,7 +472,7 @@ Namespace TransytImport
         ''' A zero factor means the default of 100. The single flow factor is applied to both
         ''' vehicle and pedestrian flows.
         ''' </summary>
-        Protected Sub SetScalingFactors(trafficOptions As TransytResults.TrafficOptions2, flowScalingFactor As Integer, cruiseScalingFactor As Integer)
+        Protected Sub SetScalingFactors(trafficOptions As TransytResults.TrafficOptionsSection, flowScalingFactor As Integer, cruiseScalingFactor As Integer)
             If flowScalingFactor = 0 Then flowScalingFactor = 100
             If cruiseScalingFactor = 0 Then cruiseScalingFactor = 100
             trafficOptions.VehicleFlowScalingFactor.Value = flowScalingFactor

@@ -435,7 +435,7 @@ Namespace TransytImport
             link.Signals.ControllerStream.Value = XmlHelpers.UtilXmlIO.WriteInteger(trafficNodeId)
             ' Each link is its own signal phase, named by the link id.
             link.Signals.Phase.Value = XmlHelpers.UtilXmlIO.WriteInteger(linkId)
-            link.TrafficType.Value = TrafficTypeSetting2.TrafficType.BySource
+            link.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.BySource
 
             Do
                 Select Case _importSettings.GetNextRecordCode()
@@ -499,7 +499,7 @@ Namespace TransytImport
 
                         '	Encountered a dagenham roundabout that is one way and thus has no ability to give way. Link should just be
                         ' 	set to grade seperated so it does not interrupt everything else.
-                        If _importSettings.GetIntField(36, 5) = 1 Then link.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian
+                        If _importSettings.GetIntField(36, 5) = 1 Then link.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Pedestrian
 
                     Case "PRCTL"
                         Dim controllingLink1 As Integer = _importSettings.GetIntField(6, 5)
@@ -784,7 +784,7 @@ Namespace TransytImport
 
         Private Sub ReadLabelCard()
             Dim labelIndex As Integer = _dataFile.TransytData.Netcon.Labels.Labels.Count + 1
-            Dim label As Label15 = GetOrAddLabel(labelIndex)
+            Dim label As NetconLabelItem = GetOrAddLabel(labelIndex)
 
             Dim pointA As New Vector3D(_importSettings.GetIntField(16, 5) * _coordinateScale, _importSettings.GetIntField(26, 5) * -_coordinateScale)
             Dim pointB As New Vector3D(_importSettings.GetIntField(36, 5) * _coordinateScale, _importSettings.GetIntField(46, 5) * -_coordinateScale)

@@ -615,11 +615,11 @@ Namespace TransytImport
 
         Private Sub ApplyOptions(ByVal settings As ImportSettings)
 
-            Dim options As NetworkOptions2 = _dataFile.TransytData.Network.NetworkOptions
+            Dim options As NetworkOptionsSection = _dataFile.TransytData.Network.NetworkOptions
             Dim nt As NetworkTimings = options.NetworkTimings
             Dim signals As SignalsOptions = options.SignalsOptions
             Dim optimisation As OptimisationOptions = options.OptimisationOptions
-            Dim traffic As TrafficOptions2 = options.TrafficOptions
+            Dim traffic As TrafficOptionsSection = options.TrafficOptions
             Dim economics As EconomicsOptions = options.Economics
 
 
@@ -1114,7 +1114,7 @@ Namespace TransytImport
 
             Dim sourceLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.WriteInteger(linkId))
             'Set source type
-            sourceLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.BySource
+            sourceLink.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.BySource
             GetOrAddFlow(sourceLink, 1).TotalFlow.Value = New Cpdm.Units.FlowValue(totalFlow, Cpdm.Units.Kind.Hours)
 
             ' Each extra source takes 15 more columns, so a line of 35 to 49 columns gives one

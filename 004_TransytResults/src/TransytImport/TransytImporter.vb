@@ -587,7 +587,7 @@ Namespace TransytImport
 
             _dataFile.TransytData.FileDescription.DrivingSide.Value = drivingSide
 
-            Dim networkOptions As TransytResults.NetworkOptions2 = _dataFile.TransytData.Network.NetworkOptions
+            Dim networkOptions As TransytResults.NetworkOptionsSection = _dataFile.TransytData.Network.NetworkOptions
             networkOptions.NetworkTimings.NetworkCycleTime.Value = networkCycleTime
             networkOptions.TrafficOptions.Advanced.Resolution.Value = GappedByTenth
             networkOptions.SignalsOptions.StartDisplacement.Value = startDisplacement

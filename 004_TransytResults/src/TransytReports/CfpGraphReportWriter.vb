@@ -35,10 +35,10 @@ Friend Class CfpGraphReportWriter
 		Dim graphImages As List(Of ImageReport.ImageOutput) = ImageReport.CreateImageOutputs(report, imageName, New Size(500, 400), False, 2.0)
 		For Each current As ImageReport.ImageOutput In graphImages
 			Dim graphForm As frmGraphSpecialised = Nothing
-			If cfpGraph.GraphType.Value = GraphTypeSetting.GraphType2.Cfp Then
+			If cfpGraph.GraphType.Value = GraphTypeSetting.CfpGraphType.Cfp Then
 				graphForm = New frmGraphFlow(dataFileTransyt)
 				CType(graphForm, frmGraphFlow).GraphType = frmGraphFlow.FlowGraphType.Flow_InProfile
-			ElseIf cfpGraph.GraphType.Value = GraphTypeSetting.GraphType2.Traffic Then
+			ElseIf cfpGraph.GraphType.Value = GraphTypeSetting.CfpGraphType.Traffic Then
 				graphForm = New frmGraphSpatial(dataFileTransyt)
 				CType(graphForm, frmGraphSpatial).GraphType = frmGraphSpatial.GEnum0.flow_In_Green
 			End If

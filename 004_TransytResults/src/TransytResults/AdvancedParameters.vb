@@ -23,11 +23,11 @@ Namespace TransytResults
 
 #Region "Private variable declarations..."
     Private ReadOnly _schema As SchemaModel.SchemaElement
-    Private _parent As TrafficOptions2
+    Private _parent As TrafficOptionsSection
 #End Region
 
 #Region "Properties..."
-    Public ReadOnly Property Parent() As TrafficOptions2
+    Public ReadOnly Property Parent() As TrafficOptionsSection
       Get
         Return _parent
       End Get
@@ -245,7 +245,7 @@ Namespace TransytResults
     ''' <summary>
     ''' Builds a fully defaulted instance. The parameter groups also receive True.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TrafficOptions2)
+    Public Sub New(ByVal parentIn As TrafficOptionsSection)
       Me.New(parentIn, True)
     End Sub
 
@@ -253,7 +253,7 @@ Namespace TransytResults
     ''' parentIn must be non-null and already hold a schema, because the "Advanced" child schema is
     ''' read from it before any node exists.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TrafficOptions2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As TrafficOptionsSection, ByVal SetDefaults As Boolean)
       _parent = parentIn
       ' Every child below is created against this object, so the schema must be set first.
       _schema = Me._parent.Schema.Children("Advanced")
@@ -302,7 +302,7 @@ Namespace TransytResults
     ''' Builds the same structure as itemToClone, reusing its schema and each child's schema, but
     ''' copies no values. Values come from AddChild, as Merge does.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TrafficOptions2, ByVal itemToClone As AdvancedParameters)
+    Public Sub New(ByVal parentIn As TrafficOptionsSection, ByVal itemToClone As AdvancedParameters)
       _parent = parentIn
       ' The schema is taken from the source, not looked up under parentIn, so the copy keeps the
       ' source's schema even under a different parent.
@@ -417,10 +417,10 @@ Namespace TransytResults
 
 #Region "ICloneable code..."
     ''' <summary>
-    ''' newParent must be a TrafficOptions2. CType throws InvalidCastException otherwise.
+    ''' newParent must be a TrafficOptionsSection. CType throws InvalidCastException otherwise.
     ''' </summary>
     Public Function Merge(ByVal newParent As IModelObject) As IModelObject Implements IModelObject.Merge
-      Dim newParent2 As TrafficOptions2 = CType(newParent, TrafficOptions2)
+      Dim newParent2 As TrafficOptionsSection = CType(newParent, TrafficOptionsSection)
       ' Two steps: the clone constructor builds empty nodes under newParent2, and AddChild then
       ' fills in the values. AddChild must run second because it writes into those nodes.
       Dim newItem As New AdvancedParameters(newParent2, Me)

@@ -138,7 +138,7 @@ Public Class AdvancedTransitParameters
             Return _InitialQueue
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property TypeOfVehicleInService() As VehicleInServiceSetting2 Implements IAdvancedOptions.TypeOfVehicleInService
+    <CollectionItem(True, False)> Public ReadOnly Property TypeOfVehicleInService() As LinkVehicleInServiceSetting Implements IAdvancedOptions.TypeOfVehicleInService
         Get
             Return _TypeOfVehicleInService
         End Get
@@ -209,7 +209,7 @@ Public Class AdvancedTransitParameters
     Private WithEvents _UseTramNetworkDefaultAcceleration As BoolDataItem
     Private WithEvents _TramAcceleration As DoubleField
     Private WithEvents _InitialQueue As ScalarNode
-    Private WithEvents _TypeOfVehicleInService As VehicleInServiceSetting2
+    Private WithEvents _TypeOfVehicleInService As LinkVehicleInServiceSetting
     Private WithEvents _VehicleInService As VehicleInServiceInclusionSetting
     Private WithEvents _TypeOfRandomParameter As RandomParameterSetting
     Private WithEvents _RandomParameter As DoubleField
@@ -255,7 +255,7 @@ Public Class AdvancedTransitParameters
         _UseTramNetworkDefaultAcceleration = New BoolDataItem(Me, "UseTramNetworkDefaultAcceleration")
         _TramAcceleration = New DoubleField(Me, "TramAcceleration")
         _InitialQueue = New ScalarNode(Me, "InitialQueue")
-        _TypeOfVehicleInService = New VehicleInServiceSetting2(Me, "TypeOfVehicleInService")
+        _TypeOfVehicleInService = New LinkVehicleInServiceSetting(Me, "TypeOfVehicleInService")
         _VehicleInService = New VehicleInServiceInclusionSetting(Me, "VehicleInService")
         _TypeOfRandomParameter = New RandomParameterSetting(Me, "TypeOfRandomParameter")
         _RandomParameter = New DoubleField(Me, "RandomParameter")
@@ -329,7 +329,7 @@ Public Class AdvancedTransitParameters
         _UseTramNetworkDefaultAcceleration = New BoolDataItem(Me, itemToClone._UseTramNetworkDefaultAcceleration.Schema)
         _TramAcceleration = New DoubleField(Me, itemToClone._TramAcceleration.Schema)
         _InitialQueue = New ScalarNode(Me, itemToClone._InitialQueue.Schema)
-        _TypeOfVehicleInService = New VehicleInServiceSetting2(Me, itemToClone._TypeOfVehicleInService.Schema)
+        _TypeOfVehicleInService = New LinkVehicleInServiceSetting(Me, itemToClone._TypeOfVehicleInService.Schema)
         _VehicleInService = New VehicleInServiceInclusionSetting(Me, itemToClone._VehicleInService.Schema)
         _TypeOfRandomParameter = New RandomParameterSetting(Me, itemToClone._TypeOfRandomParameter.Schema)
         _RandomParameter = New DoubleField(Me, itemToClone._RandomParameter.Schema)

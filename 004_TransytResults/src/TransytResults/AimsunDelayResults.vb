@@ -20,9 +20,9 @@ Public Class AimsunDelayResults
     Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
-    Private WithEvents _ResultItems As Core.DataCollection(Of ResultItem4)
+    Private WithEvents _ResultItems As Core.DataCollection(Of AimsunDelayResultItem)
     <Core.CollectionItem(True, True)>
-    Public ReadOnly Property ResultItems As Core.ISortableList(Of ResultItem4)
+    Public ReadOnly Property ResultItems As Core.ISortableList(Of AimsunDelayResultItem)
         Get
             Return _ResultItems
         End Get
@@ -43,7 +43,7 @@ Public Class AimsunDelayResults
     Public Sub New(ByVal parentIn As ResultsSection, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("ADelayResults")
-        _ResultItems = New Core.DataCollection(Of ResultItem4)(Me, "ResultItem")
+        _ResultItems = New Core.DataCollection(Of AimsunDelayResultItem)(Me, "ResultItem")
         HookChildren()
     End Sub
     ''' <summary>
@@ -53,7 +53,7 @@ Public Class AimsunDelayResults
     Public Sub New(ByVal parentIn As ResultsSection, ByVal itemToClone As AimsunDelayResults)
         _Parent = parentIn
         _Schema = itemToClone.Schema
-        _ResultItems = New Core.DataCollection(Of ResultItem4)(Me, itemToClone._ResultItems.Schema)
+        _ResultItems = New Core.DataCollection(Of AimsunDelayResultItem)(Me, itemToClone._ResultItems.Schema)
         HookChildren()
     End Sub
 
@@ -62,7 +62,7 @@ Public Class AimsunDelayResults
 
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not _IsDisposed AndAlso disposing Then
-            For Each childItem As ResultItem4 In _ResultItems
+            For Each childItem As AimsunDelayResultItem In _ResultItems
                 childItem.Dispose()
             Next
             ResultItems.Clear()
@@ -88,8 +88,8 @@ Public Class AimsunDelayResults
     Public Sub AddChild(ByVal dataNode As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         Dim dataToClone As AimsunDelayResults = DirectCast(dataNode, AimsunDelayResults)
         ResultItems.Clear()
-        For Each childItem As ResultItem4 In dataToClone._ResultItems
-            _ResultItems.Add(DirectCast(childItem.Merge(Me), ResultItem4))
+        For Each childItem As AimsunDelayResultItem In dataToClone._ResultItems
+            _ResultItems.Add(DirectCast(childItem.Merge(Me), AimsunDelayResultItem))
         Next
     End Sub
 
@@ -100,7 +100,7 @@ Public Class AimsunDelayResults
     Public Sub WriteXml(ByVal sourceNode As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
         ResultItems.Clear()
         For Each childNode As System.Xml.XmlNode In sourceNode.SelectNodes("ResultItem")
-            Dim childItem As New ResultItem4(Me, False)
+            Dim childItem As New AimsunDelayResultItem(Me, False)
             childItem.WriteXml(childNode)
             _ResultItems.Add(childItem)
         Next
@@ -112,7 +112,7 @@ Public Class AimsunDelayResults
     Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
         If Not TransytResults.PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then Exit Sub
         writer.WriteLine("<ADelayResults>")
-        For Each childItem As ResultItem4 In _ResultItems
+        For Each childItem As AimsunDelayResultItem In _ResultItems
             childItem.WriteText(writer)
         Next
         writer.WriteLine("</ADelayResults>")

@@ -5,8 +5,8 @@ Imports Core
 
 Namespace TransytResults
     ''' <summary>
-    ''' Holds the settings for the AIMSUN link under a TrafficOptions2. Its only child is a
-    ''' RunSettings2, which it owns and disposes.
+    ''' Holds the settings for the AIMSUN link under a TrafficOptionsSection. Its only child is a
+    ''' AimsunRunSettings, which it owns and disposes.
     ''' </summary>
     Public Class AimsunSettings
         Implements IModelObject, IDisposable
@@ -15,9 +15,9 @@ Namespace TransytResults
 
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IModelObject.DataChangedEvent
 
-        Private m_Parent As TrafficOptions2
+        Private m_Parent As TrafficOptionsSection
 
-        ReadOnly Property Parent As TrafficOptions2
+        ReadOnly Property Parent As TrafficOptionsSection
             Get
                 Return (Me.m_Parent)
             End Get
@@ -38,34 +38,34 @@ Namespace TransytResults
         End Property
 
 
-        Private WithEvents _RunSettings As RunSettings2
+        Private WithEvents _RunSettings As AimsunRunSettings
 
         <CollectionItem(True,
             False)>
-        Public ReadOnly Property RunSettings As RunSettings2
+        Public ReadOnly Property RunSettings As AimsunRunSettings
             Get
                 Return Me._RunSettings
             End Get
         End Property
 
-        Public Sub New(ByVal parentIn As TrafficOptions2)
+        Public Sub New(ByVal parentIn As TrafficOptionsSection)
             MyClass.New(parentIn, True)
         End Sub
 
-        Public Sub New(ByVal parentIn As TrafficOptions2, ByVal SetDefaults As Boolean)
+        Public Sub New(ByVal parentIn As TrafficOptionsSection, ByVal SetDefaults As Boolean)
 
             m_Parent = parentIn
 
-            ' The schema must be set before RunSettings2 is created, because that constructor
+            ' The schema must be set before AimsunRunSettings is created, because that constructor
             ' reads this object's schema to find its "RunSettings" child.
             m_Schema = Me.m_Parent.Schema.Children("AIMSUN")
             ' SetDefaults is passed down, so the whole subtree is either defaulted or left to be
             ' copied or loaded.
-            _RunSettings = New RunSettings2(Me, SetDefaults)
+            _RunSettings = New AimsunRunSettings(Me, SetDefaults)
 
         End Sub
 
-        Public Sub New(ByVal parentIn As TrafficOptions2, ByVal itemToClone As AimsunSettings)
+        Public Sub New(ByVal parentIn As TrafficOptionsSection, ByVal itemToClone As AimsunSettings)
 
             MyBase.New()
 
@@ -74,7 +74,7 @@ Namespace TransytResults
             Me.m_Schema = itemToClone.Schema
 
             ' Builds the child structure only. Values arrive when Merge calls AddChild.
-            _RunSettings = New RunSettings2(Me, itemToClone.RunSettings)
+            _RunSettings = New AimsunRunSettings(Me, itemToClone.RunSettings)
 
         End Sub
 
@@ -121,12 +121,12 @@ Namespace TransytResults
 #Region "Clone"
 
         ''' <summary>
-        ''' parentIn must be a TrafficOptions2, or DirectCast throws InvalidCastException.
+        ''' parentIn must be a TrafficOptionsSection, or DirectCast throws InvalidCastException.
         ''' </summary>
         Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
 
             Dim clone As AimsunSettings = New AimsunSettings(DirectCast(parentIn,
-                TrafficOptions2), Me)
+                TrafficOptionsSection), Me)
 
             clone.AddChild(Me)
 
@@ -139,7 +139,7 @@ Namespace TransytResults
             Dim cloneSourceItem As AimsunSettings = DirectCast(itemToCloneFrom,
                 AimsunSettings)
 
-            ' Value copying is handed to RunSettings2, which also copies its results section.
+            ' Value copying is handed to AimsunRunSettings, which also copies its results section.
             Me.RunSettings.AddChild(cloneSourceItem.RunSettings)
 
         End Sub

@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' The flows and journey results of one assignment matrix element in one time segment.
 ''' </summary>
 Public Class AssignmentFlowResult
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Core.ITimeSegmentItem, IFlowAndResult2
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Core.ITimeSegmentItem, IFlowMatrixFlowAndResult
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As FlowElement
@@ -24,49 +24,49 @@ Public Class AssignmentFlowResult
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property AttTimesegment As DataTypes.ReportedIntField Implements Core.ITimeSegmentItem.AttTimesegment
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property NewNormalStorage As DataTypes.BoolDataItem Implements IFlowAndResult2.NewNormalStorage
+    Public ReadOnly Property NewNormalStorage As DataTypes.BoolDataItem Implements IFlowMatrixFlowAndResult.NewNormalStorage
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property NormalFlow As DataTypes.PcuFlowItem Implements IFlowAndResult2.NormalFlow
+    Public ReadOnly Property NormalFlow As DataTypes.PcuFlowItem Implements IFlowMatrixFlowAndResult.NormalFlow
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property NormalFlowPCU As DataTypes.FlowPcuNode Implements IFlowAndResult2.NormalFlowPCU
+    Public ReadOnly Property NormalFlowPCU As DataTypes.FlowPcuNode Implements IFlowMatrixFlowAndResult.NormalFlowPCU
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property NormalFlowVeh As DataTypes.FlowNode Implements IFlowAndResult2.NormalFlowVeh
+    Public ReadOnly Property NormalFlowVeh As DataTypes.FlowNode Implements IFlowMatrixFlowAndResult.NormalFlowVeh
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property ExcelRef As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property BusFlow As DataTypes.PcuFlowItem Implements IFlowAndResult2.BusFlow
+    Public ReadOnly Property BusFlow As DataTypes.PcuFlowItem Implements IFlowMatrixFlowAndResult.BusFlow
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property BusFlowPCU As DataTypes.FlowPcuNode Implements IFlowAndResult2.BusFlowPCU
+    Public ReadOnly Property BusFlowPCU As DataTypes.FlowPcuNode Implements IFlowMatrixFlowAndResult.BusFlowPCU
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property BusFlowVeh As DataTypes.FlowNode Implements IFlowAndResult2.BusFlowVeh
+    Public ReadOnly Property BusFlowVeh As DataTypes.FlowNode Implements IFlowMatrixFlowAndResult.BusFlowVeh
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TramFlow As DataTypes.PcuFlowItem Implements IFlowAndResult2.TramFlow
+    Public ReadOnly Property TramFlow As DataTypes.PcuFlowItem Implements IFlowMatrixFlowAndResult.TramFlow
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TramFlowPCU As DataTypes.FlowPcuNode Implements IFlowAndResult2.TramFlowPCU
+    Public ReadOnly Property TramFlowPCU As DataTypes.FlowPcuNode Implements IFlowMatrixFlowAndResult.TramFlowPCU
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TramFlowVeh As DataTypes.FlowNode Implements IFlowAndResult2.TramFlowVeh
+    Public ReadOnly Property TramFlowVeh As DataTypes.FlowNode Implements IFlowMatrixFlowAndResult.TramFlowVeh
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PedestrianFlow As DataTypes.FlowPcuNode Implements IFlowAndResult2.PedestrianFlow
+    Public ReadOnly Property PedestrianFlow As DataTypes.FlowPcuNode Implements IFlowMatrixFlowAndResult.PedestrianFlow
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property AvgJourneyTime As DataTypes.SecondMetricItemB Implements IFlowAndResult2.AvgJourneyTime
+    Public ReadOnly Property AvgJourneyTime As DataTypes.SecondMetricItemB Implements IFlowMatrixFlowAndResult.AvgJourneyTime
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property NormalJourneyTime As DataTypes.SecondMetricItemB Implements IFlowAndResult2.NormalJourneyTime
+    Public ReadOnly Property NormalJourneyTime As DataTypes.SecondMetricItemB Implements IFlowMatrixFlowAndResult.NormalJourneyTime
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property BusJourneyTime As DataTypes.SecondMetricItemB Implements IFlowAndResult2.BusJourneyTime
+    Public ReadOnly Property BusJourneyTime As DataTypes.SecondMetricItemB Implements IFlowMatrixFlowAndResult.BusJourneyTime
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TramJourneyTime As DataTypes.SecondMetricItemB Implements IFlowAndResult2.TramJourneyTime
+    Public ReadOnly Property TramJourneyTime As DataTypes.SecondMetricItemB Implements IFlowMatrixFlowAndResult.TramJourneyTime
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PedestrianJourneyTime As DataTypes.SecondMetricItemB Implements IFlowAndResult2.PedestrianJourneyTime
+    Public ReadOnly Property PedestrianJourneyTime As DataTypes.SecondMetricItemB Implements IFlowMatrixFlowAndResult.PedestrianJourneyTime
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property AvgJourneyDist As DataTypes.DistanceNode Implements IFlowAndResult2.AvgJourneyDist
+    Public ReadOnly Property AvgJourneyDist As DataTypes.DistanceNode Implements IFlowMatrixFlowAndResult.AvgJourneyDist
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property NormalJourneyDist As DataTypes.DistanceNode Implements IFlowAndResult2.NormalJourneyDist
+    Public ReadOnly Property NormalJourneyDist As DataTypes.DistanceNode Implements IFlowMatrixFlowAndResult.NormalJourneyDist
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property BusJourneyDist As DataTypes.DistanceNode Implements IFlowAndResult2.BusJourneyDist
+    Public ReadOnly Property BusJourneyDist As DataTypes.DistanceNode Implements IFlowMatrixFlowAndResult.BusJourneyDist
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TramJourneyDist As DataTypes.DistanceNode Implements IFlowAndResult2.TramJourneyDist
+    Public ReadOnly Property TramJourneyDist As DataTypes.DistanceNode Implements IFlowMatrixFlowAndResult.TramJourneyDist
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PedestrianJourneyDist As DataTypes.DistanceNode Implements IFlowAndResult2.PedestrianJourneyDist
+    Public ReadOnly Property PedestrianJourneyDist As DataTypes.DistanceNode Implements IFlowMatrixFlowAndResult.PedestrianJourneyDist
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property ResultSetDataGroup As DataTypes.ResultSetField
     Private WithEvents _NormalFlowss As Core.CollectionNode(Of TRANSYTDataModel.TRANSYTData.AssignmentMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows)
@@ -76,7 +76,7 @@ Public Class AssignmentFlowResult
             Return _NormalFlowss
         End Get
     End Property
-    Private ReadOnly Property NormalFlowsInterface As Core.ISchemaEnumerable(Of TRANSYTDataModel.TRANSYTData.INormalFlowType) Implements TransytResults.IFlowAndResult2.NormalFlows
+    Private ReadOnly Property NormalFlowsInterface As Core.ISchemaEnumerable(Of TRANSYTDataModel.TRANSYTData.INormalFlowType) Implements TransytResults.IFlowMatrixFlowAndResult.NormalFlows
         Get
             Return _NormalFlowss
         End Get
@@ -277,7 +277,7 @@ Public Class AssignmentFlowResult
 
     ''' <summary>
     ''' The flow item of one vehicle type: buses, trams or pedestrians. General traffic (Kind0) has
-    ''' no single item here and throws, as on FlowsAndResults2.
+    ''' no single item here and throws, as on OdMatrixFlowResult.
     ''' </summary>
     Public Function GetFlow(ByVal vehicleType As TRANSYTDataModel.Utilities.VehicleType) As DataTypes.DoubleField
         Select Case vehicleType

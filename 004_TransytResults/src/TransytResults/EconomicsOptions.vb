@@ -6,8 +6,8 @@ Public Class EconomicsOptions
     Implements IDisposable, Core.IModelObject
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
-    Private _Parent As NetworkOptions2
-    Public ReadOnly Property Parent As NetworkOptions2
+    Private _Parent As NetworkOptionsSection
+    Public ReadOnly Property Parent As NetworkOptionsSection
         Get
             Return _Parent
         End Get
@@ -27,14 +27,14 @@ Public Class EconomicsOptions
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property VehicleMonetaryValueOfStops As DataTypes.DoubleField
 
-    Public Sub New(ByVal parentIn As NetworkOptions2)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection)
         Me.New(parentIn, True)
     End Sub
     ''' <summary>
     ''' The schema is looked up under the parent's "Economics" child, so parentIn must not be Nothing.
     ''' With SetDefaults False the values are left for a load that follows at once.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetworkOptions2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Economics")
         _VehicleMonetaryValueOfDelay = New DataTypes.DoubleField(Me, "VehicleMonetaryValueOfDelay")
@@ -51,7 +51,7 @@ Public Class EconomicsOptions
     ''' Cloning constructor: the same structure and schemas as itemToClone, no values. Merge copies
     ''' the values in afterwards through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetworkOptions2, ByVal itemToClone As EconomicsOptions)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection, ByVal itemToClone As EconomicsOptions)
         _Parent = parentIn
         _Schema = itemToClone.Schema
         _VehicleMonetaryValueOfDelay = New DataTypes.DoubleField(Me, itemToClone._VehicleMonetaryValueOfDelay.Schema)
@@ -88,7 +88,7 @@ Public Class EconomicsOptions
     End Sub
 
     Public Function Merge(ByVal parentNode As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim cloneObject As New EconomicsOptions(DirectCast(parentNode, NetworkOptions2), Me)
+        Dim cloneObject As New EconomicsOptions(DirectCast(parentNode, NetworkOptionsSection), Me)
         cloneObject.AddChild(Me)
         Return cloneObject
     End Function

@@ -22,7 +22,7 @@ Public Class ErrorResultsContainer
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property VNetworkResults As NetworkResults2
+    Public ReadOnly Property VNetworkResults As VissimNetworkResults
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property VJourneyTimeResults As JourneyTimeResults
     <Core.CollectionItem(True, False)>
@@ -42,7 +42,7 @@ Public Class ErrorResultsContainer
     Public Sub New(ByVal parentIn As RunSettings, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("VResults")
-        _VNetworkResults = New NetworkResults2(Me, SetDefaults)
+        _VNetworkResults = New VissimNetworkResults(Me, SetDefaults)
         _VJourneyTimeResults = New JourneyTimeResults(Me, SetDefaults)
         _VErrorResults = New ErrorResultSet(Me, SetDefaults)
         _VQueueResults = New QueueResults(Me, SetDefaults)
@@ -56,7 +56,7 @@ Public Class ErrorResultsContainer
     Public Sub New(ByVal parentIn As RunSettings, ByVal itemToClone As ErrorResultsContainer)
         _Parent = parentIn
         _Schema = itemToClone.Schema
-        _VNetworkResults = New NetworkResults2(Me, itemToClone._VNetworkResults)
+        _VNetworkResults = New VissimNetworkResults(Me, itemToClone._VNetworkResults)
         _VJourneyTimeResults = New JourneyTimeResults(Me, itemToClone._VJourneyTimeResults)
         _VErrorResults = New ErrorResultSet(Me, itemToClone._VErrorResults)
         _VQueueResults = New QueueResults(Me, itemToClone._VQueueResults)

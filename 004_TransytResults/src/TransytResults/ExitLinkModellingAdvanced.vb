@@ -264,12 +264,12 @@ Namespace TransytResults
         ''' Gets the type of vehicle in service.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property TypeOfVehicleInService() As VehicleInServiceSetting2 Implements IAdvancedOptions.TypeOfVehicleInService
+        Public ReadOnly Property TypeOfVehicleInService() As LinkVehicleInServiceSetting Implements IAdvancedOptions.TypeOfVehicleInService
             Get
                 Return [_TypeOfVehicleInService]
             End Get
         End Property
-        Private WithEvents [_TypeOfVehicleInService] As VehicleInServiceSetting2
+        Private WithEvents [_TypeOfVehicleInService] As LinkVehicleInServiceSetting
 
         ''' <summary>
         ''' Gets the vehicle in service.
@@ -406,7 +406,7 @@ Namespace TransytResults
             _UseTramNetworkDefaultAcceleration = New BoolDataItem(Me, "UseTramNetworkDefaultAcceleration")
             _TramAcceleration = New DoubleField(Me, "TramAcceleration")
             _InitialQueue = New ScalarNode(Me, "InitialQueue")
-            _TypeOfVehicleInService = New VehicleInServiceSetting2(Me, "TypeOfVehicleInService")
+            _TypeOfVehicleInService = New LinkVehicleInServiceSetting(Me, "TypeOfVehicleInService")
             _VehicleInService = New VehicleInServiceInclusionSetting(Me, "VehicleInService")
             _TypeOfRandomParameter = New RandomParameterSetting(Me, "TypeOfRandomParameter")
             _RandomParameter = New DoubleField(Me, "RandomParameter")
@@ -484,7 +484,7 @@ Namespace TransytResults
             _UseTramNetworkDefaultAcceleration = New BoolDataItem(Me, itemToClone.[_UseTramNetworkDefaultAcceleration].Schema)
             _TramAcceleration = New DoubleField(Me, itemToClone.[_TramAcceleration].Schema)
             _InitialQueue = New ScalarNode(Me, itemToClone.[_InitialQueue].Schema)
-            _TypeOfVehicleInService = New VehicleInServiceSetting2(Me, itemToClone.[_TypeOfVehicleInService].Schema)
+            _TypeOfVehicleInService = New LinkVehicleInServiceSetting(Me, itemToClone.[_TypeOfVehicleInService].Schema)
             _VehicleInService = New VehicleInServiceInclusionSetting(Me, itemToClone.[_VehicleInService].Schema)
             _TypeOfRandomParameter = New RandomParameterSetting(Me, itemToClone.[_TypeOfRandomParameter].Schema)
             _RandomParameter = New DoubleField(Me, itemToClone.[_RandomParameter].Schema)

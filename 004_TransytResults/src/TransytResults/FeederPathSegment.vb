@@ -37,7 +37,7 @@ Public Class FeederPathSegment
     Private WithEvents _CellSaturationFlow As FlowPcuNode
     Private WithEvents _IsSignalControlled As BoolDataItem
     Private WithEvents _IsGiveWay As BoolDataItem
-    Private WithEvents _TrafficType As TrafficTypeSetting2
+    Private WithEvents _TrafficType As LinkTrafficTypeSetting
     Private WithEvents _AllowWalkOnRed As BoolDataItem
     Private WithEvents _IsMinorShared As BoolDataItem
     Private WithEvents _MajorLink As Framework.DataModel.Types.MetaString
@@ -164,7 +164,7 @@ Public Class FeederPathSegment
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TrafficType As TrafficTypeSetting2 Implements TRANSYTDataModel.TRANSYTData.ILink.TrafficType
+    Public ReadOnly Property TrafficType As LinkTrafficTypeSetting Implements TRANSYTDataModel.TRANSYTData.ILink.TrafficType
         Get
             Return Me._TrafficType
         End Get
@@ -397,7 +397,7 @@ Public Class FeederPathSegment
         Me._CellSaturationFlow = New FlowPcuNode(Me, "CellSaturationFlow")
         Me._IsSignalControlled = New BoolDataItem(Me, "IsSignalControlled")
         Me._IsGiveWay = New BoolDataItem(Me, "IsGiveWay")
-        Me._TrafficType = New TrafficTypeSetting2(Me, "TrafficType")
+        Me._TrafficType = New LinkTrafficTypeSetting(Me, "TrafficType")
         Me._AllowWalkOnRed = New BoolDataItem(Me, "AllowWalkOnRed")
         Me._IsMinorShared = New BoolDataItem(Me, "IsMinorShared")
         Me._MajorLink = New Framework.DataModel.Types.MetaString(Me, "MajorLink")
@@ -471,7 +471,7 @@ Public Class FeederPathSegment
         Me._CellSaturationFlow = New FlowPcuNode(Me, itemToClone._CellSaturationFlow.Schema)
         Me._IsSignalControlled = New BoolDataItem(Me, itemToClone._IsSignalControlled.Schema)
         Me._IsGiveWay = New BoolDataItem(Me, itemToClone._IsGiveWay.Schema)
-        Me._TrafficType = New TrafficTypeSetting2(Me, itemToClone._TrafficType.Schema)
+        Me._TrafficType = New LinkTrafficTypeSetting(Me, itemToClone._TrafficType.Schema)
         Me._AllowWalkOnRed = New BoolDataItem(Me, itemToClone._AllowWalkOnRed.Schema)
         Me._IsMinorShared = New BoolDataItem(Me, itemToClone._IsMinorShared.Schema)
         Me._MajorLink = New Framework.DataModel.Types.MetaString(Me, itemToClone._MajorLink.Schema)

@@ -50,7 +50,7 @@ Public Class FeederPathSegmentModellingAdvanced
         _UseTramNetworkDefaultAcceleration = New DataTypes.BoolDataItem(Me, "UseTramNetworkDefaultAcceleration")
         _TramAcceleration = New DataTypes.DoubleField(Me, "TramAcceleration")
         _InitialQueue = New DataTypes.ScalarNode(Me, "InitialQueue")
-        _TypeOfVehicleInService = New VehicleInServiceSetting2(Me, "TypeOfVehicleInService")
+        _TypeOfVehicleInService = New LinkVehicleInServiceSetting(Me, "TypeOfVehicleInService")
         _VehicleInService = New VehicleInServiceInclusionSetting(Me, "VehicleInService")
         _TypeOfRandomParameter = New RandomParameterSetting(Me, "TypeOfRandomParameter")
         _RandomParameter = New DataTypes.DoubleField(Me, "RandomParameter")
@@ -122,7 +122,7 @@ Public Class FeederPathSegmentModellingAdvanced
         _UseTramNetworkDefaultAcceleration = New DataTypes.BoolDataItem(Me, itemToClone._UseTramNetworkDefaultAcceleration.Schema)
         _TramAcceleration = New DataTypes.DoubleField(Me, itemToClone._TramAcceleration.Schema)
         _InitialQueue = New DataTypes.ScalarNode(Me, itemToClone._InitialQueue.Schema)
-        _TypeOfVehicleInService = New VehicleInServiceSetting2(Me, itemToClone._TypeOfVehicleInService.Schema)
+        _TypeOfVehicleInService = New LinkVehicleInServiceSetting(Me, itemToClone._TypeOfVehicleInService.Schema)
         _VehicleInService = New VehicleInServiceInclusionSetting(Me, itemToClone._VehicleInService.Schema)
         _TypeOfRandomParameter = New RandomParameterSetting(Me, itemToClone._TypeOfRandomParameter.Schema)
         _RandomParameter = New DataTypes.DoubleField(Me, itemToClone._RandomParameter.Schema)
@@ -458,12 +458,12 @@ Public Class FeederPathSegmentModellingAdvanced
 
 #Region " TypeOfVehicleInService "
 
-    Dim WithEvents _TypeOfVehicleInService As VehicleInServiceSetting2
+    Dim WithEvents _TypeOfVehicleInService As LinkVehicleInServiceSetting
     ''' <summary>
     ''' Get _TypeOfVehicleInService
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property TypeOfVehicleInService() As VehicleInServiceSetting2 Implements IAdvancedOptions.TypeOfVehicleInService
+    Public ReadOnly Property TypeOfVehicleInService() As LinkVehicleInServiceSetting Implements IAdvancedOptions.TypeOfVehicleInService
         Get
             Return Me._TypeOfVehicleInService
         End Get

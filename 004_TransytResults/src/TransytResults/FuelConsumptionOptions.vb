@@ -6,8 +6,8 @@ Public Class FuelConsumptionOptions
     Implements IDisposable, Core.IModelObject
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
-    Private _Parent As NetworkOptions2
-    Public ReadOnly Property Parent As NetworkOptions2
+    Private _Parent As NetworkOptionsSection
+    Public ReadOnly Property Parent As NetworkOptionsSection
         Get
             Return _Parent
         End Get
@@ -56,14 +56,14 @@ Public Class FuelConsumptionOptions
         End Get
     End Property
 
-    Public Sub New(ByVal parentIn As NetworkOptions2)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection)
         Me.New(parentIn, True)
     End Sub
     ''' <summary>
     ''' The schema is looked up under the parent's "FuelConsumption" child, so parentIn must not be Nothing.
     ''' With SetDefaults False the values are left for a load that follows at once.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetworkOptions2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("FuelConsumption")
         _MeanWeightCarPetrol = New DataTypes.DoubleField(Me, "MeanWeightCarPetrol")
@@ -103,7 +103,7 @@ Public Class FuelConsumptionOptions
     ''' Cloning constructor: the same structure and schemas as itemToClone, no values. Merge copies
     ''' the values in afterwards through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetworkOptions2, ByVal itemToClone As FuelConsumptionOptions)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection, ByVal itemToClone As FuelConsumptionOptions)
         _Parent = parentIn
         _Schema = itemToClone.Schema
         _MeanWeightCarPetrol = New DataTypes.DoubleField(Me, itemToClone._MeanWeightCarPetrol.Schema)
@@ -157,7 +157,7 @@ Public Class FuelConsumptionOptions
     End Sub
 
     Public Function Merge(ByVal parentNode As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim cloneObject As New FuelConsumptionOptions(DirectCast(parentNode, NetworkOptions2), Me)
+        Dim cloneObject As New FuelConsumptionOptions(DirectCast(parentNode, NetworkOptionsSection), Me)
         cloneObject.AddChild(Me)
         Return cloneObject
     End Function

@@ -4,13 +4,13 @@ Imports SchemaModel
 
 Namespace TransytResults
 ''' <summary>
-''' Graph type held as GraphType2 but stored as "CFP" or "Traffic"; the saved "CFP" is upper case
+''' Graph type held as CfpGraphType but stored as "CFP" or "Traffic"; the saved "CFP" is upper case
 ''' while the member is Cfp.
 ''' </summary>
 Public Class GraphTypeSetting
     Inherits StringNodeBase
 
-    Public Enum GraphType2
+    Public Enum CfpGraphType
         Cfp = 663
         Traffic = 664
     End Enum
@@ -40,22 +40,22 @@ Public Class GraphTypeSetting
     ''' <summary>
     ''' Keep in step with ParseGraphType, since saved files use these codes.
     ''' </summary>
-    Public Shared Function GraphTypeToText(ByVal graphType As GraphType2) As String
+    Public Shared Function GraphTypeToText(ByVal graphType As CfpGraphType) As String
         Select Case graphType
-            Case GraphType2.Traffic
+            Case CfpGraphType.Traffic
                 Return "Traffic"
-            Case GraphType2.Cfp
+            Case CfpGraphType.Cfp
                 Return "CFP"
             Case Else
                 Throw New Exception("GraphType")
         End Select
     End Function
-    Public Shared Function ParseGraphType(ByVal text As String) As GraphType2
+    Public Shared Function ParseGraphType(ByVal text As String) As CfpGraphType
         Select Case text
             Case "CFP"
-                Return GraphType2.Cfp
+                Return CfpGraphType.Cfp
             Case "Traffic"
-                Return GraphType2.Traffic
+                Return CfpGraphType.Traffic
             Case Else
                 Throw New Exception("GraphType")
         End Select
@@ -64,18 +64,18 @@ Public Class GraphTypeSetting
 #Region " Value Property "
     Public Event DataChangedEvent As GraphTypeChangedHandler
 
-    Private _value As GraphType2
+    Private _value As CfpGraphType
 
-    Public Property Value() As GraphType2
+    Public Property Value() As CfpGraphType
         Get
             Return _value
         End Get
-        Set(ByVal newValue As GraphType2)
+        Set(ByVal newValue As CfpGraphType)
             ' Blocks out-of-range casts, including 0, which is also the field's value before any
             ' load.
-            If [Enum].IsDefined(GetType(GraphType2), newValue) = False Then Throw New Exception("This in the wrong type!")
+            If [Enum].IsDefined(GetType(CfpGraphType), newValue) = False Then Throw New Exception("This in the wrong type!")
             If _value.Equals(newValue) = False Then
-                RaiseEvent DataChangedEvent(Me, New ValueChange(Of GraphType2)(_value, newValue))
+                RaiseEvent DataChangedEvent(Me, New ValueChange(Of CfpGraphType)(_value, newValue))
             End If
             _value = newValue
         End Set

@@ -29,7 +29,7 @@ Namespace TransytResults
         ReadOnly Property UseTramNetworkDefaultAcceleration As BoolDataItem
         ReadOnly Property TramAcceleration As DoubleField
         ReadOnly Property InitialQueue As ScalarNode
-        ReadOnly Property TypeOfVehicleInService As VehicleInServiceSetting2
+        ReadOnly Property TypeOfVehicleInService As LinkVehicleInServiceSetting
         ReadOnly Property VehicleInService As VehicleInServiceInclusionSetting
         ReadOnly Property TypeOfRandomParameter As RandomParameterSetting
         ReadOnly Property RandomParameter As DoubleField

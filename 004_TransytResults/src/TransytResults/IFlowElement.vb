@@ -13,7 +13,7 @@ Namespace TransytResults
 
         ReadOnly Property FromLocation As MetaString
         ReadOnly Property ToLocation As MetaString
-        ReadOnly Property FlowsAndResults As ISchemaEnumerable(Of IFlowAndResult2)
+        ReadOnly Property FlowsAndResults As ISchemaEnumerable(Of IFlowMatrixFlowAndResult)
 
     End Interface
 

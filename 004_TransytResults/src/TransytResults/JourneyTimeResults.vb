@@ -14,7 +14,7 @@ Public Class JourneyTimeResults
     Private ReadOnly _Schema As SchemaModel.SchemaElement
     Private WithEvents _ResultsFilename As Framework.DataModel.Types.MetaString
     Private WithEvents _FilePresent As DataTypes.BoolDataItem
-    Private WithEvents _ResultItems As Core.DataCollection(Of ResultItem3)
+    Private WithEvents _ResultItems As Core.DataCollection(Of VissimJourneyTimeResultItem)
 
     ' Event raised when values are changed within this object or its children.
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -62,7 +62,7 @@ Public Class JourneyTimeResults
     '' <summary>
     '' The list of ResultItems (Name and Value pairs)
     '' </summary>
-    <Core.CollectionItem(True, True)> Public ReadOnly Property ResultItems() As Core.ISortableList(Of ResultItem3)
+    <Core.CollectionItem(True, True)> Public ReadOnly Property ResultItems() As Core.ISortableList(Of VissimJourneyTimeResultItem)
         Get
             Return _ResultItems
         End Get
@@ -81,7 +81,7 @@ Public Class JourneyTimeResults
         _Schema = _Parent.Schema.Children("VJourneyTimeResults")
         _ResultsFilename = New Framework.DataModel.Types.MetaString(Me, "ResultsFilename")
         _FilePresent = New DataTypes.BoolDataItem(Me, "FilePresent")
-        _ResultItems = New Core.DataCollection(Of ResultItem3)(Me, "ResultItem")
+        _ResultItems = New Core.DataCollection(Of VissimJourneyTimeResultItem)(Me, "ResultItem")
 
         ' Pass False when values will be loaded straight after, so defaults are not applied and
         ' then overwritten.
@@ -103,7 +103,7 @@ Public Class JourneyTimeResults
         _Schema = itemToClone.Schema
         _ResultsFilename = New Framework.DataModel.Types.MetaString(Me, itemToClone._ResultsFilename.Schema)
         _FilePresent = New DataTypes.BoolDataItem(Me, itemToClone._FilePresent.Schema)
-        _ResultItems = New Core.DataCollection(Of ResultItem3)(Me, itemToClone._ResultItems.Schema)
+        _ResultItems = New Core.DataCollection(Of VissimJourneyTimeResultItem)(Me, itemToClone._ResultItems.Schema)
     End Sub
 
     Private _IsDisposed As Boolean
@@ -169,8 +169,8 @@ Public Class JourneyTimeResults
         _ResultsFilename.CopyFrom(sourceItem._ResultsFilename)
         _FilePresent.CopyFrom(sourceItem._FilePresent)
         Call _ResultItems.Clear()
-        For Each childItem As ResultItem3 In sourceItem._ResultItems
-            Call _ResultItems.Add(CType(childItem.Merge(Me), ResultItem3))
+        For Each childItem As VissimJourneyTimeResultItem In sourceItem._ResultItems
+            Call _ResultItems.Add(CType(childItem.Merge(Me), VissimJourneyTimeResultItem))
         Next
     End Sub
 
@@ -193,7 +193,7 @@ Public Class JourneyTimeResults
         Call _ResultItems.Clear()
         For Each nodeResultItem As System.Xml.XmlNode In xmlNode.SelectNodes("ResultItem")
             ' Created without defaults, so each item holds only what its element supplies.
-            Dim tempResultItem As ResultItem3 = New ResultItem3(Me, False)
+            Dim tempResultItem As VissimJourneyTimeResultItem = New VissimJourneyTimeResultItem(Me, False)
             Call tempResultItem.WriteXml(nodeResultItem)
             Call _ResultItems.Add(tempResultItem)
         Next

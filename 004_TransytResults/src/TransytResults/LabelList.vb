@@ -6,7 +6,7 @@ Imports BendContracts
 Namespace TransytResults
 
     ''' <summary>
-    ''' Holds the scene's Label15 items under the "Labels" schema element and passes their change
+    ''' Holds the scene's NetconLabelItem items under the "Labels" schema element and passes their change
     ''' notifications up to the root.
     ''' </summary>
     Public Class LabelList
@@ -41,7 +41,7 @@ Namespace TransytResults
         'MetaObjects Declaration
         '- - - - - - - - - - - - - -
 
-        Private WithEvents _Labels As DataCollection(Of Label15)
+        Private WithEvents _Labels As DataCollection(Of NetconLabelItem)
 
         Private ReadOnly Property ILabelList_Label() As ISchemaEnumerable(Of ILabel) Implements ILabelList.Label
             Get
@@ -50,7 +50,7 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, True)> _
-        Public ReadOnly Property Labels() As ISortableList(Of Label15)
+        Public ReadOnly Property Labels() As ISortableList(Of NetconLabelItem)
             Get
                 Return _Labels
             End Get
@@ -71,7 +71,7 @@ Namespace TransytResults
             schemaElement = parentRoot.Schema.Children("Labels")
 
             'MetaObjects Initialization
-            _Labels = New DataCollection(Of Label15)(DirectCast(Me, IModelObject), "Label")
+            _Labels = New DataCollection(Of NetconLabelItem)(DirectCast(Me, IModelObject), "Label")
 
         End Sub
 
@@ -85,7 +85,7 @@ Namespace TransytResults
             schemaElement = itemToClone.Schema
 
             'MetaObjects Initialization
-            _Labels = New DataCollection(Of Label15)(DirectCast(Me, IModelObject), itemToClone._Labels.Schema)
+            _Labels = New DataCollection(Of NetconLabelItem)(DirectCast(Me, IModelObject), itemToClone._Labels.Schema)
 
         End Sub
 
@@ -107,7 +107,7 @@ Namespace TransytResults
                 If disposing Then
 
                     'MetaObjects Dispose
-                    For Each metaObject_0 As Label15 In _Labels
+                    For Each metaObject_0 As NetconLabelItem In _Labels
                         metaObject_0.Dispose()
                     Next
                     _Labels.Clear()
@@ -152,16 +152,16 @@ Namespace TransytResults
 
             'MetaObjects Copy Members From
             _Labels.Clear()
-            For Each metaObject_0 As Label15 In SourceLabelList._Labels
+            For Each metaObject_0 As NetconLabelItem In SourceLabelList._Labels
                 ' Each label is merged with Me as its parent, so the copies belong to this list
                 ' and not to source.
-                _Labels.Add(DirectCast(metaObject_0.Merge(Me), Label15))
+                _Labels.Add(DirectCast(metaObject_0.Merge(Me), NetconLabelItem))
             Next
 
         End Sub
 
         ''' <summary>
-        ''' Replaces the current labels with one Label15 for each Label child of node, in document
+        ''' Replaces the current labels with one NetconLabelItem for each Label child of node, in document
         ''' order. A node without Label children leaves the list empty.
         ''' </summary>
         Public Sub WriteXml(ByVal node As XmlNode) Implements IModelObject.WriteXml
@@ -170,11 +170,11 @@ Namespace TransytResults
 
             _Labels.Clear()
 
-            Dim metaObject_0 As Label15
+            Dim metaObject_0 As NetconLabelItem
 
             For Each xmlChildNode_Child As XmlNode In node.SelectNodes("Label")
                 ' False skips defaults, because every value is then read from the XML.
-                metaObject_0 = New Label15(Me, False)
+                metaObject_0 = New NetconLabelItem(Me, False)
                 metaObject_0.WriteXml(xmlChildNode_Child)
                 _Labels.Add(metaObject_0)
             Next
@@ -194,7 +194,7 @@ Namespace TransytResults
                 Return
             End If
 
-            Dim metaObject_0 As Label15
+            Dim metaObject_0 As NetconLabelItem
 
             writer.WriteLine("<Labels>")
 
@@ -217,7 +217,7 @@ Namespace TransytResults
         '- - - - - - - - - - - - - -
         'MetaObjects Methods
         '- - - - - - - - - - - - - -
-        Public Function GetLabel(index As Integer) As Label15
+        Public Function GetLabel(index As Integer) As NetconLabelItem
             Return Labels(index)
         End Function
 

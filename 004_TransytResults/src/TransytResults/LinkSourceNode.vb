@@ -7,8 +7,8 @@ Public Class LinkSourceNode
     Implements IDisposable, Core.IModelObject
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
-    Private _Parent As TrafficOptions2
-    Public ReadOnly Property Parent As TrafficOptions2
+    Private _Parent As TrafficOptionsSection
+    Public ReadOnly Property Parent As TrafficOptionsSection
         Get
             Return _Parent
         End Get
@@ -26,14 +26,14 @@ Public Class LinkSourceNode
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property PostRunSettings As PostRunSettings
 
-    Public Sub New(ByVal parentIn As TrafficOptions2)
+    Public Sub New(ByVal parentIn As TrafficOptionsSection)
         Me.New(parentIn, True)
     End Sub
     ''' <summary>
     ''' The schema is looked up under the parent's "VISSIM" child, so parentIn must not be Nothing.
     ''' With SetDefaults False the values are left for a load that follows at once.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TrafficOptions2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As TrafficOptionsSection, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("VISSIM")
         _RunSettings = New RunSettings(Me, SetDefaults)
@@ -44,7 +44,7 @@ Public Class LinkSourceNode
     ''' Cloning constructor: the same structure and schemas as itemToClone, no values. Merge copies
     ''' the values in afterwards through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TrafficOptions2, ByVal itemToClone As LinkSourceNode)
+    Public Sub New(ByVal parentIn As TrafficOptionsSection, ByVal itemToClone As LinkSourceNode)
         _Parent = parentIn
         _Schema = itemToClone.Schema
         _RunSettings = New RunSettings(Me, itemToClone._RunSettings)
@@ -80,7 +80,7 @@ Public Class LinkSourceNode
     End Sub
 
     Public Function Merge(ByVal parentNode As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim cloneObject As New LinkSourceNode(DirectCast(parentNode, TrafficOptions2), Me)
+        Dim cloneObject As New LinkSourceNode(DirectCast(parentNode, TrafficOptionsSection), Me)
         cloneObject.AddChild(Me)
         Return cloneObject
     End Function

@@ -7,7 +7,7 @@ Imports Utilities
 
 Namespace TransytResults
 ''' <summary>
-''' Network-wide timing settings held under a NetworkOptions2. Each value is a child node declared
+''' Network-wide timing settings held under a NetworkOptionsSection. Each value is a child node declared
 ''' WithEvents, so its changes reach DataChanged and are raised again from this object.
 ''' </summary>
 Public Class NetworkTimings
@@ -16,9 +16,9 @@ Public Class NetworkTimings
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
     'parent
-    Private mvarParent As NetworkOptions2
+    Private mvarParent As NetworkOptionsSection
 
-    Public ReadOnly Property Parent() As NetworkOptions2
+    Public ReadOnly Property Parent() As NetworkOptionsSection
         Get
             Return mvarParent
         End Get
@@ -94,7 +94,7 @@ Public Class NetworkTimings
         End Get
     End Property
 
-    Public Sub New(ByVal parentIn As NetworkOptions2)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection)
         Me.New(parentIn, True)
     End Sub
 
@@ -102,7 +102,7 @@ Public Class NetworkTimings
     ''' parentIn must not be Nothing, since its Schema is read below. When SetDefaults is False the
     ''' value nodes are left exactly as IntNode and BoolDataItem construct them.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetworkOptions2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection, ByVal SetDefaults As Boolean)
 
         ' Must come before the next line, which reads Parent rather than parentIn.
         mvarParent = parentIn
@@ -139,7 +139,7 @@ Public Class NetworkTimings
     ''' The schema is taken from itemToClone, not looked up under parentIn. Merge fills in the
     ''' values afterwards through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetworkOptions2, ByVal itemToClone As NetworkTimings)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection, ByVal itemToClone As NetworkTimings)
 
         mvarParent = parentIn
         mvarSchema = itemToClone.Schema
@@ -216,12 +216,12 @@ Public Class NetworkTimings
 
     ''' <summary>
     ''' Returns a new, separate NetworkTimings under parentIn holding this object's values; Me is
-    ''' left unchanged. parentIn must be a NetworkOptions2, or the CType throws
+    ''' left unchanged. parentIn must be a NetworkOptionsSection, or the CType throws
     ''' InvalidCastException.
     ''' </summary>
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
 
-        Dim parentLocal As NetworkOptions2 = CType(parentIn, NetworkOptions2)
+        Dim parentLocal As NetworkOptionsSection = CType(parentIn, NetworkOptionsSection)
 
         Dim result As New NetworkTimings(parentLocal, Me)
 

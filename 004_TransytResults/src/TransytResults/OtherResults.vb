@@ -40,14 +40,14 @@ Public Class OtherResults
         End Get
     End Property
 
-    Private WithEvents _ResultItems As Core.DataCollection(Of ResultItem5)
+    Private WithEvents _ResultItems As Core.DataCollection(Of AimsunOtherResultItem)
     Private ReadOnly Property ResultItemCollection() As Core.ISchemaEnumerable(Of IResultItemBasic) Implements IResultItemCollection.ResultItem
         Get
             Return _ResultItems
         End Get
     End Property
     <Core.CollectionItem(True, True)>
-    Public ReadOnly Property ResultItems() As Core.ISortableList(Of ResultItem5)
+    Public ReadOnly Property ResultItems() As Core.ISortableList(Of AimsunOtherResultItem)
         Get
             Return _ResultItems
         End Get
@@ -65,7 +65,7 @@ Public Class OtherResults
         ' Requires a non-null parent whose schema has an "AOtherResults" child element. The
         ' SetDefaults flag has no effect here because the new collection starts empty.
         _schema = _parent.Schema.Children("AOtherResults")
-        _ResultItems = New Core.DataCollection(Of ResultItem5)(Me, "ResultItem")
+        _ResultItems = New Core.DataCollection(Of AimsunOtherResultItem)(Me, "ResultItem")
     End Sub
 
     '''<summary>
@@ -77,7 +77,7 @@ Public Class OtherResults
         _schema = itemToClone.Schema
         ' The copy starts with an empty collection that shares the source's schema. Its items are
         ' filled in afterwards by AddChild, called from Merge.
-        _ResultItems = New Core.DataCollection(Of ResultItem5)(Me, itemToClone._ResultItems.Schema)
+        _ResultItems = New Core.DataCollection(Of AimsunOtherResultItem)(Me, itemToClone._ResultItems.Schema)
     End Sub
 
     ''' <summary>
@@ -101,7 +101,7 @@ Public Class OtherResults
             ' Items are disposed before the collection that holds them. After disposal,
             ' _ResultItems is Nothing, so any later call that touches it throws
             ' NullReferenceException.
-            For Each o As ResultItem5 In _ResultItems
+            For Each o As AimsunOtherResultItem In _ResultItems
                 o.Dispose()
             Next
 
@@ -146,11 +146,11 @@ Public Class OtherResults
         ' Clearing first makes AddChild a replace, not an append, so calling it twice does not
         ' duplicate items.
         ResultItems.Clear()
-        For Each resultItem As ResultItem5 In source._ResultItems
+        For Each resultItem As AimsunOtherResultItem In source._ResultItems
 
             ' Each item is merged with Me as its target, so the copies point to this object as
             ' parent, not to the source.
-            _ResultItems.Add(CType(resultItem.Merge(Me), ResultItem5))
+            _ResultItems.Add(CType(resultItem.Merge(Me), AimsunOtherResultItem))
         Next
     End Sub
 
@@ -167,7 +167,7 @@ Public Class OtherResults
         ResultItems.Clear()
         For Each curNode As Xml.XmlNode In xmlNode.SelectNodes("ResultItem")
             ' SetDefaults False leaves each field to whatever the XML supplies.
-            Dim newObj As New ResultItem5(Me, False)
+            Dim newObj As New AimsunOtherResultItem(Me, False)
             newObj.WriteXml(curNode)
             _ResultItems.Add(newObj)
         Next
@@ -184,7 +184,7 @@ Public Class OtherResults
 
         streamWriter.WriteLine("<AOtherResults>")
 
-        For Each o As ResultItem5 In _ResultItems
+        For Each o As AimsunOtherResultItem In _ResultItems
             o.WriteText(streamWriter)
         Next
 

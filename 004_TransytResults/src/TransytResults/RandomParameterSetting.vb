@@ -11,7 +11,7 @@ Namespace TransytResults
         Inherits StringNodeBase
 
         ''' <summary>
-        ''' Texts match VehicleInServiceSetting2 exactly, but the codes do not: Custom is &amp;H5E
+        ''' Texts match LinkVehicleInServiceSetting exactly, but the codes do not: Custom is &amp;H5E
         ''' here and &amp;H57 there. Map between them by name.
         ''' </summary>
         Public Enum RandomParameterType As Integer

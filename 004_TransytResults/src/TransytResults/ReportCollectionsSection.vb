@@ -33,7 +33,7 @@ Public Class ReportCollectionsSection
         End Get
     End Property
 
-    Public Sub New(ByVal parentIn As ReportSections3)
+    Public Sub New(ByVal parentIn As ReportSectionSettings)
         Me.New(parentIn, True)
     End Sub
 
@@ -41,7 +41,7 @@ Public Class ReportCollectionsSection
     ''' parent_ must be set before schema_, because the schema lookup goes through Parent. Pass
     ''' False for SetDefaults to skip InitializeFieldValue on both items.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ReportSections3, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As ReportSectionSettings, ByVal SetDefaults As Boolean)
         parent_ = parentIn
         schema_ = Me.Parent.Schema.Children("ReportCollections")
         _Collections = New BoolDataItem(Me, "Collections")
@@ -56,7 +56,7 @@ Public Class ReportCollectionsSection
     ''' Takes only the schemas from itemToClone. Merge copies the values afterwards through
     ''' AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ReportSections3, ByVal itemToClone As ReportCollectionsSection)
+    Public Sub New(ByVal parentIn As ReportSectionSettings, ByVal itemToClone As ReportCollectionsSection)
         parent_ = parentIn
         schema_ = itemToClone.Schema
         _Collections = New BoolDataItem(Me, itemToClone._Collections.Schema)
@@ -90,8 +90,8 @@ Public Class ReportCollectionsSection
         System.GC.SuppressFinalize(Me)
     End Sub
 
-    Private parent_ As ReportSections3
-    Public ReadOnly Property Parent As ReportSections3
+    Private parent_ As ReportSectionSettings
+    Public ReadOnly Property Parent As ReportSectionSettings
         Get
             Return parent_
         End Get
@@ -110,12 +110,12 @@ Public Class ReportCollectionsSection
     End Property
 
     ''' <summary>
-    ''' newParent must be a ReportSections3, or CType throws InvalidCastException. The result is a
+    ''' newParent must be a ReportSectionSettings, or CType throws InvalidCastException. The result is a
     ''' new object under newParent that carries this object's values, and this object is left in
     ''' place.
     ''' </summary>
     Public Function Merge(ByVal newParent As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim newParent_ As ReportSections3 = CType(newParent, ReportSections3)
+        Dim newParent_ As ReportSectionSettings = CType(newParent, ReportSectionSettings)
         Dim returnObj As New ReportCollectionsSection(newParent_, Me)
         returnObj.AddChild(Me)
         Return returnObj

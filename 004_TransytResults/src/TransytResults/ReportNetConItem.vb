@@ -10,8 +10,8 @@ Public Class ReportNetConItem
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-    Private _Parent As ReportSections3
-    Public ReadOnly Property Parent As ReportSections3
+    Private _Parent As ReportSectionSettings
+    Public ReadOnly Property Parent As ReportSectionSettings
         Get
             Return _Parent
         End Get
@@ -46,10 +46,10 @@ Public Class ReportNetConItem
         End Get
     End Property
 
-    Public Sub New(parentIn As ReportSections3)
+    Public Sub New(parentIn As ReportSectionSettings)
         Me.New(parentIn, True)
     End Sub
-    Public Sub New(parentIn As ReportSections3, SetDefaults As Boolean)
+    Public Sub New(parentIn As ReportSectionSettings, SetDefaults As Boolean)
         _Parent = parentIn
         ' The parent schema must have a "ReportNetCon" child, since the two items are built
         ' against this section.
@@ -65,7 +65,7 @@ Public Class ReportNetConItem
         End If
     End Sub
 
-    Public Sub New(parentIn As ReportSections3, itemToClone As ReportNetConItem)
+    Public Sub New(parentIn As ReportSectionSettings, itemToClone As ReportNetConItem)
         _Parent = parentIn
         _Schema = itemToClone.Schema
         _ReportNetConDiagram = New BoolDataItem(Me, itemToClone._ReportNetConDiagram.Schema)
@@ -100,9 +100,9 @@ Public Class ReportNetConItem
     End Sub
 
     Public Function Merge(cloneTo As IModelObject) As IModelObject Implements IModelObject.Merge
-        ' cloneTo must be a ReportSections3; any other type fails this conversion before anything
+        ' cloneTo must be a ReportSectionSettings; any other type fails this conversion before anything
         ' is created.
-        Dim parent As ReportSections3 = cloneTo
+        Dim parent As ReportSectionSettings = cloneTo
         ' The clone constructor copies only the schemas, so the AddChild call that follows is what
         ' copies the two values into the new item.
         Dim result As New ReportNetConItem(parent, Me)

@@ -14,7 +14,7 @@ Public Class ReportOutputSettings
     ''' <summary>
     ''' The owning report sections. It is cleared on Dispose, so Parent returns Nothing afterwards.
     ''' </summary>
-    Private parentValue As ReportSections3
+    Private parentValue As ReportSectionSettings
     Private ReadOnly schemaValue As SchemaModel.SchemaElement
     Private WithEvents _ShowPedestrianCrossingResults As DataTypes.BoolDataItem
     Private WithEvents _LTSResultSummary As DataTypes.BoolDataItem
@@ -44,7 +44,7 @@ Public Class ReportOutputSettings
     ''' Typed access to the owner. The interface member below returns the same object typed as
     ''' IModelObject.
     ''' </summary>
-    Public ReadOnly Property Parent() As ReportSections3
+    Public ReadOnly Property Parent() As ReportSectionSettings
         Get
             Return parentValue
         End Get
@@ -236,7 +236,7 @@ Public Class ReportOutputSettings
     ''' <summary>
     ''' Builds a set with schema defaults applied to every switch.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ReportSections3)
+    Public Sub New(ByVal parentIn As ReportSectionSettings)
         Me.New(parentIn, True)
     End Sub
 
@@ -245,7 +245,7 @@ Public Class ReportOutputSettings
     ''' element name that WriteText writes. Each item name must match the element name used in
     ''' WriteXml and WriteText.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ReportSections3, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As ReportSectionSettings, ByVal SetDefaults As Boolean)
         parentValue = parentIn
         schemaValue = parentValue.Schema.Children("ReportOutput")
         _ShowPedestrianCrossingResults = New DataTypes.BoolDataItem(Me, "ShowPedestrianCrossingResults")
@@ -297,7 +297,7 @@ Public Class ReportOutputSettings
     ''' through parentIn, so parentIn may be a different owner. Only structure is set up here. No
     ''' defaults are applied and no values are copied; AddChild does that.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ReportSections3, ByVal itemToClone As ReportOutputSettings)
+    Public Sub New(ByVal parentIn As ReportSectionSettings, ByVal itemToClone As ReportOutputSettings)
         parentValue = parentIn
         schemaValue = itemToClone.Schema
         _ShowPedestrianCrossingResults = New DataTypes.BoolDataItem(Me, itemToClone._ShowPedestrianCrossingResults.Schema)
@@ -391,12 +391,12 @@ Public Class ReportOutputSettings
 
     ''' <summary>
     ''' Returns a new set owned by parentObject that holds this set's values. parentObject must be a
-    ''' ReportSections3, or CType throws InvalidCastException. The new set is built with the copy
+    ''' ReportSectionSettings, or CType throws InvalidCastException. The new set is built with the copy
     ''' constructor, and AddChild(Me) then copies every value into it. This set itself is left
     ''' unchanged.
     ''' </summary>
     Public Function Merge(ByVal parentObject As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim parentSections As ReportSections3 = CType(parentObject, ReportSections3)
+        Dim parentSections As ReportSectionSettings = CType(parentObject, ReportSectionSettings)
         Dim copy As New ReportOutputSettings(parentSections, Me)
         copy.AddChild(Me)
         Return copy

@@ -11,7 +11,7 @@ Namespace TransytResults
 #Region " Constructors etc. "
 
 
-        Public Sub New(ByVal parentIn As ReportSections3)
+        Public Sub New(ByVal parentIn As ReportSectionSettings)
 
             Me.New(parentIn, True)
 
@@ -21,7 +21,7 @@ Namespace TransytResults
         ''' parentIn must not be Nothing and its schema must have a "ReportSignals" child. With
         ''' SetDefaults False the flag gets no schema default.
         ''' </summary>
-        Public Sub New(ByVal parentIn As ReportSections3, ByVal SetDefaults As Boolean)
+        Public Sub New(ByVal parentIn As ReportSectionSettings, ByVal SetDefaults As Boolean)
 
 
             _Parent = parentIn
@@ -45,7 +45,7 @@ Namespace TransytResults
         ''' Copies only the schemas, not the values; Merge follows this with AddChild to bring the
         ''' values across.
         ''' </summary>
-        Public Sub New(ByVal parentIn As ReportSections3, ByVal itemToClone As ReportSignalsSet)
+        Public Sub New(ByVal parentIn As ReportSectionSettings, ByVal itemToClone As ReportSignalsSet)
 
             _Parent = parentIn
             _Schema = itemToClone.Schema
@@ -105,11 +105,11 @@ Namespace TransytResults
 #End Region
 
         ''' <summary>
-        ''' parent_ must be a ReportSections3 or DirectCast throws; the clone constructor copies the
+        ''' parent_ must be a ReportSectionSettings or DirectCast throws; the clone constructor copies the
         ''' structure and AddChild then copies the values.
         ''' </summary>
         Public Function Merge(ByVal parent_ As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-            Dim new_ As New ReportSignalsSet(DirectCast(parent_, ReportSections3), Me)
+            Dim new_ As New ReportSignalsSet(DirectCast(parent_, ReportSectionSettings), Me)
             new_.AddChild(Me)
             Return new_
         End Function
@@ -204,16 +204,16 @@ Namespace TransytResults
             RaiseEvent DataChangedEvent(sender, DCA)
         End Sub
 
-        Public ReadOnly Property Parent() As ReportSections3
+        Public ReadOnly Property Parent() As ReportSectionSettings
             Get
                 Return _Parent
             End Get
         End Property
 
-        Private _Parent As ReportSections3
+        Private _Parent As ReportSectionSettings
         ''' <summary>
         ''' Lets the hierarchy reach the parent through the interface while Parent stays typed as
-        ''' ReportSections3.
+        ''' ReportSectionSettings.
         ''' </summary>
         Private ReadOnly Property ParentModelObject() As Core.IModelObject Implements Core.IHierarchyNode.Parent
             Get

@@ -27,7 +27,7 @@ Public Class ReportingOptions
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property CFPGraphs As CfpGraphCollection
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property ReportSections As ReportSections3
+    Public ReadOnly Property ReportSections As ReportSectionSettings
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property ReportStyles As ReportStyleSettings
 
@@ -44,7 +44,7 @@ Public Class ReportingOptions
         _ReportVISSIMInput = New DataTypes.BoolDataItem(Me, "ReportVISSIMInput")
         _ReportVISSIMOutput = New DataTypes.BoolDataItem(Me, "ReportVISSIMOutput")
         _CFPGraphs = New CfpGraphCollection(Me, SetDefaults)
-        _ReportSections = New ReportSections3(Me, SetDefaults)
+        _ReportSections = New ReportSectionSettings(Me, SetDefaults)
         _ReportStyles = New ReportStyleSettings(Me, SetDefaults)
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ReportVISSIMInput)
@@ -62,7 +62,7 @@ Public Class ReportingOptions
         _ReportVISSIMInput = New DataTypes.BoolDataItem(Me, itemToClone._ReportVISSIMInput.Schema)
         _ReportVISSIMOutput = New DataTypes.BoolDataItem(Me, itemToClone._ReportVISSIMOutput.Schema)
         _CFPGraphs = New CfpGraphCollection(Me, itemToClone._CFPGraphs)
-        _ReportSections = New ReportSections3(Me, itemToClone._ReportSections)
+        _ReportSections = New ReportSectionSettings(Me, itemToClone._ReportSections)
         _ReportStyles = New ReportStyleSettings(Me, itemToClone._ReportStyles)
         HookChildren()
     End Sub

@@ -23,16 +23,16 @@ Namespace TransytResults
 
 ''' <summary>
 ''' Result entry whose five fields raise DataChanged through this class. It can be copied into
-''' another NetworkResults2, loaded from an XmlNode and written as a &lt;ResultItem&gt; element.
+''' another VissimNetworkResults, loaded from an XmlNode and written as a &lt;ResultItem&gt; element.
 ''' </summary>
-Public Class ResultItem2
+Public Class VissimNetworkResultItem
     Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, Core.INamedItem, IResultItem
 #Region "Public instance constructors"
 
     ''' <summary>
     '''   Constructor.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetworkResults2)
+    Public Sub New(ByVal parentIn As VissimNetworkResults)
         ' Default values are always applied here. Use the two-argument form with False when every
         ' field will be loaded straight after construction.
         Me.New(parentIn, True)
@@ -41,7 +41,7 @@ Public Class ResultItem2
     ''' <summary>
     '''   Constructor.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetworkResults2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As VissimNetworkResults, ByVal SetDefaults As Boolean)
         MyBase.New()
 
         m_Parent = parentIn
@@ -70,7 +70,7 @@ Public Class ResultItem2
     ''' <summary>
     '''   Copy constructor.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetworkResults2, ByVal itemToClone As ResultItem2)
+    Public Sub New(ByVal parentIn As VissimNetworkResults, ByVal itemToClone As VissimNetworkResultItem)
         ' Only schemas are taken from itemToClone here, and the schema object is shared rather
         ' than looked up again under parentIn. Field values are not copied and no defaults are
         ' applied, so Merge follows this with AddChild to fill them.
@@ -138,9 +138,9 @@ Public Class ResultItem2
     '''   Clones this instance.
     ''' </summary>
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        ' parentIn must be a NetworkResults2, or DirectCast throws InvalidCastException. The copy
+        ' parentIn must be a VissimNetworkResults, or DirectCast throws InvalidCastException. The copy
         ' belongs to parentIn, not to this item's parent.
-        Dim NewClass As New ResultItem2(DirectCast(parentIn, NetworkResults2), Me)
+        Dim NewClass As New VissimNetworkResultItem(DirectCast(parentIn, VissimNetworkResults), Me)
         NewClass.AddChild(Me)
         Return NewClass
     End Function
@@ -153,9 +153,9 @@ Public Class ResultItem2
     '''   Restores data to this instance from the specified source
     ''' </summary>
     Public Sub AddChild(ByVal Source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        ' Source must be a ResultItem2, or DirectCast throws InvalidCastException. Values are
+        ' Source must be a VissimNetworkResultItem, or DirectCast throws InvalidCastException. Values are
         ' copied field by field into this instance's own field objects.
-        Dim SourceClass As ResultItem2 = DirectCast(Source, ResultItem2)
+        Dim SourceClass As VissimNetworkResultItem = DirectCast(Source, VissimNetworkResultItem)
         Me._AttIndex.CopyFrom(SourceClass._AttIndex)
         Me._Name.CopyFrom(SourceClass._Name)
         Me._Multiplier.CopyFrom(SourceClass._Multiplier)
@@ -290,7 +290,7 @@ Public Class ResultItem2
     ''' <summary>
     '''   parent object.
     ''' </summary>
-    Private m_Parent As NetworkResults2
+    Private m_Parent As VissimNetworkResults
     ''' <summary>
     '''   Schema of this element.
     ''' </summary>
@@ -299,7 +299,7 @@ Public Class ResultItem2
     ''' <summary>
     '''   parent object.
     ''' </summary>
-    Public ReadOnly Property Parent() As NetworkResults2
+    Public ReadOnly Property Parent() As VissimNetworkResults
         Get
             Return m_Parent
         End Get

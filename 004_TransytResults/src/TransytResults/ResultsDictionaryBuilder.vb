@@ -1279,7 +1279,7 @@ Friend Class ResultsDictionaryBuilder
             results.Add("PedestrianJourneyTime", elem.PedestrianJourneyTime)
             results.Add("NormalJourneyDist", elem.NormalJourneyDist)
             ' The key is BusJourneydist with a lower-case d, matching the member name, while the
-            ' FlowsAndResults2 and AssignmentFlowResult branches use BusJourneyDist. The
+            ' OdMatrixFlowResult and AssignmentFlowResult branches use BusJourneyDist. The
             ' dictionary uses the default case-sensitive string comparer, so a lookup with one
             ' spelling does not find the other.
             results.Add("BusJourneydist", elem.BusJourneydist)
@@ -1296,13 +1296,13 @@ Friend Class ResultsDictionaryBuilder
             results.Add("AvgJourneyDist", elem.AvgJourneyDist)
             results.Add("CalculatedTotalCost", elem.CalculatedTotalCost)
             Return results
-        ElseIf TypeOf modelObject Is FlowsAndResults2 Then
-            ' FlowsAndResults2 gives 10 bare keys, all journey times or distances. Nine match keys
+        ElseIf TypeOf modelObject Is OdMatrixFlowResult Then
+            ' OdMatrixFlowResult gives 10 bare keys, all journey times or distances. Nine match keys
             ' of the path branches exactly, and BusJourneyDist differs only in case. Its Add order
             ' differs from the path branches, with averages first. Dictionary makes no promise
             ' about enumeration order, so readers should go by key, not position.
             Dim results = New Dictionary(Of String, IXmlTextSerializable)
-            Dim elem = CType(modelObject, FlowsAndResults2)
+            Dim elem = CType(modelObject, OdMatrixFlowResult)
             results.Add("AvgJourneyTime", elem.AvgJourneyTime)
             results.Add("NormalJourneyTime", elem.NormalJourneyTime)
             results.Add("BusJourneyTime", elem.BusJourneyTime)
@@ -1346,7 +1346,7 @@ Friend Class ResultsDictionaryBuilder
             results.Add("CalculatedTotalCost", elem.CalculatedTotalCost)
             Return results
         ElseIf TypeOf modelObject Is AssignmentFlowResult Then
-            ' Same 10 keys, in the same order, as the FlowsAndResults2 branch, including the
+            ' Same 10 keys, in the same order, as the OdMatrixFlowResult branch, including the
             ' upper-case BusJourneyDist.
             Dim results = New Dictionary(Of String, IXmlTextSerializable)
             Dim elem = CType(modelObject, AssignmentFlowResult)

@@ -7,8 +7,8 @@ Public Class ResultsSection
 
     Public Event DataChangedEvent(source As Core.IHierarchyNode, e As Core.IDataChangeArgs) Implements Core.IHierarchyNode.DataChangedEvent
 
-    Private _Parent As RunSettings2
-    Public ReadOnly Property Parent() As RunSettings2
+    Private _Parent As AimsunRunSettings
+    Public ReadOnly Property Parent() As AimsunRunSettings
         Get
             Return _Parent
         End Get
@@ -70,7 +70,7 @@ Public Class ResultsSection
     ''' <summary>
     ''' Builds the groups with their defaults applied.
     ''' </summary>
-    Public Sub New(parentIn As RunSettings2)
+    Public Sub New(parentIn As AimsunRunSettings)
         Me.New(parentIn, True)
     End Sub
 
@@ -78,7 +78,7 @@ Public Class ResultsSection
     ''' The parent must already have a schema with an "AResults" child, because the groups are built
     ''' from this section and read its schema.
     ''' </summary>
-    Public Sub New(parentIn As RunSettings2, SetDefaults As Boolean)
+    Public Sub New(parentIn As AimsunRunSettings, SetDefaults As Boolean)
         _Parent = parentIn
 
         _Schema = _Parent.Schema.Children("AResults")
@@ -95,7 +95,7 @@ Public Class ResultsSection
     ''' The schema object is shared with the item being cloned. Each group is rebuilt with this
     ''' section as its owner.
     ''' </summary>
-    Public Sub New(parentIn As RunSettings2, itemToClone As ResultsSection)
+    Public Sub New(parentIn As AimsunRunSettings, itemToClone As ResultsSection)
         _Parent = parentIn
         _Schema = itemToClone.Schema
 
@@ -148,12 +148,12 @@ Public Class ResultsSection
     End Sub
 
     ''' <summary>
-    ''' parentIn must be a RunSettings2, or the implicit conversion throws InvalidCastException. The
+    ''' parentIn must be a AimsunRunSettings, or the implicit conversion throws InvalidCastException. The
     ''' clone is built under the new parent and then matched group by group with this section
     ''' through AddChild.
     ''' </summary>
     Public Function Merge(parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim NewParent As RunSettings2 = parentIn
+        Dim NewParent As AimsunRunSettings = parentIn
         Dim NewClone As New ResultsSection(NewParent, Me)
         NewClone.AddChild(Me)
         Return NewClone

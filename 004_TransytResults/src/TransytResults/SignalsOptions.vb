@@ -7,7 +7,7 @@ Imports Utilities
 
 Namespace TransytResults
 ''' <summary>
-''' Signal options held under a NetworkOptions2: two displacement values plus a nested
+''' Signal options held under a NetworkOptionsSection: two displacement values plus a nested
 ''' AdvancedSettings. Changes in any of the three are raised again from this object by DataChanged.
 ''' </summary>
 Public Class SignalsOptions
@@ -16,9 +16,9 @@ Public Class SignalsOptions
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
     'parent
-    Private mvarParent As NetworkOptions2
+    Private mvarParent As NetworkOptionsSection
 
-    Public ReadOnly Property Parent() As NetworkOptions2
+    Public ReadOnly Property Parent() As NetworkOptionsSection
         Get
             Return mvarParent
         End Get
@@ -59,7 +59,7 @@ Public Class SignalsOptions
         End Get
     End Property
 
-    Public Sub New(ByVal parentIn As NetworkOptions2)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection)
         Me.New(parentIn, True)
     End Sub
 
@@ -67,7 +67,7 @@ Public Class SignalsOptions
     ''' parentIn must not be Nothing, since its Schema is read below. SetDefaults is passed on to
     ''' AdvancedSettings; only the two displacements are defaulted here.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetworkOptions2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection, ByVal SetDefaults As Boolean)
 
         ' Must come before the next line, which reads Parent rather than parentIn.
         mvarParent = parentIn
@@ -91,7 +91,7 @@ Public Class SignalsOptions
     ''' Clone constructor: the displacement nodes get only their schemas, while Advanced goes
     ''' through its own clone constructor. Merge copies the values in afterwards.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetworkOptions2, ByVal itemToClone As SignalsOptions)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection, ByVal itemToClone As SignalsOptions)
 
         mvarParent = parentIn
         mvarSchema = itemToClone.Schema
@@ -152,11 +152,11 @@ Public Class SignalsOptions
 
     ''' <summary>
     ''' Returns a separate copy under parentIn and leaves Me unchanged. parentIn must be a
-    ''' NetworkOptions2, or the CType throws InvalidCastException.
+    ''' NetworkOptionsSection, or the CType throws InvalidCastException.
     ''' </summary>
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
 
-        Dim parentLocal As NetworkOptions2 = CType(parentIn, NetworkOptions2)
+        Dim parentLocal As NetworkOptionsSection = CType(parentIn, NetworkOptionsSection)
 
         Dim result As New SignalsOptions(parentLocal, Me)
 

@@ -417,7 +417,7 @@ Friend Class PermittedTrafficChecker
             If busLink IsNot Nothing Then
                 ' A link must have type exactly Bus, whereas a stream uses its own BusPermitted
                 ' flag.
-                Return busLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.Bus
+                Return busLink.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Bus
             End If
         End If
 
@@ -430,7 +430,7 @@ Friend Class PermittedTrafficChecker
                 Return tramStream.TrafficType.TramPermitted
             End If
             If tramLink IsNot Nothing Then
-                Return tramLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.Tram
+                Return tramLink.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Tram
             End If
         End If
 

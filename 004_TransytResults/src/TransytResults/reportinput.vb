@@ -11,14 +11,14 @@ Public Class ReportInput
     ''' <summary>
     ''' Set only in the constructors and cleared on dispose.
     ''' </summary>
-    Private _Parent As ReportSections3
+    Private _Parent As ReportSectionSettings
     ''' <summary>
     ''' Fixed for the lifetime of the object. The cloning constructor shares it with the source
     ''' object.
     ''' </summary>
     Private ReadOnly _Schema As SchemaModel.SchemaElement
 
-    Public ReadOnly Property Parent() As ReportSections3
+    Public ReadOnly Property Parent() As ReportSectionSettings
         Get
             Return _Parent
         End Get
@@ -133,7 +133,7 @@ Public Class ReportInput
     End Property
     Private WithEvents _WideAreaMatrices As DataTypes.BoolDataItem
 
-    Public Sub New(ByVal parentIn As ReportSections3)
+    Public Sub New(ByVal parentIn As ReportSectionSettings)
         Me.New(parentIn, True)
     End Sub
 
@@ -141,7 +141,7 @@ Public Class ReportInput
     ''' parentIn must not be Nothing, because its schema is read at once. When SetDefaults is False,
     ''' the items keep whatever state BoolDataItem gives them on creation.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ReportSections3, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As ReportSectionSettings, ByVal SetDefaults As Boolean)
         ' Set references to parent objects
         _Parent = parentIn
         ' The schema must have a child named "ReportInput".
@@ -188,7 +188,7 @@ Public Class ReportInput
     ''' Reuses the schema objects from itemToClone but copies no values. Merge fills in the values
     ''' afterwards with AddChild. The new object belongs to parentIn, not to itemToClone's parent.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ReportSections3, ByVal itemToClone As ReportInput)
+    Public Sub New(ByVal parentIn As ReportSectionSettings, ByVal itemToClone As ReportInput)
         ' Set references to parent objects
         _Parent = parentIn
         _Schema = itemToClone.Schema
@@ -252,11 +252,11 @@ Public Class ReportInput
 
     ''' <summary>
     ''' Builds a new ReportInput under parentIn that reuses this object's schemas, then copies the
-    ''' values across with AddChild. parentIn must be a ReportSections3, or the cast throws
+    ''' values across with AddChild. parentIn must be a ReportSectionSettings, or the cast throws
     ''' InvalidCastException. This object itself is left unchanged.
     ''' </summary>
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim retVal As New ReportInput(CType(parentIn, ReportSections3), Me)
+        Dim retVal As New ReportInput(CType(parentIn, ReportSectionSettings), Me)
         retVal.AddChild(Me)
         Return retVal
     End Function

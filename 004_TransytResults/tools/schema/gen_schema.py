@@ -251,7 +251,7 @@ complex_types = collections.OrderedDict()   # class full -> dict(elements=[...],
 # The result groups of a simulator link share one type, which the program's settings windows,
 # report and PI form look for (ElementType "b:VISSIMResultItems" / "b:AIMSUNResultItems").
 SHARED_TYPES = {
-    'TransytResults.NetworkResults2': 'VISSIMResultItems',
+    'TransytResults.VissimNetworkResults': 'VISSIMResultItems',
     'TransytResults.JourneyTimeResults': 'VISSIMResultItems',
     'TransytResults.ErrorResultSet': 'VISSIMResultItems',
     'TransytResults.QueueResults': 'VISSIMResultItems',

@@ -275,11 +275,11 @@ Public Class AimsunController
             ptyped.ResultItems.Add(component)
         ElseIf TypeOf parent Is AimsunDelayResults Then 'ADelayResults
             Dim ptyped As AimsunDelayResults = parent
-            If component Is Nothing Then component = New ResultItem4(parent)
+            If component Is Nothing Then component = New AimsunDelayResultItem(parent)
             ptyped.ResultItems.Add(component)
         ElseIf TypeOf parent Is OtherResults Then 'AOtherResults
             Dim ptyped As OtherResults = parent
-            If component Is Nothing Then component = New ResultItem5(parent)
+            If component Is Nothing Then component = New AimsunOtherResultItem(parent)
             ptyped.ResultItems.Add(component)
         ElseIf TypeOf parent Is AimsunJourneyTimeResults Then 'AJourneyTimeResults
             Dim ptyped As AimsunJourneyTimeResults = parent

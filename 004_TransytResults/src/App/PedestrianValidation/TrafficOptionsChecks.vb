@@ -12,7 +12,7 @@ Friend Class TrafficOptionsChecks
     ''' </summary>
     Public Shared Sub ReportTrafficOptions(ByVal listOfFailures As ValidationIssueCollector, ByVal dataFileTransyt As Global.TRANSYT.DataFileNS.DataFileTransyt)
 
-        Dim vehicleScaling As TrafficOptions2 = dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions
+        Dim vehicleScaling As TrafficOptionsSection = dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions
 
         Dim vehicleScalingFactor As Integer = vehicleScaling.VehicleFlowScalingFactor.Value
         ' Any value other than exactly 100, above or below, is reported along with the current

@@ -5,7 +5,7 @@ Friend Class DataEditorDispatcher
     Inherits App.Base.DataEditorDispatcherBase
 
     ''' <summary>
-    ''' Results summary and Label15 items open nothing. The listed results and parameter types go
+    ''' Results summary and NetconLabelItem items open nothing. The listed results and parameter types go
     ''' straight to the base handler. Everything else is selected first. In Special mode the form is
     ''' then picked by the first ancestor test that matches.
     ''' </summary>
@@ -17,7 +17,7 @@ Friend Class DataEditorDispatcher
             Return
         End If
 
-        If (TypeOf dataItem Is TransytResults.Label15) Then
+        If (TypeOf dataItem Is TransytResults.NetconLabelItem) Then
             Return
         End If
 
@@ -51,7 +51,7 @@ Friend Class DataEditorDispatcher
                 ' under several listed containers opens the earliest one. Or evaluates all six
                 ' FindAncestor calls even after one matches.
                 If (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TransytResults.FileDescription)(dataItem) IsNot Nothing) Or
-                   (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TransytResults.NetworkOptions2)(dataItem) IsNot Nothing) Or
+                   (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TransytResults.NetworkOptionsSection)(dataItem) IsNot Nothing) Or
                    (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TransytResults.AnalysisSetNode)(dataItem) IsNot Nothing) Or
                    (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TransytResults.DemandSetNode)(dataItem) IsNot Nothing) Or
                    (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TransytResults.UnitSettings)(dataItem) IsNot Nothing) Or

@@ -23,7 +23,7 @@ Namespace App.TrafficStreamValidation
                     displayState.IsVisible = True
                 End If
             End If
-            Dim flowAndResult As TransytResults.IFlowAndResult2 = TryCast(item.Parent, TransytResults.IFlowAndResult2)
+            Dim flowAndResult As TransytResults.IFlowMatrixFlowAndResult = TryCast(item.Parent, TransytResults.IFlowMatrixFlowAndResult)
             If flowAndResult IsNot Nothing AndAlso (item.Equals(flowAndResult.NormalFlowPCU) Or item.Equals(flowAndResult.NormalFlowVeh)) Then
                 displayState.MarkIntermediate()
                 displayState.IsVisible = True

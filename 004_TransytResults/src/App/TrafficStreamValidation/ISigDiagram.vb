@@ -19,7 +19,7 @@ Namespace App.TrafficStreamValidation
         ''' several of them. HillClimbIncrements, for example, can be unavailable, intermediate and
         ''' hidden at once. The same instance that was passed in is returned.
         ''' </summary>
-        Shared Function ApplyOptionChangeImpact(dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, options As NetworkOptions2, field As IXmlTextSerializable, display As FieldDisplayState) As FieldDisplayState
+        Shared Function ApplyOptionChangeImpact(dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, options As NetworkOptionsSection, field As IXmlTextSerializable, display As FieldDisplayState) As FieldDisplayState
             If field.Equals(options.SignalsOptions.Advanced.TxCPlatoonThreshold) AndAlso Not GlobalSettings.settings.ShowTxValues Then display.HideAndWarn()
 
             If field.Equals(options.OptimisationOptions.Advanced.RandomSeed) Then
@@ -183,7 +183,7 @@ Namespace App.TrafficStreamValidation
                 If field.Equals(normalFlows.NormalFlow) Then display.IsVisible = True
             End If
 
-            Dim simFlows As IFlowAndResult2 = TryCast(field.Parent, IFlowAndResult2)
+            Dim simFlows As IFlowMatrixFlowAndResult = TryCast(field.Parent, IFlowMatrixFlowAndResult)
             If Not simFlows Is Nothing Then
                 If field.Equals(simFlows.NormalFlowPCU) Or field.Equals(simFlows.NormalFlowVeh) Then
                     ' The PCU and vehicle split of the normal flow is always intermediate but
@@ -311,7 +311,7 @@ Namespace App.TrafficStreamValidation
             End If
 
             ' ExcelRef is compared by reference and always marked visible.
-            If TypeOf field.Parent Is FlowsAndResults2 AndAlso field Is CType(field.Parent, FlowsAndResults2).ExcelRef Then display.IsVisible = True
+            If TypeOf field.Parent Is OdMatrixFlowResult AndAlso field Is CType(field.Parent, OdMatrixFlowResult).ExcelRef Then display.IsVisible = True
 
             Return display
         End Function

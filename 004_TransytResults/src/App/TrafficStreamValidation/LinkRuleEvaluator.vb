@@ -179,12 +179,12 @@ Friend Class LinkRuleEvaluator
             ' Flows during the green, after-green, gap-accepting and before-green periods stay
             ' visible only for pedestrian links that allow walk on red. Either condition failing
             ' applies HideAndWarn.
-            If (field.Equals(LTSResults.FlowsAndSignals.FlowDuringGreen) Or field.Equals(LTSResults.FlowsAndSignals.FlowDuringAfterGreen) Or field.Equals(LTSResults.FlowsAndSignals.FlowDuringGapAccepting) Or field.Equals(LTSResults.FlowsAndSignals.FlowDuringBeforeGreen)) AndAlso (Not (link.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian) Or Not link.AllowWalkOnRed.Value) Then
+            If (field.Equals(LTSResults.FlowsAndSignals.FlowDuringGreen) Or field.Equals(LTSResults.FlowsAndSignals.FlowDuringAfterGreen) Or field.Equals(LTSResults.FlowsAndSignals.FlowDuringGapAccepting) Or field.Equals(LTSResults.FlowsAndSignals.FlowDuringBeforeGreen)) AndAlso (Not (link.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Pedestrian) Or Not link.AllowWalkOnRed.Value) Then
                 state.HideAndWarn()
             End If
             ' Compared by parent, so this marks every field in the fuel consumption group not
             ' available on pedestrian links.
-            If field.Parent.Equals(LTSResults.FuelConsumption) AndAlso link.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian Then
+            If field.Parent.Equals(LTSResults.FuelConsumption) AndAlso link.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Pedestrian Then
                 state.MarkNotAvailable()
             End If
             ' In time segment 0, results whose totalling aggregate type is NotApplicable are not
@@ -238,7 +238,7 @@ Friend Class LinkRuleEvaluator
     Private Shared Function EvaluateSourceItemRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal source As TRANSYTDataModel.TRANSYTData.LinkSourcesSource, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         ' The per-source traffic type is only shown when the link takes its traffic type from its
         ' sources.
-        If field.Equals(source.SourceTrafficType) AndAlso Not link.TrafficType.Value = TrafficTypeSetting2.TrafficType.BySource Then
+        If field.Equals(source.SourceTrafficType) AndAlso Not link.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.BySource Then
             state.HideAndWarn()
         End If
 
@@ -282,7 +282,7 @@ Friend Class LinkRuleEvaluator
     End Function
 
     Private Shared Function EvaluateSourceEntryRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal entry As TRANSYTDataModel.TRANSYTData.LinkSourcesEntry, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
-        If field.Equals(entry.SourceTrafficType) AndAlso Not link.TrafficType.Value = TrafficTypeSetting2.TrafficType.BySource Then
+        If field.Equals(entry.SourceTrafficType) AndAlso Not link.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.BySource Then
             state.HideAndWarn()
         End If
 
@@ -362,13 +362,13 @@ Friend Class LinkRuleEvaluator
 
         ' Each dispersal and travel-time group only applies to its traffic type. Normal fields
         ' also apply when the type is taken by source.
-        If (field.Equals(Lane.Advanced.NormalDispersalType) Or field.Equals(Lane.Advanced.NormalDispersalCoefficient) Or field.Equals(Lane.Advanced.NormalTravelTimeCoefficient)) AndAlso (Not (link.TrafficType.Value = TrafficTypeSetting2.TrafficType.Normal) And Not (link.TrafficType.Value = TrafficTypeSetting2.TrafficType.BySource)) Then
+        If (field.Equals(Lane.Advanced.NormalDispersalType) Or field.Equals(Lane.Advanced.NormalDispersalCoefficient) Or field.Equals(Lane.Advanced.NormalTravelTimeCoefficient)) AndAlso (Not (link.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Normal) And Not (link.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.BySource)) Then
             state.HideAndWarn()
         End If
-        If (field.Equals(Lane.Advanced.BusDispersalType) Or field.Equals(Lane.Advanced.BusTravelTimeCoefficient1) Or field.Equals(Lane.Advanced.BusTravelTimeCoefficient2) Or field.Equals(Lane.Advanced.UseBusNetworkDefaultAcceleration) Or field.Equals(Lane.Advanced.BusAcceleration)) AndAlso Not link.TrafficType.Value = TrafficTypeSetting2.TrafficType.Bus Then
+        If (field.Equals(Lane.Advanced.BusDispersalType) Or field.Equals(Lane.Advanced.BusTravelTimeCoefficient1) Or field.Equals(Lane.Advanced.BusTravelTimeCoefficient2) Or field.Equals(Lane.Advanced.UseBusNetworkDefaultAcceleration) Or field.Equals(Lane.Advanced.BusAcceleration)) AndAlso Not link.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Bus Then
             state.HideAndWarn()
         End If
-        If (field.Equals(Lane.Advanced.TramDispersalType) Or field.Equals(Lane.Advanced.TramTravelTimeCoefficient1) Or field.Equals(Lane.Advanced.TramTravelTimeCoefficient2) Or field.Equals(Lane.Advanced.UseTramNetworkDefaultAcceleration) Or field.Equals(Lane.Advanced.TramAcceleration)) AndAlso Not link.TrafficType.Value = TrafficTypeSetting2.TrafficType.Tram Then
+        If (field.Equals(Lane.Advanced.TramDispersalType) Or field.Equals(Lane.Advanced.TramTravelTimeCoefficient1) Or field.Equals(Lane.Advanced.TramTravelTimeCoefficient2) Or field.Equals(Lane.Advanced.UseTramNetworkDefaultAcceleration) Or field.Equals(Lane.Advanced.TramAcceleration)) AndAlso Not link.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Tram Then
             state.HideAndWarn()
         End If
 
@@ -459,7 +459,7 @@ Friend Class LinkRuleEvaluator
 
         ' The lane's own value is only entered when the lane's type is Custom; otherwise it is
         ' intermediate.
-        If field.Equals(Lane.Advanced.VehicleInService) AndAlso Lane.Advanced.TypeOfVehicleInService.Value <> VehicleInServiceSetting2.VehicleInServiceType.Custom Then
+        If field.Equals(Lane.Advanced.VehicleInService) AndAlso Lane.Advanced.TypeOfVehicleInService.Value <> LinkVehicleInServiceSetting.VehicleInServiceType.Custom Then
             state.MarkIntermediate()
         End If
 

@@ -519,7 +519,7 @@ Friend Class StreamFieldValidator
                 state.ShowValue = False
             End If
         End If
-        If (field.Equals(modelling.Advanced.VehicleInService) AndAlso Not modelling.Advanced.TypeOfVehicleInService.Value = TransytResults.VehicleInServiceSetting2.VehicleInServiceType.Custom) Then
+        If (field.Equals(modelling.Advanced.VehicleInService) AndAlso Not modelling.Advanced.TypeOfVehicleInService.Value = TransytResults.LinkVehicleInServiceSetting.VehicleInServiceType.Custom) Then
             state.MarkIntermediate()
         End If
         If (field.Equals(modelling.Advanced.RandomParameter) AndAlso Not modelling.Advanced.TypeOfRandomParameter.Value = TransytResults.RandomParameterSetting.RandomParameterType.Custom) Then

@@ -19,13 +19,13 @@ Namespace App.TransytDisplayRules
                 Dim busName As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
                 Dim tramName As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
                 Select Case link.TrafficType.Value
-                    Case TransytResults.TrafficTypeSetting2.TrafficType.Bus
+                    Case TransytResults.LinkTrafficTypeSetting.TrafficType.Bus
                         ' The suffix is the vehicle name set in the network options, so a heading
                         ' "1/1" with bus name "Buses" becomes "1/1 (Buses)".
                         class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), class695_0.Heading, busName)
-                    Case TransytResults.TrafficTypeSetting2.TrafficType.Tram
+                    Case TransytResults.LinkTrafficTypeSetting.TrafficType.Tram
                         class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), class695_0.Heading, tramName)
-                    Case TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian
+                    Case TransytResults.LinkTrafficTypeSetting.TrafficType.Pedestrian
                         class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} (Pedestrian)"), class695_0.Heading)
                 End Select
 
@@ -102,14 +102,14 @@ Namespace App.TransytDisplayRules
             ' Vehicle and pedestrian summaries are mutually exclusive, so each link shows exactly
             ' one of them.
             If TypeOf interface3_0 Is TransytResults.VehicleSummaryResults Then
-                If link.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian Then
+                If link.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.Pedestrian Then
                     class695_0.VisibleInReport = False
                 End If
             End If
 
 
             If TypeOf interface3_0 Is TransytResults.LinkPedestrianSummary Then
-                If link.TrafficType.Value <> TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian Then
+                If link.TrafficType.Value <> TransytResults.LinkTrafficTypeSetting.TrafficType.Pedestrian Then
                     class695_0.VisibleInReport = False
                 End If
             End If
@@ -132,7 +132,7 @@ Namespace App.TransytDisplayRules
                         Throw New NotImplementedException("Unknown Source Type")
                 End Select
                 'Rewrite the traffic name into the text
-                If link.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.BySource Then
+                If link.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.BySource Then
                     Dim busName As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
                     Dim tramName As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
 

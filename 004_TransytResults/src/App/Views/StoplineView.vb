@@ -445,7 +445,7 @@ Namespace App.Views
             Dim allPedestrian As Boolean = True
 
             For Each viewObjectLink As ViewObjectLink In Me.links
-                If Not (viewObjectLink.link.xDataNodeItemLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian And viewObjectLink.link.xDataNodeItemLink.Netcon.ShowPedDoubleHead.Value) Then
+                If Not (viewObjectLink.link.xDataNodeItemLink.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Pedestrian And viewObjectLink.link.xDataNodeItemLink.Netcon.ShowPedDoubleHead.Value) Then
                     allPedestrian = False
                 End If
             Next

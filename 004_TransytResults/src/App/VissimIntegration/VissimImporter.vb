@@ -164,7 +164,7 @@ Friend Class VissimImporter
         Dim utcs As List(Of SignalController) = connector.GetFixedTimeSignalPlans()
 
         Dim cycleTime As Integer = -1
-        Dim netOptions As NetworkOptions2
+        Dim netOptions As NetworkOptionsSection
         If utcs.Count = 0 Then
             Throw New Exception(Translator.Translate("VISSIM File contains no fixed time signals."))
         Else

@@ -352,7 +352,7 @@ Friend Class VissimSettings
     End Function
 
     Private Sub messageCheck()
-        For Each nodeResultItems As TransytResults.ResultItem3 In Me.dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.VISSIM.RunSettings.VResults.VJourneyTimeResults.ResultItems
+        For Each nodeResultItems As TransytResults.VissimJourneyTimeResultItem In Me.dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.VISSIM.RunSettings.VResults.VJourneyTimeResults.ResultItems
 
             'only worry if the multiplier is not 0
             If nodeResultItems.Multiplier.Value <> 0.0 Then

@@ -2,7 +2,7 @@ Imports TransytFlowAllocation.AllocationNetwork
 
 Namespace FlowAllocation.Paths
 ''' <summary>
-''' One origin-destination pair's flow, backed by a FlowsAndResults2 element. The FlowSet starts
+''' One origin-destination pair's flow, backed by a OdMatrixFlowResult element. The FlowSet starts
 ''' from the element's stored flows and is written back to it per vehicle type.
 ''' </summary>
 Public Class OdFlow
@@ -28,13 +28,13 @@ Public Class OdFlow
 
     Private _flow As FlowSet
 
-    Private _flowElement As TransytResults.FlowsAndResults2
+    Private _flowElement As TransytResults.OdMatrixFlowResult
 
     ''' <summary>
     ''' All three arguments are required. Nothing for any of them throws ArgumentNullException
     ''' before any flow is read.
     ''' </summary>
-    Public Sub New(ByVal flowelementIn As TransytResults.FlowsAndResults2, ByVal originIn As TransytFlowAllocation.AllocationNetwork.Location, ByVal destinationIn As TransytFlowAllocation.AllocationNetwork.Location)
+    Public Sub New(ByVal flowelementIn As TransytResults.OdMatrixFlowResult, ByVal originIn As TransytFlowAllocation.AllocationNetwork.Location, ByVal destinationIn As TransytFlowAllocation.AllocationNetwork.Location)
         If flowelementIn Is Nothing Then Throw New ArgumentNullException("flowelementIn")
         _flowElement = flowelementIn
 

@@ -18,7 +18,7 @@ Friend Class OptimisationPresets
 
         TransitionControllerStreamsX64(dataFileTransyt)
 
-        Dim networkOptions As NetworkOptions2 = dataFileTransyt.TransytData.Network.NetworkOptions
+        Dim networkOptions As NetworkOptionsSection = dataFileTransyt.TransytData.Network.NetworkOptions
         Select Case networkOptions.OptimisationOptions.OptimisationLevel.Value
             Case OptimisationLevelSetting.OptimisationLevel.OffsetsOnly
                 ' Default increments for this level. They stay in place for every type below
@@ -76,7 +76,7 @@ Friend Class OptimisationPresets
     ''' network-level switches and the optimisation order list.
     ''' </summary>
     Private Shared Sub TransitionControllerStreamsX64(ByVal dataFileTransyt As DataFileTransyt)
-        Dim networkOptions As NetworkOptions2 = dataFileTransyt.TransytData.Network.NetworkOptions
+        Dim networkOptions As NetworkOptionsSection = dataFileTransyt.TransytData.Network.NetworkOptions
         Dim optimisationOrder As List(Of String)
         ' When the order is automatic, it is rebuilt from the streams that allow offset
         ' optimisation, in collection order and never with a "-" prefix. In that case no stream

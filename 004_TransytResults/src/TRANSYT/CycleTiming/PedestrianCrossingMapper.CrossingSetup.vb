@@ -50,12 +50,12 @@ Namespace Transyt.CycleTiming
 
                 ' Both links carry pedestrians. The entry link holds them at the kerb under the
                 ' crossing's signals; the exit link only receives them, as an exit arm does.
-                side.EntryLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian
+                side.EntryLink.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Pedestrian
                 side.EntryLink.Signals.ControllerStream.Value = ped_crossing.Signals.ControllerStream.Value
                 side.EntryLink.Signals.Phase.Value = ped_crossing.Signals.Phase.Value
                 side.EntryLink.Signals.Phase2Enabled.Value = ped_crossing.Signals.Phase2Enabled.Value
                 side.EntryLink.Signals.Phase2.Value = ped_crossing.Signals.Phase2.Value
-                side.ExitLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian
+                side.ExitLink.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Pedestrian
                 side.ExitLink.IsSignalControlled.Value = False
                 side.ExitLink.HasRestrictedFlow.Value = False
 

@@ -14,7 +14,7 @@ Friend Class TrafficRandomnessUpdater
     ''' to the traffic streams of every arm.
     ''' </summary>
     Public Shared Sub ApplyRandomnessToAll(ByVal dataFileTransyt As DataFileTransyt)
-        Dim trafficOptions As TrafficOptions2 = dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions
+        Dim trafficOptions As TrafficOptionsSection = dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions
         'Links
         For Each lnk In dataFileTransyt.TransytData.Network.Links.Links
             Dim isRestricted As Boolean = lnk.HasRestrictedFlow.Value
@@ -37,15 +37,15 @@ Friend Class TrafficRandomnessUpdater
     ''' The rules here match the link version below line for line, so a change to one must be made
     ''' to the other.
     ''' </summary>
-    Private Shared Sub TransitionTrafficStreamModellingAdvancedX64(ByVal streamAdvanced As TrafficStreamModellingAdvanced, ByVal trafficOptions As TrafficOptions2, ByVal isRestricted As Boolean, ByVal isSignalControlled As Boolean, ByVal isGiveWay As Boolean)
+    Private Shared Sub TransitionTrafficStreamModellingAdvancedX64(ByVal streamAdvanced As TrafficStreamModellingAdvanced, ByVal trafficOptions As TrafficOptionsSection, ByVal isRestricted As Boolean, ByVal isSignalControlled As Boolean, ByVal isGiveWay As Boolean)
         Dim defaultRandomParameterType As RandomModeSetting.RandomMode = trafficOptions.Advanced.TypeOfRandomParameter.Value
         Dim defaultVehicleInServiceType As VehicleInServiceSetting.VehicleInServiceType = trafficOptions.Advanced.TypeOfVehicleInService.Value
         Dim trafficStreamRandomParameterType As RandomParameterSetting.RandomParameterType = streamAdvanced.TypeOfRandomParameter.Value
-        Dim trafficStreamVehicleInServiceType As VehicleInServiceSetting2.VehicleInServiceType = streamAdvanced.TypeOfVehicleInService.Value
+        Dim trafficStreamVehicleInServiceType As LinkVehicleInServiceSetting.VehicleInServiceType = streamAdvanced.TypeOfVehicleInService.Value
         ' The effective type comes from combining the network mode with the item's own setting;
         ' see the resolver functions below.
         Dim actualRandomParameterType As RandomParameterSetting.RandomParameterType = TransitionRandomParameterTypeX64(defaultRandomParameterType, trafficStreamRandomParameterType)
-        Dim actualVehicleInServiceType As VehicleInServiceSetting2.VehicleInServiceType = TransitionVehicleInServiceTypeX64(defaultVehicleInServiceType, trafficStreamVehicleInServiceType)
+        Dim actualVehicleInServiceType As LinkVehicleInServiceSetting.VehicleInServiceType = TransitionVehicleInServiceTypeX64(defaultVehicleInServiceType, trafficStreamVehicleInServiceType)
         Select Case actualRandomParameterType
             Case RandomParameterSetting.RandomParameterType.Automatic
                 ' A signal-controlled give-way item falls to 0.5, and so does anything that is not
@@ -75,7 +75,7 @@ Friend Class TrafficRandomnessUpdater
         ' Vehicle in service ends as Included only for Random, or for Automatic on an unsignalled,
         ' unrestricted give-way item.
         Select Case actualVehicleInServiceType
-            Case VehicleInServiceSetting2.VehicleInServiceType.Automatic
+            Case LinkVehicleInServiceSetting.VehicleInServiceType.Automatic
                 If Not isSignalControlled And Not isRestricted And isGiveWay Then
                     'use this option - not signal controlled, unrestricted give way
                     streamAdvanced.VehicleInService.Value = VehicleInServiceInclusionSetting.InclusionState.Included
@@ -83,12 +83,12 @@ Friend Class TrafficRandomnessUpdater
                     'do not use this option because adds car force down for queue spill cases
                     streamAdvanced.VehicleInService.Value = VehicleInServiceInclusionSetting.InclusionState.NotIncluded
                 End If
-            Case VehicleInServiceSetting2.VehicleInServiceType.Uniform
+            Case LinkVehicleInServiceSetting.VehicleInServiceType.Uniform
                 'Do not use this option because speed problems
                 streamAdvanced.VehicleInService.Value = VehicleInServiceInclusionSetting.InclusionState.NotIncluded
-            Case VehicleInServiceSetting2.VehicleInServiceType.Random
+            Case LinkVehicleInServiceSetting.VehicleInServiceType.Random
                 streamAdvanced.VehicleInService.Value = VehicleInServiceInclusionSetting.InclusionState.Included
-            Case VehicleInServiceSetting2.VehicleInServiceType.Custom
+            Case LinkVehicleInServiceSetting.VehicleInServiceType.Custom
                 'Nothing to be done
             Case Else
                 Throw New NotImplementedException("Unknown Vehicle In Service Type...")
@@ -98,13 +98,13 @@ Friend Class TrafficRandomnessUpdater
     ''' <summary>
     ''' Same rules as the traffic stream version above, applied to link modelling settings.
     ''' </summary>
-    Private Shared Sub TransitionLinkModellingAdvancedX64(ByVal linkAdvanced As LinkModellingAdvanced, ByVal trafficOptions As TrafficOptions2, ByVal isRestricted As Boolean, ByVal isSignalControlled As Boolean, ByVal isGiveWay As Boolean)
+    Private Shared Sub TransitionLinkModellingAdvancedX64(ByVal linkAdvanced As LinkModellingAdvanced, ByVal trafficOptions As TrafficOptionsSection, ByVal isRestricted As Boolean, ByVal isSignalControlled As Boolean, ByVal isGiveWay As Boolean)
         Dim defaultRandomParameterType As RandomModeSetting.RandomMode = trafficOptions.Advanced.TypeOfRandomParameter.Value
         Dim defaultVehicleInServiceType As VehicleInServiceSetting.VehicleInServiceType = trafficOptions.Advanced.TypeOfVehicleInService.Value
         Dim linkRandomParameterType As RandomParameterSetting.RandomParameterType = linkAdvanced.TypeOfRandomParameter.Value
-        Dim linkVehicleInServiceType As VehicleInServiceSetting2.VehicleInServiceType = linkAdvanced.TypeOfVehicleInService.Value
+        Dim linkVehicleInServiceType As LinkVehicleInServiceSetting.VehicleInServiceType = linkAdvanced.TypeOfVehicleInService.Value
         Dim actualRandomParameterType As RandomParameterSetting.RandomParameterType = TransitionRandomParameterTypeX64(defaultRandomParameterType, linkRandomParameterType)
-        Dim actualVehicleInServiceType As VehicleInServiceSetting2.VehicleInServiceType = TransitionVehicleInServiceTypeX64(defaultVehicleInServiceType, linkVehicleInServiceType)
+        Dim actualVehicleInServiceType As LinkVehicleInServiceSetting.VehicleInServiceType = TransitionVehicleInServiceTypeX64(defaultVehicleInServiceType, linkVehicleInServiceType)
         Select Case actualRandomParameterType
             Case RandomParameterSetting.RandomParameterType.Automatic
                 If Not isSignalControlled And Not isRestricted And isGiveWay Then
@@ -127,7 +127,7 @@ Friend Class TrafficRandomnessUpdater
                 Throw New NotImplementedException("Unknown Random Parameter Type...")
         End Select
         Select Case actualVehicleInServiceType
-            Case VehicleInServiceSetting2.VehicleInServiceType.Automatic
+            Case LinkVehicleInServiceSetting.VehicleInServiceType.Automatic
                 If Not isSignalControlled And Not isRestricted And isGiveWay Then
                     'use this option - not signal controlled, unrestricted give way
                     linkAdvanced.VehicleInService.Value = VehicleInServiceInclusionSetting.InclusionState.Included
@@ -135,12 +135,12 @@ Friend Class TrafficRandomnessUpdater
                     'do not use this option because adds car force down for queue spill cases
                     linkAdvanced.VehicleInService.Value = VehicleInServiceInclusionSetting.InclusionState.NotIncluded
                 End If
-            Case VehicleInServiceSetting2.VehicleInServiceType.Uniform
+            Case LinkVehicleInServiceSetting.VehicleInServiceType.Uniform
                 'Do not use this option because speed problems
                 linkAdvanced.VehicleInService.Value = VehicleInServiceInclusionSetting.InclusionState.NotIncluded
-            Case VehicleInServiceSetting2.VehicleInServiceType.Random
+            Case LinkVehicleInServiceSetting.VehicleInServiceType.Random
                 linkAdvanced.VehicleInService.Value = VehicleInServiceInclusionSetting.InclusionState.Included
-            Case VehicleInServiceSetting2.VehicleInServiceType.Custom
+            Case LinkVehicleInServiceSetting.VehicleInServiceType.Custom
                 'Nothing to be done
             Case Else
                 Throw New NotImplementedException("Unknown Vehicle In Service Type...")
@@ -152,24 +152,24 @@ Friend Class TrafficRandomnessUpdater
     ''' and NetworkDefault takes the network's plain value. For example, network Uniform with item
     ''' Random gives Random, while ForceToUniform with item Random gives Uniform.
     ''' </summary>
-    Private Shared Function TransitionVehicleInServiceTypeX64(ByVal networkLevelType As VehicleInServiceSetting.VehicleInServiceType, ByVal itemLevelType As VehicleInServiceSetting2.VehicleInServiceType) As VehicleInServiceSetting2.VehicleInServiceType
+    Private Shared Function TransitionVehicleInServiceTypeX64(ByVal networkLevelType As VehicleInServiceSetting.VehicleInServiceType, ByVal itemLevelType As LinkVehicleInServiceSetting.VehicleInServiceType) As LinkVehicleInServiceSetting.VehicleInServiceType
         Select Case networkLevelType
             Case VehicleInServiceSetting.VehicleInServiceType.ForceToAutomatic
-                Return VehicleInServiceSetting2.VehicleInServiceType.Automatic
+                Return LinkVehicleInServiceSetting.VehicleInServiceType.Automatic
             Case VehicleInServiceSetting.VehicleInServiceType.ForceToUniform
-                Return VehicleInServiceSetting2.VehicleInServiceType.Uniform
+                Return LinkVehicleInServiceSetting.VehicleInServiceType.Uniform
             Case VehicleInServiceSetting.VehicleInServiceType.ForceToRandom
-                Return VehicleInServiceSetting2.VehicleInServiceType.Random
+                Return LinkVehicleInServiceSetting.VehicleInServiceType.Random
             Case Else
                 Select Case itemLevelType
-                    Case VehicleInServiceSetting2.VehicleInServiceType.NetworkDefault
+                    Case LinkVehicleInServiceSetting.VehicleInServiceType.NetworkDefault
                         Select Case networkLevelType
                             Case VehicleInServiceSetting.VehicleInServiceType.Automatic
-                                Return VehicleInServiceSetting2.VehicleInServiceType.Automatic
+                                Return LinkVehicleInServiceSetting.VehicleInServiceType.Automatic
                             Case VehicleInServiceSetting.VehicleInServiceType.Uniform
-                                Return VehicleInServiceSetting2.VehicleInServiceType.Uniform
+                                Return LinkVehicleInServiceSetting.VehicleInServiceType.Uniform
                             Case VehicleInServiceSetting.VehicleInServiceType.Random
-                                Return VehicleInServiceSetting2.VehicleInServiceType.Random
+                                Return LinkVehicleInServiceSetting.VehicleInServiceType.Random
                         End Select
                     Case Else
                         Return itemLevelType

@@ -583,7 +583,7 @@ Partial Public Class DataFileTransyt
 
     Public Function HasPedestrianCrossingsOrLinks() As Boolean
         ' "Or" does not short-circuit, so the links are always scanned even when crossings exist.
-        If TransytData.Network.PedestrianCrossings.PedestrianCrossings.Count > 0 Or TransytData.Network.Links.Links.Where(Function(x) x.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian).Count > 0 Then Return True
+        If TransytData.Network.PedestrianCrossings.PedestrianCrossings.Count > 0 Or TransytData.Network.Links.Links.Where(Function(x) x.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.Pedestrian).Count > 0 Then Return True
         Return False
     End Function
 

@@ -20,7 +20,7 @@ Public Class FieldPresentationRulesTransyt
         fieldInfo = FieldRules.RulesResults.ApplyResultRules(transytFile, rowData, fieldInfo)
         fieldInfo = App.TrafficStreamValidation.TrafficModelValidator.ApplyTrafficModelRules(transytFile, rowData, fieldInfo)
 
-        Dim options As TransytResults.NetworkOptions2 = hierarchy.FindAncestorByType(Of TransytResults.NetworkOptions2)(rowData.Parent)
+        Dim options As TransytResults.NetworkOptionsSection = hierarchy.FindAncestorByType(Of TransytResults.NetworkOptionsSection)(rowData.Parent)
         If options IsNot Nothing Then fieldInfo = App.TrafficStreamValidation.OptionChangeImpactRules.ApplyOptionChangeImpact(transytFile, options, rowData, fieldInfo)
         Dim odMatrix As TRANSYTDataModel.TRANSYTData.ODMatrix = hierarchy.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.ODMatrix)(rowData.Parent)
         If odMatrix IsNot Nothing Then fieldInfo = App.TrafficStreamValidation.OdMatrixChangeImpactRules.ApplyOdMatrixChangeImpact(transytFile, odMatrix, rowData, fieldInfo)

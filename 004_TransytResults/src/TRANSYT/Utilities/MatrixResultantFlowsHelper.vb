@@ -32,7 +32,7 @@ Namespace TRANSYT.Utilities
             End Get
         End Property
 
-        Private Function Current(ByVal element As ODMatrixFlowMatrixFlowelement) As FlowsAndResults2
+        Private Function Current(ByVal element As ODMatrixFlowMatrixFlowelement) As OdMatrixFlowResult
             Return element.FlowsAndResultss(CurrentTimeSegment)
         End Function
 
@@ -139,7 +139,7 @@ Namespace TRANSYT.Utilities
 
             Dim demand As New Dictionary(Of Tuple(Of String, String), Double)
             For Each element As ODMatrixFlowMatrixFlowelement In matrix.FlowMatrix.Flowelements
-                Dim flows As FlowsAndResults2 = element.FlowsAndResultss(timeSegment)
+                Dim flows As OdMatrixFlowResult = element.FlowsAndResultss(timeSegment)
                 Dim key As Tuple(Of String, String) = GetFromToLocations(element)
                 Dim total As Double = flows.NormalFlow.Value.hour + flows.BusFlow.Value.hour + flows.TramFlow.Value.hour + flows.PedestrianFlow.Value.hour
                 demand(key) = If(demand.ContainsKey(key), demand(key), 0.0) + total

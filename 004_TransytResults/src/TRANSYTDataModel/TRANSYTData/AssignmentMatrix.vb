@@ -55,7 +55,7 @@ Public Class AssignmentMatrix
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Paths As TransytResults.AssignmentMatrixPaths
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property FlowMatrix As TransytResults.FlowMatrix2
+    Public ReadOnly Property FlowMatrix As TransytResults.AssignmentFlowMatrix
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Netcon As TransytResults.AssignmentMatrixNetcon
 
@@ -85,7 +85,7 @@ Public Class AssignmentMatrix
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
         _Locations = New TransytResults.LocationListHolder(Me, SetDefaults)
         _Paths = New TransytResults.AssignmentMatrixPaths(Me, SetDefaults)
-        _FlowMatrix = New TransytResults.FlowMatrix2(Me, SetDefaults)
+        _FlowMatrix = New TransytResults.AssignmentFlowMatrix(Me, SetDefaults)
         _Netcon = New TransytResults.AssignmentMatrixNetcon(Me, SetDefaults)
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniqueID)
@@ -127,7 +127,7 @@ Public Class AssignmentMatrix
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
         _Locations = New TransytResults.LocationListHolder(Me, itemToClone._Locations)
         _Paths = New TransytResults.AssignmentMatrixPaths(Me, itemToClone._Paths)
-        _FlowMatrix = New TransytResults.FlowMatrix2(Me, itemToClone._FlowMatrix)
+        _FlowMatrix = New TransytResults.AssignmentFlowMatrix(Me, itemToClone._FlowMatrix)
         _Netcon = New TransytResults.AssignmentMatrixNetcon(Me, itemToClone._Netcon)
         HookChildren()
     End Sub

@@ -25,7 +25,7 @@ Namespace TRANSYTDataModel.TRANSYTData
     ''' </summary>
     ReadOnly Property IsSignalControlled As DataTypes.BoolDataItem
     ReadOnly Property IsGiveWay As DataTypes.BoolDataItem
-    ReadOnly Property TrafficType As TransytResults.TrafficTypeSetting2
+    ReadOnly Property TrafficType As TransytResults.LinkTrafficTypeSetting
     ReadOnly Property AllowWalkOnRed As DataTypes.BoolDataItem
     ReadOnly Property IsMinorShared As DataTypes.BoolDataItem
     ''' <summary>

@@ -25,7 +25,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _CellSaturationFlow As DataTypes.FlowPcuNode
         Private WithEvents _IsSignalControlled As DataTypes.BoolDataItem
         Private WithEvents _IsGiveWay As DataTypes.BoolDataItem
-        Private WithEvents _TrafficType As TransytResults.TrafficTypeSetting2
+        Private WithEvents _TrafficType As TransytResults.LinkTrafficTypeSetting
         Private WithEvents _AllowWalkOnRed As DataTypes.BoolDataItem
         Private WithEvents _IsMinorShared As DataTypes.BoolDataItem
         Private WithEvents _MajorLink As Framework.DataModel.Types.MetaString
@@ -154,7 +154,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property TrafficType As TransytResults.TrafficTypeSetting2 Implements ILink.TrafficType
+        Public ReadOnly Property TrafficType As TransytResults.LinkTrafficTypeSetting Implements ILink.TrafficType
             Get
                 Return _TrafficType
             End Get
@@ -376,7 +376,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _CellSaturationFlow = New DataTypes.FlowPcuNode(Me, "CellSaturationFlow")
             _IsSignalControlled = New DataTypes.BoolDataItem(Me, "IsSignalControlled")
             _IsGiveWay = New DataTypes.BoolDataItem(Me, "IsGiveWay")
-            _TrafficType = New TransytResults.TrafficTypeSetting2(Me, "TrafficType")
+            _TrafficType = New TransytResults.LinkTrafficTypeSetting(Me, "TrafficType")
             _AllowWalkOnRed = New DataTypes.BoolDataItem(Me, "AllowWalkOnRed")
             _IsMinorShared = New DataTypes.BoolDataItem(Me, "IsMinorShared")
             _MajorLink = New Framework.DataModel.Types.MetaString(Me, "MajorLink")
@@ -444,7 +444,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _CellSaturationFlow = New DataTypes.FlowPcuNode(Me, itemToClone._CellSaturationFlow.Schema)
             _IsSignalControlled = New DataTypes.BoolDataItem(Me, itemToClone._IsSignalControlled.Schema)
             _IsGiveWay = New DataTypes.BoolDataItem(Me, itemToClone._IsGiveWay.Schema)
-            _TrafficType = New TransytResults.TrafficTypeSetting2(Me, itemToClone._TrafficType.Schema)
+            _TrafficType = New TransytResults.LinkTrafficTypeSetting(Me, itemToClone._TrafficType.Schema)
             _AllowWalkOnRed = New DataTypes.BoolDataItem(Me, itemToClone._AllowWalkOnRed.Schema)
             _IsMinorShared = New DataTypes.BoolDataItem(Me, itemToClone._IsMinorShared.Schema)
             _MajorLink = New Framework.DataModel.Types.MetaString(Me, itemToClone._MajorLink.Schema)

@@ -226,10 +226,10 @@ Public Class LinkModellingAdvanced
         End Get
     End Property
 
-    Private WithEvents _TypeOfVehicleInService As VehicleInServiceSetting2
+    Private WithEvents _TypeOfVehicleInService As LinkVehicleInServiceSetting
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TypeOfVehicleInService As VehicleInServiceSetting2 Implements IAdvancedOptions.TypeOfVehicleInService
+    Public ReadOnly Property TypeOfVehicleInService As LinkVehicleInServiceSetting Implements IAdvancedOptions.TypeOfVehicleInService
         Get
             Return _TypeOfVehicleInService
         End Get
@@ -346,7 +346,7 @@ Public Class LinkModellingAdvanced
         _UseTramNetworkDefaultAcceleration = New BoolDataItem(Me, "UseTramNetworkDefaultAcceleration")
         _TramAcceleration = New DoubleField(Me, "TramAcceleration")
         _InitialQueue = New ScalarNode(Me, "InitialQueue")
-        _TypeOfVehicleInService = New VehicleInServiceSetting2(Me, "TypeOfVehicleInService")
+        _TypeOfVehicleInService = New LinkVehicleInServiceSetting(Me, "TypeOfVehicleInService")
         _VehicleInService = New VehicleInServiceInclusionSetting(Me, "VehicleInService")
         _TypeOfRandomParameter = New RandomParameterSetting(Me, "TypeOfRandomParameter")
         _RandomParameter = New DoubleField(Me, "RandomParameter")
@@ -418,7 +418,7 @@ Public Class LinkModellingAdvanced
         _UseTramNetworkDefaultAcceleration = New BoolDataItem(Me, itemToClone._UseTramNetworkDefaultAcceleration.Schema)
         _TramAcceleration = New DoubleField(Me, itemToClone._TramAcceleration.Schema)
         _InitialQueue = New ScalarNode(Me, itemToClone._InitialQueue.Schema)
-        _TypeOfVehicleInService = New VehicleInServiceSetting2(Me, itemToClone._TypeOfVehicleInService.Schema)
+        _TypeOfVehicleInService = New LinkVehicleInServiceSetting(Me, itemToClone._TypeOfVehicleInService.Schema)
         _VehicleInService = New VehicleInServiceInclusionSetting(Me, itemToClone._VehicleInService.Schema)
         _TypeOfRandomParameter = New RandomParameterSetting(Me, itemToClone._TypeOfRandomParameter.Schema)
         _RandomParameter = New DoubleField(Me, itemToClone._RandomParameter.Schema)

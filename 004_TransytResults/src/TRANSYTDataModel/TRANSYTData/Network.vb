@@ -24,7 +24,7 @@ Public Class Network
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property NetworkOptions As TransytResults.NetworkOptions2
+    Public ReadOnly Property NetworkOptions As TransytResults.NetworkOptionsSection
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Collections As TransytResults.NetworkCollections
     <Core.CollectionItem(True, False)>
@@ -73,7 +73,7 @@ Public Class Network
     Public Sub New(ByVal parentIn As TRANSYTDATA, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("TRANSYTNetwork")
-        _NetworkOptions = New TransytResults.NetworkOptions2(Me, SetDefaults)
+        _NetworkOptions = New TransytResults.NetworkOptionsSection(Me, SetDefaults)
         _Collections = New TransytResults.NetworkCollections(Me, SetDefaults)
         _ControllerStreams = New TransytResults.ControllerStreamContainer(Me, SetDefaults)
         _TrafficNodes = New TransytResults.TrafficNodeCopier(Me, SetDefaults)
@@ -100,7 +100,7 @@ Public Class Network
     Public Sub New(ByVal parentIn As TRANSYTDATA, ByVal itemToClone As Network)
         _Parent = parentIn
         _Schema = itemToClone.Schema
-        _NetworkOptions = New TransytResults.NetworkOptions2(Me, itemToClone._NetworkOptions)
+        _NetworkOptions = New TransytResults.NetworkOptionsSection(Me, itemToClone._NetworkOptions)
         _Collections = New TransytResults.NetworkCollections(Me, itemToClone._Collections)
         _ControllerStreams = New TransytResults.ControllerStreamContainer(Me, itemToClone._ControllerStreams)
         _TrafficNodes = New TransytResults.TrafficNodeCopier(Me, itemToClone._TrafficNodes)

@@ -55,11 +55,11 @@ Namespace TRANSYTDataModel.TRANSYTData
       _Schema = _Parent.Schema.Children("Flowelement")
       _FromLocation = New MetaString(Me, "FromLocation")
       _ToLocation = New MetaString(Me, "ToLocation")
-      _FlowsAndResultss = New TimeSegmentCollection(Of FlowsAndResults2)(Me, "FlowsAndResults")
+      _FlowsAndResultss = New TimeSegmentCollection(Of OdMatrixFlowResult)(Me, "FlowsAndResults")
       ' Loading passes False so that no default flows-and-results entry sits beside the loaded
       ' ones.
       If SetDefaults Then
-        Me._FlowsAndResultss.Add(New FlowsAndResults2(Me, SetDefaults))
+        Me._FlowsAndResultss.Add(New OdMatrixFlowResult(Me, SetDefaults))
 
         DataModelUtilities.UtilDataModel.InitializeFieldValue(_FromLocation)
         DataModelUtilities.UtilDataModel.InitializeFieldValue(_ToLocation)
@@ -76,7 +76,7 @@ Namespace TRANSYTDataModel.TRANSYTData
       _Schema = itemToClone.Schema
       _FromLocation = New MetaString(Me, itemToClone._FromLocation.Schema)
       _ToLocation = New MetaString(Me, itemToClone._ToLocation.Schema)
-      _FlowsAndResultss = New TimeSegmentCollection(Of FlowsAndResults2)(Me, itemToClone._FlowsAndResultss.Schema)
+      _FlowsAndResultss = New TimeSegmentCollection(Of OdMatrixFlowResult)(Me, itemToClone._FlowsAndResultss.Schema)
     End Sub
 
 #End Region
@@ -100,7 +100,7 @@ Namespace TRANSYTDataModel.TRANSYTData
           _FromLocation = Nothing
           _ToLocation.Dispose()
           _ToLocation = Nothing
-          For Each d As FlowsAndResults2 In _FlowsAndResultss
+          For Each d As OdMatrixFlowResult In _FlowsAndResultss
             d.Dispose()
           Next
           _FlowsAndResultss.Clear()
@@ -139,8 +139,8 @@ Namespace TRANSYTDataModel.TRANSYTData
       _ToLocation.CopyFrom(itemTyped._ToLocation)
       ' Cleared first, so AddChild replaces the flows-and-results list instead of appending to it.
       _FlowsAndResultss.Clear()
-      For Each dataB As FlowsAndResults2 In itemTyped._FlowsAndResultss
-        _FlowsAndResultss.Add(CType(dataB.Merge(Me), FlowsAndResults2))
+      For Each dataB As OdMatrixFlowResult In itemTyped._FlowsAndResultss
+        _FlowsAndResultss.Add(CType(dataB.Merge(Me), OdMatrixFlowResult))
       Next
     End Sub
 
@@ -163,7 +163,7 @@ Namespace TRANSYTDataModel.TRANSYTData
       ' Always cleared, so a node with no FlowsAndResults children leaves the list empty.
       _FlowsAndResultss.Clear()
       For Each tNode In xmlNode.SelectNodes("FlowsAndResults")
-        Dim newObj As New FlowsAndResults2(Me, False)
+        Dim newObj As New OdMatrixFlowResult(Me, False)
         newObj.WriteXml(tNode)
         _FlowsAndResultss.Add(newObj)
       Next
@@ -188,7 +188,7 @@ Namespace TRANSYTDataModel.TRANSYTData
           streamWriter.Write("<ToLocation>" + tempString + "</ToLocation>")
         End If
         ' nodes
-        For Each tData As FlowsAndResults2 In _FlowsAndResultss
+        For Each tData As OdMatrixFlowResult In _FlowsAndResultss
           tData.WriteText(streamWriter)
         Next
         streamWriter.WriteLine("</Flowelement>")
@@ -205,7 +205,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 #End Region
 #Region " Public Functions and Subs"
-    Public Function GetFlowsAndResult(ByVal index As Integer) As FlowsAndResults2
+    Public Function GetFlowsAndResult(ByVal index As Integer) As OdMatrixFlowResult
       Return FlowsAndResultss(index)
     End Function
 
@@ -213,7 +213,7 @@ Namespace TRANSYTDataModel.TRANSYTData
     ''' <summary>
     ''' Returns the same entry as GetFlowsAndResult for the same index.
     ''' </summary>
-    Public Overloads Function GetFlowsAndResultByIndex(ByVal index As Integer) As FlowsAndResults2
+    Public Overloads Function GetFlowsAndResultByIndex(ByVal index As Integer) As OdMatrixFlowResult
       Return FlowsAndResultss(index)
 
     End Function
@@ -244,16 +244,16 @@ Namespace TRANSYTDataModel.TRANSYTData
       End Get
     End Property
 
-    Private WithEvents _FlowsAndResultss As TimeSegmentCollection(Of FlowsAndResults2)
+    Private WithEvents _FlowsAndResultss As TimeSegmentCollection(Of OdMatrixFlowResult)
 
-    Private ReadOnly Property IFlowElement_FlowsAndResults() As ISchemaEnumerable(Of IFlowAndResult2) Implements IFlowElement.FlowsAndResults
+    Private ReadOnly Property IFlowElement_FlowsAndResults() As ISchemaEnumerable(Of IFlowMatrixFlowAndResult) Implements IFlowElement.FlowsAndResults
       Get
         Return _FlowsAndResultss
       End Get
     End Property
 
     <CollectionItem(True, True)>
-    Public ReadOnly Property FlowsAndResultss() As ITimeSegmentList(Of FlowsAndResults2)
+    Public ReadOnly Property FlowsAndResultss() As ITimeSegmentList(Of OdMatrixFlowResult)
       Get
         Return _FlowsAndResultss
       End Get

@@ -10,14 +10,14 @@ Imports Utilities
 
 Namespace TRANSYTDataModel.TRANSYTData
     ''' <summary>
-    ''' Holds one normal flow entry, a Type and a NormalFlow value, under a FlowsAndResults2 parent.
+    ''' Holds one normal flow entry, a Type and a NormalFlow value, under a OdMatrixFlowResult parent.
     ''' Changes in either child are re-raised to listeners of this object.
     ''' </summary>
     Public Class ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows
         Implements IDisposable, IModelObject, IMembershipItem, INormalFlowType
 
 #Region "Data Members"
-        Private mParent As FlowsAndResults2
+        Private mParent As OdMatrixFlowResult
         Private ReadOnly mSchema As SchemaElement
         Private mIsInCollection As Boolean = False
         Private WithEvents _Type As IntNode
@@ -28,7 +28,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 #Region "Object Model"
-        Public ReadOnly Property Parent() As FlowsAndResults2
+        Public ReadOnly Property Parent() As OdMatrixFlowResult
             Get
                 Return mParent
             End Get
@@ -72,7 +72,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 #End Region
 
 #Region "Construction"
-        Public Sub New(ByVal parentIn As FlowsAndResults2)
+        Public Sub New(ByVal parentIn As OdMatrixFlowResult)
             Me.New(parentIn, True)
         End Sub
 
@@ -81,7 +81,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' schema. Pass False when values will be loaded straight after, so defaults are not
         ''' applied first.
         ''' </summary>
-        Public Sub New(ByVal parentIn As FlowsAndResults2, ByVal SetDefaults As Boolean)
+        Public Sub New(ByVal parentIn As OdMatrixFlowResult, ByVal SetDefaults As Boolean)
             mParent = parentIn
             mSchema = mParent.Schema.Children("NormalFlows")
             _Type = New IntNode(Me, "Type")
@@ -97,7 +97,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' AddChild afterwards to copy them. The clone keeps the source's schema rather than
         ''' looking one up from the new parent.
         ''' </summary>
-        Public Sub New(ByVal parentIn As FlowsAndResults2, ByVal itemToClone As ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows)
+        Public Sub New(ByVal parentIn As OdMatrixFlowResult, ByVal itemToClone As ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows)
             mParent = parentIn
             mSchema = itemToClone.Schema
             _Type = New IntNode(Me, itemToClone._Type.Schema)
@@ -137,7 +137,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 #Region "Persistence"
         Public Function Merge(ByVal newParentObject As IModelObject) As IModelObject Implements IModelObject.Merge
-            Dim newParent As FlowsAndResults2 = DirectCast(newParentObject, FlowsAndResults2)
+            Dim newParent As OdMatrixFlowResult = DirectCast(newParentObject, OdMatrixFlowResult)
             ' Construct first, then copy, because the clone constructor only creates the empty
             ' child nodes.
             Dim newItem As ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows = New ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows(newParent, Me)

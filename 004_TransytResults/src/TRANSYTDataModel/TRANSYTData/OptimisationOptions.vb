@@ -14,8 +14,8 @@ Implements IModelObject, IDisposable
          Implements IHierarchyNode.DataChangedEvent
 
     'Parent object
-    Private _Parent As NetworkOptions2
-    Public ReadOnly Property Parent() As NetworkOptions2
+    Private _Parent As NetworkOptionsSection
+    Public ReadOnly Property Parent() As NetworkOptionsSection
         Get
             Return _Parent
         End Get
@@ -73,7 +73,7 @@ Implements IModelObject, IDisposable
     ''' Create a new OptimisationOptions object
     ''' </summary>
     ''' <param name="parentIn">The parent object that this OptimisationOptions will belong to</param>
-    Public Sub New(ByVal parentIn As NetworkOptions2)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection)
         Me.New(parentIn, True)
     End Sub
 
@@ -82,7 +82,7 @@ Implements IModelObject, IDisposable
     ''' </summary>
     ''' <param name="parentIn">The parent object that this OptimisationOptions will belong to</param>
     ''' <param name="SetDefaults">If the value is true then the default values will be set</param>
-    Public Sub New(ByVal parentIn As NetworkOptions2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         ' The parent must not be Nothing, because its schema is read here and this object's schema
         ' is the parent's "OptimisationOptions" child.
@@ -110,7 +110,7 @@ Implements IModelObject, IDisposable
     ''' </summary>
     ''' <param name="parentIn">The parent object that this OptimisationOptions will belong to</param>
     ''' <param name="itemToClone">The OptimisationOptions object to clone</param>
-    Public Sub New(ByVal parentIn As NetworkOptions2, ByVal itemToClone As OptimisationOptions)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection, ByVal itemToClone As OptimisationOptions)
         ' This constructor copies only the schema of each item, not its value. Merge copies the
         ' values afterwards through AddChild.
         _Parent = parentIn
@@ -159,7 +159,7 @@ Implements IModelObject, IDisposable
     End Sub
 
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-        ' parentIn must be a NetworkOptions2, or the implicit conversion to the constructor's
+        ' parentIn must be a NetworkOptionsSection, or the implicit conversion to the constructor's
         ' parameter type fails.
         Dim clonedItem As New OptimisationOptions(parentIn, Me)
         ' The clone starts with the source's schemas only, and this copies the four values and the

@@ -148,9 +148,9 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
 
-        Private WithEvents _TrafficType As TrafficTypeSetting2
+        Private WithEvents _TrafficType As LinkTrafficTypeSetting
         <CollectionItem(True, False)>
-        Public ReadOnly Property TrafficType() As TrafficTypeSetting2 Implements ILink.TrafficType
+        Public ReadOnly Property TrafficType() As LinkTrafficTypeSetting Implements ILink.TrafficType
             Get
                 Return (_TrafficType)
             End Get
@@ -397,7 +397,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _CellSaturationFlow = New FlowPcuNode(Me, "CellSaturationFlow")
             _IsSignalControlled = New BoolDataItem(Me, "IsSignalControlled")
             _IsGiveWay = New BoolDataItem(Me, "IsGiveWay")
-            _TrafficType = New TrafficTypeSetting2(Me, "TrafficType")
+            _TrafficType = New LinkTrafficTypeSetting(Me, "TrafficType")
             _AllowWalkOnRed = New BoolDataItem(Me, "AllowWalkOnRed")
             _IsMinorShared = New BoolDataItem(Me, "IsMinorShared")
             _MajorLink = New MetaString(Me, "MajorLink")
@@ -473,7 +473,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _CellSaturationFlow = New FlowPcuNode(Me, itemToClone._CellSaturationFlow.Schema)
             _IsSignalControlled = New BoolDataItem(Me, itemToClone._IsSignalControlled.Schema)
             _IsGiveWay = New BoolDataItem(Me, itemToClone._IsGiveWay.Schema)
-            _TrafficType = New TrafficTypeSetting2(Me, itemToClone._TrafficType.Schema)
+            _TrafficType = New LinkTrafficTypeSetting(Me, itemToClone._TrafficType.Schema)
             _AllowWalkOnRed = New BoolDataItem(Me, itemToClone._AllowWalkOnRed.Schema)
             _IsMinorShared = New BoolDataItem(Me, itemToClone._IsMinorShared.Schema)
             _MajorLink = New MetaString(Me, itemToClone._MajorLink.Schema)

@@ -65,12 +65,12 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
 
-        Dim WithEvents _TypeOfVehicleInService As VehicleInServiceSetting2
+        Dim WithEvents _TypeOfVehicleInService As LinkVehicleInServiceSetting
         ''' <summary> 
         ''' The type of Stream data that will be entered into TRANSYT.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property TypeOfVehicleInService() As VehicleInServiceSetting2
+        Public ReadOnly Property TypeOfVehicleInService() As LinkVehicleInServiceSetting
             Get
                 Return _TypeOfVehicleInService
             End Get
@@ -179,7 +179,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             m_Schema = m_Parent.Schema.Children("Advanced")
 
             _InitialQueue = New ScalarNode(Me, "InitialQueue")
-            _TypeOfVehicleInService = New VehicleInServiceSetting2(Me, "TypeOfVehicleInService")
+            _TypeOfVehicleInService = New LinkVehicleInServiceSetting(Me, "TypeOfVehicleInService")
             _VehicleInService = New VehicleInServiceInclusionSetting(Me, "VehicleInService")
             _TypeOfRandomParameter = New RandomParameterSetting(Me, "TypeOfRandomParameter")
             _RandomParameter = New DoubleField(Me, "RandomParameter")
@@ -216,7 +216,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             m_Schema = itemToClone.Schema
 
             _InitialQueue = New ScalarNode(Me, itemToClone._InitialQueue.Schema)
-            _TypeOfVehicleInService = New VehicleInServiceSetting2(Me, itemToClone._TypeOfVehicleInService.Schema)
+            _TypeOfVehicleInService = New LinkVehicleInServiceSetting(Me, itemToClone._TypeOfVehicleInService.Schema)
             _VehicleInService = New VehicleInServiceInclusionSetting(Me, itemToClone._VehicleInService.Schema)
             _TypeOfRandomParameter = New RandomParameterSetting(Me, itemToClone._TypeOfRandomParameter.Schema)
             _RandomParameter = New DoubleField(Me, itemToClone._RandomParameter.Schema)

@@ -323,9 +323,9 @@ Partial Friend Class frmExcelRefs
             If Me.dataFile.SelectedItems.ActiveDataField.Parent IsNot Nothing Then
 
                 If (dgvExcelOD.Visible) Then
-                    ' Only a FlowsAndResults2 parent takes the reference. Otherwise bValueSet
+                    ' Only a OdMatrixFlowResult parent takes the reference. Otherwise bValueSet
                     ' stays False, so there is no auto-progress and no refresh.
-                    Dim cElement As FlowsAndResults2 = TryCast(Me.dataFile.SelectedItems.ActiveDataField.Parent, FlowsAndResults2)
+                    Dim cElement As OdMatrixFlowResult = TryCast(Me.dataFile.SelectedItems.ActiveDataField.Parent, OdMatrixFlowResult)
                     If cElement IsNot Nothing Then
                         Dim strDescription As String = DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(dataFile, cElement, True, False)
                         ' The event is logged before the value changes.
@@ -644,9 +644,9 @@ Partial Friend Class frmExcelRefs
         If (chkAutoShowInExcel.Checked = True) AndAlso (Me.dataFile.SelectedItems.ActiveDataField IsNot Nothing) AndAlso (Me.dataFile.SelectedItems.ActiveDataField.Parent IsNot Nothing) Then
             Dim strRef As String = ""
             If (dgvExcelOD.Visible) Then
-                Dim cElement As FlowsAndResults2 = TryCast(Me.dataFile.SelectedItems.ActiveDataField.Parent, FlowsAndResults2)
+                Dim cElement As OdMatrixFlowResult = TryCast(Me.dataFile.SelectedItems.ActiveDataField.Parent, OdMatrixFlowResult)
                 If cElement IsNot Nothing Then strRef = cElement.ExcelRef.Value
-                ' A parent that is not FlowsAndResults2 passes an empty reference.
+                ' A parent that is not OdMatrixFlowResult passes an empty reference.
                 excel.HighlightIndividualCell(strRef, Color.Yellow, Color.Red)
             End If
         End If

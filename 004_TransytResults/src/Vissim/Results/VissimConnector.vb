@@ -538,7 +538,7 @@ Public Class VissimConnector
     Private Function RunSimulation(transytData As TRANSYTDataModel.TRANSYTData.TRANSYTDATA, seed As Integer, discoveryRun As Boolean, checkResult As Boolean) As Double
         Dim loRunSettings As RunSettings = transytData.Network.NetworkOptions.TrafficOptions.VISSIM.RunSettings
         Dim loPostRunSettings As PostRunSettings = transytData.Network.NetworkOptions.TrafficOptions.VISSIM.PostRunSettings
-        Dim loNetworkResults As NetworkResults2 = loRunSettings.VResults.VNetworkResults
+        Dim loNetworkResults As VissimNetworkResults = loRunSettings.VResults.VNetworkResults
         Dim loJourneyTimeResults As JourneyTimeResults = loRunSettings.VResults.VJourneyTimeResults
         Dim loErrorResults As ErrorResultSet = loRunSettings.VResults.VErrorResults
         Dim loQueueResults As QueueResults = loRunSettings.VResults.VQueueResults
@@ -707,18 +707,18 @@ Public Class VissimConnector
     End Function
 
     Private Function AddResultItem(resultsFile As IResultsFile, resultItem As IResultItem) As IResultItem
-        If TypeOf resultsFile Is NetworkResults2 Then
-            Dim loResults As NetworkResults2 = DirectCast(resultsFile, NetworkResults2)
+        If TypeOf resultsFile Is VissimNetworkResults Then
+            Dim loResults As VissimNetworkResults = DirectCast(resultsFile, VissimNetworkResults)
             If resultItem Is Nothing Then
-                resultItem = New ResultItem2(DirectCast(resultsFile, NetworkResults2))
+                resultItem = New VissimNetworkResultItem(DirectCast(resultsFile, VissimNetworkResults))
             End If
-            loResults.ResultItems.Add(DirectCast(resultItem, ResultItem2))
+            loResults.ResultItems.Add(DirectCast(resultItem, VissimNetworkResultItem))
         ElseIf TypeOf resultsFile Is JourneyTimeResults Then
             Dim loResults As JourneyTimeResults = DirectCast(resultsFile, JourneyTimeResults)
             If resultItem Is Nothing Then
-                resultItem = New ResultItem3(DirectCast(resultsFile, JourneyTimeResults))
+                resultItem = New VissimJourneyTimeResultItem(DirectCast(resultsFile, JourneyTimeResults))
             End If
-            loResults.ResultItems.Add(DirectCast(resultItem, ResultItem3))
+            loResults.ResultItems.Add(DirectCast(resultItem, VissimJourneyTimeResultItem))
         ElseIf TypeOf resultsFile Is QueueResults Then
             Dim loResults As QueueResults = DirectCast(resultsFile, QueueResults)
             If resultItem Is Nothing Then

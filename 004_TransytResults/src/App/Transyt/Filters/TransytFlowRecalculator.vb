@@ -42,7 +42,7 @@ Class TransytFlowRecalculator
          SyncTimeSegmentItems(m.FlowMatrix, dataFileTransyt.TimeSegmentManager.NumberOfTimeSegments)
       Next
       For Each m As AssignmentMatrix In dataFileTransyt.TransytData.Network.AssignmentMatrices.AssignmentMatrixs
-         Global.Utilities.ListSynchronizer(Of FlowMatrix2, FlowElement).SynchronizeStringPairs(FlowAllocation.ReservedPlaceholder.GetFlowHeaders(m), m.FlowMatrix, m.FlowMatrix.Flowelements, AddressOf AssignmentMatrixFlowMatrixFlowelementConstructor, AddressOf AssignmentMatrixFlowMatrixFlowelementKeyGetter)
+         Global.Utilities.ListSynchronizer(Of AssignmentFlowMatrix, FlowElement).SynchronizeStringPairs(FlowAllocation.ReservedPlaceholder.GetFlowHeaders(m), m.FlowMatrix, m.FlowMatrix.Flowelements, AddressOf AssignmentMatrixFlowMatrixFlowelementConstructor, AddressOf AssignmentMatrixFlowMatrixFlowelementKeyGetter)
       Next
       For Each cs As ControllerStream In dataFileTransyt.TransytData.Network.ControllerStreams.ControllerStreams
          Global.Utilities.ListSynchronizer(Of IgPhaseRecord, IGelement).SynchronizeStringPairs((From phase In cs.Phases.Phases Select phase.UniqueID.Value).ToList(), cs.IntergreenMatrix, cs.IntergreenMatrix.IGelements, AddressOf IGtableElementConstructor, AddressOf IGtableKeyGetter)
@@ -120,14 +120,14 @@ Class TransytFlowRecalculator
 
       ' OD and assignment results are gathered into one list so both matrix kinds share the same
       ' unit conversion below.
-      Dim iMatrices As List(Of IFlowAndResult2) = New List(Of IFlowAndResult2)
+      Dim iMatrices As List(Of IFlowMatrixFlowAndResult) = New List(Of IFlowMatrixFlowAndResult)
       ' Each flow holds one normal flow per traffic type.
       Dim trafficTypes As List(Of String) = PCUs.Keys.Select(Function(index) CStr(index)).ToList()
 
       For Each m As ODMatrix In dataFileTransyt.TransytData.Network.ODMatrices.ODMatrixs
          For Each f As ODMatrixFlowMatrixFlowelement In m.FlowMatrix.Flowelements
-            For Each fr As FlowsAndResults2 In f.FlowsAndResultss
-               Global.Utilities.SimpleListSynchronizer(Of FlowsAndResults2, ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows).SynchronizeStrings(trafficTypes, fr, fr.NormalFlowss, AddressOf ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlowsConstructor, AddressOf ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlowsKeyGetter)
+            For Each fr As OdMatrixFlowResult In f.FlowsAndResultss
+               Global.Utilities.SimpleListSynchronizer(Of OdMatrixFlowResult, ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows).SynchronizeStrings(trafficTypes, fr, fr.NormalFlowss, AddressOf ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlowsConstructor, AddressOf ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlowsKeyGetter)
                iMatrices.Add(fr)
             Next
          Next
@@ -146,7 +146,7 @@ Class TransytFlowRecalculator
 
       Select Case fta
          Case TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles
-            For Each m As IFlowAndResult2 In iMatrices
+            For Each m As IFlowMatrixFlowAndResult In iMatrices
                ' This runs once per flow result. The old single normal flow is moved into the
                ' first per-type entry, and the flag is set so the move is not repeated.
                ' NormalFlows must hold at least one entry.
@@ -179,7 +179,7 @@ Class TransytFlowRecalculator
             Next
 
          Case TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits
-            For Each m As IFlowAndResult2 In iMatrices
+            For Each m As IFlowMatrixFlowAndResult In iMatrices
                If Not m.NewNormalStorage.Value Then
                   m.NormalFlows.First.NormalFlow.SetPcuFlow(dataFile, m.NormalFlow.GetPcuFlow(dataFile))
                   m.NewNormalStorage.Value = True
@@ -244,7 +244,7 @@ Class TransytFlowRecalculator
                   Dim totallinkflow As FlowRate = FlowRate.Zero
 
                   If Not el Is Nothing Then
-                     For Each frl As IFlowAndResult2 In el.FlowsAndResults
+                     For Each frl As IFlowMatrixFlowAndResult In el.FlowsAndResults
                         totallinkflow = FlowRate.Add(totallinkflow, New FlowRate(frl.NormalFlowPCU.Value, frl.NormalFlowVeh.Value))
                      Next
 
@@ -290,7 +290,7 @@ Class TransytFlowRecalculator
                   Dim totallinkflow As FlowRate = FlowRate.Zero
 
                   If Not el Is Nothing Then
-                     For Each frl As IFlowAndResult2 In el.FlowsAndResults
+                     For Each frl As IFlowMatrixFlowAndResult In el.FlowsAndResults
                         totallinkflow = FlowRate.Add(totallinkflow, New FlowRate(frl.NormalFlowPCU.Value, frl.NormalFlowVeh.Value))
                      Next
 
@@ -484,7 +484,7 @@ Class TransytFlowRecalculator
       Return New Tuple(Of String, String)(RowHeading.FromLocation.Value, RowHeading.ToLocation.Value)
    End Function
 
-   Private Function ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlowsConstructor(parent As FlowsAndResults2, typeText As String) As ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows
+   Private Function ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlowsConstructor(parent As OdMatrixFlowResult, typeText As String) As ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows
       Dim element As New ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows(parent)
       ' The type column heading is text. CInt throws InvalidCastException when the text is not
       ' numeric, and the key getter below turns the value back into text.
@@ -496,7 +496,7 @@ Class TransytFlowRecalculator
       Return CStr(rowHeading.Type.Value)
    End Function
 
-   Private Function AssignmentMatrixFlowMatrixFlowelementConstructor(parent As FlowMatrix2, FromLocation As String, ToLocation As String) As FlowElement
+   Private Function AssignmentMatrixFlowMatrixFlowelementConstructor(parent As AssignmentFlowMatrix, FromLocation As String, ToLocation As String) As FlowElement
       Dim element As New FlowElement(parent)
       element.FromLocation.Value = FromLocation
       element.ToLocation.Value = ToLocation
@@ -562,7 +562,7 @@ Class TransytFlowRecalculator
                ' or has a non-positive numeric ID. Otherwise it stays as it is but is left out of
                ' results.
                If CheckForExcludeFromOptimisation(dataFileTransyt.TransytData, l) Then
-                  l.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian
+                  l.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Pedestrian
                Else
                   l.Modelling.ExcludeFromResultsCalculation.Value = True
                End If
@@ -601,16 +601,16 @@ Class TransytFlowRecalculator
          LL.Add(l0)
       End If
 
-      If l0.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian Then Return True
+      If l0.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Pedestrian Then Return True
 
       ' Numeric IDs of zero or below do not stop the search, because Val("0") is not greater than
       ' 0.
       If IsNumeric(l0.UniqueID.Value) Then
-         If Val(l0.UniqueID.Value) > 0 AndAlso l0.TrafficType.Value <> TrafficTypeSetting2.TrafficType.Pedestrian Then
+         If Val(l0.UniqueID.Value) > 0 AndAlso l0.TrafficType.Value <> LinkTrafficTypeSetting.TrafficType.Pedestrian Then
             Return False
          End If
       Else
-         If l0.TrafficType.Value <> TrafficTypeSetting2.TrafficType.Pedestrian Then
+         If l0.TrafficType.Value <> LinkTrafficTypeSetting.TrafficType.Pedestrian Then
             Return False
          End If
       End If

@@ -73,14 +73,14 @@ Namespace TRANSYT.FileValidation.Validators
 		''' link's controller stream.
 		''' </summary>
 		Public Shared Sub CheckPhaseTypeAgainstSources(validator As ValidationIssueCollector, fileTransYT As DataFileTransyt, link As Link, signalPhase As SignalPhase)
-			If signalPhase.Type.Value = Framework.FrameworkData.MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian Or link.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian Then
+			If signalPhase.Type.Value = Framework.FrameworkData.MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian Or link.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Pedestrian Then
 				' A pedestrian link may use a phase of type NotSpecified without an advisory.
-				If link.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian And Not (signalPhase.Type.Value = Framework.FrameworkData.MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian Or signalPhase.Type.Value = Framework.FrameworkData.MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.NotSpecified) Then
+				If link.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Pedestrian And Not (signalPhase.Type.Value = Framework.FrameworkData.MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian Or signalPhase.Type.Value = Framework.FrameworkData.MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.NotSpecified) Then
 					validator.AddIssue(fileTransYT, ViewMode.SignalsWarning, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0} and Phase {1} phase type both expected to be pedestrian."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
 				End If
 				' Together with the check above, a mismatch is flagged in either direction,
 				' pedestrian link on a non-pedestrian phase or the reverse.
-				If signalPhase.Type.Value = Framework.FrameworkData.MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian And Not link.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian Then
+				If signalPhase.Type.Value = Framework.FrameworkData.MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian And Not link.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Pedestrian Then
 					validator.AddIssue(fileTransYT, ViewMode.SignalsWarning, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0} and Phase {1} phase type both expected to be pedestrian."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
 				End If
 			End If

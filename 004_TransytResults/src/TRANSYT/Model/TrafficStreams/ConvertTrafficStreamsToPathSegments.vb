@@ -59,7 +59,7 @@ Public Class ConvertTrafficStreamsToPathSegments
         feederPathSegment.TrafficNode.Value = ""
         feederPathSegment.IsGiveWay.Value = False
 
-        feederPathSegment.TrafficType.Value = TrafficTypeSetting2.TrafficType.Normal
+        feederPathSegment.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Normal
         feederPathSegment.Flows.ProfileType.Value = ProfileTypeSetting.ProfileType.Direct
 
         ' Existing flow entries are reused and missing ones are created, so every time segment

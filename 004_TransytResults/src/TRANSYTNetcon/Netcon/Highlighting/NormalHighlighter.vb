@@ -27,7 +27,7 @@ Public Class NormalHighlighter
             Next
 
             ' Bus, tram and pedestrian links are dimmed and add nothing to the keep set.
-            If current.link.xDataNodeItemLink.IsBusLink Or current.link.xDataNodeItemLink.IsTramLink Or current.link.xDataNodeItemLink.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian Then
+            If current.link.xDataNodeItemLink.IsBusLink Or current.link.xDataNodeItemLink.IsTramLink Or current.link.xDataNodeItemLink.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.Pedestrian Then
                 collection.Add(current)
             Else
 

@@ -33,7 +33,7 @@ Public Class PedestrianHightlighter : Implements IItemProvider
 			' Pedestrian links are not highlighted; their end node and controller stream become
 			' partial instead. Other links also highlight their upstream links, so the result can
 			' hold duplicates.
-			If l.link.xDataNodeItemLink.TrafficType.Value <> TrafficTypeSetting2.TrafficType.Pedestrian Then
+			If l.link.xDataNodeItemLink.TrafficType.Value <> LinkTrafficTypeSetting.TrafficType.Pedestrian Then
 				result_highlight.Add(l)
 				For Each upstream In l.UpstreamLinks
 					result_highlight.Add(upstream)

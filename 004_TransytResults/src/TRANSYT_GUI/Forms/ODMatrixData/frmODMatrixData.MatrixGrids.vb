@@ -348,7 +348,7 @@ Partial Public Class frmODMatrixData
         Next
 
         For Each currentLink As Link In DirectCast(Me.dataFile, DataFileTransyt).TransytData.Network.Links.Links
-            If currentLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.Bus Then
+            If currentLink.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Bus Then
                 Return True
             End If
         Next
@@ -381,7 +381,7 @@ Partial Public Class frmODMatrixData
         Next
 
         For Each currentLink As Link In DirectCast(Me.dataFile, DataFileTransyt).TransytData.Network.Links.Links
-            If currentLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.Tram Then
+            If currentLink.TrafficType.Value = LinkTrafficTypeSetting.TrafficType.Tram Then
                 Return True
             End If
         Next

@@ -362,7 +362,7 @@ Partial Public Class frmODMatrixData
               If validator IsNot Nothing Then
                  Dim dataItem As IDataItem = validator.DataItem
 
-                 Dim flowResults As FlowsAndResults2 = DataModelUtilities.UtilDataModel.FindAncestorByType(Of FlowsAndResults2)(dataItem.Parent)
+                 Dim flowResults As OdMatrixFlowResult = DataModelUtilities.UtilDataModel.FindAncestorByType(Of OdMatrixFlowResult)(dataItem.Parent)
 
                  ' Exactly one of these four tests has to hold before the path loop runs. That
                  ' guarantees one of the branches below assigns flows.
@@ -538,7 +538,7 @@ Partial Public Class frmODMatrixData
 
         Dim flows As New OdFlowSet()
         For Each element As ODMatrixFlowMatrixFlowelement In matrix.FlowMatrix.Flowelements
-            Dim elementFlows As FlowsAndResults2 = element.FlowsAndResultss(timeSegment)
+            Dim elementFlows As OdMatrixFlowResult = element.FlowsAndResultss(timeSegment)
             Dim flowSet As New FlowAllocation.Paths.FlowSet(elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind0), elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind1), elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind2), elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind3))
             flows.AddFlow(New OdFlowEntry(locations(element.FromLocation.Value), locations(element.ToLocation.Value), flowSet))
         Next

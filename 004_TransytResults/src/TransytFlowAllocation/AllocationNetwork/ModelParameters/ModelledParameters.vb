@@ -338,7 +338,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.ModelParameters
         ''' a local NetworkDefault inherits. The Force modes fix the answer whatever the local
         ''' setting is.
         ''' </summary>
-        Public Shared Function IsVehicleInService(vehicleInServiceGlobal As VehicleInServiceSetting.VehicleInServiceType, typeOfVehicleInServiceLocal As VehicleInServiceSetting2.VehicleInServiceType, vehicleInServiceLocal As Boolean, isSignalControlled As Boolean, hasRestrictedFlow As Boolean, isGiveWay As Boolean) As Boolean
+        Public Shared Function IsVehicleInService(vehicleInServiceGlobal As VehicleInServiceSetting.VehicleInServiceType, typeOfVehicleInServiceLocal As LinkVehicleInServiceSetting.VehicleInServiceType, vehicleInServiceLocal As Boolean, isSignalControlled As Boolean, hasRestrictedFlow As Boolean, isGiveWay As Boolean) As Boolean
 
             Dim useLocalSetting As Boolean = True
             ' Holds the flag returned for NetworkDefault and for the forced Uniform and Random
@@ -392,10 +392,10 @@ Namespace TransytFlowAllocation.AllocationNetwork.ModelParameters
 
                 Select Case typeOfVehicleInServiceLocal
 
-                    Case VehicleInServiceSetting2.VehicleInServiceType.NetworkDefault
+                    Case LinkVehicleInServiceSetting.VehicleInServiceType.NetworkDefault
                         Return randomParameterLocal
 
-                    Case VehicleInServiceSetting2.VehicleInServiceType.Automatic
+                    Case LinkVehicleInServiceSetting.VehicleInServiceType.Automatic
 
                         If (Not isSignalControlled And Not hasRestrictedFlow And isGiveWay) Then
                             Return True
@@ -403,13 +403,13 @@ Namespace TransytFlowAllocation.AllocationNetwork.ModelParameters
                             Return False
                         End If
 
-                    Case VehicleInServiceSetting2.VehicleInServiceType.Uniform
+                    Case LinkVehicleInServiceSetting.VehicleInServiceType.Uniform
                         Return False
 
-                    Case VehicleInServiceSetting2.VehicleInServiceType.Random
+                    Case LinkVehicleInServiceSetting.VehicleInServiceType.Random
                         Return True
 
-                    Case VehicleInServiceSetting2.VehicleInServiceType.Custom
+                    Case LinkVehicleInServiceSetting.VehicleInServiceType.Custom
                         ' Custom returns the inclusion flag that the caller derived from the local
                         ' setting.
                         Return vehicleInServiceLocal

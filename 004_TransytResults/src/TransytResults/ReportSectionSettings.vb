@@ -12,7 +12,7 @@ Namespace TransytResults
 ''' other sections are objects with their own settings, and they handle their own XML, copying and
 ''' disposal.
 ''' </summary>
-Public Class ReportSections3
+Public Class ReportSectionSettings
     Implements IModelObject
     Implements IDisposable
 
@@ -117,7 +117,7 @@ Public Class ReportSections3
     ''' Builds the same structure from itemToClone's schemas and clones each sub-section in turn.
     ''' Values are copied afterwards by AddChild in Merge.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ReportingOptions, ByVal itemToClone As ReportSections3)
+    Public Sub New(ByVal parentIn As ReportingOptions, ByVal itemToClone As ReportSectionSettings)
         parent_ = parentIn
         schema_ = itemToClone.Schema
         _ReportSummaryResultsTable = New BoolDataItem(Me, itemToClone._ReportSummaryResultsTable.Schema)
@@ -199,19 +199,19 @@ Public Class ReportSections3
     ''' </summary>
     Public Function Merge(ByVal newParent As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim newParent_ As ReportingOptions = CType(newParent, ReportingOptions)
-        Dim returnObj As New ReportSections3(newParent_, Me)
+        Dim returnObj As New ReportSectionSettings(newParent_, Me)
         returnObj.AddChild(Me)
         Return returnObj
     End Function
 
     ''' <summary>
     ''' This copies values in rather than adding a child. BoolDataItems copy directly, and
-    ''' sub-sections recurse through their own AddChild. source must be a ReportSections3. A part
+    ''' sub-sections recurse through their own AddChild. source must be a ReportSectionSettings. A part
     ''' added to this class needs a matching line here, in both building constructors, in Dispose,
     ''' WriteXml and WriteText, and in the Handles list.
     ''' </summary>
     Public Sub AddChild(ByVal source As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim typedSource = CType(source, ReportSections3)
+        Dim typedSource = CType(source, ReportSectionSettings)
         _ReportSummaryResultsTable.CopyFrom(typedSource._ReportSummaryResultsTable)
         _ReportSummary.CopyFrom(typedSource._ReportSummary)
         _ReportCollections.AddChild(typedSource._ReportCollections)

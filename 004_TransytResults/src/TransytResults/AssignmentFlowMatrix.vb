@@ -11,7 +11,7 @@ Namespace TransytResults
 ''' Holds the flow elements for one assignment matrix. Copies are made through Merge, loading
 ''' through WriteXml (which reads from the node) and saving through WriteText.
 ''' </summary>
-Public Class FlowMatrix2
+Public Class AssignmentFlowMatrix
     Implements IDisposable, Core.IModelObject, IFlowMatrix
 
 #Region " DataChanged event "
@@ -77,7 +77,7 @@ Public Class FlowMatrix2
     ''' This only shares the schema and builds an empty collection. The items are filled in by
     ''' AddChild afterwards, so call Merge rather than this constructor alone.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.AssignmentMatrix, ByVal itemToClone As FlowMatrix2)
+    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.AssignmentMatrix, ByVal itemToClone As AssignmentFlowMatrix)
 
         '  Set reference back to parent
         parentMatrix = parentIn
@@ -134,13 +134,13 @@ Public Class FlowMatrix2
     ''' </summary>
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
         Dim newParent As TRANSYTDataModel.TRANSYTData.AssignmentMatrix = CType(parentIn, TRANSYTDataModel.TRANSYTData.AssignmentMatrix)
-        Dim returnObject As FlowMatrix2 = New FlowMatrix2(newParent, Me)
+        Dim returnObject As AssignmentFlowMatrix = New AssignmentFlowMatrix(newParent, Me)
         returnObject.AddChild(Me)
         Return returnObject
     End Function
 
     Public Sub AddChild(ByVal dataClass As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim FlowMatrixIn As FlowMatrix2 = CType(dataClass, FlowMatrix2)
+        Dim FlowMatrixIn As AssignmentFlowMatrix = CType(dataClass, AssignmentFlowMatrix)
 
         ' The collection is cleared first, so calling this again replaces the items instead of
         ' adding duplicates. Each copy is merged with this matrix as its parent.
@@ -212,9 +212,9 @@ Public Class FlowElement
 
 #End Region
 
-    Private parentFlowMatrix As FlowMatrix2
+    Private parentFlowMatrix As AssignmentFlowMatrix
 
-    Public ReadOnly Property Parent As FlowMatrix2
+    Public ReadOnly Property Parent As AssignmentFlowMatrix
         Get
             Return parentFlowMatrix
         End Get
@@ -261,7 +261,7 @@ Public Class FlowElement
 
     Private WithEvents _FlowsAndResultss As Core.TimeSegmentCollection(Of AssignmentFlowResult)
 
-    Private ReadOnly Property IFlowElement_FlowsAndResults As Core.ISchemaEnumerable(Of IFlowAndResult2) Implements IFlowElement.FlowsAndResults
+    Private ReadOnly Property IFlowElement_FlowsAndResults As Core.ISchemaEnumerable(Of IFlowMatrixFlowAndResult) Implements IFlowElement.FlowsAndResults
         Get
             Return _FlowsAndResultss
         End Get
@@ -273,11 +273,11 @@ Public Class FlowElement
         End Get
     End Property
 
-    Public Sub New(ByVal parentIn As FlowMatrix2)
+    Public Sub New(ByVal parentIn As AssignmentFlowMatrix)
         Me.New(parentIn, True)
     End Sub
 
-    Public Sub New(ByVal parentIn As FlowMatrix2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As AssignmentFlowMatrix, ByVal SetDefaults As Boolean)
 
 
         parentFlowMatrix = parentIn
@@ -308,10 +308,10 @@ Public Class FlowElement
     End Sub
 
     ''' <summary>
-    ''' As with FlowMatrix2, this copies only the schemas. The values and results are copied by
+    ''' As with AssignmentFlowMatrix, this copies only the schemas. The values and results are copied by
     ''' AddChild through Merge.
     ''' </summary>
-    Public Sub New(ByVal parentIn As FlowMatrix2, ByVal itemToClone As FlowElement)
+    Public Sub New(ByVal parentIn As AssignmentFlowMatrix, ByVal itemToClone As FlowElement)
 
         parentFlowMatrix = parentIn
         schemaElement = itemToClone.Schema
@@ -367,7 +367,7 @@ Public Class FlowElement
 #Region " Cloning "
 
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim newParent As FlowMatrix2 = CType(parentIn, FlowMatrix2)
+        Dim newParent As AssignmentFlowMatrix = CType(parentIn, AssignmentFlowMatrix)
         Dim returnObject As FlowElement = New FlowElement(newParent, Me)
         returnObject.AddChild(Me)
         Return returnObject

@@ -2,7 +2,7 @@ Namespace TransytResults
 '''<summary>
 '''A branch object of type ResultItem
 '''</summary>
-Public Class ResultItem5
+Public Class AimsunOtherResultItem
     Implements System.IDisposable
     Implements Core.IModelObject
     Implements Framework.DataModel.IHasIndex
@@ -126,7 +126,7 @@ Public Class ResultItem5
     '''Copy constructor - add to parentIn's collection of instances
     '''</summary>
     Sub New(ByVal parentIn As OtherResults, _
-      ByVal itemToClone As ResultItem5)
+      ByVal itemToClone As AimsunOtherResultItem)
         _parent = parentIn
         _schema = itemToClone.Schema
 
@@ -188,19 +188,19 @@ Public Class ResultItem5
     ''' <param name="cloneTarget">The parent object to copy into.</param>
     Public Function Merge(ByVal cloneTarget As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
         ' cloneTarget must be an OtherResults, or CType throws InvalidCastException.
-        Dim clone As New ResultItem5(CType(cloneTarget, OtherResults), Me)
+        Dim clone As New AimsunOtherResultItem(CType(cloneTarget, OtherResults), Me)
         clone.AddChild(Me)
         Return clone
     End Function
     ''' <summary>
     ''' Copy all the information from the source onto this objects - used to make
-    ''' ResultItem5.Clone "immune" to any inheritence added to the cloneTarget
+    ''' AimsunOtherResultItem.Clone "immune" to any inheritence added to the cloneTarget
     ''' </summary>
-    ''' <param name="cloneSource">The ResultItem5 object to copy from.</param>
+    ''' <param name="cloneSource">The AimsunOtherResultItem object to copy from.</param>
     Public Sub AddChild(ByVal cloneSource As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        ' cloneSource must be a ResultItem5. Each field copies its value from the matching field
+        ' cloneSource must be a AimsunOtherResultItem. Each field copies its value from the matching field
         ' of the source.
-        Dim source As ResultItem5 = CType(cloneSource, ResultItem5)
+        Dim source As AimsunOtherResultItem = CType(cloneSource, AimsunOtherResultItem)
 
         _AttIndex.CopyFrom(source._AttIndex)
         _Name.CopyFrom(source._Name)

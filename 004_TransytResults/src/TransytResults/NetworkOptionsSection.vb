@@ -8,7 +8,7 @@ Namespace TransytResults
 ''' <summary>
 ''' Groups the six option sets of a Network and raises their DataChanged events as its own.
 ''' </summary>
-Public Class NetworkOptions2
+Public Class NetworkOptionsSection
     Implements IDisposable, Core.IModelObject
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -57,10 +57,10 @@ Public Class NetworkOptions2
         End Get
     End Property
 
-    Private WithEvents _TrafficOptions As TrafficOptions2
+    Private WithEvents _TrafficOptions As TrafficOptionsSection
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TrafficOptions() As TrafficOptions2
+    Public ReadOnly Property TrafficOptions() As TrafficOptionsSection
         Get
             Return _TrafficOptions
         End Get
@@ -108,13 +108,13 @@ Public Class NetworkOptions2
 
         _NetworkTimings = New NetworkTimings(Me, SetDefaults)
         _SignalsOptions = New SignalsOptions(Me, SetDefaults)
-        _TrafficOptions = New TrafficOptions2(Me, SetDefaults)
+        _TrafficOptions = New TrafficOptionsSection(Me, SetDefaults)
         _OptimisationOptions = New OptimisationOptions(Me, SetDefaults)
         _Economics = New EconomicsOptions(Me, SetDefaults)
         _FuelConsumption = New FuelConsumptionOptions(Me, SetDefaults)
     End Sub
 
-    Public Sub New(parentIn As Network, itemToClone As NetworkOptions2)
+    Public Sub New(parentIn As Network, itemToClone As NetworkOptionsSection)
         parentNetwork = parentIn
         ' Reuses the source's schema element, so parentIn is never dereferenced here.
         schemaElement = itemToClone.Schema
@@ -123,7 +123,7 @@ Public Class NetworkOptions2
         ' itemToClone.
         _NetworkTimings = New NetworkTimings(Me, itemToClone._NetworkTimings)
         _SignalsOptions = New SignalsOptions(Me, itemToClone._SignalsOptions)
-        _TrafficOptions = New TrafficOptions2(Me, itemToClone._TrafficOptions)
+        _TrafficOptions = New TrafficOptionsSection(Me, itemToClone._TrafficOptions)
         _OptimisationOptions = New OptimisationOptions(Me, itemToClone._OptimisationOptions)
         _Economics = New EconomicsOptions(Me, itemToClone._Economics)
         _FuelConsumption = New FuelConsumptionOptions(Me, itemToClone._FuelConsumption)
@@ -167,7 +167,7 @@ Public Class NetworkOptions2
         ' Option Strict Off makes this an implicit cast, so any parentIn that is not a Network
         ' throws InvalidCastException.
         Dim network As Network = parentIn
-        Dim item As New NetworkOptions2(network, Me)
+        Dim item As New NetworkOptionsSection(network, Me)
         item.AddChild(Me)
 
         Return item
@@ -175,9 +175,9 @@ Public Class NetworkOptions2
 
 
     Public Sub AddChild(itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        ' itemToCopy must be a NetworkOptions2, or the implicit cast throws. Each child copies
+        ' itemToCopy must be a NetworkOptionsSection, or the implicit cast throws. Each child copies
         ' from its counterpart.
-        Dim item As NetworkOptions2 = itemToCopy
+        Dim item As NetworkOptionsSection = itemToCopy
 
         _NetworkTimings.AddChild(item._NetworkTimings)
         _SignalsOptions.AddChild(item._SignalsOptions)

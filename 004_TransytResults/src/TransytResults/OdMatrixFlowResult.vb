@@ -9,8 +9,8 @@ Namespace TransytResults
 ''' Dispose, AddChild, both XML methods and the Handles list of OnDataChanged, or it will be missed
 ''' by that path.
 ''' </summary>
-Public Class FlowsAndResults2
-	Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Core.ITimeSegmentItem, IFlowAndResult2
+Public Class OdMatrixFlowResult
+	Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Core.ITimeSegmentItem, IFlowMatrixFlowAndResult
 
 	Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
@@ -66,9 +66,9 @@ Public Class FlowsAndResults2
 	Private WithEvents _NormalFlowss As Core.CollectionNode(Of ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows)
 	''' <summary>
 	''' This is the same collection instance as NormalFlowss, exposed as an enumerable of the
-	''' interface type to satisfy IFlowAndResult2.
+	''' interface type to satisfy IFlowMatrixFlowAndResult.
 	''' </summary>
-	Private ReadOnly Property IFlowAndResult2_NormalFlows() As Core.ISchemaEnumerable(Of INormalFlowType) Implements IFlowAndResult2.NormalFlows
+	Private ReadOnly Property IFlowAndResult2_NormalFlows() As Core.ISchemaEnumerable(Of INormalFlowType) Implements IFlowMatrixFlowAndResult.NormalFlows
 		Get
 			Return _NormalFlowss
 		End Get
@@ -82,7 +82,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NewNormalStorage As DataTypes.BoolDataItem
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NewNormalStorage() As DataTypes.BoolDataItem Implements IFlowAndResult2.NewNormalStorage
+	Public ReadOnly Property NewNormalStorage() As DataTypes.BoolDataItem Implements IFlowMatrixFlowAndResult.NewNormalStorage
 		Get
 			Return _NewNormalStorage
 		End Get
@@ -90,7 +90,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NormalFlow As DataTypes.PcuFlowItem
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NormalFlow() As DataTypes.PcuFlowItem Implements IFlowAndResult2.NormalFlow
+	Public ReadOnly Property NormalFlow() As DataTypes.PcuFlowItem Implements IFlowMatrixFlowAndResult.NormalFlow
 		Get
 			Return _NormalFlow
 		End Get
@@ -98,7 +98,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NormalFlowPCU As DataTypes.FlowPcuNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NormalFlowPCU() As DataTypes.FlowPcuNode Implements IFlowAndResult2.NormalFlowPCU
+	Public ReadOnly Property NormalFlowPCU() As DataTypes.FlowPcuNode Implements IFlowMatrixFlowAndResult.NormalFlowPCU
 		Get
 			Return _NormalFlowPCU
 		End Get
@@ -106,7 +106,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NormalFlowVeh As DataTypes.FlowNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NormalFlowVeh() As DataTypes.FlowNode Implements IFlowAndResult2.NormalFlowVeh
+	Public ReadOnly Property NormalFlowVeh() As DataTypes.FlowNode Implements IFlowMatrixFlowAndResult.NormalFlowVeh
 		Get
 			Return _NormalFlowVeh
 		End Get
@@ -122,7 +122,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _BusFlow As DataTypes.PcuFlowItem
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property BusFlow() As DataTypes.PcuFlowItem Implements IFlowAndResult2.BusFlow
+	Public ReadOnly Property BusFlow() As DataTypes.PcuFlowItem Implements IFlowMatrixFlowAndResult.BusFlow
 		Get
 			Return _BusFlow
 		End Get
@@ -130,7 +130,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _BusFlowPCU As DataTypes.FlowPcuNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property BusFlowPCU() As DataTypes.FlowPcuNode Implements IFlowAndResult2.BusFlowPCU
+	Public ReadOnly Property BusFlowPCU() As DataTypes.FlowPcuNode Implements IFlowMatrixFlowAndResult.BusFlowPCU
 		Get
 			Return _BusFlowPCU
 		End Get
@@ -138,7 +138,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _BusFlowVeh As DataTypes.FlowNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property BusFlowVeh() As DataTypes.FlowNode Implements IFlowAndResult2.BusFlowVeh
+	Public ReadOnly Property BusFlowVeh() As DataTypes.FlowNode Implements IFlowMatrixFlowAndResult.BusFlowVeh
 		Get
 			Return _BusFlowVeh
 		End Get
@@ -146,7 +146,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _TramFlow As DataTypes.PcuFlowItem
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property TramFlow() As DataTypes.PcuFlowItem Implements IFlowAndResult2.TramFlow
+	Public ReadOnly Property TramFlow() As DataTypes.PcuFlowItem Implements IFlowMatrixFlowAndResult.TramFlow
 		Get
 			Return _TramFlow
 		End Get
@@ -154,7 +154,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _TramFlowPCU As DataTypes.FlowPcuNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property TramFlowPCU() As DataTypes.FlowPcuNode Implements IFlowAndResult2.TramFlowPCU
+	Public ReadOnly Property TramFlowPCU() As DataTypes.FlowPcuNode Implements IFlowMatrixFlowAndResult.TramFlowPCU
 		Get
 			Return _TramFlowPCU
 		End Get
@@ -162,7 +162,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _TramFlowVeh As DataTypes.FlowNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property TramFlowVeh() As DataTypes.FlowNode Implements IFlowAndResult2.TramFlowVeh
+	Public ReadOnly Property TramFlowVeh() As DataTypes.FlowNode Implements IFlowMatrixFlowAndResult.TramFlowVeh
 		Get
 			Return _TramFlowVeh
 		End Get
@@ -170,7 +170,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _PedestrianFlow As DataTypes.FlowPcuNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianFlow() As DataTypes.FlowPcuNode Implements IFlowAndResult2.PedestrianFlow
+	Public ReadOnly Property PedestrianFlow() As DataTypes.FlowPcuNode Implements IFlowMatrixFlowAndResult.PedestrianFlow
 		Get
 			Return _PedestrianFlow
 		End Get
@@ -178,7 +178,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _AvgJourneyTime As DataTypes.SecondMetricItemB
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property AvgJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowAndResult2.AvgJourneyTime
+	Public ReadOnly Property AvgJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowMatrixFlowAndResult.AvgJourneyTime
 		Get
 			Return _AvgJourneyTime
 		End Get
@@ -186,7 +186,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NormalJourneyTime As DataTypes.SecondMetricItemB
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NormalJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowAndResult2.NormalJourneyTime
+	Public ReadOnly Property NormalJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowMatrixFlowAndResult.NormalJourneyTime
 		Get
 			Return _NormalJourneyTime
 		End Get
@@ -194,7 +194,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _BusJourneyTime As DataTypes.SecondMetricItemB
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property BusJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowAndResult2.BusJourneyTime
+	Public ReadOnly Property BusJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowMatrixFlowAndResult.BusJourneyTime
 		Get
 			Return _BusJourneyTime
 		End Get
@@ -202,7 +202,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _TramJourneyTime As DataTypes.SecondMetricItemB
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property TramJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowAndResult2.TramJourneyTime
+	Public ReadOnly Property TramJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowMatrixFlowAndResult.TramJourneyTime
 		Get
 			Return _TramJourneyTime
 		End Get
@@ -210,7 +210,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _PedestrianJourneyTime As DataTypes.SecondMetricItemB
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowAndResult2.PedestrianJourneyTime
+	Public ReadOnly Property PedestrianJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowMatrixFlowAndResult.PedestrianJourneyTime
 		Get
 			Return _PedestrianJourneyTime
 		End Get
@@ -218,7 +218,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _AvgJourneyDist As DataTypes.DistanceNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property AvgJourneyDist() As DataTypes.DistanceNode Implements IFlowAndResult2.AvgJourneyDist
+	Public ReadOnly Property AvgJourneyDist() As DataTypes.DistanceNode Implements IFlowMatrixFlowAndResult.AvgJourneyDist
 		Get
 			Return _AvgJourneyDist
 		End Get
@@ -226,7 +226,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NormalJourneyDist As DataTypes.DistanceNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NormalJourneyDist() As DataTypes.DistanceNode Implements IFlowAndResult2.NormalJourneyDist
+	Public ReadOnly Property NormalJourneyDist() As DataTypes.DistanceNode Implements IFlowMatrixFlowAndResult.NormalJourneyDist
 		Get
 			Return _NormalJourneyDist
 		End Get
@@ -234,7 +234,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _BusJourneyDist As DataTypes.DistanceNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property BusJourneyDist() As DataTypes.DistanceNode Implements IFlowAndResult2.BusJourneyDist
+	Public ReadOnly Property BusJourneyDist() As DataTypes.DistanceNode Implements IFlowMatrixFlowAndResult.BusJourneyDist
 		Get
 			Return _BusJourneyDist
 		End Get
@@ -242,7 +242,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _TramJourneyDist As DataTypes.DistanceNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property TramJourneyDist() As DataTypes.DistanceNode Implements IFlowAndResult2.TramJourneyDist
+	Public ReadOnly Property TramJourneyDist() As DataTypes.DistanceNode Implements IFlowMatrixFlowAndResult.TramJourneyDist
 		Get
 			Return _TramJourneyDist
 		End Get
@@ -250,7 +250,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _PedestrianJourneyDist As DataTypes.DistanceNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianJourneyDist() As DataTypes.DistanceNode Implements IFlowAndResult2.PedestrianJourneyDist
+	Public ReadOnly Property PedestrianJourneyDist() As DataTypes.DistanceNode Implements IFlowMatrixFlowAndResult.PedestrianJourneyDist
 		Get
 			Return _PedestrianJourneyDist
 		End Get
@@ -339,7 +339,7 @@ Public Class FlowsAndResults2
 	''' values are filled in afterwards by AddChild, as Merge does. parentIn may differ from the
 	''' parent of itemToClone.
 	''' </summary>
-	Public Sub New(ByVal parentIn As ODMatrixFlowMatrixFlowelement, ByVal itemToClone As FlowsAndResults2)
+	Public Sub New(ByVal parentIn As ODMatrixFlowMatrixFlowelement, ByVal itemToClone As OdMatrixFlowResult)
 		_Parent = parentIn
 		_Schema = itemToClone.Schema
 		_AttTimeSegment = New DataTypes.ReportedIntField(Me, itemToClone._AttTimeSegment.Schema)
@@ -459,17 +459,17 @@ Public Class FlowsAndResults2
 	''' in with AddChild. This object is left unchanged.
 	''' </summary>
 	Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-		Dim cloneItem = New FlowsAndResults2(DirectCast(parentIn, ODMatrixFlowMatrixFlowelement), Me)
+		Dim cloneItem = New OdMatrixFlowResult(DirectCast(parentIn, ODMatrixFlowMatrixFlowelement), Me)
 		cloneItem.AddChild(Me)
 		Return cloneItem
 	End Function
 
 	''' <summary>
 	''' Overwrites this object's values from item rather than appending to them. Item has to be a
-	''' FlowsAndResults2, or DirectCast throws InvalidCastException.
+	''' OdMatrixFlowResult, or DirectCast throws InvalidCastException.
 	''' </summary>
 	Public Sub AddChild(ByVal item As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-		Dim itemToClone As FlowsAndResults2 = DirectCast(item, FlowsAndResults2)
+		Dim itemToClone As OdMatrixFlowResult = DirectCast(item, OdMatrixFlowResult)
 		Me._AttTimeSegment.CopyFrom(itemToClone._AttTimeSegment)
 		' The NormalFlows items are rebuilt as merged copies parented to Me, so no item is shared
 		' with the source.

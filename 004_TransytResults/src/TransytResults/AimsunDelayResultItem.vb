@@ -4,7 +4,7 @@ Imports DataTypes
 Imports SchemaModel
 
 Namespace TransytResults
-    Public Class ResultItem4
+    Public Class AimsunDelayResultItem
         Implements IDisposable, IModelObject, Framework.DataModel.IHasIndex, IMembershipItem, INamedItem, IResultItemBasic
 
         Private _Parent As AimsunDelayResults
@@ -126,7 +126,7 @@ Namespace TransytResults
         ''' Only the fields are built here, from the source's schemas, and no defaults are applied.
         ''' Values are not copied here; Merge copies them next through AddChild.
         ''' </summary>
-        Public Sub New(ByVal parentIn As AimsunDelayResults, ByVal itemToClone As ResultItem4)
+        Public Sub New(ByVal parentIn As AimsunDelayResults, ByVal itemToClone As AimsunDelayResultItem)
             _Parent = parentIn
             _Schema = itemToClone.Schema
 
@@ -183,17 +183,17 @@ Namespace TransytResults
             ' The new item takes this item's schemas through the cloning constructor, and AddChild
             ' then copies the four values into it. parentIn must be a AimsunDelayResults or the cast
             ' throws.
-            Dim newItem As ResultItem4 = New ResultItem4(CType(parentIn, AimsunDelayResults), Me)
+            Dim newItem As AimsunDelayResultItem = New AimsunDelayResultItem(CType(parentIn, AimsunDelayResults), Me)
             newItem.AddChild(Me)
             Return newItem
         End Function
 
         ''' <summary>
         ''' This copies the Index, Name, Multiplier and Result values from obj into this item and
-        ''' adds nothing to a hierarchy. obj must be a ResultItem4 or the cast throws.
+        ''' adds nothing to a hierarchy. obj must be a AimsunDelayResultItem or the cast throws.
         ''' </summary>
         Public Sub AddChild(ByVal obj As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim objBack As ResultItem4 = CType(obj, ResultItem4)
+            Dim objBack As AimsunDelayResultItem = CType(obj, AimsunDelayResultItem)
 
             Me._AttIndex.CopyFrom(objBack._AttIndex)
 

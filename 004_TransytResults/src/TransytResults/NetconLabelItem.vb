@@ -1,14 +1,13 @@
 Namespace TransytResults
 ''' <summary>
-''' The VISSIM network performance result file: its name, whether it was found, and the result items
-''' read from it.
+''' One text label on the network diagram: its text and its two end points.
 ''' </summary>
-Public Class NetworkResults2
-    Implements IDisposable, Core.IModelObject, IResultsFile
+Public Class NetconLabelItem
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, BendContracts.ILabel
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
-    Private _Parent As ErrorResultsContainer
-    Public ReadOnly Property Parent As ErrorResultsContainer
+    Private _Parent As LabelList
+    Public ReadOnly Property Parent As LabelList
         Get
             Return _Parent
         End Get
@@ -19,41 +18,37 @@ Public Class NetworkResults2
         End Get
     End Property
     Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
+    Public Property IsInCollection As Boolean Implements Core.IMembershipItem.IsInCollection
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property ResultsFilename As Framework.DataModel.Types.MetaString Implements IResultsFile.ResultsFilename
+    Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property FilePresent As DataTypes.BoolDataItem Implements IResultsFile.FilePresent
-    Private WithEvents _ResultItems As Core.DataCollection(Of ResultItem2)
-    <Core.CollectionItem(True, True)>
-    Public ReadOnly Property ResultItems As Core.ISortableList(Of ResultItem2)
-        Get
-            Return _ResultItems
-        End Get
-    End Property
-    Private ReadOnly Property ResultItemInterface As Core.ISchemaEnumerable(Of IResultItem) Implements IResultsFile.ResultItem
-        Get
-            Return _ResultItems
-        End Get
-    End Property
+    Public ReadOnly Property Description As Framework.DataModel.Types.MetaString Implements BendContracts.ILabel.Description
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property A As Framework.DataModel.Types.MetaVector Implements BendContracts.ILabel.Start
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property B As Framework.DataModel.Types.MetaVector Implements BendContracts.ILabel.End
 
-    Public Sub New(ByVal parentIn As ErrorResultsContainer)
+    Public Sub New(ByVal parentIn As LabelList)
         Me.New(parentIn, True)
     End Sub
     ''' <summary>
-    ''' The schema is looked up under the parent's "VNetworkResults" child, so parentIn must not be Nothing.
+    ''' The schema is looked up under the parent's "Label" child, so parentIn must not be Nothing.
     ''' With SetDefaults False the values are left for a load that follows at once.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ErrorResultsContainer, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As LabelList, ByVal SetDefaults As Boolean)
         _Parent = parentIn
-        _Schema = parentIn.Schema.Children("VNetworkResults")
-        _ResultsFilename = New Framework.DataModel.Types.MetaString(Me, "ResultsFilename")
-        _FilePresent = New DataTypes.BoolDataItem(Me, "FilePresent")
-        _ResultItems = New Core.DataCollection(Of ResultItem2)(Me, "ResultItem")
+        _Schema = parentIn.Schema.Children("Label")
+        _Index = New DataTypes.ResultIntField(Me, "Index")
+        _Description = New Framework.DataModel.Types.MetaString(Me, "Description")
+        _A = New Framework.DataModel.Types.MetaVector(Me, "A")
+        _B = New Framework.DataModel.Types.MetaVector(Me, "B")
         If SetDefaults Then
-            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ResultsFilename)
-            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FilePresent)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Index)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_A)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_B)
         End If
         HookChildren()
     End Sub
@@ -61,20 +56,21 @@ Public Class NetworkResults2
     ''' Cloning constructor: the same structure and schemas as itemToClone, no values. Merge copies
     ''' the values in afterwards through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ErrorResultsContainer, ByVal itemToClone As NetworkResults2)
+    Public Sub New(ByVal parentIn As LabelList, ByVal itemToClone As NetconLabelItem)
         _Parent = parentIn
         _Schema = itemToClone.Schema
-        _ResultsFilename = New Framework.DataModel.Types.MetaString(Me, itemToClone._ResultsFilename.Schema)
-        _FilePresent = New DataTypes.BoolDataItem(Me, itemToClone._FilePresent.Schema)
-        _ResultItems = New Core.DataCollection(Of ResultItem2)(Me, itemToClone._ResultItems.Schema)
+        _Index = New DataTypes.ResultIntField(Me, itemToClone._Index.Schema)
+        _Description = New Framework.DataModel.Types.MetaString(Me, itemToClone._Description.Schema)
+        _A = New Framework.DataModel.Types.MetaVector(Me, itemToClone._A.Schema)
+        _B = New Framework.DataModel.Types.MetaVector(Me, itemToClone._B.Schema)
         HookChildren()
     End Sub
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_ResultsFilename, _FilePresent}
+        Return New Core.IXmlTextSerializable() {_Index, _Description, _A, _B}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"ResultsFilename", "FilePresent"}
+    Private Shared ReadOnly LeafNames As String() = {"@Index", "Description", "A", "B"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged
@@ -87,11 +83,6 @@ Public Class NetworkResults2
                 RemoveHandler child.DataChangedEvent, AddressOf OnChildDataChanged
                 DirectCast(child, IDisposable).Dispose()
             Next
-            For Each childItem As ResultItem2 In _ResultItems
-                childItem.Dispose()
-            Next
-            ResultItems.Clear()
-            _ResultItems = Nothing
             _Parent = Nothing
         End If
         ' Set on every call, so a second call does nothing.
@@ -103,23 +94,19 @@ Public Class NetworkResults2
     End Sub
 
     Public Function Merge(ByVal parentNode As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim cloneObject As New NetworkResults2(DirectCast(parentNode, ErrorResultsContainer), Me)
+        Dim cloneObject As New NetconLabelItem(DirectCast(parentNode, LabelList), Me)
         cloneObject.AddChild(Me)
         Return cloneObject
     End Function
     ''' <summary>
-    ''' Copies every value of dataNode, which must be a NetworkResults2, into this one; lists are replaced.
+    ''' Copies every value of dataNode, which must be a NetconLabelItem, into this one; lists are replaced.
     ''' </summary>
     Public Sub AddChild(ByVal dataNode As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim dataToClone As NetworkResults2 = DirectCast(dataNode, NetworkResults2)
+        Dim dataToClone As NetconLabelItem = DirectCast(dataNode, NetconLabelItem)
         Dim theirLeaves = dataToClone.Leaves()
         Dim myLeaves = Leaves()
         For index As Integer = 0 To myLeaves.Length - 1
             myLeaves(index).AddChild(theirLeaves(index))
-        Next
-        ResultItems.Clear()
-        For Each childItem As ResultItem2 In dataToClone._ResultItems
-            _ResultItems.Add(DirectCast(childItem.Merge(Me), ResultItem2))
         Next
     End Sub
 
@@ -134,22 +121,19 @@ Public Class NetworkResults2
             xmlNode = sourceNode.SelectSingleNode(LeafNames(index))
             If xmlNode IsNot Nothing Then myLeaves(index).ReadXml(xmlNode)
         Next
-        ResultItems.Clear()
-        For Each childNode As System.Xml.XmlNode In sourceNode.SelectNodes("ResultItem")
-            Dim childItem As New ResultItem2(Me, False)
-            childItem.WriteXml(childNode)
-            _ResultItems.Add(childItem)
-        Next
     End Sub
     ''' <summary>
-    ''' Writes the VNetworkResults element, or nothing when its schema is not permitted. An empty value is
+    ''' Writes the Label element, or nothing when its schema is not permitted. An empty value is
     ''' written as a self-closing element.
     ''' </summary>
     Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
         If Not TransytResults.PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then Exit Sub
-        writer.WriteLine("<VNetworkResults>")
+        writer.Write("<Label")
+        writer.Write(" Index=""" & DirectCast(_Index, Core.IXmlTextSerializable).GetXmlText() & """")
+        writer.WriteLine(">")
         Dim myLeaves = Leaves()
         For index As Integer = 0 To myLeaves.Length - 1
+            If LeafNames(index).StartsWith("@") Then Continue For
             Dim dataString As String = myLeaves(index).GetXmlText()
             If dataString = "" Then
                 writer.Write("<" & LeafNames(index) & "/>")
@@ -157,14 +141,11 @@ Public Class NetworkResults2
                 writer.Write("<" & LeafNames(index) & ">" & dataString & "</" & LeafNames(index) & ">")
             End If
         Next
-        For Each childItem As ResultItem2 In _ResultItems
-            childItem.WriteText(writer)
-        Next
-        writer.WriteLine("</VNetworkResults>")
+        writer.WriteLine("</Label>")
     End Sub
 
     ''' <summary>Passes a child's change on with the child kept as sender.</summary>
-    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _ResultItems.DataChangedEvent
+    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs)
         RaiseEvent DataChangedEvent(sender, e)
     End Sub
 End Class

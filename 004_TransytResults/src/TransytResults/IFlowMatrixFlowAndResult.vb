@@ -8,7 +8,7 @@ Namespace TransytResults
     ''' <summary>
     ''' Flows and journey times of a flow matrix element in one time segment.
     ''' </summary>
-    Public Interface IFlowAndResult2
+    Public Interface IFlowMatrixFlowAndResult
         Inherits ITimeSegmentItem
 
         ReadOnly Property NewNormalStorage As BoolDataItem

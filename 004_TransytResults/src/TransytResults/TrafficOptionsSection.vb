@@ -5,20 +5,20 @@ Imports DataTypes
 Imports Utilities.DataModelUtilities
 
 Namespace TransytResults
-Public Class TrafficOptions2
+Public Class TrafficOptionsSection
     Implements System.IDisposable, Core.IModelObject
 
 #Region "Class variables"
     ''' <summary>
     ''' Cleared by Dispose(True), after which Parent returns Nothing.
     ''' </summary>
-    Private m_Parent As NetworkOptions2
+    Private m_Parent As NetworkOptionsSection
     Private ReadOnly m_Schema As SchemaModel.SchemaElement
 #End Region
 
 #Region "Properties"
 
-    Public ReadOnly Property Parent() As NetworkOptions2
+    Public ReadOnly Property Parent() As NetworkOptionsSection
         Get
             Return m_Parent
         End Get
@@ -43,7 +43,7 @@ Public Class TrafficOptions2
 
 #Region "Constructors"
 
-    Public Sub New(ByVal parentIn As NetworkOptions2)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection)
         Me.New(parentIn, True)
     End Sub
 
@@ -51,7 +51,7 @@ Public Class TrafficOptions2
     ''' parentIn must not be Nothing, and its schema must have a "TrafficOptions" child. When
     ''' SetDefaults is False the members are created without defaults, ready to be loaded from XML.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetworkOptions2, ByVal SetDefaults As Boolean)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection, ByVal SetDefaults As Boolean)
         m_Parent = parentIn
         m_Schema = m_Parent.Schema.Children("TrafficOptions")
 
@@ -83,7 +83,7 @@ Public Class TrafficOptions2
     ''' from AddChild, as Merge does. The three sub-objects are handed the source instance to build
     ''' from.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NetworkOptions2, ByVal itemToClone As TrafficOptions2)
+    Public Sub New(ByVal parentIn As NetworkOptionsSection, ByVal itemToClone As TrafficOptionsSection)
         m_Parent = parentIn
         m_Schema = itemToClone.Schema
 
@@ -172,13 +172,13 @@ Public Class TrafficOptions2
 #Region "Merge, AddChild, WriteXml and WriteText Methods"
 
     ''' <summary>
-    ''' The parent is converted to NetworkOptions2 implicitly, so passing any other model type fails
+    ''' The parent is converted to NetworkOptionsSection implicitly, so passing any other model type fails
     ''' at runtime with an invalid cast. The clone constructor only builds the members from the
     ''' source's schemas; AddChild then copies the values into them.
     ''' </summary>
     Public Function Merge(ByVal parent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim parent2 As NetworkOptions2 = parent
-        Dim returnValue As TrafficOptions2 = New TrafficOptions2(parent2, Me)
+        Dim parent2 As NetworkOptionsSection = parent
+        Dim returnValue As TrafficOptionsSection = New TrafficOptionsSection(parent2, Me)
         returnValue.AddChild(Me)
         Return returnValue
 
@@ -186,8 +186,8 @@ Public Class TrafficOptions2
 
     Public Sub AddChild(ByVal referenceItem As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         ' This uses the same implicit conversion as Merge, so referenceItem must be a
-        ' TrafficOptions2. It must not be disposed, because disposal sets its members to Nothing.
-        Dim itemToClone As TrafficOptions2 = referenceItem
+        ' TrafficOptionsSection. It must not be disposed, because disposal sets its members to Nothing.
+        Dim itemToClone As TrafficOptionsSection = referenceItem
 
         ' Copy all child data structures
         Me._TrafficModel.CopyFrom(itemToClone._TrafficModel)

@@ -4,7 +4,7 @@ Namespace TransytResults
 ''' One named result within JourneyTimeResults: an index, a name, a multiplier, a presence flag and
 ''' the values as comma-separated text. Field changes are raised again through DataChangedEvent.
 ''' </summary>
-Public Class ResultItem3
+Public Class VissimJourneyTimeResultItem
     Implements System.IDisposable
     Implements Core.IModelObject
     Implements Framework.DataModel.IHasIndex
@@ -118,7 +118,7 @@ Public Class ResultItem3
     ''' Copies only the schemas from itemToClone into new empty fields. Values are copied later by
     ''' AddChild, called from Merge.
     ''' </summary>
-    Public Sub New(ByVal parentIn As JourneyTimeResults, ByVal itemToClone As ResultItem3)
+    Public Sub New(ByVal parentIn As JourneyTimeResults, ByVal itemToClone As VissimJourneyTimeResultItem)
 
         _Parent = parentIn
 
@@ -180,7 +180,7 @@ Public Class ResultItem3
     Public Function Merge(ByVal newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
         ' newParent must be a JourneyTimeResults, or CType throws InvalidCastException. The copy
         ' is not added to any collection here; the caller does that.
-        Dim cloneItem As ResultItem3 = New ResultItem3(CType(newParent, JourneyTimeResults), Me)
+        Dim cloneItem As VissimJourneyTimeResultItem = New VissimJourneyTimeResultItem(CType(newParent, JourneyTimeResults), Me)
         Call cloneItem.AddChild(Me)
         Return cloneItem
     End Function
@@ -189,7 +189,7 @@ Public Class ResultItem3
     ''' Overwrites all five fields, including Index, so the copy keeps the source's position value.
     ''' </summary>
     Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim sourceItem As ResultItem3 = CType(source, ResultItem3)
+        Dim sourceItem As VissimJourneyTimeResultItem = CType(source, VissimJourneyTimeResultItem)
         _AttIndex.CopyFrom(sourceItem._AttIndex)
         _Name.CopyFrom(sourceItem._Name)
         _Multiplier.CopyFrom(sourceItem._Multiplier)

@@ -8,7 +8,7 @@ Namespace TransytResults
     ''' Chooses the vehicle-in-service option for a lane or link. Each option is stored in XML under
     ''' its member name.
     ''' </summary>
-    Public Class VehicleInServiceSetting2
+    Public Class LinkVehicleInServiceSetting
         Inherits StringNodeBase
 
         ''' <summary>

@@ -8,7 +8,7 @@ Namespace TransytResults
     ''' Run options for the AIMSUN link: time period, resolution, seeds, visualisation, standard
     ''' indicators and a results section. Changes in any of them are passed up through DataChanged.
     ''' </summary>
-    Public Class RunSettings2
+    Public Class AimsunRunSettings
         Implements IModelObject, IDisposable
 
 #Region "Model"
@@ -135,7 +135,7 @@ Namespace TransytResults
         ''' Builds the structure only, sharing the source's schema elements. The results section is
         ''' built from the source's section. Values are copied when Merge calls AddChild.
         ''' </summary>
-        Public Sub New(ByVal parentIn As AimsunSettings, ByVal itemToClone As RunSettings2)
+        Public Sub New(ByVal parentIn As AimsunSettings, ByVal itemToClone As AimsunRunSettings)
 
             Me.m_Parent = parentIn
 
@@ -219,7 +219,7 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
 
-            Dim clone As RunSettings2 = New RunSettings2(DirectCast(parentIn, AimsunSettings), Me)
+            Dim clone As AimsunRunSettings = New AimsunRunSettings(DirectCast(parentIn, AimsunSettings), Me)
 
             clone.AddChild(Me)
 
@@ -229,7 +229,7 @@ Namespace TransytResults
 
         Public Sub AddChild(ByVal itemToCloneFrom As IHierarchyNode) Implements IHierarchyNode.AddChild
 
-            Dim cloneSourceItem As RunSettings2 = DirectCast(itemToCloneFrom, RunSettings2)
+            Dim cloneSourceItem As AimsunRunSettings = DirectCast(itemToCloneFrom, AimsunRunSettings)
 
             Me.TimePeriod.CopyFrom(cloneSourceItem.TimePeriod)
             Me.Resolution.CopyFrom(cloneSourceItem.Resolution)

@@ -1,5 +1,5 @@
 Namespace TransytResults
-Public Class TrafficTypeSetting2
+Public Class LinkTrafficTypeSetting
     Inherits DataTypes.StringNodeBase
 
 #Region "Events"
