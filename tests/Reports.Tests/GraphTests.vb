@@ -26,7 +26,7 @@ Public Class GraphTests
         Dim timesteps = file(1)(approach).Results.timesteps
         Dim highest As Double = Math.Max(1, timesteps.Max(Function(s) s.Cells.Max(Function(c) c.Flow.hour)))
 
-        Dim graphs = App.Graphs.SpatialGraphBuilder.BuildSpatialGraph(file, model, frmGraphSpatial.GEnum0.flow_At_End, TRANSYT.Utilities.App_Options_TRANSYT.EnumSpatialGraphUnits.Distance, 0, 1, approach)
+        Dim graphs = App.Graphs.SpatialGraphBuilder.BuildSpatialGraph(file, model, frmGraphSpatial.SpatialGraphValue.flow_At_End, TRANSYT.Utilities.App_Options_TRANSYT.EnumSpatialGraphUnits.Distance, 0, 1, approach)
 
         ' One segment per cell and timestep; each step's cell 0 is drawn highest.
         Dim byStep = graphs(0).Items.GroupBy(Function(p) p.X1).ToList()
@@ -100,7 +100,7 @@ Public Class GraphTests
         Dim approach As NetworkModel.Approach = model.links.Values.First()
 
         ' The default view: density with the queue drawn over it, distances in metres.
-        Dim graphs = App.Graphs.SpatialGraphBuilder.BuildSpatialGraph(file, model, frmGraphSpatial.GEnum0.flow_In_Green, TRANSYT.Utilities.App_Options_TRANSYT.EnumSpatialGraphUnits.Distance, 0, 1, approach)
+        Dim graphs = App.Graphs.SpatialGraphBuilder.BuildSpatialGraph(file, model, frmGraphSpatial.SpatialGraphValue.flow_In_Green, TRANSYT.Utilities.App_Options_TRANSYT.EnumSpatialGraphUnits.Distance, 0, 1, approach)
 
         ' The demo run's flows are random, so a queue may reach past the stream's end; each end is a distance.
         Assert.True(graphs(1).Items.Any(Function(p) p.Y2 > 0))

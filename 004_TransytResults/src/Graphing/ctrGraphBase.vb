@@ -32,7 +32,7 @@ Friend MustInherit Class ctrGraphBase
     ''' <summary>
     ''' Clipboard copy formats: a metafile or a bitmap.
     ''' </summary>
-    Public Enum Enum5
+    Public Enum ClipboardImageFormat
         Metafile
         Bitmap
     End Enum
@@ -86,7 +86,7 @@ Friend MustInherit Class ctrGraphBase
         picGraph.BackColor = Color.White
         Controls.Add(picGraph)
         contextMenuStrip_0 = New ContextMenuStrip()
-        contextMenuStrip_0.Items.Add(Localisation.Translator.Translate("Copy"), Nothing, Sub(sender, e) CopyToClipboard(Enum5.Bitmap))
+        contextMenuStrip_0.Items.Add(Localisation.Translator.Translate("Copy"), Nothing, Sub(sender, e) CopyToClipboard(ClipboardImageFormat.Bitmap))
     End Sub
 
 #Region "Properties"
@@ -539,7 +539,7 @@ Friend MustInherit Class ctrGraphBase
     ''' <summary>
     ''' Copies the graph to the clipboard as a picture the size of the control.
     ''' </summary>
-    Public Overridable Sub CopyToClipboard(ByVal format As Enum5)
+    Public Overridable Sub CopyToClipboard(ByVal format As ClipboardImageFormat)
         If picGraph.Width = 0 OrElse picGraph.Height = 0 Then Return
         Dim copy As New Bitmap(picGraph.Width, picGraph.Height)
         Using gfx As Graphics = Graphics.FromImage(copy)

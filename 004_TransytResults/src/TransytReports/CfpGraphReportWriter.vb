@@ -40,7 +40,7 @@ Friend Class CfpGraphReportWriter
 				CType(graphForm, frmGraphFlow).GraphType = frmGraphFlow.FlowGraphType.Flow_InProfile
 			ElseIf cfpGraph.GraphType.Value = GraphTypeSetting.CfpGraphType.Traffic Then
 				graphForm = New frmGraphSpatial(dataFileTransyt)
-				CType(graphForm, frmGraphSpatial).GraphType = frmGraphSpatial.GEnum0.flow_In_Green
+				CType(graphForm, frmGraphSpatial).GraphType = frmGraphSpatial.SpatialGraphValue.flow_In_Green
 			End If
 			If graphForm IsNot Nothing Then
 				Dim activeElement As New ActiveElement(dataFileTransyt, item, False)

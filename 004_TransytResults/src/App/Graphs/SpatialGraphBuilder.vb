@@ -26,7 +26,7 @@ Namespace App.Graphs
         ''' <param name="EnumValueType">Value to display</param>
         ''' <param name="SpatialGraphUnits">Units of the distance axis</param>
         ''' <param name="TimestepStart"></param>
-        Public Shared Function BuildSpatialGraph(dataFile As DataFileTransyt, TransytNetworkIn As SignalizedNetwork, EnumValueType As frmGraphSpatial.GEnum0, SpatialGraphUnits As EnumSpatialGraphUnits, TimestepStart As Integer, linkID As Integer, sltin As Object) As GraphListCollection2
+        Public Shared Function BuildSpatialGraph(dataFile As DataFileTransyt, TransytNetworkIn As SignalizedNetwork, EnumValueType As frmGraphSpatial.SpatialGraphValue, SpatialGraphUnits As EnumSpatialGraphUnits, TimestepStart As Integer, linkID As Integer, sltin As Object) As GraphListCollection2
             'Create graph
             Dim SpatialData_data = New GraphListCollection2()
             ' Every cell at every time step becomes one short vertical segment of this series,
@@ -48,13 +48,13 @@ Namespace App.Graphs
                 ' each value type must match the one read in the drawing pass below.
                 For d = 0 To MaxQueues - 1
                     Select Case EnumValueType
-                        Case frmGraphSpatial.GEnum0.flow_In_Green
+                        Case frmGraphSpatial.SpatialGraphValue.flow_In_Green
                             Dim tempVal As Double = dataDivision(Link, sltin, linkID, t, d, CellAttribute.Density)
                             If tempVal > highestVal Then highestVal = tempVal
-                        Case frmGraphSpatial.GEnum0.velocity, frmGraphSpatial.GEnum0.flow_At_End
+                        Case frmGraphSpatial.SpatialGraphValue.velocity, frmGraphSpatial.SpatialGraphValue.flow_At_End
                             Dim tempVal As Double = dataDivision(Link, sltin, linkID, t, d, CellAttribute.Flow)
                             If tempVal > highestVal Then highestVal = tempVal
-                        Case frmGraphSpatial.GEnum0.capacity_Saturation
+                        Case frmGraphSpatial.SpatialGraphValue.capacity_Saturation
                             Dim tempVal As Double = dataDivision(Link, sltin, linkID, t, d, CellAttribute.Queue)
                             If tempVal > highestVal Then highestVal = tempVal
                     End Select
@@ -84,7 +84,7 @@ Namespace App.Graphs
                     Dim datSLCY As Double
 
                     Select Case EnumValueType
-                        Case frmGraphSpatial.GEnum0.velocity
+                        Case frmGraphSpatial.SpatialGraphValue.velocity
                             datSLCX = dataDivision(Link, sltin, linkID, ttt, d, CellAttribute.Flow)
                             datSLCX = datSLCX * 255 / highestVal
 
@@ -107,7 +107,7 @@ Namespace App.Graphs
                             ' sum capped at 200, so these cells never become fully opaque.
                             tempVal = New Colour(datSLCY, datSLCX, 0, Math.Min(datSLCX + datSLCY, 200))
 
-                        Case frmGraphSpatial.GEnum0.flow_In_Green
+                        Case frmGraphSpatial.SpatialGraphValue.flow_In_Green
                             Dim val = dataDivision(Link, sltin, linkID, ttt, d, CellAttribute.Density)
                             val = val * 255 / highestVal
                             If Double.IsNaN(val) Then
@@ -115,7 +115,7 @@ Namespace App.Graphs
                             End If
                             ' The colour is fixed and only alpha carries the value.
                             tempVal = New Colour(255, 0, 0, val)
-                        Case frmGraphSpatial.GEnum0.flow_At_End
+                        Case frmGraphSpatial.SpatialGraphValue.flow_At_End
                             Dim val = dataDivision(Link, sltin, linkID, ttt, d, CellAttribute.Flow)
                             val = val * 255 / highestVal
                             If Double.IsNaN(val) Then
@@ -123,7 +123,7 @@ Namespace App.Graphs
                             End If
 
                             tempVal = New Colour(0, 255, 0, val)
-                        Case frmGraphSpatial.GEnum0.capacity_Saturation
+                        Case frmGraphSpatial.SpatialGraphValue.capacity_Saturation
                             Dim val = dataDivision(Link, sltin, linkID, ttt, d, CellAttribute.Queue)
                             val = val * 255 / highestVal
                             If Double.IsNaN(val) Then
@@ -151,7 +151,7 @@ Namespace App.Graphs
 
             ' The queue overlay is drawn only for these two views, and only when the model of the
             ' stopline or link is not cell transmission (Mixed).
-            If EnumValueType = frmGraphSpatial.GEnum0.flow_In_Green Or EnumValueType = frmGraphSpatial.GEnum0.velocity Then
+            If EnumValueType = frmGraphSpatial.SpatialGraphValue.flow_In_Green Or EnumValueType = frmGraphSpatial.SpatialGraphValue.velocity Then
                 Dim showStoplines = False
                 If TypeOf sltin Is Approach Then
                     If CType(sltin, Approach).Stopline._modelType <> SideKind.Mixed Then showStoplines = True
@@ -187,7 +187,7 @@ Namespace App.Graphs
 
                             ' In the velocity view the stretch from 0 up to the queue start is
                             ' also drawn, in green.
-                            If EnumValueType = frmGraphSpatial.GEnum0.velocity Then
+                            If EnumValueType = frmGraphSpatial.SpatialGraphValue.velocity Then
                                 Link_MAX.Add(New Vector3D(tt * getT_Gap(TransytNetworkIn), 0),
                             New Vector3D(tt * getT_Gap(TransytNetworkIn), Dist1),
                                 "",

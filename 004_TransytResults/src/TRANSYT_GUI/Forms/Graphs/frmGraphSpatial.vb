@@ -13,21 +13,21 @@ Friend Class frmGraphSpatial
     ''' <summary>
     ''' The cell value shown.
     ''' </summary>
-    Public Enum GEnum0
+    Public Enum SpatialGraphValue
         flow_In_Green
         flow_At_End
         capacity_Saturation
         velocity
     End Enum
 
-    Private _graphType As GEnum0 = GEnum0.flow_In_Green
+    Private _graphType As SpatialGraphValue = SpatialGraphValue.flow_In_Green
     Private WithEvents cboGraphType As ComboBox
 
     Public Sub New(ByVal dataFileIn As DataFile)
         MyBase.New(dataFileIn)
         ctlGraph.DrawSourceLinks = False
         cboGraphType = New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 220}
-        For Each value As GEnum0 In [Enum].GetValues(GetType(GEnum0))
+        For Each value As SpatialGraphValue In [Enum].GetValues(GetType(SpatialGraphValue))
             cboGraphType.Items.Add(GraphTypeName(value))
         Next
         cboGraphType.SelectedIndex = CInt(_graphType)
@@ -35,21 +35,21 @@ Friend Class frmGraphSpatial
         pnlOptions.Controls.Add(cboGraphType)
     End Sub
 
-    Public Property GraphType As GEnum0
+    Public Property GraphType As SpatialGraphValue
         Get
             Return _graphType
         End Get
-        Set(ByVal value As GEnum0)
+        Set(ByVal value As SpatialGraphValue)
             _graphType = value
             If cboGraphType.SelectedIndex <> CInt(value) Then cboGraphType.SelectedIndex = CInt(value)
         End Set
     End Property
 
-    Private Shared Function GraphTypeName(ByVal value As GEnum0) As String
+    Private Shared Function GraphTypeName(ByVal value As SpatialGraphValue) As String
         Select Case value
-            Case GEnum0.flow_In_Green : Return Localisation.Translator.Translate("Density")
-            Case GEnum0.flow_At_End : Return Localisation.Translator.Translate("Flow")
-            Case GEnum0.capacity_Saturation : Return Localisation.Translator.Translate("Queue")
+            Case SpatialGraphValue.flow_In_Green : Return Localisation.Translator.Translate("Density")
+            Case SpatialGraphValue.flow_At_End : Return Localisation.Translator.Translate("Flow")
+            Case SpatialGraphValue.capacity_Saturation : Return Localisation.Translator.Translate("Queue")
             Case Else : Return Localisation.Translator.Translate("Speed")
         End Select
     End Function
@@ -72,7 +72,7 @@ Friend Class frmGraphSpatial
     End Function
 
     Private Sub cboGraphType_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboGraphType.SelectedIndexChanged
-        _graphType = CType(cboGraphType.SelectedIndex, GEnum0)
+        _graphType = CType(cboGraphType.SelectedIndex, SpatialGraphValue)
         RedrawGraph()
     End Sub
 

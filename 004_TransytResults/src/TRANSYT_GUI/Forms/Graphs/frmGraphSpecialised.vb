@@ -174,7 +174,7 @@ Friend MustInherit Class frmGraphSpecialised
     End Property
 
     Public Overrides Function CopyData(Optional ByVal copyAllDemandSets As Boolean = False) As String
-        ctlGraph.CopyToClipboard(Graphing.ctrGraphBase.Enum5.Bitmap)
+        ctlGraph.CopyToClipboard(Graphing.ctrGraphBase.ClipboardImageFormat.Bitmap)
         Return ""
     End Function
 

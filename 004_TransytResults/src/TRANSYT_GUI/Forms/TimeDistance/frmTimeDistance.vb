@@ -469,7 +469,7 @@ Public Class frmTimeDistance
     ''' <version>04.03.00</version>
     Public Overrides Function CopyData(Optional copyAll As Boolean = False) As String
 
-        ctlGraph.CopyToClipboard(Graphing.ctrGraphBase.Enum5.Bitmap)
+        ctlGraph.CopyToClipboard(Graphing.ctrGraphBase.ClipboardImageFormat.Bitmap)
 
         ' No text is returned. The copy is made by the graph call above.
         Return ""
