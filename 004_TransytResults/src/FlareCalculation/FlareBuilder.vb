@@ -199,10 +199,10 @@ Friend Class FlareBuilder
 
                         'add up all cells
                         For Each link As Approach In Stopline.InputData.Links
-                            Dim cells() As Cell2 = network.Links(link).Results.timesteps(ts).Cells
+                            Dim cells() As CellTimestepBase = network.Links(link).Results.timesteps(ts).Cells
 
                             For cellindex As Integer = cells.Length - 1 To 0 Step -1
-                                Dim linkCell As Cell2 = cells(cellindex)
+                                Dim linkCell As CellTimestepBase = cells(cellindex)
                                 If Not Stopline Is lead Then
                                     ' Each cell density is scaled by cells per kilometre; for
                                     ' example, 4 cells on a 0.2 km link scale by 20.

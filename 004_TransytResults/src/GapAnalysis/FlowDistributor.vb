@@ -133,7 +133,7 @@ Namespace GapAnalysis
         ''' down and keeps 60.
         ''' </summary>
         Private Shared Sub AddDischargePcu(ByVal simulatorIn As NetworkSimulator,
-                                           ByVal array0 As Link2(), ByVal timestepsTime As Integer,
+                                           ByVal array0 As LinkTimestepBase(), ByVal timestepsTime As Integer,
                                            ByVal partialTimestep As Double, ByVal linkmultiplier As Double,
                                            ByRef SumOfInflows As Double())
             Dim vn = 0.0005
@@ -168,7 +168,7 @@ Namespace GapAnalysis
             SumOfInflows(steps) += lastFlow
         End Sub
 
-        Private Shared Sub AddSplitDischargePcu(ByVal simulatorIn As NetworkSimulator, ByVal array0 As Link2(),
+        Private Shared Sub AddSplitDischargePcu(ByVal simulatorIn As NetworkSimulator, ByVal array0 As LinkTimestepBase(),
                                                 ByVal timestepsTime As Integer, ByVal partialTimestep As Double,
                                                 ByVal linkmultiplier As Double, ByRef SumOfInflows As Double())
             Dim LaneCount = simulatorIn.InputData.TimeSteps

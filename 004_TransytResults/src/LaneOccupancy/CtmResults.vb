@@ -24,7 +24,7 @@ Namespace LaneOccupancy
                 departures(index) = timestep.OutFlow.hour
                 ' Cell queues are densities per kilometre, so each cell holds its density times
                 ' its share of the link length.
-                For Each cell As App.Stopline.Timesteps.Cell2 In timestep.Cells
+                For Each cell As App.Stopline.Timesteps.CellTimestepBase In timestep.Cells
                     uniformQueue(index) += cell.Queue.value * _inputData.Length.kilometre / timestep.Cells.Length
                 Next
             Next

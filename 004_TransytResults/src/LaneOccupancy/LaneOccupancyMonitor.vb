@@ -4,9 +4,9 @@ Imports App.Stopline.Timesteps
 
 Namespace LaneOccupancy
     Friend Class LaneOccupancyMonitor
-        Inherits Cell2
+        Inherits CellTimestepBase
         ''' <summary>
-        ''' Passes every argument to Cell2 unchanged; this type adds no state.
+        ''' Passes every argument to CellTimestepBase unchanged; this type adds no state.
         ''' </summary>
         Public Sub New(flowIn As UnitFlowPCU, occupancyIn As Occupancy, queueIn As Occupancy, maxOccupancyIn As Occupancy, justPi As Boolean)
             MyBase.New(flowIn, occupancyIn, queueIn, maxOccupancyIn, justPi)

@@ -1,9 +1,9 @@
 Namespace LaneOccupancy
 Friend Class SourceLink
-    Inherits App.Stopline.Timesteps.Link2
+    Inherits App.Stopline.Timesteps.LinkTimestepBase
     Private _Cells As LaneOccupancyMonitor()
     Public ReadOnly Property SourceQueue As MeasureModel.Occupancy
-    Public Overrides ReadOnly Property Cells As App.Stopline.Timesteps.Cell2()
+    Public Overrides ReadOnly Property Cells As App.Stopline.Timesteps.CellTimestepBase()
         Get
             Return _Cells
         End Get

@@ -117,7 +117,7 @@ Namespace App.Graphs
                 If TypeOf iObject Is Approach Then
                     Dim approachReference As Approach = CType(iObject, Approach)
                     Dim stoplineSet As IStoplineSet = dataFileTransyt(run)(approachReference)
-                    Dim ctmLinkResults As Link2 = stoplineSet.Results.timesteps(modOffset)
+                    Dim ctmLinkResults As LinkTimestepBase = stoplineSet.Results.timesteps(modOffset)
                     Dim stoplineResults As StoplineTimestepBase = stoplineSet.Stopline.results.Timesteps(modOffset)
 
                     If TypeOf ctmLinkResults Is LinkTimestep Then
@@ -172,7 +172,7 @@ Namespace App.Graphs
                     End If
 
                     For Each iLink As Approach In linkReference.Links
-                        Dim theStepResults As Link2 = dataFileTransyt(run)(iLink).Results.timesteps(modOffset)
+                        Dim theStepResults As LinkTimestepBase = dataFileTransyt(run)(iLink).Results.timesteps(modOffset)
                         If TypeOf theStepResults Is LinkTimestep Then
                             Dim linkStep As LinkTimestep = CType(theStepResults, LinkTimestep)
                             outCtmResults += linkStep.ResultInFlow.hour

@@ -21,7 +21,7 @@ Namespace App.Links
 
         Protected _inputData As Approach
         Protected _stoplineResults As IStoplineDetailedResults
-        Protected _timesteps As Link2()
+        Protected _timesteps As LinkTimestepBase()
         Protected _justPi As Boolean
 
         Protected _uniformQueue As Double()
@@ -45,9 +45,9 @@ Namespace App.Links
             _inputData = linkIn.InputData
             _stoplineResults = linkIn.StoplineVbmixed.results
             _justPi = justPiIn
-            _timesteps = New Link2(timestepsIn.Count - 1) {}
+            _timesteps = New LinkTimestepBase(timestepsIn.Count - 1) {}
             For index As Integer = 0 To timestepsIn.Count - 1
-                _timesteps(index) = DirectCast(timestepsIn(index), Link2)
+                _timesteps(index) = DirectCast(timestepsIn(index), LinkTimestepBase)
             Next
         End Sub
 
@@ -371,7 +371,7 @@ Namespace App.Links
             End Get
         End Property
 
-        Public ReadOnly Property timesteps As Link2() Implements IStoplineResults.timesteps
+        Public ReadOnly Property timesteps As LinkTimestepBase() Implements IStoplineResults.timesteps
             Get
                 Return _timesteps
             End Get
@@ -432,7 +432,7 @@ Namespace App.Links
 
         Public Overridable Sub Dispose() Implements IStoplineResults.Dispose
             If _timesteps IsNot Nothing Then
-                For Each timestep As Link2 In _timesteps
+                For Each timestep As LinkTimestepBase In _timesteps
                     timestep.Dispose()
                 Next
             End If

@@ -4,7 +4,7 @@ Imports MeasureModel
 
 Namespace App.Links
     Friend Class LinkTimestep
-        Inherits Link2
+        Inherits LinkTimestepBase
 
         Private m_resultInFlow As UnitFlowPCU
         Public ReadOnly Property ResultInFlow() As UnitFlowPCU
@@ -30,9 +30,9 @@ Namespace App.Links
 
         ''' <summary>
         ''' Nothing until SetCells is called. The array is returned covariantly, so storing any
-        ''' other Cell2 type into it throws ArrayTypeMismatchException.
+        ''' other CellTimestepBase type into it throws ArrayTypeMismatchException.
         ''' </summary>
-        Public Overrides ReadOnly Property Cells() As Cell2()
+        Public Overrides ReadOnly Property Cells() As CellTimestepBase()
             Get
                 Return m_cells
             End Get

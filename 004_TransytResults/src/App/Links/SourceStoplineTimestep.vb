@@ -3,7 +3,7 @@ Namespace App.Links
 ''' Source cell that also splits flow and occupancy by source link.
 ''' </summary>
 Friend Class SourceStoplineTimestep
-    Inherits App.Stopline.Timesteps.Cell2
+    Inherits App.Stopline.Timesteps.CellTimestepBase
 
     Private m_FlowBySource As Dictionary(Of NetworkModel.LinkSource, FrameworkModelUnits.Flow.UnitFlowPCU)
     Private m_OccupancyBySource As Dictionary(Of NetworkModel.LinkSource, MeasureModel.Occupancy)
@@ -29,7 +29,7 @@ Friend Class SourceStoplineTimestep
                    flowBySourceIn As Dictionary(Of NetworkModel.LinkSource, FrameworkModelUnits.Flow.UnitFlowPCU),
                    occupancyBySourceIn As Dictionary(Of NetworkModel.LinkSource, MeasureModel.Occupancy),
                    justPiIn As Boolean)
-        ' The two extra occupancies passed to Cell2 are always zero for a source cell.
+        ' The two extra occupancies passed to CellTimestepBase are always zero for a source cell.
         MyBase.New(flowIn, occupancyIn, MeasureModel.Occupancy.Zero, MeasureModel.Occupancy.Zero, justPiIn)
 
         ' The dictionaries are kept by reference, and their entries are not checked here.

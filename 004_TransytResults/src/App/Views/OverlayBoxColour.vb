@@ -62,16 +62,16 @@ Namespace App.Views
             End If
 
             Dim stoplineSet As IStoplineSet = view.DataFileTransyt(segment)(approach)
-            Dim currentLink As App.Stopline.Timesteps.Link2 = stoplineSet.Results.timesteps(currentStep)
-            Dim nextLink As App.Stopline.Timesteps.Link2 = stoplineSet.Results.timesteps(nextStep)
+            Dim currentLink As App.Stopline.Timesteps.LinkTimestepBase = stoplineSet.Results.timesteps(currentStep)
+            Dim nextLink As App.Stopline.Timesteps.LinkTimestepBase = stoplineSet.Results.timesteps(nextStep)
 
             ' With a single source, the source split would equal the totals, so the shared
             ' combining path is used. That path also fills the queue and source-queue values.
             If (stoplineSet.InputData.UpstreamSources.Count() = 1) Then
 
-                Dim timestepPairs As New List(Of Tuple(Of App.Stopline.Timesteps.Link2, App.Stopline.Timesteps.Link2, Boolean))
+                Dim timestepPairs As New List(Of Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean))
 
-                timestepPairs.Add(New Tuple(Of App.Stopline.Timesteps.Link2, App.Stopline.Timesteps.Link2, Boolean)(currentLink, nextLink, False))
+                timestepPairs.Add(New Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean)(currentLink, nextLink, False))
 
                 Dim sample As FlowSample = CombineTimesteps(view, timestepPairs, fraction)
 
@@ -112,8 +112,8 @@ Namespace App.Views
                 Dim nextFlow As Double = 0.0R
                 Dim occupancy As Double = 0.0R
                 Dim nextOccupancy As Double = 0.0R
-                Dim cell As Cell2 = currentLink.Cells(i)
-                Dim cell2 As Cell2 = nextLink.Cells(i)
+                Dim cell As CellTimestepBase = currentLink.Cells(i)
+                Dim cell2 As CellTimestepBase = nextLink.Cells(i)
 
                 ' Only SourceStoplineTimestep cells carry a per-source split. Other cells add 0 to
                 ' both series, so the series length still equals the cell count. The next
@@ -185,7 +185,7 @@ Namespace App.Views
                 Return Nothing
             End If
 
-            Dim timestepPairs As New List(Of Tuple(Of App.Stopline.Timesteps.Link2, App.Stopline.Timesteps.Link2, Boolean))
+            Dim timestepPairs As New List(Of Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean))
 
             For Each current As NetworkModel.Approach In stream.Links
 
@@ -202,9 +202,9 @@ Namespace App.Views
                 If (upstreamSourceOnRouteOfInterest) Then
 
                     Dim stoplineSet As IStoplineSet = view.DataFileTransyt(segment)(current)
-                    Dim currentLink As App.Stopline.Timesteps.Link2 = stoplineSet.Results.timesteps(currentStep)
-                    Dim nextLink As App.Stopline.Timesteps.Link2 = stoplineSet.Results.timesteps(nextStep)
-                    timestepPairs.Add(New Tuple(Of App.Stopline.Timesteps.Link2, App.Stopline.Timesteps.Link2, Boolean)(currentLink, nextLink, False))
+                    Dim currentLink As App.Stopline.Timesteps.LinkTimestepBase = stoplineSet.Results.timesteps(currentStep)
+                    Dim nextLink As App.Stopline.Timesteps.LinkTimestepBase = stoplineSet.Results.timesteps(nextStep)
+                    timestepPairs.Add(New Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean)(currentLink, nextLink, False))
                 End If
             Next
 
@@ -219,7 +219,7 @@ Namespace App.Views
         ''' towards the next timestep. The cell count is taken from the first pair, so every pair
         ''' must have at least that many cells.
         ''' </summary>
-        Private Shared Function CombineTimesteps(view As TransytNetconView, timestepPairs As List(Of Tuple(Of App.Stopline.Timesteps.Link2, App.Stopline.Timesteps.Link2, Boolean)), fraction As Double) As FlowSample
+        Private Shared Function CombineTimesteps(view As TransytNetconView, timestepPairs As List(Of Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean)), fraction As Double) As FlowSample
 
             ' With no pairs, lastCell stays 0 and the loop still runs once, so each series gets a
             ' single 0.
@@ -243,10 +243,10 @@ Namespace App.Views
                 Dim queue As Double = 0.0R
                 Dim nextQueue As Double = 0.0R
 
-                For Each current As Tuple(Of App.Stopline.Timesteps.Link2, App.Stopline.Timesteps.Link2, Boolean) In timestepPairs
+                For Each current As Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean) In timestepPairs
 
-                    Dim cell As Cell2 = current.Item1.Cells(i)
-                    Dim cell2 As Cell2 = current.Item2.Cells(i)
+                    Dim cell As CellTimestepBase = current.Item1.Cells(i)
+                    Dim cell2 As CellTimestepBase = current.Item2.Cells(i)
 
                     flow += cell.Flow.hour
                     nextFlow += cell2.Flow.hour
@@ -275,7 +275,7 @@ Namespace App.Views
             ' When no pair is a SourceLink, it stays 0.
             Dim sourceQueue As Double = 0.0R
 
-            For Each current As Tuple(Of App.Stopline.Timesteps.Link2, App.Stopline.Timesteps.Link2, Boolean) In timestepPairs
+            For Each current As Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean) In timestepPairs
 
                 If (TypeOf current.Item1 Is SourceLink) Then
 
@@ -355,11 +355,11 @@ Namespace App.Views
             End If
 
             Dim intervalResults As IStoplineResults = iresults.Results
-            Dim lastTimestepStart As App.Stopline.Timesteps.Link2 = intervalResults.timesteps(currentStep)
-            Dim nextTimestepStart As App.Stopline.Timesteps.Link2 = intervalResults.timesteps(nextStep)
+            Dim lastTimestepStart As App.Stopline.Timesteps.LinkTimestepBase = intervalResults.timesteps(currentStep)
+            Dim nextTimestepStart As App.Stopline.Timesteps.LinkTimestepBase = intervalResults.timesteps(nextStep)
 
-            Dim timestepsResults As New List(Of Tuple(Of App.Stopline.Timesteps.Link2, App.Stopline.Timesteps.Link2, Boolean))
-            timestepsResults.Add(New Tuple(Of App.Stopline.Timesteps.Link2, App.Stopline.Timesteps.Link2, Boolean)(lastTimestepStart, nextTimestepStart, True))
+            Dim timestepsResults As New List(Of Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean))
+            timestepsResults.Add(New Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean)(lastTimestepStart, nextTimestepStart, True))
 
             Dim sample As FlowSample = CombineTimesteps(view, timestepsResults, fraction)
 
@@ -400,15 +400,15 @@ Namespace App.Views
                 Return Nothing
             End If
 
-            Dim timestepPairs As New List(Of Tuple(Of App.Stopline.Timesteps.Link2, App.Stopline.Timesteps.Link2, Boolean))
+            Dim timestepPairs As New List(Of Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean))
 
             ' Each approach's results are looked up in the current segment only.
             For Each current As NetworkModel.Approach In stream.Links
 
                 Dim stoplineSet As IStoplineSet = view.DataFileTransyt(segment)(current)
-                Dim timestep0 As App.Stopline.Timesteps.Link2 = stoplineSet.Results.timesteps(currentStep)
-                Dim timestep1 As App.Stopline.Timesteps.Link2 = stoplineSet.Results.timesteps(nextStep)
-                timestepPairs.Add(New Tuple(Of App.Stopline.Timesteps.Link2, App.Stopline.Timesteps.Link2, Boolean)(timestep0, timestep1, False))
+                Dim timestep0 As App.Stopline.Timesteps.LinkTimestepBase = stoplineSet.Results.timesteps(currentStep)
+                Dim timestep1 As App.Stopline.Timesteps.LinkTimestepBase = stoplineSet.Results.timesteps(nextStep)
+                timestepPairs.Add(New Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean)(timestep0, timestep1, False))
             Next
 
             Return CombineTimesteps(view, timestepPairs, fraction)

@@ -39,7 +39,7 @@ Namespace App.Stopline.Timesteps
         ''' Spelled timesteps here but Timesteps in the detailed results; VB names are not
         ''' case-sensitive.
         ''' </summary>
-        ReadOnly Property timesteps As Link2()
+        ReadOnly Property timesteps As LinkTimestepBase()
         ReadOnly Property FlowMeanModulusOfError As Double
         ReadOnly Property PedWalkOnRedFlowDuringGreen As FrameworkModelUnits.Flow.UnitFlowPCU
         ReadOnly Property PedWalkOnRedFlowDuringAfterGreen As FrameworkModelUnits.Flow.UnitFlowPCU

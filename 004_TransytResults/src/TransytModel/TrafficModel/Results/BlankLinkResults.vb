@@ -201,7 +201,7 @@ Namespace TransytModel.TrafficModel.Results
         ''' Returns Nothing rather than an empty array, so callers that loop over timesteps must
         ''' check first.
         ''' </summary>
-        Public ReadOnly Property timesteps As Link2() Implements IStoplineResults.timesteps
+        Public ReadOnly Property timesteps As LinkTimestepBase() Implements IStoplineResults.timesteps
             Get
                 Return Nothing
             End Get

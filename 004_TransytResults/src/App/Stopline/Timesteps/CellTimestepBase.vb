@@ -1,5 +1,5 @@
 Namespace App.Stopline.Timesteps
-Public MustInherit Class Cell2
+Public MustInherit Class CellTimestepBase
     Public Sub New(flowIn As FrameworkModelUnits.Flow.UnitFlowPCU, occupancyIn As MeasureModel.Occupancy, queueIn As MeasureModel.Occupancy, maxOccupancyIn As MeasureModel.Occupancy, justPi As Boolean)
         Flow = flowIn
         Occupancy = occupancyIn

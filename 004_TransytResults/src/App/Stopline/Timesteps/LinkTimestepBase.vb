@@ -1,6 +1,6 @@
 Namespace App.Stopline.Timesteps
-Public MustInherit Class Link2
-    Public MustOverride ReadOnly Property Cells As Cell2()
+Public MustInherit Class LinkTimestepBase
+    Public MustOverride ReadOnly Property Cells As CellTimestepBase()
     Public ReadOnly OutFlow As FrameworkModelUnits.Flow.UnitFlowPCU
     Public ReadOnly EntryFlow As FrameworkModelUnits.Flow.UnitFlowPCU
     Public Sub New(resultEntryFlowIn As FrameworkModelUnits.Flow.UnitFlowPCU, resultOutFlowIn As FrameworkModelUnits.Flow.UnitFlowPCU, justPi As Boolean)
