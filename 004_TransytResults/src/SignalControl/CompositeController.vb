@@ -5,7 +5,7 @@ Namespace SignalControl
 ''' Treats several phases of one controller as a single unit. An empty list throws.
 ''' </summary>
 Public Class CompositeController
-    Public ReadOnly _phases As List(Of SignalPhase2)
+    Public ReadOnly _phases As List(Of ControllerStreamPhase)
 
     Public ReadOnly Property ControllerStream As ControllerStream2
         Get
@@ -15,14 +15,14 @@ Public Class CompositeController
         End Get
     End Property
 
-    Public ReadOnly Property FirstPhase As SignalPhase2
+    Public ReadOnly Property FirstPhase As ControllerStreamPhase
         Get
             Return _phases(0)
         End Get
     End Property
 
 
-    Public Sub New(phasesIn As List(Of SignalPhase2))
+    Public Sub New(phasesIn As List(Of ControllerStreamPhase))
         ' The caller's list is stored by reference, so later changes to it bypass the checks
         ' below.
         Me._phases = phasesIn

@@ -19,19 +19,19 @@ Namespace SignalControl
         ''' to Count with no gaps.
         ''' </summary>
         Private stagesDictionary As New Dictionary(Of Integer, Stage) 'The Id is the Index in arraylist + 1.
-        Private phasesDictionary As New Dictionary(Of String, SignalPhase2)
-        Private intergreensDictionary As New Dictionary(Of SignalPhase2, Dictionary(Of SignalPhase2, Integer))
+        Private phasesDictionary As New Dictionary(Of String, ControllerStreamPhase)
+        Private intergreensDictionary As New Dictionary(Of ControllerStreamPhase, Dictionary(Of ControllerStreamPhase, Integer))
         ReadOnly Property TRANSYTStages As IDictionary(Of Integer, Stage)
             Get
                 Return stagesDictionary
             End Get
         End Property
-        ReadOnly Property Phases As IDictionary(Of String, SignalPhase2)
+        ReadOnly Property Phases As IDictionary(Of String, ControllerStreamPhase)
             Get
                 Return phasesDictionary
             End Get
         End Property
-        ReadOnly Property Intergreens As Dictionary(Of SignalPhase2, Dictionary(Of SignalPhase2, Integer))
+        ReadOnly Property Intergreens As Dictionary(Of ControllerStreamPhase, Dictionary(Of ControllerStreamPhase, Integer))
             Get
                 Return intergreensDictionary
             End Get
@@ -49,7 +49,7 @@ Namespace SignalControl
         ''' Neighbours must be linked before RedistributeOffsets, because Length and EndTime read
         ''' NextStage.
         ''' </summary>
-        Public Sub Load(ByVal stagesIn As Dictionary(Of Integer, Stage), ByVal phasesIn As Dictionary(Of String, SignalPhase2), ByVal intergreensIn As Dictionary(Of SignalPhase2, Dictionary(Of SignalPhase2, Integer)))
+        Public Sub Load(ByVal stagesIn As Dictionary(Of Integer, Stage), ByVal phasesIn As Dictionary(Of String, ControllerStreamPhase), ByVal intergreensIn As Dictionary(Of ControllerStreamPhase, Dictionary(Of ControllerStreamPhase, Integer)))
             stagesDictionary = stagesIn
             phasesDictionary = phasesIn
             intergreensDictionary = intergreensIn
@@ -149,7 +149,7 @@ Namespace SignalControl
                 text += ControlChars.NewLine
             Next
             text += ControlChars.NewLine
-            For Each current2 As SignalPhase2 In Phases.Values
+            For Each current2 As ControllerStreamPhase In Phases.Values
                 For Each current3 As PhaseGreenPeriod In current2.GreenPeriods
                     current3.ComputeTimes()
                     text += String.Format("Phase: {0} - GreenPeriod - Start Time: {1} - End Time: {2} - Duration: {3} - Minimum: {4} - Maximum: {5} - Effective Start Time: {6} - Effective End Time: {7}", New Object() {current2.Id, current3.ActualStartTime, current3.ActualEndTime, current3.ActualDuration, current2.MinimumGreen, current2.MaximumGreen, current3.EffectiveStartTime, current3.EffectiveEndTime})
@@ -328,7 +328,7 @@ Namespace SignalControl
         ''' </summary>
         Public Sub ApplyGreenPeriods()
             For Each current As ControllerStream2 In controllerStreamsDictionary.Values
-                For Each current2 As SignalPhase2 In current.Phases.Values
+                For Each current2 As ControllerStreamPhase In current.Phases.Values
                     For Each current3 As PhaseGreenPeriod In current2.GreenPeriods
                         current3.ComputeTimes()
                     Next
@@ -381,8 +381,8 @@ Namespace SignalControl
         ''' </summary>
         Public Function CalculateOverlapPenalty(ByVal controllerStream As ControllerStream2) As Integer
             Dim num As Integer = 0
-            For Each current As SignalPhase2 In controllerStream.Phases.Values
-                For Each current2 As SignalPhase2 In controllerStream.Phases.Values
+            For Each current As ControllerStreamPhase In controllerStream.Phases.Values
+                For Each current2 As ControllerStreamPhase In controllerStream.Phases.Values
                     ' Every phase pair needs an entry, or the lookup throws. A negative value
                     ' means no intergreen applies.
                     Dim num2 As Integer = controllerStream.Intergreens(current)(current2)
@@ -552,10 +552,10 @@ Namespace SignalControl
         ''' <summary>
         ''' A phase is added once per matching green period, so it can appear more than once.
         ''' </summary>
-        ReadOnly Property PhasesInStage As IList(Of SignalPhase2)
+        ReadOnly Property PhasesInStage As IList(Of ControllerStreamPhase)
             Get
-                Dim phaseList As New List(Of SignalPhase2)
-                For Each phase As SignalPhase2 In Controller.Phases.Values
+                Dim phaseList As New List(Of ControllerStreamPhase)
+                For Each phase As ControllerStreamPhase In Controller.Phases.Values
                     For Each greenPeriod As PhaseGreenPeriod In phase.GreenPeriods
                         If greenPeriod.StartStageId = Me.Id Or greenPeriod.EndStageId = Me.Id Then
                             phaseList.Add(phase)

@@ -216,19 +216,19 @@ Friend Class TransytModelBuilder
             con1Stages.Add(trnStage.Id, trnStage)
         Next
 
-        Dim controllerPhases As New Dictionary(Of String, SignalPhase2)
+        Dim controllerPhases As New Dictionary(Of String, ControllerStreamPhase)
 
         For Each phs As TRANSYTDataModel.TRANSYTData.SignalPhase In con.Phases.Phases
-            Dim ph As SignalPhase2 = CreatePhase(signalControllerStreamConfig, phs, con1Stages)
+            Dim ph As ControllerStreamPhase = CreatePhase(signalControllerStreamConfig, phs, con1Stages)
             controllerPhases.Add(ph.Id, ph)
         Next
 
         ' Full n-by-n matrix, including each phase to itself. -1 marks a pair with no intergreen
         ' given.
-        Dim intergreens As New Dictionary(Of SignalPhase2, Dictionary(Of SignalPhase2, Integer))
-        For Each ph As SignalPhase2 In controllerPhases.Values
-            intergreens.Add(ph, New Dictionary(Of SignalPhase2, Integer))
-            For Each ph2 As SignalPhase2 In controllerPhases.Values
+        Dim intergreens As New Dictionary(Of ControllerStreamPhase, Dictionary(Of ControllerStreamPhase, Integer))
+        For Each ph As ControllerStreamPhase In controllerPhases.Values
+            intergreens.Add(ph, New Dictionary(Of ControllerStreamPhase, Integer))
+            For Each ph2 As ControllerStreamPhase In controllerPhases.Values
                 intergreens(ph).Add(ph2, -1)
             Next
         Next
@@ -239,8 +239,8 @@ Friend Class TransytModelBuilder
             ' Entries naming a phase outside this stream are skipped. Negative values leave the -1
             ' marker.
             If controllerPhases.ContainsKey(FromPhase) AndAlso controllerPhases.ContainsKey(ToPhase) Then
-                Dim con1 As SignalPhase2 = controllerPhases(FromPhase)
-                Dim con2 As SignalPhase2 = controllerPhases(ToPhase)
+                Dim con1 As ControllerStreamPhase = controllerPhases(FromPhase)
+                Dim con2 As ControllerStreamPhase = controllerPhases(ToPhase)
                 Dim value As Integer = ig.Value.Value
                 If value >= 0 Then
                     intergreens(con1)(con2) = value
@@ -260,7 +260,7 @@ Friend Class TransytModelBuilder
 
     End Function
 
-    Private Shared Function CreatePhase(ByVal controller As ControllerStream2, ByVal signalPhase As TRANSYTDataModel.TRANSYTData.SignalPhase, ByVal con1Stages As Dictionary(Of Integer, Stage)) As SignalPhase2
+    Private Shared Function CreatePhase(ByVal controller As ControllerStream2, ByVal signalPhase As TRANSYTDataModel.TRANSYTData.SignalPhase, ByVal con1Stages As Dictionary(Of Integer, Stage)) As ControllerStreamPhase
 
         Dim transytPhaseID As String = signalPhase.UniqueID.Value
         Dim minimumGreen As Integer = signalPhase.MinimumGreen.Value
@@ -270,7 +270,7 @@ Friend Class TransytModelBuilder
         Dim isPedestrian As Boolean = signalPhase.Type.Value = Framework.FrameworkData.MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian
         Dim blackoutTime As Integer = signalPhase.BlackoutTime.Value
 
-        Dim controllerPhase As New SignalPhase2(controller, transytPhaseID, minimumGreen, maximumGreen, startDisplacement, endDisplacement, isPedestrian, blackoutTime)
+        Dim controllerPhase As New ControllerStreamPhase(controller, transytPhaseID, minimumGreen, maximumGreen, startDisplacement, endDisplacement, isPedestrian, blackoutTime)
 
         Dim phaseGreens As New List(Of PhaseGreenPeriod)
         For Each trnPhase As TRANSYTDataModel.TRANSYTData.GreenPeriod In signalPhase.GreenPeriods.GreenPeriods
@@ -282,7 +282,7 @@ Friend Class TransytModelBuilder
         Return controllerPhase
 
     End Function
-    Private Shared Function CreateGreenPeriod(ByVal controller As ControllerStream2, ByVal controllerPhase As SignalPhase2, ByVal trnPhaseGreen As TRANSYTDataModel.TRANSYTData.GreenPeriod, ByVal TransytStages As Dictionary(Of Integer, Stage)) As PhaseGreenPeriod
+    Private Shared Function CreateGreenPeriod(ByVal controller As ControllerStream2, ByVal controllerPhase As ControllerStreamPhase, ByVal trnPhaseGreen As TRANSYTDataModel.TRANSYTData.GreenPeriod, ByVal TransytStages As Dictionary(Of Integer, Stage)) As PhaseGreenPeriod
 
         ' Throws KeyNotFoundException if the starting or ending stage index is not a stage of this
         ' stream.
@@ -299,7 +299,7 @@ Friend Class TransytModelBuilder
 
             Dim transytControllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream = data.Network.GetControllerStream(c2.Id)
 
-            For Each phase As SignalPhase2 In c2.Phases.Values
+            For Each phase As ControllerStreamPhase In c2.Phases.Values
                 ' Green periods are matched by 1-based position. This relies on GreenPeriods
                 ' keeping the order in which they were read from the data.
                 Dim greenTimes As Integer = 1

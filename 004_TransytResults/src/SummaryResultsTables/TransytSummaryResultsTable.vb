@@ -44,56 +44,56 @@ Namespace SummaryResultsTables
                 AndAlso (sourceDataFile.AnalysisSetManager.GetDataSets().Count > 1 Or sourceDataFile.DemandSetManager.GetDataSets().Count > 1) Then
                 listResults.Add(New ColumnDefinition(String.Format(Localisation.Translator.Translate(("{0}Set ID{1}")), "<TD><B>", "</B></TD>"), _
                                              ResultKind.Header, _
-                                             SignalPhase2.SetId, True))
+                                             SummaryResultColumn.SetId, True))
             End If
 
             If transytdataFile.TransytData.Options.SummaryResults.SummaryResultsShowCycleTime.IsTrue Then
                 listResults.Add(New ColumnDefinition(String.Format(Localisation.Translator.Translate(("{0}Cycle time (s){1}")), "<TD><B>", "</B></TD>"), _
                                              ResultKind.Standard, _
-                                             SignalPhase2.CycleTime, True))
+                                             SummaryResultColumn.CycleTime, True))
             End If
 
             If transytdataFile.TransytData.Options.SummaryResults.SummaryResultsShowPI.IsTrue Then
                 listResults.Add(New ColumnDefinition(String.Format(Localisation.Translator.Translate(("{0}PI ({2}){1}")), "<TD><B>", "</B></TD>", performanceIndexValue.State.Value), _
                              ResultKind.Standard, _
-                             SignalPhase2.PerformanceIndex, True))
+                             SummaryResultColumn.PerformanceIndex, True))
 
             End If
 
             If transytdataFile.TransytData.Options.SummaryResults.SummaryResultsShowPIunweighted.IsTrue Then
                 listResults.Add(New ColumnDefinition(String.Format(Localisation.Translator.Translate(("{0}PI (unweighted) ({2}){1}")), "<TD><B>", "</B></TD>", performanceIndexValue.State.Value), _
                             ResultKind.Standard, _
-                            SignalPhase2.UnweightedPerformanceIndex, True))
+                            SummaryResultColumn.UnweightedPerformanceIndex, True))
             End If
 
             If transytdataFile.TransytData.Options.SummaryResults.SummaryResultsShowAverageSpeed.IsTrue Then
                 listResults.Add(New ColumnDefinition(String.Format(Localisation.Translator.Translate(("{0}Average speed ({2}){1}")), "<TD><B>", "</B></TD>", meanSpeedValue.State.Value), _
                             ResultKind.Standard, _
-                            SignalPhase2.AverageSpeed, True))
+                            SummaryResultColumn.AverageSpeed, True))
             End If
 
             If transytdataFile.TransytData.Options.SummaryResults.SummaryResultsShowTotalDelay.IsTrue Then
                 listResults.Add(New ColumnDefinition(String.Format(Localisation.Translator.Translate(("{0}Total delay ({2}){1}")), "<TD><B>", "</B></TD>", totalDelayValue.State.Value), _
                              ResultKind.Standard, _
-                             SignalPhase2.TotalDelay, True))
+                             SummaryResultColumn.TotalDelay, True))
             End If
 
             If transytdataFile.TransytData.Options.SummaryResults.SummaryResultsShowHighestDOS.IsTrue Then
                 listResults.Add(New ColumnDefinition(String.Format(Localisation.Translator.Translate(("{0}Highest DOS{1}")), "<TD><B>", "</B></TD>"), _
                              ResultKind.Standard, _
-                             SignalPhase2.HighestDos, True))
+                             SummaryResultColumn.HighestDos, True))
             End If
 
             If transytdataFile.TransytData.Options.SummaryResults.SummaryResultsShowNumberOversaturated.IsTrue Then
                 listResults.Add(New ColumnDefinition(String.Format(Localisation.Translator.Translate(("{0}Number oversaturated{1}")), "<TD><B>", "</B></TD>"), _
                              ResultKind.Standard, _
-                             SignalPhase2.NumberOversaturated, True))
+                             SummaryResultColumn.NumberOversaturated, True))
             End If
 
             If transytdataFile.TransytData.Options.SummaryResults.SummaryResultsShowWithinCapacity.IsTrue Then
                 listResults.Add(New ColumnDefinition(String.Format(Localisation.Translator.Translate(("{0}Within capacity{1}")), "<TD><B>", "</B></TD>"), _
                              ResultKind.Standard, _
-                             SignalPhase2.WithinCapacity, True))
+                             SummaryResultColumn.WithinCapacity, True))
             End If
 
             Return listResults

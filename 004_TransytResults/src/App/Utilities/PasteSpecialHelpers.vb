@@ -872,10 +872,10 @@ Namespace SummaryTables
 Public Class ColumnDefinition
     Public ReadOnly _columnTitle As String
     Public ReadOnly _resultKind As ResultKind
-    Public ReadOnly _xpath As SignalPhase2
+    Public ReadOnly _xpath As SummaryResultColumn
     Public ReadOnly _isVisible As Boolean
 
-    Public Sub New(columnTitleIn As String, typeIn As ResultKind, xpathIn As SignalPhase2, isVisibleColumnIn As Boolean)
+    Public Sub New(columnTitleIn As String, typeIn As ResultKind, xpathIn As SummaryResultColumn, isVisibleColumnIn As Boolean)
         _columnTitle = columnTitleIn
         _resultKind = typeIn
         _xpath = xpathIn

@@ -58,7 +58,7 @@ Namespace TRANSYT_GUI.SummaryResults
                     Dim newSummaryResultsTableItem As CellValue = Nothing
 
                     Select Case result._xpath
-                        Case SignalPhase2.SetId
+                        Case SummaryResultColumn.SetId
                             newSummaryResultsTableItem = CreateCell(DataItemEditorFactory.Create(context.DataFile, summaryResultsFreeway.HighestDOS), False)
                             newSummaryResultsTableItem._useForeColour = False
                             If (context.DataFile.AnalysisSetManager.GetDataSets()).Count = 1 Then
@@ -70,11 +70,11 @@ Namespace TRANSYT_GUI.SummaryResults
                                     String.Format("A{0}<br/>D{1}", context.DataFile.AnalysisSetManager.CurrentDataSet.ID.Value, _
                                                   context.DataFile.DemandSetManager.CurrentDataSet.ID.Value)
                             End If
-                        Case SignalPhase2.PerformanceIndex
+                        Case SummaryResultColumn.PerformanceIndex
                             newSummaryResultsTableItem = CreateCell(DataItemEditorFactory.Create(context.DataFile, summaryResultsFreeway.PerformanceIndex))
-                        Case SignalPhase2.TotalDelay
+                        Case SummaryResultColumn.TotalDelay
                             newSummaryResultsTableItem = CreateCell(DataItemEditorFactory.Create(context.DataFile, summaryResultsFreeway.TotalNetworkDelay))
-                        Case SignalPhase2.HighestDos
+                        Case SummaryResultColumn.HighestDos
                             newSummaryResultsTableItem = CreateCell(DataItemEditorFactory.Create(context.DataFile, summaryResultsFreeway.HighestDOS))
 
                             Dim value As String = summaryResultsFreeway.LTSWithHighestDOS.Value
@@ -111,7 +111,7 @@ Namespace TRANSYT_GUI.SummaryResults
                                     newSummaryResultsTableItem._value = String.Format("{0}{1}", prefix, postfix)
                                 End If
                             End If
-                        Case SignalPhase2.NumberOversaturated
+                        Case SummaryResultColumn.NumberOversaturated
                             newSummaryResultsTableItem = CreateCell(DataItemEditorFactory.Create(context.DataFile, summaryResultsFreeway.NumberOfOversaturatedLTS))
                             If transytdataFile.UseEntryLaneSimulation() Then
                                 newSummaryResultsTableItem._value = ""
@@ -120,16 +120,16 @@ Namespace TRANSYT_GUI.SummaryResults
                                 newSummaryResultsTableItem._value = String.Format(Localisation.Translator.Translate(("{0} ({1}%)")), summaryResultsFreeway.NumberOfOversaturatedLTS.Value, summaryResultsFreeway.PercentageOfOversaturatedLTS.Value)
                             End If
 
-                        Case SignalPhase2.CycleTime
+                        Case SummaryResultColumn.CycleTime
                             newSummaryResultsTableItem = CreateCell(DataItemEditorFactory.Create(context.DataFile, summaryResultsFreeway.CycleTimeUsed))
 
-                        Case SignalPhase2.UnweightedPerformanceIndex
+                        Case SummaryResultColumn.UnweightedPerformanceIndex
                             newSummaryResultsTableItem = CreateCell(DataItemEditorFactory.Create(context.DataFile, summaryResultsFreeway.Advanced.UnweightedPerformanceIndex), True)
 
-                        Case SignalPhase2.AverageSpeed
+                        Case SummaryResultColumn.AverageSpeed
                             newSummaryResultsTableItem = CreateCell(DataItemEditorFactory.Create(context.DataFile, summaryResultsFreeway.JourneyTimes.MeanJourneySpeed))
 
-                        Case SignalPhase2.WithinCapacity
+                        Case SummaryResultColumn.WithinCapacity
                             newSummaryResultsTableItem = CreateCell(DataItemEditorFactory.Create(context.DataFile, summaryResultsFreeway.NetworkWithinCapacity))
 
                             If transytdataFile.UseEntryLaneSimulation() Then

@@ -435,7 +435,7 @@ Public Class VissimConnector
         For Each loVissimGroup As Object In vissimController.sgs
             Dim lsGroupNo As String = loVissimGroup.AttValue("No")
             If controllerStream.Phases.ContainsKey(lsGroupNo) Then
-                Dim loPhase As SignalPhase2 = controllerStream.Phases(lsGroupNo)
+                Dim loPhase As ControllerStreamPhase = controllerStream.Phases(lsGroupNo)
                 If loController.SignalGroups.ContainsKey(CInt(lsGroupNo)) Then
                     Dim loGroup As SignalGroup = loController.SignalGroups(CInt(lsGroupNo))
                     ' Groups with a matching phase have their green periods replaced outright.

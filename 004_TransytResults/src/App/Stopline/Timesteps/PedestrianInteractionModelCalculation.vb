@@ -40,7 +40,7 @@ Namespace App.Stopline.Timesteps
             Dim underGreen As Double = 0.0
             Dim overGreen As Double = 0.0
 
-            For Each phase As SignalPhase2 In signalController.Phases.Values
+            For Each phase As ControllerStreamPhase In signalController.Phases.Values
                 For Each greenPeriod As PhaseGreenPeriod In phase.GreenPeriods
                     If greenPeriod.ActualDuration > phase.MaximumGreen Then
                         overGreen += signalController.Signals.PhaseMaximumBrokenPenalty * (greenPeriod.ActualDuration - phase.MaximumGreen)

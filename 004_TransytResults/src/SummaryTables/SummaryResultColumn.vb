@@ -1,5 +1,5 @@
 Namespace SummaryTables
-    Public Enum SignalPhase2
+    Public Enum SummaryResultColumn
         O_Rush
         MainRush
         A_Rush

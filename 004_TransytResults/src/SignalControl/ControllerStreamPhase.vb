@@ -2,7 +2,7 @@ Namespace SignalControl
 ''' <summary>
 ''' A phase of one stream. It is active at a time when any of its green periods is.
 ''' </summary>
-Public Class SignalPhase2
+Public Class ControllerStreamPhase
 
     Public ReadOnly Controller As ControllerStream2
     Public ReadOnly Id As String
