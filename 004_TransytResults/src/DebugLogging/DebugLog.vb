@@ -6,7 +6,7 @@ Namespace DebugLogging
 Friend Class DebugLog
 
 	Private _logFileName As String
-	Private streamWriter_0 As System.IO.StreamWriter
+	Private _logWriter As System.IO.StreamWriter
 	Private _sinks As New System.Collections.Generic.List(Of IStringProvider)()
 	' The application log of the thread that made this log: each thread's My.Application has a log
 	' of its own on the same file, and under Mono a second one cannot open the file while the first
@@ -27,15 +27,15 @@ Friend Class DebugLog
 
 		Dim smodDescription As String = App.FileLoading.SystemInfo.PlatformDescription()
 
-		Me.streamWriter_0 = New System.IO.StreamWriter(Me._logFileName)
-		Me.streamWriter_0.WriteLine(String.Format("{0} {1} Debug Log File", My.Application.Info.Title, smodDescription))
-		Me.streamWriter_0.WriteLine(String.Format("Log Created On: {0}", System.DateTime.Now.ToString()))
-		Me.streamWriter_0.WriteLine(String.Format("Application Version: {0}", version))
-		Me.streamWriter_0.WriteLine(String.Format("Application Description: {0}", description))
+		Me._logWriter = New System.IO.StreamWriter(Me._logFileName)
+		Me._logWriter.WriteLine(String.Format("{0} {1} Debug Log File", My.Application.Info.Title, smodDescription))
+		Me._logWriter.WriteLine(String.Format("Log Created On: {0}", System.DateTime.Now.ToString()))
+		Me._logWriter.WriteLine(String.Format("Application Version: {0}", version))
+		Me._logWriter.WriteLine(String.Format("Application Description: {0}", description))
 		' The build time comes from the calling assembly's file header, not from version data.
-		Me.streamWriter_0.WriteLine(String.Format("Application Build: {0}", Me.GetBuildDate(System.Reflection.Assembly.GetCallingAssembly().Location).ToUniversalTime()))
-		Me.streamWriter_0.WriteLine("")
-		Me.streamWriter_0.Flush()
+		Me._logWriter.WriteLine(String.Format("Application Build: {0}", Me.GetBuildDate(System.Reflection.Assembly.GetCallingAssembly().Location).ToUniversalTime()))
+		Me._logWriter.WriteLine("")
+		Me._logWriter.Flush()
 	End Sub
 
 	Public ReadOnly Property LogFileName() As String
@@ -77,7 +77,7 @@ Friend Class DebugLog
 	''' The log does not survive Dispose, so SendErrorReport must run before it.
 	''' </summary>
 	Public Sub Dispose()
-		Me.streamWriter_0.Close()
+		Me._logWriter.Close()
 
 		Try
 			System.IO.File.Delete(Me._logFileName)
@@ -103,8 +103,8 @@ Friend Class DebugLog
 		End If
 
 		If nonInteractiveBool = False Or App.Common.AppState.DebugMode Then
-			Me.streamWriter_0.WriteLine(String.Format("{0}: {1}", System.DateTime.Now.ToString(), logString))
-			Me.streamWriter_0.Flush()
+			Me._logWriter.WriteLine(String.Format("{0}: {1}", System.DateTime.Now.ToString(), logString))
+			Me._logWriter.Flush()
 		End If
 	End Sub
 
