@@ -21,15 +21,15 @@ Namespace TransytAnalysis
             Return DataItemFactory.GetDemandSetDataGroups(CType(DataFile, DataFileTransyt).TransytData)
         End Function
 
-        Protected Overrides Function CreateDataItem(interface4_0 As IHierarchyNode) _
+        Protected Overrides Function CreateDataItem(item As IHierarchyNode) _
             As ISimpleDataSource
-            Return DataItemFactory.GetDemandSetDataGroup(interface4_0)
+            Return DataItemFactory.GetDemandSetDataGroup(item)
         End Function
 
-        Protected Overrides Sub ApplyToMatchedNodes(xmlNode_0 As XmlNode,
+        Protected Overrides Sub ApplyToMatchedNodes(compositeNode As XmlNode,
                                                     targetNodes As IList(Of XmlNode))
             Try
-                Select Case xmlNode_0.LocalName
+                Select Case compositeNode.LocalName
                     Case "NormalJourneyDist", "NormalJourneyTime", "AvgJourneyDist", "AvgJourneyTime", "BusJourneyDist",
                          "BusJourneyTime", "TramJourneyDist", "TramJourneyTime", "PedestrianJourneyDist",
                          "PedestrianJourneyTime", "NormalFlowVeh", "BusFlowVeh", "TramFlowVeh", "FixedFlow",
@@ -56,38 +56,38 @@ Namespace TransytAnalysis
                             myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                         Next
                         ' Plain sum across the source demand sets. Example: 100 and 250 give 350.
-                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
+                        compositeNode.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
                     Case "FixedFlowVeh", "FixedFlowPCU"
                         Dim myTotal As Double = 0
                         For Each node As XmlNode In targetNodes
                             myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                         Next
-                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
+                        compositeNode.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
                     Case "BusFlow", "PedestrianFlow", "TramFlow"
                         ' Summed only when the grandparent is a Flowelement; elsewhere the
                         ' composite's value is left as it is.
-                        If xmlNode_0.ParentNode.ParentNode.Name = "Flowelement" Then
+                        If compositeNode.ParentNode.ParentNode.Name = "Flowelement" Then
                             Dim myTotal As Double = 0
                             For Each node As XmlNode In targetNodes
                                 myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                             Next
-                            xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
+                            compositeNode.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
                         End If
                     Case "NormalFlow"
                         ' NormalFlow sits one level deeper than the bus, tram and pedestrian
                         ' flows, hence the extra ParentNode.
-                        If xmlNode_0.ParentNode.ParentNode.ParentNode.Name = "Flowelement" Then
+                        If compositeNode.ParentNode.ParentNode.ParentNode.Name = "Flowelement" Then
                             Dim myTotal As Double = 0
                             For Each node As XmlNode In targetNodes
                                 myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                             Next
-                            xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
+                            compositeNode.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
                         End If
                     Case "FlowMatrix", "FromLocation", "ToLocation"
                         ' Takes the first source's text only. With no sources the composite keeps
                         ' its own value.
                         For Each node As XmlNode In targetNodes
-                            xmlNode_0.InnerText = node.InnerText
+                            compositeNode.InnerText = node.InnerText
                             Exit For
                         Next
                     Case "DIRECTFlows"
@@ -110,10 +110,10 @@ Namespace TransytAnalysis
                             totalList.Add(XmlHelpers.UtilXmlIO.WriteDouble(Value))
                         Next
 
-                        xmlNode_0.InnerText = totalList.ToString
+                        compositeNode.InnerText = totalList.ToString
                     Case "CalculatedFlow"
                         ' The composite's calculated flow is reset to zero.
-                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteInteger(0)
+                        compositeNode.InnerText = XmlHelpers.UtilXmlIO.WriteInteger(0)
                     Case "AutoCalculate"
                         'true only if all are true
                         Dim myAuto As Boolean = True
@@ -123,17 +123,17 @@ Namespace TransytAnalysis
                                 myAuto = False
                             End If
                         Next
-                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteBoolean(myAuto)
+                        compositeNode.InnerText = XmlHelpers.UtilXmlIO.WriteBoolean(myAuto)
 
                     Case "AllocationType"
                         ' The composite always uses a fixed allocation with a DIRECT profile,
                         ' which matches the DIRECTFlows lists summed above.
-                        xmlNode_0.InnerText = "Fixed"
+                        compositeNode.InnerText = "Fixed"
                     Case "Percentage"
                         ' The percentage is reset to zero along with the fixed allocation.
-                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteInteger(0)
+                        compositeNode.InnerText = XmlHelpers.UtilXmlIO.WriteInteger(0)
                     Case "ProfileType"
-                        xmlNode_0.InnerText = "DIRECT"
+                        compositeNode.InnerText = "DIRECT"
                     Case "InitialQueue"
                         'take max
                         Dim myTotal As Double = 0
@@ -142,7 +142,7 @@ Namespace TransytAnalysis
                         For Each node As XmlNode In targetNodes
                             myTotal = Math.Max(XmlHelpers.UtilXmlIO.ReadDouble(node), myTotal)
                         Next
-                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
+                        compositeNode.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
                     Case "UniformFlowName"
                         Dim names As New List(Of String)
                         For Each node As XmlNode In targetNodes
@@ -163,7 +163,7 @@ Namespace TransytAnalysis
                                 isFirst = False
                             Next
                         End If
-                        xmlNode_0.InnerText = text
+                        compositeNode.InnerText = text
                 End Select
 
             Catch ex As Exception
@@ -171,44 +171,44 @@ Namespace TransytAnalysis
             End Try
         End Sub
 
-        Protected Overrides Function GetNodeSelector(xmlNode_0 As XmlNode) As String
-            If xmlNode_0.LocalName = "Flowelement" Then
+        Protected Overrides Function GetNodeSelector(node As XmlNode) As String
+            If node.LocalName = "Flowelement" Then
                 ' Flow elements are paired across demand sets by origin and destination, not by
                 ' position, so the same movement is summed.
                 Return "Flowelement" &
-                    "[FromLocation='" & xmlNode_0.SelectSingleNode("FromLocation").InnerText & "']" &
-                    "[ToLocation='" & xmlNode_0.SelectSingleNode("ToLocation").InnerText & "']"
+                    "[FromLocation='" & node.SelectSingleNode("FromLocation").InnerText & "']" &
+                    "[ToLocation='" & node.SelectSingleNode("ToLocation").InnerText & "']"
             Else
-                If Not xmlNode_0.Attributes Is Nothing Then
-                    Dim cAttribute As XmlAttribute = xmlNode_0.Attributes("TimeSegment")
+                If Not node.Attributes Is Nothing Then
+                    Dim cAttribute As XmlAttribute = node.Attributes("TimeSegment")
                     If Not cAttribute Is Nothing Then
                         ' Nodes with a TimeSegment are paired per segment so values from different
                         ' segments are never mixed.
-                        Return String.Format("{0}[@TimeSegment='{1}']", xmlNode_0.LocalName, cAttribute.InnerText)
+                        Return String.Format("{0}[@TimeSegment='{1}']", node.LocalName, cAttribute.InnerText)
                     End If
                 End If
-                Return MyBase.GetNodeSelector(xmlNode_0)
+                Return MyBase.GetNodeSelector(node)
             End If
         End Function
 
         Protected Overrides Sub UpdateCompositeDemandSet(
-            iframeworkDemandSet_0 As Framework.FrameworkData.IFrameworkDemandSet)
+            compositeDemandSet As Framework.FrameworkData.IFrameworkDemandSet)
             'get demandsets to update node
-            Dim demandSet As Framework.FrameworkData.IFrameworkDemandSet = iframeworkDemandSet_0
+            Dim demandSet As Framework.FrameworkData.IFrameworkDemandSet = compositeDemandSet
             Dim demandSets As New List(Of Framework.FrameworkData.IFrameworkDemandSet)
             For Each ds As String In demandSet.DemandSets.ValueCsv
                 Dim ds2 As Framework.FrameworkData.IFrameworkDemandSet = DataFile.DemandSetManager.FindDemandSet(ds, True)
                 ' The composite is left out of its own sources so it is never added into itself,
                 ' and names that resolve to no demand set are skipped.
                 If ds2 IsNot Nothing AndAlso
-                        ds2.Index.Value <> iframeworkDemandSet_0.Index.Value Then
+                        ds2.Index.Value <> compositeDemandSet.Index.Value Then
                     demandSets.Add(ds2)
                 End If
             Next
 
             For Each item In GetDataItems()
-                If item.dataSimple.ContainsKey(iframeworkDemandSet_0.Index.Value) Then
-                    Dim myItem As Dictionary(Of String, String) = item.dataSimple(iframeworkDemandSet_0.Index.Value)
+                If item.dataSimple.ContainsKey(compositeDemandSet.Index.Value) Then
+                    Dim myItem As Dictionary(Of String, String) = item.dataSimple(compositeDemandSet.Index.Value)
 
                     ' New values are collected here and written back afterwards, because changing
                     ' myItem while it is being enumerated would throw.
@@ -247,22 +247,22 @@ Namespace TransytAnalysis
 
         End Sub
 
-        Private Sub UpdateDefaultDataValues(interface3_0 As IModelObject)
+        Private Sub UpdateDefaultDataValues(modelObject As IModelObject)
             'look to match vehicle and pcu flows
-            If TypeOf interface3_0 Is ODMatrixPathsPathNormalFlows Then
-                Dim normalFlow As ODMatrixPathsPathNormalFlows = CType(interface3_0, ODMatrixPathsPathNormalFlows)
+            If TypeOf modelObject Is ODMatrixPathsPathNormalFlows Then
+                Dim normalFlow As ODMatrixPathsPathNormalFlows = CType(modelObject, ODMatrixPathsPathNormalFlows)
                 ' The PCU value is copied across as an hourly flow with no scaling.
                 normalFlow.FixedFlow.Value =
                     New FlowValue(XmlHelpers.UtilXmlIO.ParseDouble(normalFlow.FixedFlowPCU.ToXmlValue()),
                                   Cpdm.Units.Kind.Hours)
             End If
-            If TypeOf interface3_0 Is ODMatrixPathsPathBusFlows Then
-                Dim myElement As ODMatrixPathsPathBusFlows = CType(interface3_0, ODMatrixPathsPathBusFlows)
+            If TypeOf modelObject Is ODMatrixPathsPathBusFlows Then
+                Dim myElement As ODMatrixPathsPathBusFlows = CType(modelObject, ODMatrixPathsPathBusFlows)
                 myElement.FixedFlow.Value =
                     New FlowValue(XmlHelpers.UtilXmlIO.ParseDouble(myElement.FixedFlowPCU.ToXmlValue()), Cpdm.Units.Kind.Hours)
             End If
-            If TypeOf interface3_0 Is ODMatrixPathsPathTramFlows Then
-                Dim myElement As ODMatrixPathsPathTramFlows = CType(interface3_0, ODMatrixPathsPathTramFlows)
+            If TypeOf modelObject Is ODMatrixPathsPathTramFlows Then
+                Dim myElement As ODMatrixPathsPathTramFlows = CType(modelObject, ODMatrixPathsPathTramFlows)
                 myElement.FixedFlow.Value =
                     New FlowValue(XmlHelpers.UtilXmlIO.ParseDouble(myElement.FixedFlowPCU.ToXmlValue()), Cpdm.Units.Kind.Hours)
             End If
