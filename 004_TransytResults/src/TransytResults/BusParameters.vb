@@ -223,99 +223,99 @@ Public Class BusParameters
     ''' that field's current value as it was, so loading over defaults keeps the defaults for absent
     ''' elements.
     ''' </summary>
-    Public Sub WriteXml(xmlNode_0 As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
+    Public Sub WriteXml(node As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
 
         Dim TempXMLNode As Xml.XmlNode
 
-        TempXMLNode = xmlNode_0.SelectSingleNode("Name")
+        TempXMLNode = node.SelectSingleNode("Name")
         If Not TempXMLNode Is Nothing Then Me._Name.ReadXml(TempXMLNode)
 
-        TempXMLNode = xmlNode_0.SelectSingleNode("PCUFactor")
+        TempXMLNode = node.SelectSingleNode("PCUFactor")
         If Not TempXMLNode Is Nothing Then Me._PCUFactor.LoadFromXml(TempXMLNode)
 
-        TempXMLNode = xmlNode_0.SelectSingleNode("DispersalType")
+        TempXMLNode = node.SelectSingleNode("DispersalType")
         If Not TempXMLNode Is Nothing Then Me._DispersalType.LoadFromXml(TempXMLNode)
 
-        TempXMLNode = xmlNode_0.SelectSingleNode("DispersionCoefficient1")
+        TempXMLNode = node.SelectSingleNode("DispersionCoefficient1")
         If Not TempXMLNode Is Nothing Then Me._DispersionCoefficient1.LoadFromXml(TempXMLNode)
-        TempXMLNode = xmlNode_0.SelectSingleNode("DispersionCoefficient2")
+        TempXMLNode = node.SelectSingleNode("DispersionCoefficient2")
         If Not TempXMLNode Is Nothing Then Me._DispersionCoefficient2.LoadFromXml(TempXMLNode)
 
-        TempXMLNode = xmlNode_0.SelectSingleNode("Acceleration")
+        TempXMLNode = node.SelectSingleNode("Acceleration")
         If Not TempXMLNode Is Nothing Then Me._Acceleration.LoadFromXml(TempXMLNode)
 
-        TempXMLNode = xmlNode_0.SelectSingleNode("TravelTimeCoefficient1")
+        TempXMLNode = node.SelectSingleNode("TravelTimeCoefficient1")
         If Not TempXMLNode Is Nothing Then Me._TravelTimeCoefficient1.LoadFromXml(TempXMLNode)
 
-        TempXMLNode = xmlNode_0.SelectSingleNode("TravelTimeCoefficient2")
+        TempXMLNode = node.SelectSingleNode("TravelTimeCoefficient2")
         If Not TempXMLNode Is Nothing Then Me._TravelTimeCoefficient2.LoadFromXml(TempXMLNode)
 
     End Sub
 #End Region
 #Region "Save Method"
-    Public Sub WriteText(streamWriter_0 As StreamWriter) Implements Core.IModelObject.WriteText
+    Public Sub WriteText(writer As StreamWriter) Implements Core.IModelObject.WriteText
         ' When the schema is not permitted, nothing at all is written, not even the enclosing
         ' BusParameters element.
         If PermittedTrafficChecker.IsSchemaPermitted(Me, _schema) = False Then Exit Sub
-        streamWriter_0.WriteLine("<BusParameters>")
+        writer.WriteLine("<BusParameters>")
 
         Dim TempString As String
         TempString = Me._Name.GetXmlText()
         ' An empty value is written as a self-closing element, for example "<Name/>", rather than
         ' as an open and close pair.
         If TempString = "" Then
-            streamWriter_0.Write("<Name/>")
+            writer.Write("<Name/>")
         Else
-            streamWriter_0.Write("<Name>" + TempString + "</Name>")
+            writer.Write("<Name>" + TempString + "</Name>")
         End If
         ' The two double fields are written through ToXmlValue, while the other fields use
         ' SaveToXml.
         TempString = Me._PCUFactor.ToXmlValue()
         If TempString = "" Then
-            streamWriter_0.Write("<PCUFactor/>")
+            writer.Write("<PCUFactor/>")
         Else
-            streamWriter_0.Write("<PCUFactor>" + TempString + "</PCUFactor>")
+            writer.Write("<PCUFactor>" + TempString + "</PCUFactor>")
         End If
 
         TempString = CType(Me._DispersalType, DataTypes.StringNodeBase).SaveToXml()
         If TempString = "" Then
-            streamWriter_0.Write("<DispersalType/>")
+            writer.Write("<DispersalType/>")
         Else
-            streamWriter_0.Write("<DispersalType>" + TempString + "</DispersalType>")
+            writer.Write("<DispersalType>" + TempString + "</DispersalType>")
         End If
 
         TempString = Me._DispersionCoefficient1.SaveToXml()
         If TempString = "" Then
-            streamWriter_0.Write("<DispersionCoefficient1/>")
+            writer.Write("<DispersionCoefficient1/>")
         Else
-            streamWriter_0.Write("<DispersionCoefficient1>" + TempString + "</DispersionCoefficient1>")
+            writer.Write("<DispersionCoefficient1>" + TempString + "</DispersionCoefficient1>")
         End If
         TempString = Me._DispersionCoefficient2.SaveToXml()
         If TempString = "" Then
-            streamWriter_0.Write("<DispersionCoefficient2/>")
+            writer.Write("<DispersionCoefficient2/>")
         Else
-            streamWriter_0.Write("<DispersionCoefficient2>" + TempString + "</DispersionCoefficient2>")
+            writer.Write("<DispersionCoefficient2>" + TempString + "</DispersionCoefficient2>")
         End If
         TempString = Me._Acceleration.ToXmlValue()
         If TempString = "" Then
-            streamWriter_0.Write("<Acceleration/>")
+            writer.Write("<Acceleration/>")
         Else
-            streamWriter_0.Write("<Acceleration>" + TempString + "</Acceleration>")
+            writer.Write("<Acceleration>" + TempString + "</Acceleration>")
         End If
         TempString = Me._TravelTimeCoefficient1.SaveToXml()
         If TempString = "" Then
-            streamWriter_0.Write("<TravelTimeCoefficient1/>")
+            writer.Write("<TravelTimeCoefficient1/>")
         Else
-            streamWriter_0.Write("<TravelTimeCoefficient1>" + TempString + "</TravelTimeCoefficient1>")
+            writer.Write("<TravelTimeCoefficient1>" + TempString + "</TravelTimeCoefficient1>")
         End If
         TempString = Me._TravelTimeCoefficient2.SaveToXml()
         If TempString = "" Then
-            streamWriter_0.Write("<TravelTimeCoefficient2/>")
+            writer.Write("<TravelTimeCoefficient2/>")
         Else
-            streamWriter_0.Write("<TravelTimeCoefficient2>" + TempString + "</TravelTimeCoefficient2>")
+            writer.Write("<TravelTimeCoefficient2>" + TempString + "</TravelTimeCoefficient2>")
         End If
 
-        streamWriter_0.WriteLine("</BusParameters>")
+        writer.WriteLine("</BusParameters>")
     End Sub
 #End Region
 #Region "Event Handlers"

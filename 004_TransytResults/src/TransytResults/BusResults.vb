@@ -25,19 +25,19 @@ Namespace TransytResults
 
         Public ReadOnly Property Parent As TRANSYTDataModel.TRANSYTData.TrafficStream
             Get
-                Return Me.trafficStream_0
+                Return Me._Parent
             End Get
         End Property
 
         Private ReadOnly Property IHierarchyNodeParent As IModelObject Implements IHierarchyNode.Parent
             Get
-                Return Me.trafficStream_0
+                Return Me._Parent
             End Get
         End Property
 
         Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
-                Return Me.class706_0
+                Return Me._Schema
             End Get
         End Property
 
@@ -56,10 +56,10 @@ Namespace TransytResults
 
         Public Sub New(ByVal parentIn As TrafficStream, ByVal SetDefaults As Boolean)
             MyBase.New
-            Me.trafficStream_0 = parentIn
+            Me._Parent = parentIn
             ' The schema comes from the parent's "BusResults" child element, so parentIn must not
             ' be Nothing.
-            Me.class706_0 = Me.trafficStream_0.Schema.Children.Item("BusResults")
+            Me._Schema = Me._Parent.Schema.Children.Item("BusResults")
             Me._AttTimeSegment = New ReportedIntField(Me, "TimeSegment")
             Me._VehicleSummary = New BusVehicleSummary(Me, SetDefaults)
             Me._PedestrianSummary = New BusPedestrianSummary(Me, SetDefaults)
@@ -83,8 +83,8 @@ Namespace TransytResults
         ''' </summary>
         Public Sub New(ByVal parentIn As TrafficStream, ByVal itemToClone As BusResults)
             MyBase.New
-            Me.trafficStream_0 = parentIn
-            Me.class706_0 = itemToClone.Schema
+            Me._Parent = parentIn
+            Me._Schema = itemToClone.Schema
             Me._AttTimeSegment = New ReportedIntField(Me, itemToClone._AttTimeSegment.Schema)
             Me._VehicleSummary = New BusVehicleSummary(Me, itemToClone._VehicleSummary)
             Me._PedestrianSummary = New BusPedestrianSummary(Me, itemToClone._PedestrianSummary)
@@ -133,7 +133,7 @@ Namespace TransytResults
                 Me._Flare = Nothing
                 Me._Advanced.Dispose()
                 Me._Advanced = Nothing
-                Me.trafficStream_0 = Nothing
+                Me._Parent = Nothing
             End If
             Me._IsDisposed = True
         End Sub
@@ -241,35 +241,35 @@ Namespace TransytResults
         ''' Writes this object as XML text. When the schema is not permitted, nothing is written at
         ''' all, not even the BusResults element.
         ''' </summary>
-        Public Sub WriteText(ByVal streamWriter_0 As IO.StreamWriter) Implements IModelObject.WriteText
-            If Not (PermittedTrafficChecker.IsSchemaPermitted(Me, Me.class706_0)) Then
+        Public Sub WriteText(ByVal writer As IO.StreamWriter) Implements IModelObject.WriteText
+            If Not (PermittedTrafficChecker.IsSchemaPermitted(Me, Me._Schema)) Then
                 Return
             End If
 
             ' The element name, the TimeSegment attribute and the order of the groups follow the
             ' layout that WriteXml reads back.
-            streamWriter_0.Write("<BusResults")
+            writer.Write("<BusResults")
             ' Chr(34) and """" both write a double quote, so the value is wrapped in quotes.
-            streamWriter_0.Write(" TimeSegment=" & Chr(34))
-            streamWriter_0.Write(Me._AttTimeSegment.ToXmlValue())
-            streamWriter_0.Write("""")
-            streamWriter_0.WriteLine(">")
+            writer.Write(" TimeSegment=" & Chr(34))
+            writer.Write(Me._AttTimeSegment.ToXmlValue())
+            writer.Write("""")
+            writer.WriteLine(">")
             ' Each group decides for itself what to write, so the output may hold fewer than nine
             ' child elements.
-            Me._VehicleSummary.WriteText(streamWriter_0)
-            Me._PedestrianSummary.WriteText(streamWriter_0)
-            Me._FlowsAndSignals.WriteText(streamWriter_0)
-            Me._StopsAndDelays.WriteText(streamWriter_0)
-            Me._QueuesAndBlocking.WriteText(streamWriter_0)
-            Me._FuelConsumption.WriteText(streamWriter_0)
-            Me._JourneyTimes.WriteText(streamWriter_0)
-            Me._Flare.WriteText(streamWriter_0)
-            Me._Advanced.WriteText(streamWriter_0)
-            streamWriter_0.WriteLine("</BusResults>")
+            Me._VehicleSummary.WriteText(writer)
+            Me._PedestrianSummary.WriteText(writer)
+            Me._FlowsAndSignals.WriteText(writer)
+            Me._StopsAndDelays.WriteText(writer)
+            Me._QueuesAndBlocking.WriteText(writer)
+            Me._FuelConsumption.WriteText(writer)
+            Me._JourneyTimes.WriteText(writer)
+            Me._Flare.WriteText(writer)
+            Me._Advanced.WriteText(writer)
+            writer.WriteLine("</BusResults>")
         End Sub
 
-        Private trafficStream_0 As TrafficStream
-        Private ReadOnly class706_0 As SchemaElement
+        Private _Parent As TrafficStream
+        Private ReadOnly _Schema As SchemaElement
 
         ''' <summary>
         ''' One handler serves all ten WithEvents fields. It raises this object's event with the

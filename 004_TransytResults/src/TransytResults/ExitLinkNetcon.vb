@@ -164,78 +164,78 @@ End Sub
 ''' element is looked up by name, and any element that is absent leaves the current value (default
 ''' or earlier) in place.
 ''' </summary>
-Public Sub WriteXml(ByVal xmlNode_0 As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
+Public Sub WriteXml(ByVal node As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
 Dim xmlNode As System.Xml.XmlNode
 
 ' The bend list receives the Bends element itself and replaces its whole contents from it. If that
 ' element is missing, the current bends are kept.
-xmlNode = xmlNode_0.SelectSingleNode("Bends")
+xmlNode = node.SelectSingleNode("Bends")
 If xmlNode IsNot Nothing Then
 Me._Bends.WriteXml(xmlNode)
 End If
-xmlNode = xmlNode_0.SelectSingleNode("LeftUserMovement")
+xmlNode = node.SelectSingleNode("LeftUserMovement")
 If xmlNode IsNot Nothing Then
 Me._LeftUserMovement.ReadXml(xmlNode)
 End If
-xmlNode = xmlNode_0.SelectSingleNode("AheadUserMovement")
+xmlNode = node.SelectSingleNode("AheadUserMovement")
 If xmlNode IsNot Nothing Then
 Me._AheadUserMovement.ReadXml(xmlNode)
 End If
-xmlNode = xmlNode_0.SelectSingleNode("RightUserMovement")
+xmlNode = node.SelectSingleNode("RightUserMovement")
 If xmlNode IsNot Nothing Then
 Me._RightUserMovement.ReadXml(xmlNode)
 End If
-xmlNode = xmlNode_0.SelectSingleNode("AutoSetUserMovements")
+xmlNode = node.SelectSingleNode("AutoSetUserMovements")
 If xmlNode IsNot Nothing Then
 Me._AutoSetUserMovements.ReadXml(xmlNode)
 End If
-xmlNode = xmlNode_0.SelectSingleNode("ShowPedDoubleHead")
+xmlNode = node.SelectSingleNode("ShowPedDoubleHead")
 If xmlNode IsNot Nothing Then
 Me._ShowPedDoubleHead.ReadXml(xmlNode)
 End If
 End Sub
 
-Public Sub WriteText(ByVal streamWriter_0 As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
+Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
 Dim sValue As String
 
 ' If the schema is not permitted, nothing at all is written for this element, including its bends.
 If PermittedTrafficChecker.IsSchemaPermitted(Me, Me.m_Schema) Then
 
-streamWriter_0.WriteLine("<Netcon>")
+writer.WriteLine("<Netcon>")
 
-Me._Bends.WriteText(streamWriter_0)
+Me._Bends.WriteText(writer)
 sValue = Me._LeftUserMovement.WriteXml()
 ' An empty value is written as a self-closing element rather than an open and close pair.
 If sValue = "" Then
-streamWriter_0.Write("<LeftUserMovement/>")
+writer.Write("<LeftUserMovement/>")
 Else
-streamWriter_0.Write("<LeftUserMovement>" & sValue & "</LeftUserMovement>")
+writer.Write("<LeftUserMovement>" & sValue & "</LeftUserMovement>")
 End If
 sValue = Me._AheadUserMovement.WriteXml()
 If sValue = "" Then
-streamWriter_0.Write("<AheadUserMovement/>")
+writer.Write("<AheadUserMovement/>")
 Else
-streamWriter_0.Write("<AheadUserMovement>" & sValue & "</AheadUserMovement>")
+writer.Write("<AheadUserMovement>" & sValue & "</AheadUserMovement>")
 End If
 sValue = Me._RightUserMovement.WriteXml()
 If sValue = "" Then
-streamWriter_0.Write("<RightUserMovement/>")
+writer.Write("<RightUserMovement/>")
 Else
-streamWriter_0.Write("<RightUserMovement>" & sValue & "</RightUserMovement>")
+writer.Write("<RightUserMovement>" & sValue & "</RightUserMovement>")
 End If
 sValue = Me._AutoSetUserMovements.WriteXml()
 If sValue = "" Then
-streamWriter_0.Write("<AutoSetUserMovements/>")
+writer.Write("<AutoSetUserMovements/>")
 Else
-streamWriter_0.Write("<AutoSetUserMovements>" & sValue & "</AutoSetUserMovements>")
+writer.Write("<AutoSetUserMovements>" & sValue & "</AutoSetUserMovements>")
 End If
 sValue = Me._ShowPedDoubleHead.WriteXml()
 If sValue = "" Then
-streamWriter_0.Write("<ShowPedDoubleHead/>")
+writer.Write("<ShowPedDoubleHead/>")
 Else
-streamWriter_0.Write("<ShowPedDoubleHead>" & sValue & "</ShowPedDoubleHead>")
+writer.Write("<ShowPedDoubleHead>" & sValue & "</ShowPedDoubleHead>")
 End If
-streamWriter_0.WriteLine("</Netcon>")
+writer.WriteLine("</Netcon>")
 End If
 
 End Sub
@@ -365,11 +365,11 @@ End Sub
 ''' holds exactly one bend per Bend child element, in document order. A node with no Bend children
 ''' leaves the list empty.
 ''' </summary>
-Public Sub WriteXml(ByVal xmlNode_0 As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
+Public Sub WriteXml(ByVal node As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
 Dim xmlNode As System.Xml.XmlNode
 
 Me._Bends.Clear()
-Dim xmlNodeList As Xml.XmlNodeList = xmlNode_0.SelectNodes("Bend")
+Dim xmlNodeList As Xml.XmlNodeList = node.SelectNodes("Bend")
 Dim count As Integer = xmlNodeList.Count
 Dim num As Integer = 0
 Do While (num < count)
@@ -382,15 +382,15 @@ num += 1
 Loop
 End Sub
 
-Public Sub WriteText(ByVal streamWriter_0 As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
+Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
 Dim itemToSave As ExitLinkNetconBend
 
 If PermittedTrafficChecker.IsSchemaPermitted(Me, Me.m_Schema) Then
-streamWriter_0.WriteLine("<Bends>")
+writer.WriteLine("<Bends>")
 For Each itemToSave In Me._Bends
-itemToSave.WriteText(streamWriter_0)
+itemToSave.WriteText(writer)
 Next
-streamWriter_0.WriteLine("</Bends>")
+writer.WriteLine("</Bends>")
 End If
 
 End Sub
@@ -506,39 +506,39 @@ Me._AttIndex.CopyFrom(typedItem._AttIndex)
 Me._Position.CopyFrom(typedItem._Position)
 End Sub
 
-Public Sub WriteXml(ByVal xmlNode_0 As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
+Public Sub WriteXml(ByVal node As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
 Dim xmlNode As System.Xml.XmlNode
 
 ' The index is read from an attribute, not a child element, to match how WriteText writes it.
-xmlNode = xmlNode_0.SelectSingleNode("@Index")
+xmlNode = node.SelectSingleNode("@Index")
 If xmlNode IsNot Nothing Then
 Me._AttIndex.LoadFromXml(xmlNode)
 End If
-xmlNode = xmlNode_0.SelectSingleNode("Position")
+xmlNode = node.SelectSingleNode("Position")
 If xmlNode IsNot Nothing Then
 Me._Position.LoadFromXml(xmlNode)
 End If
 End Sub
 
-Public Sub WriteText(ByVal streamWriter_0 As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
+Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
 Dim sValue As String
 
 If PermittedTrafficChecker.IsSchemaPermitted(Me, Me.m_Schema) Then
 
-streamWriter_0.Write("<Bend")
+writer.Write("<Bend")
 
 ' The Index attribute is always written, even when its value is empty.
-streamWriter_0.Write(" Index=" & Chr(34) & Me._AttIndex.ToXmlValue() & Chr(34))
+writer.Write(" Index=" & Chr(34) & Me._AttIndex.ToXmlValue() & Chr(34))
 
-streamWriter_0.WriteLine(">")
+writer.WriteLine(">")
 
 sValue = Me._Position.SaveToXml()
 If sValue = "" Then
-streamWriter_0.Write("<Position/>")
+writer.Write("<Position/>")
 Else
-streamWriter_0.Write("<Position>" & sValue & "</Position>")
+writer.Write("<Position>" & sValue & "</Position>")
 End If
-streamWriter_0.WriteLine("</Bend>")
+writer.WriteLine("</Bend>")
 End If
 
 End Sub

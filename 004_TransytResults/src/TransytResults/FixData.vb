@@ -52,16 +52,16 @@ Namespace TransytResults
             MyBase.New(parentIn, schemaIn)
         End Sub
 
-        Public Sub LoadFromXml22(xmlNode_0 As XmlNode)
+        Public Sub LoadFromXml22(parentNode As XmlNode)
             ' This assigns the field directly, so loading raises no DataChangedEvent.
             ' ParseRandomMode only returns defined members, so the setter's check is not needed.
             ' SelectSingleNode returns Nothing when the child element is missing, which makes this
             ' line fail with NullReferenceException.
-            Me._value = ParseRandomMode(xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText)
+            Me._value = ParseRandomMode(parentNode.SelectSingleNode(Me._schemaNode.Name).InnerText)
         End Sub
 
-        Public Overloads Sub SaveToXml(xmlNode_0 As XmlNode)
-            xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatRandomMode(Me._value)
+        Public Overloads Sub SaveToXml(parentNode As XmlNode)
+            parentNode.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatRandomMode(Me._value)
         End Sub
 
         ''' <summary>
@@ -183,14 +183,14 @@ Namespace TransytResults
             MyBase.New(parentIn, schemaIn)
         End Sub
 
-        Public Sub LoadFromXml23(xmlNode_0 As XmlNode)
+        Public Sub LoadFromXml23(parentNode As XmlNode)
             ' This direct assignment skips DataChangedEvent, and a missing child element gives
             ' NullReferenceException.
-            Me._value = ParseDispersionType(xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText)
+            Me._value = ParseDispersionType(parentNode.SelectSingleNode(Me._schemaNode.Name).InnerText)
         End Sub
 
-        Public Overloads Sub SaveToXml(xmlNode_0 As XmlNode)
-            xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatDispersionType(Me._value)
+        Public Overloads Sub SaveToXml(parentNode As XmlNode)
+            parentNode.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatDispersionType(Me._value)
         End Sub
 
         Public Shared Function FormatDispersionType(dispersion As DispersionType) As String
@@ -288,14 +288,14 @@ Namespace TransytResults
             MyBase.New(parentIn, schemaIn)
         End Sub
 
-        Public Sub LoadFromXml24(xmlNode_0 As XmlNode)
+        Public Sub LoadFromXml24(parentNode As XmlNode)
             ' Loading bypasses the setter, so no DataChangedEvent is raised, and a missing child
             ' element gives NullReferenceException.
-            Me._value = ParseOptimisationLevel(xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText)
+            Me._value = ParseOptimisationLevel(parentNode.SelectSingleNode(Me._schemaNode.Name).InnerText)
         End Sub
 
-        Public Overloads Sub SaveToXml(xmlNode_0 As XmlNode)
-            xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatOptimisationLevel(Me._value)
+        Public Overloads Sub SaveToXml(parentNode As XmlNode)
+            parentNode.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatOptimisationLevel(Me._value)
         End Sub
 
         Public Shared Function FormatOptimisationLevel(level As OptimisationLevel) As String
@@ -403,14 +403,14 @@ Namespace TRANSYTDataModel.TRANSYTData
             MyBase.New(parentIn, schemaIn)
         End Sub
 
-        Public Sub LoadFromXml5(xmlNode_0 As XmlNode)
+        Public Sub LoadFromXml5(parentNode As XmlNode)
             ' Loading bypasses the setter and raises no DataChangedEvent. A missing child element
             ' gives NullReferenceException.
-            Me._value = ParseOptimisationType(xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText)
+            Me._value = ParseOptimisationType(parentNode.SelectSingleNode(Me._schemaNode.Name).InnerText)
         End Sub
 
-        Public Overloads Sub SaveToXml(xmlNode_0 As XmlNode)
-            xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatOptimisationType(Me._value)
+        Public Overloads Sub SaveToXml(parentNode As XmlNode)
+            parentNode.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatOptimisationType(Me._value)
         End Sub
 
         Public Shared Function FormatOptimisationType(optimisationType As MetaEnumOptimisationType) As String
@@ -509,14 +509,14 @@ Namespace TransytResults
             MyBase.New(parentIn, schemaIn)
         End Sub
 
-        Public Sub LoadFromXml25(xmlNode_0 As XmlNode)
+        Public Sub LoadFromXml25(parentNode As XmlNode)
             ' Loading bypasses the setter and raises no DataChangedEvent. A missing child element
             ' gives NullReferenceException.
-            Me._value = ParseOffsetAfterRun(xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText)
+            Me._value = ParseOffsetAfterRun(parentNode.SelectSingleNode(Me._schemaNode.Name).InnerText)
         End Sub
 
-        Public Overloads Sub SaveToXml(xmlNode_0 As XmlNode)
-            xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatOffsetAfterRun(Me._value)
+        Public Overloads Sub SaveToXml(parentNode As XmlNode)
+            parentNode.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatOffsetAfterRun(Me._value)
         End Sub
 
         Public Shared Function FormatOffsetAfterRun(offsetAction As OffsetAfterRun) As String
@@ -612,14 +612,14 @@ Namespace TransytResults
         End Sub
 
 
-        Public Sub LoadFromXml26(xmlNode_0 As XmlNode)
+        Public Sub LoadFromXml26(parentNode As XmlNode)
             ' Loading bypasses the setter and raises no DataChangedEvent. A missing child element
             ' gives NullReferenceException.
-            Me._value = ParseModeType(xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText)
+            Me._value = ParseModeType(parentNode.SelectSingleNode(Me._schemaNode.Name).InnerText)
         End Sub
 
-        Public Overloads Sub SaveToXml(xmlNode_0 As XmlNode)
-            xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatModeType(Me._value)
+        Public Overloads Sub SaveToXml(parentNode As XmlNode)
+            parentNode.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatModeType(Me._value)
         End Sub
 
         Public Shared Function FormatModeType(mode As ModeType) As String
@@ -704,14 +704,14 @@ Namespace TransytResults
             MyBase.New(parentIn, schemaIn)
         End Sub
 
-        Public Sub LoadFromXml27(xmlNode_0 As XmlNode)
+        Public Sub LoadFromXml27(parentNode As XmlNode)
             ' Loading bypasses the setter and raises no DataChangedEvent. A missing child element
             ' gives NullReferenceException.
-            Me._value = ParseSaturationFlowSource(xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText)
+            Me._value = ParseSaturationFlowSource(parentNode.SelectSingleNode(Me._schemaNode.Name).InnerText)
         End Sub
 
-        Public Overloads Sub SaveToXml(xmlNode_0 As XmlNode)
-            xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatSaturationFlowSource(Me._value)
+        Public Overloads Sub SaveToXml(parentNode As XmlNode)
+            parentNode.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatSaturationFlowSource(Me._value)
         End Sub
 
         Public Shared Function FormatSaturationFlowSource(source As SaturationFlowSource) As String

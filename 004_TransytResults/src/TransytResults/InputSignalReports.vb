@@ -150,114 +150,114 @@ Namespace TransytResults
 
         End Sub
 
-        Public Sub WriteText(ByVal streamWriter_0 As IO.StreamWriter) Implements Core.IModelObject.WriteText
+        Public Sub WriteText(ByVal writer As IO.StreamWriter) Implements Core.IModelObject.WriteText
 
             Dim outerXMLString As String
 
             ' If the schema is not permitted the whole element, including all seven flags, is left
             ' out of the output.
             If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
-                streamWriter_0.WriteLine("<ReportSignalsInput>")
+                writer.WriteLine("<ReportSignalsInput>")
 
 
                 ' Every flag is always written, even with no value: an empty string from WriteXml
                 ' gives a self-closing element such as <ControllerStreamData/>.
                 outerXMLString = Me._ControllerStreamData.WriteXml()
                 If outerXMLString = "" Then
-                    streamWriter_0.Write("<ControllerStreamData/>")
+                    writer.Write("<ControllerStreamData/>")
                 Else
                     ' Flags are written with Write, not WriteLine, so all seven sit on one line
                     ' between the opening and closing tags.
-                    streamWriter_0.Write("<ControllerStreamData>" & outerXMLString & "</ControllerStreamData>")
+                    writer.Write("<ControllerStreamData>" & outerXMLString & "</ControllerStreamData>")
                 End If
 
                 outerXMLString = Me._PhaseData.WriteXml()
                 If outerXMLString = "" Then
-                    streamWriter_0.Write("<PhaseData/>")
+                    writer.Write("<PhaseData/>")
                 Else
-                    streamWriter_0.Write("<PhaseData>" & outerXMLString & "</PhaseData>")
+                    writer.Write("<PhaseData>" & outerXMLString & "</PhaseData>")
                 End If
 
                 outerXMLString = Me._LibraryStageData.WriteXml()
                 If outerXMLString = "" Then
-                    streamWriter_0.Write("<LibraryStageData/>")
+                    writer.Write("<LibraryStageData/>")
                 Else
-                    streamWriter_0.Write("<LibraryStageData>" & outerXMLString & "</LibraryStageData>")
+                    writer.Write("<LibraryStageData>" & outerXMLString & "</LibraryStageData>")
                 End If
 
                 outerXMLString = Me._StageSequenceData.WriteXml()
                 If outerXMLString = "" Then
-                    streamWriter_0.Write("<StageSequenceData/>")
+                    writer.Write("<StageSequenceData/>")
                 Else
-                    streamWriter_0.Write("<StageSequenceData>" & outerXMLString & "</StageSequenceData>")
+                    writer.Write("<StageSequenceData>" & outerXMLString & "</StageSequenceData>")
                 End If
 
                 outerXMLString = Me._ClearanceTimes.WriteXml()
                 If outerXMLString = "" Then
-                    streamWriter_0.Write("<ClearanceTimes/>")
+                    writer.Write("<ClearanceTimes/>")
                 Else
-                    streamWriter_0.Write("<ClearanceTimes>" & outerXMLString & "</ClearanceTimes>")
+                    writer.Write("<ClearanceTimes>" & outerXMLString & "</ClearanceTimes>")
                 End If
 
                 outerXMLString = Me._IntergreenMatrix.WriteXml()
                 If outerXMLString = "" Then
-                    streamWriter_0.Write("<IntergreenMatrix/>")
+                    writer.Write("<IntergreenMatrix/>")
                 Else
-                    streamWriter_0.Write("<IntergreenMatrix>" & outerXMLString & "</IntergreenMatrix>")
+                    writer.Write("<IntergreenMatrix>" & outerXMLString & "</IntergreenMatrix>")
                 End If
 
                 outerXMLString = Me._BannedStageChangeMatrix.WriteXml()
                 If outerXMLString = "" Then
-                    streamWriter_0.Write("<BannedStageChangeMatrix/>")
+                    writer.Write("<BannedStageChangeMatrix/>")
                 Else
-                    streamWriter_0.Write("<BannedStageChangeMatrix>" & outerXMLString & "</BannedStageChangeMatrix>")
+                    writer.Write("<BannedStageChangeMatrix>" & outerXMLString & "</BannedStageChangeMatrix>")
                 End If
 
-                streamWriter_0.WriteLine("</ReportSignalsInput>")
+                writer.WriteLine("</ReportSignalsInput>")
             End If
 
         End Sub
 
 
         ''' <summary>
-        ''' Reads the flags from child elements of xmlNode_0; SelectSingleNode takes only the first
+        ''' Reads the flags from child elements of node; SelectSingleNode takes only the first
         ''' element of each name, and an absent element leaves that flag as it was.
         ''' </summary>
-        Public Sub WriteXml(ByVal xmlNode_0 As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
+        Public Sub WriteXml(ByVal node As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
 
             Dim currentNode As XmlNode
 
-            currentNode = xmlNode_0.SelectSingleNode("ControllerStreamData")
+            currentNode = node.SelectSingleNode("ControllerStreamData")
             If Not (currentNode Is Nothing) Then
                 Me._ControllerStreamData.ReadXml(currentNode)
             End If
 
-            currentNode = xmlNode_0.SelectSingleNode("PhaseData")
+            currentNode = node.SelectSingleNode("PhaseData")
             If Not (currentNode Is Nothing) Then
                 Me._PhaseData.ReadXml(currentNode)
             End If
 
-            currentNode = xmlNode_0.SelectSingleNode("LibraryStageData")
+            currentNode = node.SelectSingleNode("LibraryStageData")
             If Not (currentNode Is Nothing) Then
                 Me._LibraryStageData.ReadXml(currentNode)
             End If
 
-            currentNode = xmlNode_0.SelectSingleNode("StageSequenceData")
+            currentNode = node.SelectSingleNode("StageSequenceData")
             If Not (currentNode Is Nothing) Then
                 Me._StageSequenceData.ReadXml(currentNode)
             End If
 
-            currentNode = xmlNode_0.SelectSingleNode("ClearanceTimes")
+            currentNode = node.SelectSingleNode("ClearanceTimes")
             If Not (currentNode Is Nothing) Then
                 Me._ClearanceTimes.ReadXml(currentNode)
             End If
 
-            currentNode = xmlNode_0.SelectSingleNode("IntergreenMatrix")
+            currentNode = node.SelectSingleNode("IntergreenMatrix")
             If Not (currentNode Is Nothing) Then
                 Me._IntergreenMatrix.ReadXml(currentNode)
             End If
 
-            currentNode = xmlNode_0.SelectSingleNode("BannedStageChangeMatrix")
+            currentNode = node.SelectSingleNode("BannedStageChangeMatrix")
             If Not (currentNode Is Nothing) Then
                 Me._BannedStageChangeMatrix.ReadXml(currentNode)
             End If

@@ -22,10 +22,10 @@ Public Class NetworkOdMatrices : Implements IDisposable, Core.IModelObject
         End Get
     End Property
 
-    Private ReadOnly class706_0 As SchemaModel.SchemaElement
+    Private ReadOnly _Schema As SchemaModel.SchemaElement
     Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements Core.IModelObject.Schema
         Get
-            Return class706_0
+            Return _Schema
         End Get
     End Property
 
@@ -43,7 +43,7 @@ Public Class NetworkOdMatrices : Implements IDisposable, Core.IModelObject
         _Parent = parentIn
 
         'Set schema
-        class706_0 = _Parent.Schema.Children("ODMatrices")
+        _Schema = _Parent.Schema.Children("ODMatrices")
 
         'Instantiate ODMatrix lists
         Me._ODMatrixs = New Core.UniqueIdCollection(Of ODMatrix)(Me, "ODMatrix")
@@ -53,7 +53,7 @@ Public Class NetworkOdMatrices : Implements IDisposable, Core.IModelObject
         _Parent = parentIn
 
         'Set schema
-        class706_0 = itemToClone.Schema
+        _Schema = itemToClone.Schema
 
         'Instantiate ODMatrix lists
         Me._ODMatrixs = New Core.UniqueIdCollection(Of ODMatrix)(Me, itemToClone._ODMatrixs.Schema)
@@ -99,8 +99,8 @@ Public Class NetworkOdMatrices : Implements IDisposable, Core.IModelObject
     End Sub
 #End Region
 
-    Public Function Merge(interface3_0 As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim o = DirectCast(interface3_0, Network)
+    Public Function Merge(newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
+        Dim o = DirectCast(newParent, Network)
         ' The copy takes the schema from this object and is attached to the given network, which
         ' must be a Network or the cast throws.
         Dim out As New NetworkOdMatrices(o, Me)
@@ -124,10 +124,10 @@ Public Class NetworkOdMatrices : Implements IDisposable, Core.IModelObject
     ''' Despite its name, this loads from XML. Existing matrices are cleared first, so a load
     ''' replaces them rather than appending. Only direct "ODMatrix" child nodes are read.
     ''' </summary>
-    Public Sub WriteXml(ByVal xmlNode_0 As XmlNode) Implements Core.IModelObject.WriteXml
+    Public Sub WriteXml(ByVal node As XmlNode) Implements Core.IModelObject.WriteXml
         Me._ODMatrixs.Clear()
         'Create ODMatrix items
-        For Each child As XmlNode In xmlNode_0.SelectNodes("ODMatrix")
+        For Each child As XmlNode In node.SelectNodes("ODMatrix")
             ' The matrix is created with SetDefaults False, so its values come from the node
             ' rather than from defaults.
             Dim newChild As New ODMatrix(Me, False)
@@ -138,19 +138,19 @@ Public Class NetworkOdMatrices : Implements IDisposable, Core.IModelObject
 #End Region
 
 #Region "Save"
-    Public Sub WriteText(ByVal streamWriter_0 As StreamWriter) Implements Core.IModelObject.WriteText
+    Public Sub WriteText(ByVal writer As StreamWriter) Implements Core.IModelObject.WriteText
         'Write ODMatrixs
-        If Not PermittedTrafficChecker.IsSchemaPermitted(Me, class706_0) Then Return
-        streamWriter_0.WriteLine("<ODMatrices>")
+        If Not PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then Return
+        writer.WriteLine("<ODMatrices>")
         For Each item As ODMatrix In Me._ODMatrixs
-            item.WriteText(streamWriter_0)
+            item.WriteText(writer)
         Next
-        streamWriter_0.WriteLine("</ODMatrices>")
+        writer.WriteLine("</ODMatrices>")
     End Sub
 #End Region
 
-    Private Sub OnChildDataChanged(ByVal interface4_0 As Core.IHierarchyNode, ByVal interface25_0 As Core.IDataChangeArgs) Handles _ODMatrixs.DataChangedEvent
-        RaiseEvent DataChangedEvent(interface4_0, interface25_0)
+    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _ODMatrixs.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, e)
     End Sub
 
 End Class

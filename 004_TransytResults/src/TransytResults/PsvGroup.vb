@@ -181,11 +181,11 @@ Namespace TransytResults
             Return Clone2
         End Function
 
-        Public Sub AddChild(ByVal interface4_0 As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
+        Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
             ' The source must be another PsvGroup, or DirectCast throws InvalidCastException. Only
             ' values are copied; this instance keeps its own field objects, so their event hookups
             ' stay in place.
-            Dim item1 = DirectCast(interface4_0, PsvGroup)
+            Dim item1 = DirectCast(source, PsvGroup)
             Me._A.CopyFrom(item1._A)
             Me._B.CopyFrom(item1._B)
             Me._C.CopyFrom(item1._C)

@@ -132,62 +132,62 @@ Namespace TransytResults
 
         End Sub
 
-        Public Sub WriteText(ByVal streamWriter_0 As IO.StreamWriter) Implements Core.IModelObject.WriteText
+        Public Sub WriteText(ByVal writer As IO.StreamWriter) Implements Core.IModelObject.WriteText
 
             Dim outerXMLString As String
 
             ' When the schema is not permitted nothing is written, not even an empty element, and
             ' no child group is asked to write.
             If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
-                streamWriter_0.WriteLine("<ReportSignals>")
+                writer.WriteLine("<ReportSignals>")
 
 
                 outerXMLString = Me._GroupByControllerStream.WriteXml()
                 ' An empty value still produces an element, written self-closing.
                 If outerXMLString = "" Then
-                    streamWriter_0.Write("<GroupByControllerStream/>")
+                    writer.Write("<GroupByControllerStream/>")
                 Else
-                    streamWriter_0.Write("<GroupByControllerStream>" & outerXMLString & "</GroupByControllerStream>")
+                    writer.Write("<GroupByControllerStream>" & outerXMLString & "</GroupByControllerStream>")
                 End If
 
                 ' ReportSignalsInput runs its own permission check, so it can be absent even when
                 ' this element is written.
-                Me._ReportSignalsInput.WriteText(streamWriter_0)
+                Me._ReportSignalsInput.WriteText(writer)
 
-                Me._ReportSignalsOutput.WriteText(streamWriter_0)
+                Me._ReportSignalsOutput.WriteText(writer)
 
-                Me._ReportSignalsDiagrams.WriteText(streamWriter_0)
+                Me._ReportSignalsDiagrams.WriteText(writer)
 
-                streamWriter_0.WriteLine("</ReportSignals>")
+                writer.WriteLine("</ReportSignals>")
             End If
 
         End Sub
 
 
         ''' <summary>
-        ''' Reads values from the child elements of xmlNode_0 into this object; an element that is
+        ''' Reads values from the child elements of node into this object; an element that is
         ''' absent leaves the matching item as it was.
         ''' </summary>
-        Public Sub WriteXml(ByVal xmlNode_0 As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
+        Public Sub WriteXml(ByVal node As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
 
             Dim currentNode As XmlNode
 
-            currentNode = xmlNode_0.SelectSingleNode("GroupByControllerStream")
+            currentNode = node.SelectSingleNode("GroupByControllerStream")
             If Not (currentNode Is Nothing) Then
                 Me._GroupByControllerStream.ReadXml(currentNode)
             End If
 
-            currentNode = xmlNode_0.SelectSingleNode("ReportSignalsInput")
+            currentNode = node.SelectSingleNode("ReportSignalsInput")
             If Not (currentNode Is Nothing) Then
                 Me._ReportSignalsInput.WriteXml(currentNode)
             End If
 
-            currentNode = xmlNode_0.SelectSingleNode("ReportSignalsOutput")
+            currentNode = node.SelectSingleNode("ReportSignalsOutput")
             If Not (currentNode Is Nothing) Then
                 Me._ReportSignalsOutput.WriteXml(currentNode)
             End If
 
-            currentNode = xmlNode_0.SelectSingleNode("ReportSignalsDiagrams")
+            currentNode = node.SelectSingleNode("ReportSignalsDiagrams")
             If Not (currentNode Is Nothing) Then
                 Me._ReportSignalsDiagrams.WriteXml(currentNode)
             End If
