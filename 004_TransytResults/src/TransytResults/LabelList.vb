@@ -107,8 +107,8 @@ Namespace TransytResults
                 If disposing Then
 
                     'MetaObjects Dispose
-                    For Each metaObject_0 As NetconLabelItem In _Labels
-                        metaObject_0.Dispose()
+                    For Each label As NetconLabelItem In _Labels
+                        label.Dispose()
                     Next
                     _Labels.Clear()
                     _Labels = Nothing
@@ -152,10 +152,10 @@ Namespace TransytResults
 
             'MetaObjects Copy Members From
             _Labels.Clear()
-            For Each metaObject_0 As NetconLabelItem In SourceLabelList._Labels
+            For Each label As NetconLabelItem In SourceLabelList._Labels
                 ' Each label is merged with Me as its parent, so the copies belong to this list
                 ' and not to source.
-                _Labels.Add(DirectCast(metaObject_0.Merge(Me), NetconLabelItem))
+                _Labels.Add(DirectCast(label.Merge(Me), NetconLabelItem))
             Next
 
         End Sub
@@ -170,13 +170,13 @@ Namespace TransytResults
 
             _Labels.Clear()
 
-            Dim metaObject_0 As NetconLabelItem
+            Dim label As NetconLabelItem
 
             For Each xmlChildNode_Child As XmlNode In node.SelectNodes("Label")
                 ' False skips defaults, because every value is then read from the XML.
-                metaObject_0 = New NetconLabelItem(Me, False)
-                metaObject_0.WriteXml(xmlChildNode_Child)
-                _Labels.Add(metaObject_0)
+                label = New NetconLabelItem(Me, False)
+                label.WriteXml(xmlChildNode_Child)
+                _Labels.Add(label)
             Next
 
 
@@ -194,13 +194,13 @@ Namespace TransytResults
                 Return
             End If
 
-            Dim metaObject_0 As NetconLabelItem
+            Dim label As NetconLabelItem
 
             writer.WriteLine("<Labels>")
 
             'MetaObjects Write Xml
-            For Each metaObject_0 In _Labels
-                metaObject_0.WriteText(writer)
+            For Each label In _Labels
+                label.WriteText(writer)
             Next
 
             writer.WriteLine("</Labels>")

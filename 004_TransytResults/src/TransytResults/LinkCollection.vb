@@ -18,10 +18,10 @@ Public Class LinkCollection
 			Return _Parent
 		End Get
 	End Property
-	Private ReadOnly schemaElement_0 As SchemaElement
+	Private ReadOnly _Schema As SchemaElement
 	Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
 		Get
-			Return schemaElement_0
+			Return _Schema
 		End Get
 	End Property
 	Private WithEvents _Links As UniqueIdCollection(Of Link)
@@ -38,12 +38,12 @@ Public Class LinkCollection
 	Public Sub New(parentIn As Network, SetDefaults As Boolean)
 		MyBase.New()
 		_Parent = parentIn
-		schemaElement_0 = _Parent.Schema.Children("Links")
+		_Schema = _Parent.Schema.Children("Links")
 		_Links = New UniqueIdCollection(Of Link)(Me, "Link")
 	End Sub
 	Public Sub New(parentIn As Network, itemToClone As LinkCollection)
 		_Parent = parentIn
-		schemaElement_0 = itemToClone.Schema
+		_Schema = itemToClone.Schema
 		_Links = New UniqueIdCollection(Of Link)(Me, itemToClone._Links.Schema)
 	End Sub
 	#Region " IDisposable Support "
@@ -103,7 +103,7 @@ Public Class LinkCollection
 	Public Sub WriteText(writer As System.IO.StreamWriter) Implements IModelObject.WriteText
 		' When the schema does not permit this element, nothing is written, not even an empty
 		' Links block.
-		If PermittedTrafficChecker.IsSchemaPermitted(Me, schemaElement_0) Then		
+		If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then		
 			'tag is in the schema and may be required for this object
 				writer.WriteLine("<Links>")
 				For Each childObject As Link In _Links

@@ -16,8 +16,8 @@ Public Class LinkPedestrianSummary
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     ' variables
-    Private linkResults_0 As TRANSYTDataModel.TRANSYTData.LinkResults
-    Private ReadOnly schemaElement_0 As SchemaElement
+    Private _Parent As TRANSYTDataModel.TRANSYTData.LinkResults
+    Private ReadOnly _Schema As SchemaElement
     Private WithEvents _DegreeOfSaturation As DoubleField
     Private WithEvents _CalculatedFlowEnteringLTS As FlowPcuNode
     Private WithEvents _CalculatedSatFlow As FlowPcuNode
@@ -31,7 +31,7 @@ Public Class LinkPedestrianSummary
 
     Public ReadOnly Property Parent As TRANSYTDataModel.TRANSYTData.LinkResults
         Get
-            Return linkResults_0
+            Return _Parent
         End Get
     End Property
     ''' <summary>
@@ -39,13 +39,13 @@ Public Class LinkPedestrianSummary
     ''' </summary>
     Private ReadOnly Property ParentNode As IModelObject Implements IHierarchyNode.Parent
         Get
-            Return linkResults_0
+            Return _Parent
         End Get
     End Property
 
     Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
-            Return schemaElement_0
+            Return _Schema
         End Get
     End Property
 
@@ -109,9 +109,9 @@ Public Class LinkPedestrianSummary
         Me.New(parentIn, True)
     End Sub
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.LinkResults, ByVal SetDefaults As Boolean)
-        linkResults_0 = parentIn
+        _Parent = parentIn
         ' The schema is looked up under the parent's schema, so parentIn must not be Nothing.
-        schemaElement_0 = linkResults_0.Schema.Children("PedestrianSummary")
+        _Schema = _Parent.Schema.Children("PedestrianSummary")
         ' Each field is created with this object as its parent and with the same element name used
         ' by WriteText and WriteXml. Renaming one place without the others breaks the round trip
         ' through XML.
@@ -148,8 +148,8 @@ Public Class LinkPedestrianSummary
     ''' through AddChild.
     ''' </summary>
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.LinkResults, ByVal itemToClone As LinkPedestrianSummary)
-        linkResults_0 = parentIn
-        schemaElement_0 = itemToClone.Schema
+        _Parent = parentIn
+        _Schema = itemToClone.Schema
         _DegreeOfSaturation = New DoubleField(Me, itemToClone._DegreeOfSaturation.Schema)
         _CalculatedFlowEnteringLTS = New FlowPcuNode(Me, itemToClone._CalculatedFlowEnteringLTS.Schema)
         _CalculatedSatFlow = New FlowPcuNode(Me, itemToClone._CalculatedSatFlow.Schema)
@@ -196,7 +196,7 @@ Public Class LinkPedestrianSummary
 
                 ' Dropping the parent reference means Parent and ParentNode return Nothing after
                 ' disposal.
-                linkResults_0 = Nothing
+                _Parent = Nothing
             End If
 
         End If
@@ -292,7 +292,7 @@ Public Class LinkPedestrianSummary
         ' If the schema check fails, nothing at all is written, not even an empty
         ' PedestrianSummary element, so readers must accept the element being absent.
         If Not PermittedTrafficChecker.IsSchemaPermitted _
-            (Me, Me.schemaElement_0) Then
+            (Me, Me._Schema) Then
             Exit Sub
         End If
 
