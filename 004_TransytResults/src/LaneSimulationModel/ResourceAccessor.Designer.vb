@@ -11,9 +11,9 @@ Namespace LaneSimulationModel
      Global.Microsoft.VisualBasic.HideModuleNameAttribute()>  _
     Friend Module ResourceAccessor
 
-        Private resourceManager_0 As Global.System.Resources.ResourceManager
+        Private resourceMan As Global.System.Resources.ResourceManager
 
-        Private cultureInfo_0 As Global.System.Globalization.CultureInfo
+        Private resourceCulture As Global.System.Globalization.CultureInfo
 
         '''<summary>
         '''  Returns the cached ResourceManager instance used by this class.
@@ -21,11 +21,11 @@ Namespace LaneSimulationModel
         <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
         Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
             Get
-                If Object.ReferenceEquals(resourceManager_0, Nothing) Then
+                If Object.ReferenceEquals(resourceMan, Nothing) Then
                     Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("LaneSimulationModel.Resources", GetType(ResourceAccessor).Assembly)
-                    resourceManager_0 = temp
+                    resourceMan = temp
                 End If
-                Return resourceManager_0
+                Return resourceMan
             End Get
         End Property
 
@@ -36,10 +36,10 @@ Namespace LaneSimulationModel
         <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
         Friend Property Culture() As Global.System.Globalization.CultureInfo
             Get
-                Return cultureInfo_0
+                Return resourceCulture
             End Get
             Set
-                cultureInfo_0 = value
+                resourceCulture = value
             End Set
         End Property
     End Module

@@ -13,12 +13,12 @@ Friend Module ResourceAssets
     ''' Created on first use and then kept for the life of the process. ResourceManager keeps loaded
     ''' resource sets per culture, so repeated lookups do not reload the assembly resources.
     ''' </summary>
-    Private resourceManager_0 As Global.System.Resources.ResourceManager
+    Private resourceMan As Global.System.Resources.ResourceManager
     ''' <summary>
     ''' Starts as Nothing, so lookups follow the UI culture of whichever thread reads them until a
     ''' culture is assigned.
     ''' </summary>
-    Private cultureInfo_0 As Global.System.Globalization.CultureInfo
+    Private resourceCulture As Global.System.Globalization.CultureInfo
 
     ''' <summary>
     ''' Advanced browsability hides this from IntelliSense under default editor settings, but it
@@ -29,13 +29,13 @@ Friend Module ResourceAssets
         Get
             ' ReferenceEquals is a plain reference test, so this null check cannot be affected by
             ' any equality operator.
-            If Object.ReferenceEquals(resourceManager_0, Nothing) Then
+            If Object.ReferenceEquals(resourceMan, Nothing) Then
                 ' The base name must equal the embedded resources' manifest name. If it does not,
                 ' nothing fails here; instead every getter below throws
                 ' MissingManifestResourceException on its first lookup.
-                resourceManager_0 = New Global.System.Resources.ResourceManager("TRANSYTNetcon.Resources", GetType(ResourceAssets).Assembly)
+                resourceMan = New Global.System.Resources.ResourceManager("TRANSYTNetcon.Resources", GetType(ResourceAssets).Assembly)
             End If
-            Return resourceManager_0
+            Return resourceMan
         End Get
     End Property
 
@@ -49,12 +49,12 @@ Friend Module ResourceAssets
             ' A value of Nothing makes each lookup use the current thread's CurrentUICulture. When
             ' the chosen culture has no entry for a name, ResourceManager falls back through
             ' parent cultures to the neutral resources.
-            Return cultureInfo_0
+            Return resourceCulture
         End Get
         Set(value As Global.System.Globalization.CultureInfo)
             ' Setting this changes every later lookup in this module at once, for all callers.
             ' Bitmaps and strings already handed out keep the culture they were read with.
-            cultureInfo_0 = value
+            resourceCulture = value
         End Set
     End Property
 
@@ -63,7 +63,7 @@ Friend Module ResourceAssets
             ' GetObject returns Nothing when no resource has this name, and CType passes Nothing
             ' through, so a renamed or removed image shows up later as a null Bitmap. If the
             ' stored object is not a Bitmap, the cast throws InvalidCastException instead.
-            Return CType(ResourceManager.GetObject("_3dcube", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("_3dcube", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
@@ -71,193 +71,193 @@ Friend Module ResourceAssets
         Get
             ' Each property read goes back to the resource manager. Read it once and keep the
             ' Bitmap in a field rather than reading the property inside paint or layout code.
-            Return CType(ResourceManager.GetObject("AddTableHS", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("AddTableHS", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property arm_texts3() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("arm_texts3", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("arm_texts3", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_bottleneck_link() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_bottleneck_link", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_bottleneck_link", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_bottleneck_stream() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_bottleneck_stream", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_bottleneck_stream", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_controller_stream() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_controller_stream", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_controller_stream", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_giveway_bottleneck_stream() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_giveway_bottleneck_stream", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_giveway_bottleneck_stream", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_giveway_link() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_giveway_link", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_giveway_link", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_giveway_stream() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_giveway_stream", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_giveway_stream", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_local_location() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_local_location", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_local_location", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_local_matrix() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_local_matrix", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_local_matrix", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_ped_stream() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_ped_stream", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_ped_stream", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_sig_giveway_stream() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_sig_giveway_stream", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_sig_giveway_stream", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_sig_link() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_sig_link", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_sig_link", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_sig_stream() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_sig_stream", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_sig_stream", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_sig_stream_ALT() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_sig_stream_ALT", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_sig_stream_ALT", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_unrestricted_link_new() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_unrestricted_link_new", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_unrestricted_link_new", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_unrestricted_stream() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_unrestricted_stream", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_unrestricted_stream", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_widearea_location() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_widearea_location", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_widearea_location", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_add_widearea_matrix() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_add_widearea_matrix", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_add_widearea_matrix", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_link_arm_texts() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_link_arm_texts", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_link_arm_texts", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_Links() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_Links", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_Links", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_Main() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_Main", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_Main", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_move_lanes() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_move_lanes", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_move_lanes", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_Nodes() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_Nodes", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_Nodes", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_ODFlows() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_ODFlows", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_ODFlows", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_runUnoptimised() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_runUnoptimised", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_runUnoptimised", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_Scale() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_Scale", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_Scale", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_Signals() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_Signals", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_Signals", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_Streams() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_Streams", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_Streams", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property btn_template_pic_tiny2() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("btn_template_pic_tiny2", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("btn_template_pic_tiny2", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property cmdTrafficModelType_Image() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("cmdTrafficModelType_Image", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("cmdTrafficModelType_Image", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property EditInfo1() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("EditInfo1", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("EditInfo1", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
@@ -267,25 +267,25 @@ Friend Module ResourceAssets
     ''' </summary>
     Friend ReadOnly Property ico_rotation() As System.Drawing.Icon
         Get
-            Return CType(ResourceManager.GetObject("ico_rotation", cultureInfo_0), System.Drawing.Icon)
+            Return CType(ResourceManager.GetObject("ico_rotation", resourceCulture), System.Drawing.Icon)
         End Get
     End Property
 
     Friend ReadOnly Property link_texts3() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("link_texts3", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("link_texts3", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property mnu_signals_t12() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("mnu_signals_t12", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("mnu_signals_t12", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property mnu_signals_t13() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("mnu_signals_t13", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("mnu_signals_t13", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
@@ -299,247 +299,247 @@ Friend Module ResourceAssets
             ' GetString returns Nothing for a missing name and throws InvalidOperationException if
             ' the entry is not a string. Callers that format or compare the result must handle
             ' Nothing.
-            Return ResourceManager.GetString("NetconTextSet_Lengths", cultureInfo_0)
+            Return ResourceManager.GetString("NetconTextSet_Lengths", resourceCulture)
         End Get
     End Property
 
     Friend ReadOnly Property NetconTextSet_None() As String
         Get
-            Return ResourceManager.GetString("NetconTextSet_None", cultureInfo_0)
+            Return ResourceManager.GetString("NetconTextSet_None", resourceCulture)
         End Get
     End Property
 
     Friend ReadOnly Property NetconTextSet_Standard() As String
         Get
-            Return ResourceManager.GetString("NetconTextSet_Standard", cultureInfo_0)
+            Return ResourceManager.GetString("NetconTextSet_Standard", resourceCulture)
         End Get
     End Property
 
     Friend ReadOnly Property ODmatrix() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("ODmatrix", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("ODmatrix", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property OK() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("OK", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("OK", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property openfolderHS() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("openfolderHS", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("openfolderHS", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property openfolderHS1() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("openfolderHS1", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("openfolderHS1", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_arm_texts() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_arm_texts", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_arm_texts", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_camera() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_camera", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_camera", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_card_viewer() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_card_viewer", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_card_viewer", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_cyop() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_cyop", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_cyop", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_demand_set() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_demand_set", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_demand_set", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_editIG() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_editIG", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_editIG", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_fastforward() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_fastforward", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_fastforward", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_goto() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_goto", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_goto", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_graphs() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_graphs", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_graphs", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_IG() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_IG", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_IG", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_info() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_info", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_info", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_link_flows() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_link_flows", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_link_flows", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_link_timings() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_link_timings", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_link_timings", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_OK() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_OK", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_OK", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_Pause() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_Pause", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_Pause", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_play() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_play", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_play", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_question_mark_shadow() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_question_mark_shadow", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_question_mark_shadow", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_record() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_record", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_record", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_redcross() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_redcross", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_redcross", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_reset() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_reset", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_reset", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_run() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_run", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_run", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_show_options() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_show_options", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_show_options", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_stage_sequence() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_stage_sequence", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_stage_sequence", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_stop() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_stop", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_stop", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_summary_results() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_summary_results", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_summary_results", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_TDD() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_TDD", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_TDD", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_xy_graph() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_xy_graph", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_xy_graph", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_Zoom() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_Zoom", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_Zoom", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property pic_zoomrect() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("pic_zoomrect", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("pic_zoomrect", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property redcross1() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("redcross1", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("redcross1", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property T14_splash_2() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("T14_splash_2", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("T14_splash_2", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property template_pic_tiny() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("template_pic_tiny", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("template_pic_tiny", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property Texts_3D() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("Texts_3D", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("Texts_3D", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
     Friend ReadOnly Property elvitro_rgb() As System.Drawing.Bitmap
         Get
-            Return CType(ResourceManager.GetObject("elvitro_rgb", cultureInfo_0), System.Drawing.Bitmap)
+            Return CType(ResourceManager.GetObject("elvitro_rgb", resourceCulture), System.Drawing.Bitmap)
         End Get
     End Property
 
@@ -557,7 +557,7 @@ Partial Friend NotInheritable Class MySettings
     ''' Synchronized wraps it so that reading and writing setting values from several threads is
     ''' serialised.
     ''' </summary>
-    Private Shared mySettings_0 As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings()), MySettings)
+    Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings()), MySettings)
 
     ''' <summary>
     ''' Every caller receives the same synchronised instance. A value changed here is visible
@@ -565,7 +565,7 @@ Partial Friend NotInheritable Class MySettings
     ''' </summary>
     Public Shared ReadOnly Property [Default]() As MySettings
         Get
-            Return mySettings_0
+            Return defaultInstance
         End Get
     End Property
 
