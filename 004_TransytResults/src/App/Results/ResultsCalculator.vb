@@ -23,33 +23,33 @@ Namespace App.Results
         ''' summaries read the finished totals, including the penalties added to the performance
         ''' index.
         ''' </summary>
-        Public Shared Sub Calculate(ByVal dataFileTransyt_0 As DataFileNS.DataFileTransyt)
-            TotalTimeSegments(dataFileTransyt_0)
+        Public Shared Sub Calculate(ByVal dataFile As DataFileNS.DataFileTransyt)
+            TotalTimeSegments(dataFile)
 
-            TotalNetworkResults(dataFileTransyt_0)
-            TotalCollectionResults(dataFileTransyt_0)
+            TotalNetworkResults(dataFile)
+            TotalCollectionResults(dataFile)
 
-            UpdateNetworkSummaries(dataFileTransyt_0)
+            UpdateNetworkSummaries(dataFile)
         End Sub
 
-        Private Shared Sub TotalNetworkResults(ByVal dataFileTransyt_0 As DataFileNS.DataFileTransyt)
-            Dim num_segments As Integer = dataFileTransyt_0.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value
+        Private Shared Sub TotalNetworkResults(ByVal dataFile As DataFileNS.DataFileTransyt)
+            Dim num_segments As Integer = dataFile.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value
             ' With one segment, index 0 is never filled by TotalTimeSegments, so totalling starts
             ' at segment 1. With more segments it runs 0 to N inclusive, and index 0 is the
             ' overall period.
             Dim startIndex As Integer = If(num_segments = 1, 1, 0)
             For z As Integer = startIndex To num_segments
-                TotalNetworkSegment(dataFileTransyt_0, z)
+                TotalNetworkSegment(dataFile, z)
             Next
         End Sub
 
-        Private Shared Sub TotalNetworkSegment(ByVal dataFileTransyt_0 As DataFileNS.DataFileTransyt, ByVal segmentIndex As Integer)
+        Private Shared Sub TotalNetworkSegment(ByVal dataFile As DataFileNS.DataFileTransyt, ByVal segmentIndex As Integer)
             'Network Result
-            Dim NetResults As NetworkResults = dataFileTransyt_0.TransytData.Network.NetworkResultss(segmentIndex)
+            Dim NetResults As NetworkResults = dataFile.TransytData.Network.NetworkResultss(segmentIndex)
 
             'Total Penalities
             Dim allElements As New List(Of IModelObject)
-            For Each link_loopVariable As Link In dataFileTransyt_0.TransytData.Network.Links.Links
+            For Each link_loopVariable As Link In dataFile.TransytData.Network.Links.Links
                 Dim exclude As Boolean = link_loopVariable.Modelling.ExcludeFromResultsCalculation.Value
 
                 Dim traffic As Boolean = link_loopVariable.TrafficType.Value
@@ -58,18 +58,18 @@ Namespace App.Results
                     allElements.Add(link_loopVariable.GetResult(segmentIndex))
                 End If
             Next
-            For Each arm_loopVariable As Arm In dataFileTransyt_0.TransytData.Network.Arms.Arms
+            For Each arm_loopVariable As Arm In dataFile.TransytData.Network.Arms.Arms
                 For Each ts_loopVariable As TrafficStream In arm_loopVariable.TrafficStreams.TrafficStreams
                     If ts_loopVariable.Modelling.ExcludeFromResultsCalculation.Value = False Then
                         allElements.Add(ts_loopVariable.GetResultAt(segmentIndex))
                     End If
                 Next
             Next
-            For Each pedX_loopVariable As PedestrianCrossing In dataFileTransyt_0.TransytData.Network.PedestrianCrossings.PedestrianCrossings
+            For Each pedX_loopVariable As PedestrianCrossing In dataFile.TransytData.Network.PedestrianCrossings.PedestrianCrossings
                 For Each side_loopVariable As Side In pedX_loopVariable.Sides
                     ' When ExcludePedestrianLinks is set, every side is left out, whatever its own
                     ' exclusion flag.
-                    If side_loopVariable.Modelling.ExcludeFromResultsCalculation.Value Or dataFileTransyt_0.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.ExcludePedestrianLinks.Value = True Then
+                    If side_loopVariable.Modelling.ExcludeFromResultsCalculation.Value Or dataFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.ExcludePedestrianLinks.Value = True Then
                     Else
                         allElements.Add(side_loopVariable.Resultss(segmentIndex))
                     End If
@@ -78,10 +78,10 @@ Namespace App.Results
 
             ' Space mode combines different elements within one segment, while Time mode combines
             ' the segments of one element.
-            TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allElements, NetResults, Totaliser.TotallingMode.Space)
+            TotaliserHolder.DataTotaliser.TotalChildren(dataFile, allElements, NetResults, Totaliser.TotallingMode.Space)
 
             Dim ContPenalities As Double = 0
-            For Each contStream_loopVariable As ControllerStream In dataFileTransyt_0.TransytData.Network.ControllerStreams.ControllerStreams
+            For Each contStream_loopVariable As ControllerStream In dataFile.TransytData.Network.ControllerStreams.ControllerStreams
                 ContPenalities += contStream_loopVariable.getResultObj(segmentIndex).CostOfPenalties.Value
             Next
             ' Controller streams are not totalled as children. Their penalty costs are added
@@ -89,18 +89,18 @@ Namespace App.Results
             NetResults.Advanced.PerformanceIndex.Value += ContPenalities
         End Sub
 
-        Private Shared Sub TotalCollectionResults(ByVal dataFileTransyt_0 As DataFileNS.DataFileTransyt)
-            Dim num_segments As Integer = dataFileTransyt_0.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value
+        Private Shared Sub TotalCollectionResults(ByVal dataFile As DataFileNS.DataFileTransyt)
+            Dim num_segments As Integer = dataFile.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value
             Dim startIndex As Integer = If(num_segments = 1, 1, 0)
 
             For x As Integer = startIndex To num_segments
-                For Each collection_loopVariable As Collection In dataFileTransyt_0.TransytData.Network.Collections.Collections
-                    TotalCollectionSegment(dataFileTransyt_0, collection_loopVariable, x)
+                For Each collection_loopVariable As Collection In dataFile.TransytData.Network.Collections.Collections
+                    TotalCollectionSegment(dataFile, collection_loopVariable, x)
                 Next
             Next
         End Sub
 
-        Private Shared Sub TotalCollectionSegment(ByVal dataFileTransyt_0 As DataFileNS.DataFileTransyt, ByVal collection As Collection, ByVal segmentIndex As Integer)
+        Private Shared Sub TotalCollectionSegment(ByVal dataFile As DataFileNS.DataFileTransyt, ByVal collection As Collection, ByVal segmentIndex As Integer)
             'Collection Result
             Dim ColResults As CollectionResults = collection.Resultss(segmentIndex)
 
@@ -116,14 +116,14 @@ Namespace App.Results
                 'Is Traffic Stream
                 If ArmTrafficStreamId.HasSeparator(link_loopVariable) = True Then
                     Dim tsKey As New ArmTrafficStreamId(link_loopVariable)
-                    Dim tsObj As TrafficStream = dataFileTransyt_0.TransytData.Network.FindTrafficStream(tsKey)
+                    Dim tsObj As TrafficStream = dataFile.TransytData.Network.FindTrafficStream(tsKey)
                     allElementsForPenalities.Add(tsObj)
                     If tsObj.Modelling.ExcludeFromResultsCalculation.Value Then
                     Else
                         allElementsForLevels.Add(tsObj.GetResultAt(segmentIndex))
                     End If
                 Else
-                    Dim LinkObj As Link = dataFileTransyt_0.TransytData.Network.FindLink(link_loopVariable)
+                    Dim LinkObj As Link = dataFile.TransytData.Network.FindLink(link_loopVariable)
                     allElementsForPenalities.Add(LinkObj)
                     If LinkObj.Modelling.ExcludeFromResultsCalculation.Value Then
                     Else
@@ -136,23 +136,23 @@ Namespace App.Results
                 ' Each entry identifies a crossing, and all sides of that crossing are added, not
                 ' just one side.
                 Dim pedCodeKey As New PedestrianSideId(side_loopVariable)
-                Dim pedX As PedestrianCrossing = dataFileTransyt_0.TransytData.Network.FindPedestrianCrossing(pedCodeKey)
+                Dim pedX As PedestrianCrossing = dataFile.TransytData.Network.FindPedestrianCrossing(pedCodeKey)
                 For Each siden_loopvariable As Side In pedX.Sides
                     allElementsForPenalities.Add(siden_loopvariable)
-                    If siden_loopvariable.Modelling.ExcludeFromResultsCalculation.Value Or dataFileTransyt_0.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.ExcludePedestrianLinks.Value = True Then
+                    If siden_loopvariable.Modelling.ExcludeFromResultsCalculation.Value Or dataFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.ExcludePedestrianLinks.Value = True Then
                     Else
                         allElementsForLevels.Add(siden_loopvariable.Resultss(segmentIndex))
                     End If
                 Next
             Next
 
-            TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allElementsForLevels, ColResults, Totaliser.TotallingMode.Space)
+            TotaliserHolder.DataTotaliser.TotalChildren(dataFile, allElementsForLevels, ColResults, Totaliser.TotallingMode.Space)
 
             'Contrller Penalties For Collection
             Dim colContPen As Double = 0
             For Each contArmID As String In collection.ResultantControllerStreams.ValueCsv
                 Dim contPen As Double = 0
-                For Each contStream_loopVariable As ControllerStream In dataFileTransyt_0.TransytData.Network.ControllerStreams.ControllerStreams
+                For Each contStream_loopVariable As ControllerStream In dataFile.TransytData.Network.ControllerStreams.ControllerStreams
                     If contStream_loopVariable.UniqueID.Value = contArmID Then
                         contPen += contStream_loopVariable.getResultObj(segmentIndex).CostOfPenalties.Value
                     End If
@@ -163,33 +163,33 @@ Namespace App.Results
                 ColResults.Advanced.PerformanceIndex.Value += contPen
                 colContPen += contPen
             Next
-            UpdateCollectionSummary(dataFileTransyt_0, ColResults, allElementsForPenalities)
+            UpdateCollectionSummary(dataFile, ColResults, allElementsForPenalities)
             ' The penalty field reports only the controller streams listed in the collection.
             ColResults.Advanced.ControllerStreamPenalties.Value = colContPen
         End Sub
 
-        Private Shared Sub TotalTimeSegments(ByVal dataFileTransyt_0 As DataFileNS.DataFileTransyt)
-            Dim segmentCount As Integer = dataFileTransyt_0.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value
+        Private Shared Sub TotalTimeSegments(ByVal dataFile As DataFileNS.DataFileTransyt)
+            Dim segmentCount As Integer = dataFile.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value
             ' With a single segment there is nothing to total into index 0.
             If segmentCount = 1 Then Exit Sub
-            For Each link_loopVariable As Link In dataFileTransyt_0.TransytData.Network.Links.Links
+            For Each link_loopVariable As Link In dataFile.TransytData.Network.Links.Links
                 Dim LinkResULT0 As LinkResults = link_loopVariable.GetResult(0)
                 Dim allSegments As New List(Of IModelObject)
                 ' Segments 1..N are combined in Time mode into the result at index 0.
                 For x As Integer = 1 To segmentCount
                     allSegments.Add(link_loopVariable.GetResult(x))
                 Next
-                TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allSegments, LinkResULT0, Totaliser.TotallingMode.Time)
+                TotaliserHolder.DataTotaliser.TotalChildren(dataFile, allSegments, LinkResULT0, Totaliser.TotallingMode.Time)
             Next
 
-            For Each arm_loopVariable As Arm In dataFileTransyt_0.TransytData.Network.Arms.Arms
+            For Each arm_loopVariable As Arm In dataFile.TransytData.Network.Arms.Arms
                 For Each tS_loopVariable As TrafficStream In arm_loopVariable.TrafficStreams.TrafficStreams
                     Dim TrafficStreamResult0 As TrafficStreamResults = tS_loopVariable.GetResultAt(0)
                     Dim allSegments1 As New List(Of IModelObject)
                     For x As Integer = 1 To segmentCount
                         allSegments1.Add(tS_loopVariable.GetResultAt(x))
                     Next
-                    TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allSegments1, TrafficStreamResult0, Totaliser.TotallingMode.Time)
+                    TotaliserHolder.DataTotaliser.TotalChildren(dataFile, allSegments1, TrafficStreamResult0, Totaliser.TotallingMode.Time)
 
                     ' Each stream keeps separate normal, bus and tram results, and each set is
                     ' totalled on its own into index 0.
@@ -198,73 +198,73 @@ Namespace App.Results
                     For x As Integer = 1 To segmentCount
                         allsegReg0.Add(tS_loopVariable.GetNormalResultAt(x))
                     Next
-                    TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allsegReg0, segreg0, Totaliser.TotallingMode.Time)
+                    TotaliserHolder.DataTotaliser.TotalChildren(dataFile, allsegReg0, segreg0, Totaliser.TotallingMode.Time)
 
                     Dim segCoord0 As BusResults = tS_loopVariable.GetBusResultAt(0)
                     Dim allsegcoor0 As New List(Of IModelObject)
                     For x As Integer = 1 To segmentCount
                         allsegcoor0.Add(tS_loopVariable.GetBusResultAt(x))
                     Next
-                    TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allsegcoor0, segCoord0, Totaliser.TotallingMode.Time)
+                    TotaliserHolder.DataTotaliser.TotalChildren(dataFile, allsegcoor0, segCoord0, Totaliser.TotallingMode.Time)
 
                     Dim segIas0 As TramResults = tS_loopVariable.GetTramResultAt(0)
                     Dim allsegIas0 As New List(Of IModelObject)
                     For x As Integer = 1 To segmentCount
                         allsegIas0.Add(tS_loopVariable.GetTramResultAt(x))
                     Next
-                    TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allsegIas0, segIas0, Totaliser.TotallingMode.Time)
+                    TotaliserHolder.DataTotaliser.TotalChildren(dataFile, allsegIas0, segIas0, Totaliser.TotallingMode.Time)
                 Next
             Next
             'Side Result
-            For Each pedcross_loopvariable As PedestrianCrossing In dataFileTransyt_0.TransytData.Network.PedestrianCrossings.PedestrianCrossings
+            For Each pedcross_loopvariable As PedestrianCrossing In dataFile.TransytData.Network.PedestrianCrossings.PedestrianCrossings
                 For Each sidee_loopVariable As Side In pedcross_loopvariable.Sides
                     Dim Side0 As SideResults = sidee_loopVariable.Resultss(0)
                     Dim allside0 As New List(Of IModelObject)
                     For x As Integer = 1 To segmentCount
                         allside0.Add(sidee_loopVariable.Resultss(x))
                     Next
-                    TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allside0, Side0, Totaliser.TotallingMode.Time)
+                    TotaliserHolder.DataTotaliser.TotalChildren(dataFile, allside0, Side0, Totaliser.TotallingMode.Time)
                 Next
             Next
             'Controller Stream Result
-            For Each contstream_loopvariable As ControllerStream In dataFileTransyt_0.TransytData.Network.ControllerStreams.ControllerStreams
+            For Each contstream_loopvariable As ControllerStream In dataFile.TransytData.Network.ControllerStreams.ControllerStreams
                 Dim contstreamRES As ControllerStreamResults = contstream_loopvariable.getResultObj(0)
 
                 Dim allsegcont0 As New List(Of IModelObject)
                 For x As Integer = 1 To segmentCount
                     allsegcont0.Add(contstream_loopvariable.getResultObj(x))
                 Next
-                TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allsegcont0, contstreamRES, Totaliser.TotallingMode.Time)
+                TotaliserHolder.DataTotaliser.TotalChildren(dataFile, allsegcont0, contstreamRES, Totaliser.TotallingMode.Time)
             Next
         End Sub
 
 #Region "UPDATING RESULT OVERVIEW"
 
-        Private Shared Sub UpdateRunTimes(ByVal interface109_0 As IRunSummary, ByVal datetime_end As DateTime)
+        Private Shared Sub UpdateRunTimes(ByVal runSummary As IRunSummary, ByVal datetime_end As DateTime)
             Try
-                interface109_0.RunFinishTime.Value = datetime_end.ToString()
+                runSummary.RunFinishTime.Value = datetime_end.ToString()
                 ' RunStartTime is stored as text and parsed here. If it cannot be parsed, the
                 ' duration is set to 0, but the finish time has already been written. Dividing
                 ' milliseconds by 1000 gives seconds, so 2500 ms gives 2.5.
-                Dim DurationTime As TimeSpan = (datetime_end - Convert.ToDateTime(interface109_0.RunStartTime.Value))
-                interface109_0.RunDuration.Value = DurationTime.TotalMilliseconds / 1000
+                Dim DurationTime As TimeSpan = (datetime_end - Convert.ToDateTime(runSummary.RunStartTime.Value))
+                runSummary.RunDuration.Value = DurationTime.TotalMilliseconds / 1000
             Catch ex As Exception
-                interface109_0.RunDuration.Value = 0
+                runSummary.RunDuration.Value = 0
             End Try
         End Sub
         ''' <summary>
         ''' this method calculate the network DOS and PRC
         ''' </summary>
-        ''' <param name="dataFileTransyt_0"></param>
-        Private Shared Sub UpdateNetworkSummaries(ByVal dataFileTransyt_0 As DataFileNS.DataFileTransyt)
+        ''' <param name="dataFile"></param>
+        Private Shared Sub UpdateNetworkSummaries(ByVal dataFile As DataFileNS.DataFileTransyt)
 
             ' The finish time is captured once, so every network result shares the same finish
             ' time.
             Dim RunFinishtime As DateTime = Now
-            Dim startTsStartTime As DateTime = dataFileTransyt_0.DemandSetManager.CurrentDataSet.StartTime.Value
-            dataFileTransyt_0.TransytData.FileDescription.ResultsUptoDate.Value = True
+            Dim startTsStartTime As DateTime = dataFile.DemandSetManager.CurrentDataSet.StartTime.Value
+            dataFile.TransytData.FileDescription.ResultsUptoDate.Value = True
 
-            For Each networkResults_loopVariable As NetworkResults In dataFileTransyt_0.TransytData.Network.NetworkResultss
+            For Each networkResults_loopVariable As NetworkResults In dataFile.TransytData.Network.NetworkResultss
 
                 Dim segmentIndex As Integer = networkResults_loopVariable.AttTimesegment.Value
                 UpdateRunTimes(networkResults_loopVariable, RunFinishtime)
@@ -274,10 +274,10 @@ Namespace App.Results
                     ' Segment k starts (k - 1) segment lengths after the demand set start, with
                     ' the length in minutes. For example, a 15-minute length and segment 3 give
                     ' start + 30 minutes. Segments 0 and 1 both get the demand set start.
-                    networkResults_loopVariable.ModellingStartTime.Value = startTsStartTime + (New TimeSpan(0, dataFileTransyt_0.TransytData.Network.NetworkOptions.NetworkTimings.TimeSegmentLength.Value * (segmentIndex - 1), 0))
+                    networkResults_loopVariable.ModellingStartTime.Value = startTsStartTime + (New TimeSpan(0, dataFile.TransytData.Network.NetworkOptions.NetworkTimings.TimeSegmentLength.Value * (segmentIndex - 1), 0))
                 End If
 
-                networkResults_loopVariable.CycleTimeUsed.Value = dataFileTransyt_0.TransytData.Network.NetworkOptions.NetworkTimings.NetworkCycleTime.Value
+                networkResults_loopVariable.CycleTimeUsed.Value = dataFile.TransytData.Network.NetworkOptions.NetworkTimings.NetworkCycleTime.Value
                 ' The total delay combines the uniform and the random-plus-oversaturation delay of
                 ' the totalled result.
                 networkResults_loopVariable.TotalNetworkDelay.Value = networkResults_loopVariable.StopsAndDelays.UniformDelay.Value + networkResults_loopVariable.StopsAndDelays.RandomPlusOversatDelay.Value
@@ -289,7 +289,7 @@ Namespace App.Results
                 Dim SpareVarDOS As Double = 0
                 Dim SpareVarLTS As String = ""
 
-                Dim spareVarDosthreshold As Double = dataFileTransyt_0.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.DOSThreshold.Value
+                Dim spareVarDosthreshold As Double = dataFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.DOSThreshold.Value
                 Dim spareVarNumberLTs As Integer = 0
                 Dim SpareVarLTSNetwork As Integer = 0
 
@@ -302,7 +302,7 @@ Namespace App.Results
 
                 ' These summaries visit every link, traffic stream and side in the network,
                 ' whatever their ExcludeFromResultsCalculation setting.
-                For Each link_loopvariable As Link In dataFileTransyt_0.TransytData.Network.Links.Links
+                For Each link_loopvariable As Link In dataFile.TransytData.Network.Links.Links
 
                     Dim LinkResults0 As LinkResults = link_loopvariable.GetResult(segmentIndex)
                     Dim uniqueid As String = link_loopvariable.UniqueID.Value
@@ -334,7 +334,7 @@ Namespace App.Results
 
                     End If
                 Next
-                For Each arm_loopVariable As Arm In dataFileTransyt_0.TransytData.Network.Arms.Arms
+                For Each arm_loopVariable As Arm In dataFile.TransytData.Network.Arms.Arms
                     For Each ts_loopVariable As TrafficStream In arm_loopVariable.TrafficStreams.TrafficStreams
                         Dim LinkResults0 As TrafficStreamResults = ts_loopVariable.GetResultAt(segmentIndex)
                         Dim uniqueid As String = ArmTrafficStreamId.BuildTrafficStreamId(ts_loopVariable, False)
@@ -365,7 +365,7 @@ Namespace App.Results
                     Next
                 Next
 
-                For Each ped_loopVariable As PedestrianCrossing In dataFileTransyt_0.TransytData.Network.PedestrianCrossings.PedestrianCrossings
+                For Each ped_loopVariable As PedestrianCrossing In dataFile.TransytData.Network.PedestrianCrossings.PedestrianCrossings
                     For Each side_loopVariable As Side In ped_loopVariable.Sides
                         Dim SideResults0 As SideResults = side_loopVariable.Resultss(segmentIndex)
                         Dim uniqueid As String = side_loopVariable.DisplayID.ToString()
@@ -429,7 +429,7 @@ Namespace App.Results
                 ' controller penalties to it, so the headline index includes those penalties.
                 networkResults_loopVariable.PerformanceIndex.Value = networkResults_loopVariable.Advanced.PerformanceIndex.Value
                 Dim contrStreamCost As Double = 0
-                For Each contstream_loopvariable As ControllerStream In dataFileTransyt_0.TransytData.Network.ControllerStreams.ControllerStreams
+                For Each contstream_loopvariable As ControllerStream In dataFile.TransytData.Network.ControllerStreams.ControllerStreams
                     contrStreamCost += contstream_loopvariable.getResultObj(segmentIndex).CostOfPenalties.Value
                 Next
                 networkResults_loopVariable.Advanced.ControllerStreamPenalties.Value = contrStreamCost
@@ -437,34 +437,34 @@ Namespace App.Results
 
         End Sub
 
-        Private Shared Sub UpdateCollectionSummary(dataFileTransyt_0 As DataFileNS.DataFileTransyt, ByVal collectionResults_0 As CollectionResults, elements As IList(Of IModelObject))
+        Private Shared Sub UpdateCollectionSummary(dataFile As DataFileNS.DataFileTransyt, ByVal results As CollectionResults, elements As IList(Of IModelObject))
             ' This is read per call, so each collection segment gets its own finish time.
             Dim RunFinishtime As DateTime = Now
 
             'START TIME
-            Dim DemandSetTStartTime As String = CType(dataFileTransyt_0.AnalysisSetManager.CurrentDataSet, TRANSYTDataModel.TRANSYTData.AnalysisSet).DemandSet.Value
+            Dim DemandSetTStartTime As String = CType(dataFile.AnalysisSetManager.CurrentDataSet, TRANSYTDataModel.TRANSYTData.AnalysisSet).DemandSet.Value
             ' Every "D" is removed and the rest is trimmed. The remainder must convert to an
             ' integer, or CInt throws.
             DemandSetTStartTime = Trim(DemandSetTStartTime.Replace("D", ""))
-            Dim StartDateTime As DateTime = CType(dataFileTransyt_0.DemandSetManager.GetDataSetByIndex(CInt(DemandSetTStartTime)), TRANSYTDataModel.TRANSYTData.DemandSet).StartTime.Value
+            Dim StartDateTime As DateTime = CType(dataFile.DemandSetManager.GetDataSetByIndex(CInt(DemandSetTStartTime)), TRANSYTDataModel.TRANSYTData.DemandSet).StartTime.Value
 
-            Dim segIndex As Integer = collectionResults_0.AttTimesegment.Value
-            UpdateRunTimes(collectionResults_0, RunFinishtime)
+            Dim segIndex As Integer = results.AttTimesegment.Value
+            UpdateRunTimes(results, RunFinishtime)
             ' Segment k starts (k - 1) segment lengths after the demand set start, as in the
             ' network summary.
             If segIndex = 0 Then
-                collectionResults_0.ModellingStartTime.Value = StartDateTime
+                results.ModellingStartTime.Value = StartDateTime
             Else
-                collectionResults_0.ModellingStartTime.Value = StartDateTime + (New TimeSpan(0, dataFileTransyt_0.TransytData.Network.NetworkOptions.NetworkTimings.TimeSegmentLength.Value * (segIndex - 1), 0))
+                results.ModellingStartTime.Value = StartDateTime + (New TimeSpan(0, dataFile.TransytData.Network.NetworkOptions.NetworkTimings.TimeSegmentLength.Value * (segIndex - 1), 0))
             End If
-            collectionResults_0.CycleTimeUsed.Value = dataFileTransyt_0.TransytData.Network.NetworkOptions.NetworkTimings.NetworkCycleTime.Value
-            collectionResults_0.TotalNetworkDelay.Value = collectionResults_0.StopsAndDelays.UniformDelay.Value + collectionResults_0.StopsAndDelays.RandomPlusOversatDelay.Value
-            collectionResults_0.HighestDOS.Value = collectionResults_0.FlowsAndSignals.DegreeOfSaturation.Value
+            results.CycleTimeUsed.Value = dataFile.TransytData.Network.NetworkOptions.NetworkTimings.NetworkCycleTime.Value
+            results.TotalNetworkDelay.Value = results.StopsAndDelays.UniformDelay.Value + results.StopsAndDelays.RandomPlusOversatDelay.Value
+            results.HighestDOS.Value = results.FlowsAndSignals.DegreeOfSaturation.Value
 
             Dim SpareVarDOS As Double = 0
             Dim SpareVarLTS As String = ""
 
-            Dim spareVarDosthreshold As Double = dataFileTransyt_0.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.DOSThreshold.Value
+            Dim spareVarDosthreshold As Double = dataFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.DOSThreshold.Value
             Dim spareVarNumberLTs As Integer = 0
             Dim SpareVarLTSNetwork As Integer = 0
 
@@ -548,34 +548,34 @@ Namespace App.Results
 
             Next
 
-            collectionResults_0.LTSWithHighestDOS.Value = SpareVarLTS
+            results.LTSWithHighestDOS.Value = SpareVarLTS
             If SpareVarLTSNetwork > 0 Then
-                collectionResults_0.PercentageOfOversaturatedLTS.Value = CInt(CDbl(100 * spareVarNumberLTs) / SpareVarLTSNetwork)
+                results.PercentageOfOversaturatedLTS.Value = CInt(CDbl(100 * spareVarNumberLTs) / SpareVarLTSNetwork)
             Else
                 ' Unlike the network summary, an empty collection explicitly resets the percentage
                 ' to 0.
-                collectionResults_0.PercentageOfOversaturatedLTS.Value = 0
+                results.PercentageOfOversaturatedLTS.Value = 0
             End If
-            collectionResults_0.NetworkWithinCapacity.Value = (spareVarNumberLTs = 0)
-            collectionResults_0.NumberOfOversaturatedLTS.Value = spareVarNumberLTs
-            collectionResults_0.LTSWithWorstSignalisedPRC.Value = LowestSigLTS
-            collectionResults_0.LTSWithWorstUnsignalisedPRC.Value = LowestUNSigLTS
+            results.NetworkWithinCapacity.Value = (spareVarNumberLTs = 0)
+            results.NumberOfOversaturatedLTS.Value = spareVarNumberLTs
+            results.LTSWithWorstSignalisedPRC.Value = LowestSigLTS
+            results.LTSWithWorstUnsignalisedPRC.Value = LowestUNSigLTS
 
             ' This uses the same rule as the network summary: an empty id defers to the other
             ' class, and an equal PRC reports the unsignalised stream.
             If (LowestSigLTS = "") Then
-                collectionResults_0.LTSWithWorstOverallPRC.Value = LowestUNSigLTS
+                results.LTSWithWorstOverallPRC.Value = LowestUNSigLTS
             ElseIf (LowestUNSigLTS = "") Then
-                collectionResults_0.LTSWithWorstOverallPRC.Value = LowestSigLTS
+                results.LTSWithWorstOverallPRC.Value = LowestSigLTS
             Else
                 If LowestSigPRC < LowestUNSigPRC Then
-                    collectionResults_0.LTSWithWorstOverallPRC.Value = LowestSigLTS
+                    results.LTSWithWorstOverallPRC.Value = LowestSigLTS
                 Else
-                    collectionResults_0.LTSWithWorstOverallPRC.Value = LowestUNSigLTS
+                    results.LTSWithWorstOverallPRC.Value = LowestUNSigLTS
                 End If
             End If
 
-            collectionResults_0.PerformanceIndex.Value = collectionResults_0.Advanced.PerformanceIndex.Value
+            results.PerformanceIndex.Value = results.Advanced.PerformanceIndex.Value
         End Sub
 
 #End Region

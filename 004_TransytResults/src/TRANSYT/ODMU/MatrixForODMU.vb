@@ -3,7 +3,7 @@ Namespace TRANSYT.ODMU
 Public Class MatrixForODMU
     Implements FlowAllocation.ILinkFlowSource
 
-    Private dataFileTransyt_0 As TRANSYT.DataFileNS.DataFileTransyt
+    Private _dataFile As TRANSYT.DataFileNS.DataFileTransyt
     Private _odMatrix As TRANSYTDataModel.TRANSYTData.ODMatrix
 
     Private _linkPathIndexes As New List(Of LinkPathIndex)
@@ -84,7 +84,7 @@ Public Class MatrixForODMU
     Public Sub New(dataFileIn As TRANSYT.DataFileNS.DataFileTransyt,
                    odMatrixIn As TRANSYTDataModel.TRANSYTData.ODMatrix)
 
-        dataFileTransyt_0 = dataFileIn
+        _dataFile = dataFileIn
         _odMatrix = odMatrixIn
 
         ' Builds the results up front, so the properties are filled from construction.
@@ -133,16 +133,16 @@ Public Class MatrixForODMU
 
             ' First throws if the time segment has no normal flow entry.
             Dim flowAndResults As TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows = _
-                        flowElement.GetFlowsAndResult(dataFileTransyt_0.TimeSegmentManager.CurrentTimeSegment) _
+                        flowElement.GetFlowsAndResult(_dataFile.TimeSegmentManager.CurrentTimeSegment) _
                         .NormalFlowss.First()
             flowAndResults.NormalFlow.Value = New Cpdm.Units.FlowValue(
                                     flow, Cpdm.Units.Kind.Hours)
         Next
 
         ' The data file update runs before Rebuild, which reads the path flows back from the file.
-        DataFileRules.RuleRegistry.DataFileUpdater.Update(dataFileTransyt_0, False)
+        DataFileRules.RuleRegistry.DataFileUpdater.Update(_dataFile, False)
 
-        Rebuild(dataFileTransyt_0.TimeSegmentManager.CurrentTimeSegment)
+        Rebuild(_dataFile.TimeSegmentManager.CurrentTimeSegment)
     End Sub
 
     ''' <summary>
@@ -220,7 +220,7 @@ Public Class MatrixForODMU
                                 In _odMatrix.FlowMatrix.Flowelements
                                 Where element.FromLocation.Value = originIndex.ToString _
                                     And element.ToLocation.Value = destinationIndex.ToString _
-                                Select element.GetFlowsAndResult(dataFileTransyt_0.TimeSegmentManager.CurrentTimeSegment) _
+                                Select element.GetFlowsAndResult(_dataFile.TimeSegmentManager.CurrentTimeSegment) _
                                     .NormalFlowss.First().NormalFlow.Value.hour).Single()
 
                 linkList.Add(CType(flowValue, Single))
@@ -413,7 +413,7 @@ Public Class MatrixForODMU
     Public Sub Recalculate() Implements FlowAllocation.ILinkFlowSource.Recalculate
         ' This does not call Rebuild, so the derived flows and ratios stay as they were until
         ' Rebuild or SetFlowValues runs.
-        DataFileRules.RuleRegistry.DataFileUpdater.Update(dataFileTransyt_0, False)
+        DataFileRules.RuleRegistry.DataFileUpdater.Update(_dataFile, False)
     End Sub
 End Class
 
