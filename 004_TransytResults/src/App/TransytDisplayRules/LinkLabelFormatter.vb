@@ -9,189 +9,189 @@ Namespace App.TransytDisplayRules
         ''' <summary>
         ''' Adjusts the heading and visibility of a report section that belongs to a link
         ''' </summary>
-        Public Shared Function FormatLinkLabel(dataFile_0 As Framework.DataFileNS.DataFile, link As TRANSYTDataModel.TRANSYTData.Link, interface3_0 As Core.IModelObject, class695_0 As DataEditorFields.ReportSection) As DataEditorFields.ReportSection
+        Public Shared Function FormatLinkLabel(dataFile As Framework.DataFileNS.DataFile, link As TRANSYTDataModel.TRANSYTData.Link, modelObject As Core.IModelObject, section As DataEditorFields.ReportSection) As DataEditorFields.ReportSection
             ' Whole-link headings only change for bus, tram and pedestrian links. Every other
             ' traffic type keeps its heading as it is.
-            If TypeOf interface3_0 Is TRANSYTDataModel.TRANSYTData.Link Then
+            If TypeOf modelObject Is TRANSYTDataModel.TRANSYTData.Link Then
 
                 ' CType throws InvalidCastException unless the data file is a DataFileTransyt.
                 ' Both names are read before the Select, even for pedestrian links.
-                Dim busName As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
-                Dim tramName As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
+                Dim busName As String = (CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
+                Dim tramName As String = (CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
                 Select Case link.TrafficType.Value
                     Case TransytResults.LinkTrafficTypeSetting.TrafficType.Bus
                         ' The suffix is the vehicle name set in the network options, so a heading
                         ' "1/1" with bus name "Buses" becomes "1/1 (Buses)".
-                        class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), class695_0.Heading, busName)
+                        section.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), section.Heading, busName)
                     Case TransytResults.LinkTrafficTypeSetting.TrafficType.Tram
-                        class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), class695_0.Heading, tramName)
+                        section.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), section.Heading, tramName)
                     Case TransytResults.LinkTrafficTypeSetting.TrafficType.Pedestrian
-                        class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} (Pedestrian)"), class695_0.Heading)
+                        section.Heading = String.Format(Localisation.Translator.Translate("{0} (Pedestrian)"), section.Heading)
                 End Select
 
             End If
 
 
-            If TypeOf interface3_0 Is TRANSYTDataModel.TRANSYTData.LinkModelling Then
+            If TypeOf modelObject Is TRANSYTDataModel.TRANSYTData.LinkModelling Then
 
                 ' This suffix is not translated and shows the value's own text.
-                class695_0.Heading &= String.Format(" ({0})", link.Modelling.TrafficModelActive.Value)
+                section.Heading &= String.Format(" ({0})", link.Modelling.TrafficModelActive.Value)
 
             End If
 
 
-            If TypeOf interface3_0 Is TRANSYTDataModel.TRANSYTData.LinkSignals Then
+            If TypeOf modelObject Is TRANSYTDataModel.TRANSYTData.LinkSignals Then
 
                 If link.Signals.Phase2Enabled.Value Then
                     ' &= appends to the incoming heading, so formatting the same section twice
                     ' repeats the suffix. For example, stream 1, phase A and phase 2 B give " (1,
                     ' A/B)".
-                    class695_0.Heading &= String.Format(" ({0}, {1}/{2})", link.Signals.ControllerStream.Value, link.Signals.Phase.Value, link.Signals.Phase2.Value)
+                    section.Heading &= String.Format(" ({0}, {1}/{2})", link.Signals.ControllerStream.Value, link.Signals.Phase.Value, link.Signals.Phase2.Value)
                 Else
-                    class695_0.Heading &= String.Format(" ({0}, {1})", link.Signals.ControllerStream.Value, link.Signals.Phase.Value)
+                    section.Heading &= String.Format(" ({0}, {1})", link.Signals.ControllerStream.Value, link.Signals.Phase.Value)
                 End If
             End If
 
 
-            If TypeOf interface3_0 Is TRANSYTDataModel.TRANSYTData.LinkSourcesEntry Then
+            If TypeOf modelObject Is TRANSYTDataModel.TRANSYTData.LinkSourcesEntry Then
 
                 ' The sources entry section stays visible only while the link has no sources.
                 If link.Sources.Sources.Count > 0 Then
-                    class695_0.VisibleInReport = False
+                    section.VisibleInReport = False
                 End If
             End If
 
 
             ' This is separate from the heading block above. It only affects visibility, so the
             ' two blocks can run in either order.
-            If TypeOf interface3_0 Is TRANSYTDataModel.TRANSYTData.LinkSignals Then
+            If TypeOf modelObject Is TRANSYTDataModel.TRANSYTData.LinkSignals Then
 
                 If Not link.IsSignalControlled.Value Then
-                    class695_0.VisibleInReport = False
+                    section.VisibleInReport = False
                 End If
 
             End If
 
 
-            If TypeOf interface3_0 Is TRANSYTDataModel.TRANSYTData.LinkGiveWayData Then
+            If TypeOf modelObject Is TRANSYTDataModel.TRANSYTData.LinkGiveWayData Then
 
                 If Not link.IsGiveWay.Value Then
-                    class695_0.VisibleInReport = False
+                    section.VisibleInReport = False
                 End If
             End If
 
-            If TypeOf interface3_0 Is TransytResults.LinkFlaresCollection Then
+            If TypeOf modelObject Is TransytResults.LinkFlaresCollection Then
 
                 ' And evaluates both sides. The section is hidden only when the link is not signal
                 ' controlled and has no flares, so existing flares on an unsignalised link keep it
                 ' visible.
                 If Not link.IsSignalControlled.Value And link.Flares.Flares.Count = 0 Then
                     'Only allow flares for signal controlled junctions
-                    class695_0.VisibleInReport = False
+                    section.VisibleInReport = False
                 End If
             End If
 
             ' This runs regardless of the previous rule, and either one alone hides flares.
-            If TypeOf interface3_0 Is TransytResults.LinkFlaresCollection Then
+            If TypeOf modelObject Is TransytResults.LinkFlaresCollection Then
                 'If we aren't doing quickflares then don't show this
-                If (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Options.ModelAndResults.EnableQuickFlares.Value = False Then
-                    class695_0.VisibleInReport = False
+                If (CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Options.ModelAndResults.EnableQuickFlares.Value = False Then
+                    section.VisibleInReport = False
                 End If
             End If
 
             ' Vehicle and pedestrian summaries are mutually exclusive, so each link shows exactly
             ' one of them.
-            If TypeOf interface3_0 Is TransytResults.VehicleSummaryResults Then
+            If TypeOf modelObject Is TransytResults.VehicleSummaryResults Then
                 If link.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.Pedestrian Then
-                    class695_0.VisibleInReport = False
+                    section.VisibleInReport = False
                 End If
             End If
 
 
-            If TypeOf interface3_0 Is TransytResults.LinkPedestrianSummary Then
+            If TypeOf modelObject Is TransytResults.LinkPedestrianSummary Then
                 If link.TrafficType.Value <> TransytResults.LinkTrafficTypeSetting.TrafficType.Pedestrian Then
-                    class695_0.VisibleInReport = False
+                    section.VisibleInReport = False
                 End If
             End If
 
 
-            If TypeOf interface3_0 Is TRANSYTDataModel.TRANSYTData.LinkSourcesSource Then
+            If TypeOf modelObject Is TRANSYTDataModel.TRANSYTData.LinkSourcesSource Then
 
-                Dim linkSourcesSource As TRANSYTDataModel.TRANSYTData.LinkSourcesSource = CType(interface3_0, TRANSYTDataModel.TRANSYTData.LinkSourcesSource)
+                Dim linkSourcesSource As TRANSYTDataModel.TRANSYTData.LinkSourcesSource = CType(modelObject, TRANSYTDataModel.TRANSYTData.LinkSourcesSource)
 
                 Select Case linkSourcesSource.SourceType.Value
                     Case TransytResults.SourceTypeProperty.SourceTypeKind.Link
-                        class695_0.Heading = String.Format(Localisation.Translator.Translate("Source {0}"), OutlineRulesApp.TransytOutlineRules.ReplaceBlankWithQuestionMark(linkSourcesSource.SourceLink.Value))
+                        section.Heading = String.Format(Localisation.Translator.Translate("Source {0}"), OutlineRulesApp.TransytOutlineRules.ReplaceBlankWithQuestionMark(linkSourcesSource.SourceLink.Value))
                     Case TransytResults.SourceTypeProperty.SourceTypeKind.TrafficStream
-                        class695_0.Heading = String.Format(Localisation.Translator.Translate("Source {0}"), OutlineRulesApp.TransytOutlineRules.ReplaceBlankWithQuestionMark(linkSourcesSource.SourceTrafficStream.Value))
+                        section.Heading = String.Format(Localisation.Translator.Translate("Source {0}"), OutlineRulesApp.TransytOutlineRules.ReplaceBlankWithQuestionMark(linkSourcesSource.SourceTrafficStream.Value))
                     Case TransytResults.SourceTypeProperty.SourceTypeKind.Uniform
                         ' There are no placeholders, so the result is just the translated text.
-                        class695_0.Heading = String.Format(Localisation.Translator.Translate("Source Uniform"))
+                        section.Heading = String.Format(Localisation.Translator.Translate("Source Uniform"))
                     Case Else
                         ' A new source kind must be added here, or formatting this section throws.
                         Throw New NotImplementedException("Unknown Source Type")
                 End Select
                 'Rewrite the traffic name into the text
                 If link.TrafficType.Value = TransytResults.LinkTrafficTypeSetting.TrafficType.BySource Then
-                    Dim busName As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
-                    Dim tramName As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
+                    Dim busName As String = (CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
+                    Dim tramName As String = (CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
 
                     Select Case linkSourcesSource.SourceTrafficType.Value
                         Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
-                            class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), class695_0.Heading, busName)
+                            section.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), section.Heading, busName)
                         Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Trams
-                            class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), class695_0.Heading, tramName)
+                            section.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), section.Heading, tramName)
                         Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Pedestrian
-                            class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} (Pedestrian)"), class695_0.Heading)
+                            section.Heading = String.Format(Localisation.Translator.Translate("{0} (Pedestrian)"), section.Heading)
                     End Select
                 End If
             End If
 
-            If TypeOf interface3_0 Is TRANSYTDataModel.TRANSYTData.LinkGiveWayDataConflict Then
+            If TypeOf modelObject Is TRANSYTDataModel.TRANSYTData.LinkGiveWayDataConflict Then
 
-                Dim linkGiveWayDataConflict As TRANSYTDataModel.TRANSYTData.LinkGiveWayDataConflict = CType(interface3_0, TRANSYTDataModel.TRANSYTData.LinkGiveWayDataConflict)
+                Dim linkGiveWayDataConflict As TRANSYTDataModel.TRANSYTData.LinkGiveWayDataConflict = CType(modelObject, TRANSYTDataModel.TRANSYTData.LinkGiveWayDataConflict)
 
                 ' Link and LinkShare both show the controlling link. A movement shows its from and
                 ' to streams, for example "Opposed by 2 - 3".
                 Select Case linkGiveWayDataConflict.ControllingType.Value
                     Case TransytResults.ControllingTypeNode.ControllingKind.Link
-                        class695_0.Heading = String.Format(Localisation.Translator.Translate("Opposed by {0}"), linkGiveWayDataConflict.ControllingLink.Value)
+                        section.Heading = String.Format(Localisation.Translator.Translate("Opposed by {0}"), linkGiveWayDataConflict.ControllingLink.Value)
                     Case TransytResults.ControllingTypeNode.ControllingKind.LinkShare
-                        class695_0.Heading = String.Format(Localisation.Translator.Translate("Opposed by {0}"), linkGiveWayDataConflict.ControllingLink.Value)
+                        section.Heading = String.Format(Localisation.Translator.Translate("Opposed by {0}"), linkGiveWayDataConflict.ControllingLink.Value)
                     Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStream
-                        class695_0.Heading = String.Format(Localisation.Translator.Translate("Opposed by {0}"), linkGiveWayDataConflict.ControllingTrafficStream.Value)
+                        section.Heading = String.Format(Localisation.Translator.Translate("Opposed by {0}"), linkGiveWayDataConflict.ControllingTrafficStream.Value)
                     Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStreamMovement
-                        class695_0.Heading = String.Format(Localisation.Translator.Translate("Opposed by {0} - {1}"), linkGiveWayDataConflict.ControllingFromTrafficStream.Value, linkGiveWayDataConflict.ControllingToTrafficStream.Value)
+                        section.Heading = String.Format(Localisation.Translator.Translate("Opposed by {0} - {1}"), linkGiveWayDataConflict.ControllingFromTrafficStream.Value, linkGiveWayDataConflict.ControllingToTrafficStream.Value)
                     Case Else
                         Throw New NotImplementedException("Unknown Item")
                 End Select
             End If
 
-            If TypeOf interface3_0 Is TransytResults.LinkLaneSet Or TypeOf interface3_0 Is TransytResults.LinkLane Then
+            If TypeOf modelObject Is TransytResults.LinkLaneSet Or TypeOf modelObject Is TransytResults.LinkLane Then
 
                 ' This assigns the visibility directly instead of only hiding, so it can make a
                 ' hidden section visible again. It is visible only when the link is not minor
                 ' shared, uses RR67 and has restricted flow.
                 If (Not link.IsMinorShared.Value = True) Then
-                    class695_0.VisibleInReport = link.UseRR67.Value And link.HasRestrictedFlow.Value
+                    section.VisibleInReport = link.UseRR67.Value And link.HasRestrictedFlow.Value
                 Else
-                    class695_0.VisibleInReport = False
+                    section.VisibleInReport = False
                 End If
 
             End If
 
-            If TypeOf interface3_0 Is TransytResults.LinkFlowsAndSignals Or TypeOf interface3_0 Is TransytResults.LinkStopsAndDelays Or TypeOf interface3_0 Is TransytResults.LinkQueuesAndBlocking Or TypeOf interface3_0 Is TransytResults.LinkFlareResults Then
+            If TypeOf modelObject Is TransytResults.LinkFlowsAndSignals Or TypeOf modelObject Is TransytResults.LinkStopsAndDelays Or TypeOf modelObject Is TransytResults.LinkQueuesAndBlocking Or TypeOf modelObject Is TransytResults.LinkFlareResults Then
 
                 ' Outside advanced mode these results are hidden. The base DataFile is used here,
                 ' so no cast is needed.
-                If Not dataFile_0.Data.Mode.AdvancedMode.Value Then
-                    class695_0.VisibleInReport = False
+                If Not dataFile.Data.Mode.AdvancedMode.Value Then
+                    section.VisibleInReport = False
                 End If
 
             End If
 
             ' The same section instance is modified in place and returned.
-            Return class695_0
+            Return section
         End Function
 
     End Class
