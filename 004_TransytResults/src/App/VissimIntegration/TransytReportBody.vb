@@ -24,45 +24,45 @@ Friend Class TransytReportBody
         Return New ReportOutput.MultiFormatWriter(writers)
     End Function
 
-    Protected Overrides Sub WriteDataSetSection(progress As ProgressReporting.ProgressReporter, context As ReportOutput.ReportContext, runSets As App.RunSets.RunSetBuilder, reportRunSetItem_0 As FrameworkGui.Reports.ReportInputs.ReportRunSetItem)
-        Dim ltmdatafile As DataFileTransyt = reportRunSetItem_0.MasterFile.DataFile
+    Protected Overrides Sub WriteDataSetSection(progress As ProgressReporting.ProgressReporter, context As ReportOutput.ReportContext, runSets As App.RunSets.RunSetBuilder, runSetItem As FrameworkGui.Reports.ReportInputs.ReportRunSetItem)
+        Dim ltmdatafile As DataFileTransyt = runSetItem.MasterFile.DataFile
 
 		If ltmdatafile.TransytData.Options.Reporting.ReportSections.ReportSummary.Value Then
-			TransytReports.FileSummaryReports.WriteFileSummary(context, reportRunSetItem_0)
+			TransytReports.FileSummaryReports.WriteFileSummary(context, runSetItem)
 		End If
 
         If ltmdatafile.TransytData.Options.Reporting.ReportVISSIMInput.Value Then
-            WriteVISSIMInputTable(context, reportRunSetItem_0)
+            WriteVISSIMInputTable(context, runSetItem)
         End If
 
         If ltmdatafile.TransytData.Options.Reporting.ReportVISSIMOutput.Value Then
-            WriteVISSIMOutputTable(context, reportRunSetItem_0)
+            WriteVISSIMOutputTable(context, runSetItem)
         End If
 
 		If ltmdatafile.TransytData.Options.Reporting.ReportSections.ReportNetCon.ReportNetConDiagram.Value Then
-			TransytReports.NetworkDiagramReport.Generate(context, reportRunSetItem_0)
+			TransytReports.NetworkDiagramReport.Generate(context, runSetItem)
 		End If
 
 		' Signal settings are always written here, with no reporting option to switch them off.
 		' Sections appear in the report in the order of these calls.
-		ReportBodyTransytSignals.WriteSignalsReport(context, reportRunSetItem_0)
+		ReportBodyTransytSignals.WriteSignalsReport(context, runSetItem)
 
 		If ltmdatafile.TransytData.Options.Reporting.ReportSections.ReportCustomGrids.Value Then
-			ReportSections.GridLayoutWriter.WriteLayouts(context, reportRunSetItem_0, Nothing)
+			ReportSections.GridLayoutWriter.WriteLayouts(context, runSetItem, Nothing)
 		End If
 	End Sub
 
-    Private Shared Sub WriteVISSIMInputTable(ByVal globalLayout As ReportContext, ByVal reportRunSetItem_0 As ReportRunSetItem)
-        Dim vissimData As LinkSourceNode = CType(reportRunSetItem_0.MasterFile.DataFile, DataFileTransyt).TransytData.Network.NetworkOptions.TrafficOptions.VISSIM
+    Private Shared Sub WriteVISSIMInputTable(ByVal globalLayout As ReportContext, ByVal runSetItem As ReportRunSetItem)
+        Dim vissimData As LinkSourceNode = CType(runSetItem.MasterFile.DataFile, DataFileTransyt).TransytData.Network.NetworkOptions.TrafficOptions.VISSIM
         SectionWriter.WriteSectionHeader(globalLayout, "VISSIM Settings")
         ' Run settings and post-run settings are written as two separate single-object grids under
         ' one header.
-        GridWriter.WriteGrid(globalLayout, reportRunSetItem_0, "", New List(Of IModelObject)(New IModelObject() {vissimData.RunSettings}), Nothing, Nothing, Nothing, Nothing, False, False, 4, BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
-        GridWriter.WriteGrid(globalLayout, reportRunSetItem_0, "", New List(Of IModelObject)(New IModelObject() {vissimData.PostRunSettings}), Nothing, Nothing, Nothing, Nothing, False, False, 4, BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
+        GridWriter.WriteGrid(globalLayout, runSetItem, "", New List(Of IModelObject)(New IModelObject() {vissimData.RunSettings}), Nothing, Nothing, Nothing, Nothing, False, False, 4, BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
+        GridWriter.WriteGrid(globalLayout, runSetItem, "", New List(Of IModelObject)(New IModelObject() {vissimData.PostRunSettings}), Nothing, Nothing, Nothing, Nothing, False, False, 4, BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
     End Sub
 
-    Private Shared Sub WriteVISSIMOutputTable(ByVal globalLayout As ReportContext, ByVal reportRunSetItem_0 As ReportRunSetItem)
-        Dim ltmdatafile As DataFileTransyt = reportRunSetItem_0.MasterFile.DataFile
+    Private Shared Sub WriteVISSIMOutputTable(ByVal globalLayout As ReportContext, ByVal runSetItem As ReportRunSetItem)
+        Dim ltmdatafile As DataFileTransyt = runSetItem.MasterFile.DataFile
         Dim options As LinkSourceNode = ltmdatafile.TransytData.Network.NetworkOptions.TrafficOptions.VISSIM
         SectionWriter.WriteSectionHeader(globalLayout, "VISSIM Results")
 
@@ -71,7 +71,7 @@ Friend Class TransytReportBody
             ' cast to IResultsFile below relies on this check.
             If locationToRecord.Schema.ElementType = "b:VISSIMResultItems" Then
                 ' Each grid is titled with the display name of its result node.
-                GridWriter.WriteGrid(globalLayout, reportRunSetItem_0, DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(ltmdatafile, locationToRecord, True), CType(locationToRecord, IResultsFile).ResultItem, Nothing, Nothing, Nothing, Nothing, False, False, 4, BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
+                GridWriter.WriteGrid(globalLayout, runSetItem, DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(ltmdatafile, locationToRecord, True), CType(locationToRecord, IResultsFile).ResultItem, Nothing, Nothing, Nothing, Nothing, False, False, 4, BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
             End If
         Next
     End Sub
