@@ -1070,10 +1070,10 @@ Public Class PassThroughAdjuster
 
     Public Sub New()
     End Sub
-    Overrides Function ToBaseValue(interface22_0 As Core.IXmlTextSerializable, dataFile_0 As Framework.DataFileNS.DataFile, value As Double) As Double
+    Overrides Function ToBaseValue(item As Core.IXmlTextSerializable, dataFile As Framework.DataFileNS.DataFile, value As Double) As Double
         Return value
     End Function
-    Overrides Function ToDisplayValue(interface22_0 As Core.IXmlTextSerializable, dataFile_0 As Framework.DataFileNS.DataFile, value As Double) As Double
+    Overrides Function ToDisplayValue(item As Core.IXmlTextSerializable, dataFile As Framework.DataFileNS.DataFile, value As Double) As Double
         Return value
     End Function
 

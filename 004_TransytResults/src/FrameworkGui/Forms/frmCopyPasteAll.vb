@@ -13,8 +13,8 @@ Namespace FrameworkGui.Forms
 ''' </summary>
 Public Class frmCopyPasteAll
 
-    Private dataFile_0 As Framework.DataFileNS.DataFile
-    Private frmTemplateMDIChild_0 As frmTemplateMDIChild
+    Private _dataFile As Framework.DataFileNS.DataFile
+    Private _activeForm As frmTemplateMDIChild
 
     Sub New(currentFileIn As Framework.DataFileNS.DataFile, currentFormIn As frmTemplateMDIChild)
 
@@ -22,8 +22,8 @@ Public Class frmCopyPasteAll
         Me.InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        Me.dataFile_0 = currentFileIn
-        Me.frmTemplateMDIChild_0 = currentFormIn
+        Me._dataFile = currentFileIn
+        Me._activeForm = currentFormIn
     End Sub
 
     ''' <summary>
@@ -36,14 +36,14 @@ Public Class frmCopyPasteAll
             Return
         End If
 
-        If Not Me.frmTemplateMDIChild_0 Is Nothing Then
+        If Not Me._activeForm Is Nothing Then
             ' Keep the user's clipboard text, because the loop overwrites the clipboard with each
             ' block and the Finally puts it back.
             Dim text As String = Clipboard.GetText()
             ' The active screen's own copy is used only to count its lines, and every set is
             ' assumed to take the same count. With 10 lines, each clipboard block is 2 header
             ' lines, 10 data lines and 3 trailing lines.
-            Dim transYTInputFileDataInActiveForm As String = Me.frmTemplateMDIChild_0.CopyData(True)
+            Dim transYTInputFileDataInActiveForm As String = Me._activeForm.CopyData(True)
             Dim stringReader As IO.StringReader = New IO.StringReader(transYTInputFileDataInActiveForm)
             Dim num1 As Integer = 0
             Do While Not (stringReader.ReadLine() Is Nothing)
@@ -53,7 +53,7 @@ Public Class frmCopyPasteAll
             Try
                 ' Blocks are matched to demand sets by position, not by the "DEMAND SET:" name, so
                 ' the sets must come in the same order as when copied.
-                For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+                For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(_dataFile.Data.DemandSets.DemandSet, Nothing)
                     Dim text1 As String = ""
                     stringReader1.ReadLine()
                     stringReader1.ReadLine()
@@ -70,10 +70,10 @@ Public Class frmCopyPasteAll
                     Else
                         ' Select this set and refresh before pasting, since PasteData works on the
                         ' active screen.
-                        dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
-                        dataFile_0.RaiseRefresh(True, Me)
+                        _dataFile.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
+                        _dataFile.RaiseRefresh(True, Me)
                         Clipboard.SetText(text1)
-                        Me.frmTemplateMDIChild_0.PasteData(True)
+                        Me._activeForm.PasteData(True)
                     End If
                 Next
                 MsgBox(Localisation.Translator.Translate("Data has been pasted."), MsgBoxStyle.Information, Nothing)
@@ -99,15 +99,15 @@ Public Class frmCopyPasteAll
             Return
         End If
 
-        If Not Me.frmTemplateMDIChild_0 Is Nothing Then
+        If Not Me._activeForm Is Nothing Then
             Dim str As String = ""
-            For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
-                str = str & String.Concat("DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile_0, iFrameworkDemandSet).Heading)
+            For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(_dataFile.Data.DemandSets.DemandSet, Nothing)
+                str = str & String.Concat("DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(_dataFile, iFrameworkDemandSet).Heading)
                 str = str & vbCrLf & vbCrLf
                 ' Select each set and refresh before CopyData so the copy comes from that set.
-                dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
-                dataFile_0.RaiseRefresh(True, Me)
-                str = str & Me.frmTemplateMDIChild_0.CopyData(True)
+                _dataFile.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
+                _dataFile.RaiseRefresh(True, Me)
+                str = str & Me._activeForm.CopyData(True)
                 str = str & vbCrLf & vbCrLf & vbCrLf
             Next
             Clipboard.SetText(str)
@@ -122,15 +122,15 @@ Public Class frmCopyPasteAll
     Private Function BuildAllTimeSegmentsText() As String
         Dim str As String = "", _
             timeSegmentShortName_ As String
-        If Not Me.frmTemplateMDIChild_0 Is Nothing Then
-            Dim numberOfTimeSegments As Integer = dataFile_0.TimeSegmentManager.NumberOfTimeSegments
+        If Not Me._activeForm Is Nothing Then
+            Dim numberOfTimeSegments As Integer = _dataFile.TimeSegmentManager.NumberOfTimeSegments
             For i As Integer = 1 To numberOfTimeSegments
-                timeSegmentShortName_ = dataFile_0.TimeSegmentManager.FormatTimeSegment(i, False)
+                timeSegmentShortName_ = _dataFile.TimeSegmentManager.FormatTimeSegment(i, False)
                 str = str & timeSegmentShortName_
                 str = str & vbCrLf & vbCrLf
-                dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(i)
-                dataFile_0.RaiseRefresh(True, Me)
-                str = str & Me.frmTemplateMDIChild_0.CopyData(True)
+                _dataFile.TimeSegmentManager.SetCurrentTimeSegment(i)
+                _dataFile.RaiseRefresh(True, Me)
+                str = str & Me._activeForm.CopyData(True)
                 str = str & vbCrLf & vbCrLf & vbCrLf
             Next
         End If
@@ -146,8 +146,8 @@ Public Class frmCopyPasteAll
 
         Clipboard.SetText(Me.BuildAllTimeSegmentsText())
         ' BuildAllTimeSegmentsText leaves the last time segment selected, so go back to segment 1.
-        dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(1)
-        dataFile_0.RaiseRefresh(True, Me)
+        _dataFile.TimeSegmentManager.SetCurrentTimeSegment(1)
+        _dataFile.RaiseRefresh(True, Me)
     End Sub
 
     ''' <summary>
@@ -160,9 +160,9 @@ Public Class frmCopyPasteAll
             Return
         End If
 
-        If Not Me.frmTemplateMDIChild_0 Is Nothing Then
+        If Not Me._activeForm Is Nothing Then
             Dim text As String = Clipboard.GetText()
-            Dim transYTInputFileDataInActiveForm As String = Me.frmTemplateMDIChild_0.CopyData(True)
+            Dim transYTInputFileDataInActiveForm As String = Me._activeForm.CopyData(True)
             Dim stringReader As IO.StringReader = New IO.StringReader(transYTInputFileDataInActiveForm)
             Dim num1 As Integer = 0
             Do While Not (stringReader.ReadLine() Is Nothing)
@@ -170,7 +170,7 @@ Public Class frmCopyPasteAll
             Loop
             Dim stringReader1 As IO.StringReader = New IO.StringReader(text)
             Try
-                Dim numberOfTimeSegments As Integer = dataFile_0.TimeSegmentManager.NumberOfTimeSegments
+                Dim numberOfTimeSegments As Integer = _dataFile.TimeSegmentManager.NumberOfTimeSegments
                 For i As Integer = 1 To numberOfTimeSegments
                     Dim text1 As String = ""
                     stringReader1.ReadLine()
@@ -186,10 +186,10 @@ Public Class frmCopyPasteAll
                         MsgBox(Localisation.Translator.Translate("Some or all data cannot be pasted because the number of rows is unexpected.  Make sure that the format of data being pasted is in exactly the same format as data originally copied from the screen."), MsgBoxStyle.Exclamation, Nothing)
                         Exit For
                     Else
-                        dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(i)
-                        dataFile_0.RaiseRefresh(True, Me)
+                        _dataFile.TimeSegmentManager.SetCurrentTimeSegment(i)
+                        _dataFile.RaiseRefresh(True, Me)
                         Clipboard.SetText(text1)
-                        Me.frmTemplateMDIChild_0.PasteData(True)
+                        Me._activeForm.PasteData(True)
                     End If
                 Next
                 MsgBox(Localisation.Translator.Translate("Data has been pasted."), MsgBoxStyle.Information, Nothing)
@@ -202,8 +202,8 @@ Public Class frmCopyPasteAll
             End Try
 
             ' Return to time segment 1 after pasting, even if the paste failed.
-            dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(1)
-            dataFile_0.RaiseRefresh(True, Me)
+            _dataFile.TimeSegmentManager.SetCurrentTimeSegment(1)
+            _dataFile.RaiseRefresh(True, Me)
         End If
     End Sub
 
@@ -220,10 +220,10 @@ Public Class frmCopyPasteAll
         Dim maxFieldCount As Integer = 0
         Dim maxLineCount As Integer = 0
         Dim setLines As List(Of List(Of String)) = New List(Of List(Of String))()
-        For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
-            Dim str1 As String = String.Concat(String.Concat("", "DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile_0, iFrameworkDemandSet).Heading), vbCrLf & vbCrLf & vbCrLf)
-            dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
-            dataFile_0.RaiseRefresh(False, Me)
+        For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(_dataFile.Data.DemandSets.DemandSet, Nothing)
+            Dim str1 As String = String.Concat(String.Concat("", "DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(_dataFile, iFrameworkDemandSet).Heading), vbCrLf & vbCrLf & vbCrLf)
+            _dataFile.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
+            _dataFile.RaiseRefresh(False, Me)
             ' Each set's text is its "DEMAND SET:" line, two blank lines, then the per-segment
             ' blocks from BuildAllTimeSegmentsText. It is split into lines so the sets can be laid out in parallel
             ' columns.
@@ -271,18 +271,18 @@ Public Class frmCopyPasteAll
             Return
         End If
 
-        If Not Me.frmTemplateMDIChild_0 Is Nothing Then
+        If Not Me._activeForm Is Nothing Then
             Try
                 Dim text As String = Clipboard.GetText()
-                Dim transYTInputFileDataInActiveForm As String = Me.frmTemplateMDIChild_0.CopyData(True)
+                Dim transYTInputFileDataInActiveForm As String = Me._activeForm.CopyData(True)
                 Dim stringReader As IO.StringReader = New IO.StringReader(transYTInputFileDataInActiveForm)
                 Dim itemLineCounts As List(Of Integer) = New List(Of Integer)()
                 Dim text1 As String = stringReader.ReadLine()
                 ' For each item, count the screen's lines up to the next line containing "Local
                 ' Matrix ID", or to the end. These counts set how many clipboard rows each item
                 ' takes and how many fields each set gets on a row.
-                For i As Integer = 0 To Me.frmTemplateMDIChild_0.NumberOfItemsForCopyPaste - 1
-                    If Me.frmTemplateMDIChild_0.FormDataHasDescription Then
+                For i As Integer = 0 To Me._activeForm.NumberOfItemsForCopyPaste - 1
+                    If Me._activeForm.FormDataHasDescription Then
                         text1 = stringReader.ReadLine()
                         text1 = stringReader.ReadLine()
                     End If
@@ -309,8 +309,8 @@ Public Class frmCopyPasteAll
                     stringReader2.ReadLine()
                     stringReader2.ReadLine()
 
-                    For i As Integer = 0 To Me.frmTemplateMDIChild_0.NumberOfItemsForCopyPaste - 1
-                        If (Me.frmTemplateMDIChild_0.FormDataHasDescription) Then
+                    For i As Integer = 0 To Me._activeForm.NumberOfItemsForCopyPaste - 1
+                        If (Me._activeForm.FormDataHasDescription) Then
                             stringReader2.ReadLine()
                             stringReader2.ReadLine()
                         End If
@@ -328,7 +328,7 @@ Public Class frmCopyPasteAll
 
                             Dim fields As List(Of String) = str1.Split(New [Char]() {Chr(9)}).ToList()
                             Dim fieldIndex As Integer = 0
-                            For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+                            For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(_dataFile.Data.DemandSets.DemandSet, Nothing)
                                 Dim str2 As String = ""
                                 Dim itemFieldCount As Integer = itemLineCounts(i)
                                 For num5 As Integer = 1 To itemFieldCount
@@ -356,17 +356,17 @@ Public Class frmCopyPasteAll
                     stringReader2.ReadLine()
                     stringReader2.ReadLine()
                     stringReader2.ReadLine()
-                    For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
-                        dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
-                        dataFile_0.RaiseRefresh(False, Me)
+                    For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(_dataFile.Data.DemandSets.DemandSet, Nothing)
+                        _dataFile.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
+                        _dataFile.RaiseRefresh(False, Me)
                         AppState.StatusManager.ShowStatus("Pasting.", True)
                         ' Blocks for segments beyond NumberOfTimeSegments are read but not pasted.
-                        If (timeSegment <= dataFile_0.TimeSegmentManager.NumberOfTimeSegments) Then
-                            dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(timeSegment)
-                            dataFile_0.RaiseRefresh(False, Me)
+                        If (timeSegment <= _dataFile.TimeSegmentManager.NumberOfTimeSegments) Then
+                            _dataFile.TimeSegmentManager.SetCurrentTimeSegment(timeSegment)
+                            _dataFile.RaiseRefresh(False, Me)
                             AppState.StatusManager.ShowStatus("Pasting...", True)
                             Clipboard.SetText(setRows(iFrameworkDemandSet.Index.Value))
-                            Me.frmTemplateMDIChild_0.PasteData(True)
+                            Me._activeForm.PasteData(True)
                         End If
 
                     Next
@@ -379,8 +379,8 @@ Public Class frmCopyPasteAll
             End Try
 
             ' Always return to time segment 1, whatever the outcome.
-            dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(1)
-            dataFile_0.RaiseRefresh(True, Me)
+            _dataFile.TimeSegmentManager.SetCurrentTimeSegment(1)
+            _dataFile.RaiseRefresh(True, Me)
         End If
 
         AppState.StatusManager.ResetStatus()
@@ -397,23 +397,23 @@ Public Class frmCopyPasteAll
         If (Not Me.chkCopy.Checked) Then
             If MsgBox(Localisation.Translator.Translate("If pasting, you may not be able to undo afterwards.  If in doubt, cancel this screen and save the file first.  Do you want to continue anyway?"), MsgBoxStyle.Exclamation Or MsgBoxStyle.OkCancel, My.Application.Info.Title) = MsgBoxResult.Ok Then
                 ' The paste is logged once here, before the screen's permission is checked.
-                EventLogHelper.LogEvent(dataFile_0, Localisation.Translator.Translate("Paste all"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+                EventLogHelper.LogEvent(_dataFile, Localisation.Translator.Translate("Paste all"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
 
                 If Me.chkDemandsets.Checked Then
-                    If (Me.frmTemplateMDIChild_0.CanPasteAllDemandSets) Then
+                    If (Me._activeForm.CanPasteAllDemandSets) Then
                         Me.PasteAllDemandSets()
                         flag = False
                     End If
                 Else
                     If Me.chkTimeSegments.Checked Then
-                        If (Me.frmTemplateMDIChild_0.CanPasteAllTimeSegments) Then
+                        If (Me._activeForm.CanPasteAllTimeSegments) Then
                             Me.PasteAllTimeSegments()
                             flag = False
                         End If
                     Else
                         ' The combined option needs the screen to allow both demand-set and
                         ' time-segment pasting.
-                        If Me.chkEverything.Checked AndAlso (Me.frmTemplateMDIChild_0.CanPasteAllDemandSets And Me.frmTemplateMDIChild_0.CanPasteAllTimeSegments) Then
+                        If Me.chkEverything.Checked AndAlso (Me._activeForm.CanPasteAllDemandSets And Me._activeForm.CanPasteAllTimeSegments) Then
                             Me.PasteEverything()
                             flag = False
                         End If
@@ -423,18 +423,18 @@ Public Class frmCopyPasteAll
         Else
 
             If Me.chkDemandsets.Checked Then
-                If (Me.frmTemplateMDIChild_0.CanCopyAllDemandSets) Then
+                If (Me._activeForm.CanCopyAllDemandSets) Then
                     Me.CopyAllDemandSets()
                     flag = False
                 End If
             Else
                 If Me.chkTimeSegments.Checked Then
-                    If (Me.frmTemplateMDIChild_0.CanCopyAllTimeSegments) Then
+                    If (Me._activeForm.CanCopyAllTimeSegments) Then
                         Me.CopyAllTimeSegments()
                         flag = False
                     End If
                 Else
-                    If (Me.chkEverything.Checked AndAlso (Me.frmTemplateMDIChild_0.CanCopyAllDemandSets And Me.frmTemplateMDIChild_0.CanCopyAllTimeSegments)) Then
+                    If (Me.chkEverything.Checked AndAlso (Me._activeForm.CanCopyAllDemandSets And Me._activeForm.CanCopyAllTimeSegments)) Then
                         Me.CopyEverything()
                         flag = False
                     End If
@@ -443,7 +443,7 @@ Public Class frmCopyPasteAll
         End If
 
         Me.Enabled = True
-        Me.frmTemplateMDIChild_0.ResetFormState()
+        Me._activeForm.ResetFormState()
         ' flag is still True when no action ran.
         If (flag) Then
             MsgBox(Localisation.Translator.Translate("The action you requested is not valid for the current screen or tab, or is not possible with the currently selected options."), MsgBoxStyle.Exclamation, My.Application.Info.Title)
