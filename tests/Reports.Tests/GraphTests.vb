@@ -62,7 +62,7 @@ Public Class GraphTests
 
         Public ReadOnly Property XScaleStep As Double
             Get
-                Return vector3D_2.x
+                Return _axisInterval.x
             End Get
         End Property
     End Class

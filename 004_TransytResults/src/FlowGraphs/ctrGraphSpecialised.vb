@@ -38,8 +38,8 @@ Partial Friend Class ctrGraphSpecialised
     ''' </summary>
     Public ReadOnly Property GraphList() As Graphing.GraphSeries
         Get
-            If class776_0 IsNot Nothing AndAlso class776_0.Items.Count <> 0 Then
-                Return class776_0(0)
+            If _graphListCollection IsNot Nothing AndAlso _graphListCollection.Items.Count <> 0 Then
+                Return _graphListCollection(0)
             End If
             Return Nothing
         End Get
@@ -116,7 +116,7 @@ Partial Friend Class ctrGraphSpecialised
         _title = titleText
         _xLabel = xAxisLabel
         _yLabel = yAxisLabel
-        class776_0 = graphLists
+        _graphListCollection = graphLists
         _startTime = startTime
         _endTime = endTime
         _infoBox = infoBoxIn
@@ -158,8 +158,8 @@ Partial Friend Class ctrGraphSpecialised
         ' The key is drawn first and graphTop is moved below it, so the info box entries stack
         ' underneath the key rather than over it.
         If ShowKey Then
-            class776_0.Key.Draw(Me.ClientRectangle.Left + 2, graphTop, gfx, fontFamily_0)
-            graphTop = CInt(class776_0.Key.Y + class776_0.Key.Height)
+            _graphListCollection.Key.Draw(Me.ClientRectangle.Left + 2, graphTop, gfx, _fontFamily)
+            graphTop = CInt(_graphListCollection.Key.Y + _graphListCollection.Key.Height)
         End If
 
         If _infoBox.Items.Count > 0 Then
@@ -175,7 +175,7 @@ Partial Friend Class ctrGraphSpecialised
         End Using
         ' Half a timestep column. Ticks are drawn at column centres, so with 5 px columns each
         ' tick sits 2.5 px right of the column's left edge.
-        vector3D_5 = New Framework.GenericClasses.Geometry.Vector3D(SignalStateWidth / 2, 0, 0)
+        _screenOffset = New Framework.GenericClasses.Geometry.Vector3D(SignalStateWidth / 2, 0, 0)
         Dim xRange As Graphing.AxisRange
         xRange = CreateAxisScale(Graphing.ctrGraphBase.AxisKind.Horizontal, graphLists.Min.x, graphLists.Max.x)
         Dim yRange As Graphing.AxisRange
@@ -188,11 +188,11 @@ Partial Friend Class ctrGraphSpecialised
         End If
         SetAxisRange(Graphing.ctrGraphBase.AxisKind.Horizontal, xRange)
         SetAxisRange(Graphing.ctrGraphBase.AxisKind.Vertical, yRange)
-        Call DrawXAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
-        Call DrawYAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
+        Call DrawXAxis(gfx, MinAxisScale, MaxAxisScale, _axisInterval, True, True, True, True)
+        Call DrawYAxis(gfx, MinAxisScale, MaxAxisScale, _axisInterval, True, True, True, True)
         DrawYAxisLabel(gfx)
         Call DrawTitle(gfx)
-        DrawBars(gfx, MinAxisScale, MaxAxisScale, vector3D_2)
+        DrawBars(gfx, MinAxisScale, MaxAxisScale, _axisInterval)
 
     End Sub
 
@@ -249,7 +249,7 @@ Partial Friend Class ctrGraphSpecialised
         stepValue = 1
         Dim rightEdge As PointF
         For i As Integer = 0 To CInt((maxX - minX) / stepValue)
-            Dim tickPoint As New PointF(CSng(GraphRectangle.Left + vector3D_5.x), CSng(GraphRectangle.Top + GraphRectangle.Height))
+            Dim tickPoint As New PointF(CSng(GraphRectangle.Left + _screenOffset.x), CSng(GraphRectangle.Top + GraphRectangle.Height))
             tickPoint.X += CInt(i * stepValue * pixelsPerUnit)
             ' Ticks past the right edge of the client area are not drawn.
             If tickPoint.X > ClientRect.Left + ClientRect.Width Then Exit For
@@ -289,17 +289,17 @@ Partial Friend Class ctrGraphSpecialised
             If i = 0 Then
                 ' Half a column is subtracted so the left axis line falls on the left edge of the
                 ' first column, not its centre.
-                gfx.DrawLine(Pens.Black, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - vector3D_5).getPoint, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - vector3D_5).getPoint + New Size(0, -GraphRectangle.Height))
+                gfx.DrawLine(Pens.Black, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - _screenOffset).getPoint, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - _screenOffset).getPoint + New Size(0, -GraphRectangle.Height))
             End If
             If minX + stepValue * i = maxX Then
-                gfx.DrawLine(Pens.Silver, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - vector3D_5).getPoint, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - vector3D_5).getPoint + New Size(0, -GraphRectangle.Height))
+                gfx.DrawLine(Pens.Silver, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - _screenOffset).getPoint, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - _screenOffset).getPoint + New Size(0, -GraphRectangle.Height))
             End If
         Next
 
-        ' Adding and then subtracting vector3D_5 puts the closing line exactly on the plot's right
+        ' Adding and then subtracting _screenOffset puts the closing line exactly on the plot's right
         ' edge.
-        rightEdge = New PointF(CSng(GraphRectangle.Left + GraphRectangle.Width + vector3D_5.x), CSng(GraphRectangle.Top + GraphRectangle.Height))
-        gfx.DrawLine(Pens.Silver, (New Framework.GenericClasses.Geometry.Vector3D(rightEdge) - vector3D_5).getPoint, (New Framework.GenericClasses.Geometry.Vector3D(rightEdge) - vector3D_5).getPoint + New Size(0, -GraphRectangle.Height))
+        rightEdge = New PointF(CSng(GraphRectangle.Left + GraphRectangle.Width + _screenOffset.x), CSng(GraphRectangle.Top + GraphRectangle.Height))
+        gfx.DrawLine(Pens.Silver, (New Framework.GenericClasses.Geometry.Vector3D(rightEdge) - _screenOffset).getPoint, (New Framework.GenericClasses.Geometry.Vector3D(rightEdge) - _screenOffset).getPoint + New Size(0, -GraphRectangle.Height))
 
         If DrawSourceLinks Then
             DrawStoplineBar(gfx, pixelsPerUnit, UseEffectiveGreens)

@@ -72,9 +72,9 @@ Friend Class ctrGraphBar
         _title = graphTitle
         _xLabel = xAxisTitle
         _yLabel = yAxisTitle
-        class776_0 = seriesList
+        _graphListCollection = seriesList
         gfx.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
-        gfx.Clear(class574_0.GetColor)
+        gfx.Clear(_backColour.GetColor)
         ' This shrinks _clientRect in place, so _clientRect must be reset to the client area
         ' before each draw, as RenderGraph and RenderToGraphics do.
         ApplyLegendLayout(gfx, ShowKey)
@@ -83,7 +83,7 @@ Friend Class ctrGraphBar
         If _clientRect.Height = 0 Or _clientRect.Width = 0 Then
             Exit Sub
         End If
-        Using fillBrush As New SolidBrush(class574_1.GetColor)
+        Using fillBrush As New SolidBrush(_plotAreaColour.GetColor)
             gfx.FillRectangle(fillBrush, _clientRect)
         End Using
         Dim minX As Double = 0
@@ -99,14 +99,14 @@ Friend Class ctrGraphBar
         Dim yRange As AxisRange = CreateAxisScale(ctrGraphBase.AxisKind.Vertical, minY, maxY)
         SetAxisRange(ctrGraphBase.AxisKind.Horizontal, xRange)
         SetAxisRange(ctrGraphBase.AxisKind.Vertical, yRange)
-        DrawXAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
-        DrawYAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, False, True, False)
+        DrawXAxis(gfx, MinAxisScale, MaxAxisScale, _axisInterval, True, True, True, True)
+        DrawYAxis(gfx, MinAxisScale, MaxAxisScale, _axisInterval, True, False, True, False)
         DrawTitle(gfx)
         DrawXAxisLabel(gfx)
         DrawFootnote(gfx)
         DrawYAxisLabel(gfx)
-        DrawBars(gfx, MinAxisScale, MaxAxisScale, vector3D_2)
-        DrawYAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2, False, False, True, True)
+        DrawBars(gfx, MinAxisScale, MaxAxisScale, _axisInterval)
+        DrawYAxis(gfx, MinAxisScale, MaxAxisScale, _axisInterval, False, False, True, True)
     End Sub
 
     Protected Overrides Sub DrawXAxis(ByVal gfx As Graphics, ByVal minScale As Vector3D, ByVal maxScale As Vector3D, ByVal origin As Vector3D, Optional ByVal showGridLines As Boolean = True, Optional ByVal showTicks As Boolean = True, Optional ByVal showAxis As Boolean = True, Optional ByVal showLabels As Boolean = True)
@@ -117,7 +117,7 @@ Friend Class ctrGraphBar
         labelFormat.FormatFlags = StringFormatFlags.NoClip
         centre.X = CInt(GraphRectangle.Left + GraphRectangle.Width / 2)
         centre.Y = GraphRectangle.Top + GraphRectangle.Height
-        Dim nodes As List(Of GraphGroup) = DirectCast(class776_0, GraphSeriesList).GetGroups
+        Dim nodes As List(Of GraphGroup) = DirectCast(_graphListCollection, GraphSeriesList).GetGroups
         ' With no groups this is infinite, but the loop body never runs.
         Dim barwidth As Double = GraphRectangle.Width / nodes.Count
         Dim pitch As Double = barwidth
@@ -128,7 +128,7 @@ Friend Class ctrGraphBar
             Dim tickLength As Integer = 7
             If showLabels Then
                 Dim labelWidth As Double
-                Using measureFont As New Font(fontFamily_0, 8.5)
+                Using measureFont As New Font(_fontFamily, 8.5)
                     labelWidth = gfx.MeasureString(node.Name, measureFont).Width
                 End Using
                 Dim labelOrigin As New Vector3D(basePoint.X, basePoint.Y)
@@ -143,7 +143,7 @@ Friend Class ctrGraphBar
                 labelRect.Y = 0
                 labelRect.Height = CSng(barwidth)
 
-                Using labelFont As New Font(fontFamily_0, 8)
+                Using labelFont As New Font(_fontFamily, 8)
                     gfx.DrawString(node.Name, labelFont, Brushes.Black, labelRect, labelFormat)
                 End Using
                 gfx.DrawRectangle(Pens.Silver, labelRect.X, labelRect.Y, labelRect.Width, labelRect.Height)
@@ -187,12 +187,12 @@ Friend Class ctrGraphBar
         ' This is pixels per data unit. With width 300 and 5 items, one item is 60 px; with height
         ' 200 and a range of 50, one unit is 4 px. The fallback of 10 for a zero span keeps the
         ' division defined.
-        vector3D_4 = New Vector3D(GraphRectangle.Width / maxX, GraphRectangle.Height / diffY)
-        vector3D_5 = New Vector3D(0, 0)
+        _scale = New Vector3D(GraphRectangle.Width / maxX, GraphRectangle.Height / diffY)
+        _screenOffset = New Vector3D(0, 0)
         If _yAxisUpward Then
-            vector3D_3 = New Vector3D(GraphRectangle.Left - minScale.x * vector3D_4.x, GraphRectangle.Top + GraphRectangle.Height + minScale.y * vector3D_4.y)
+            _origin = New Vector3D(GraphRectangle.Left - minScale.x * _scale.x, GraphRectangle.Top + GraphRectangle.Height + minScale.y * _scale.y)
         Else
-            vector3D_3 = New Vector3D(GraphRectangle.Left - minScale.x * vector3D_4.x, GraphRectangle.Top + minScale.y * vector3D_4.y)
+            _origin = New Vector3D(GraphRectangle.Left - minScale.x * _scale.x, GraphRectangle.Top + minScale.y * _scale.y)
         End If
 
         Dim i As Integer = 0
@@ -217,8 +217,8 @@ Friend Class ctrGraphBar
             ' Bars in a group sit side by side, pitch apart, starting half a group back. With
             ' groupwidth 100, pitch 10 and 3 series, the offsets are -65, -55 and -45. For Choice.Line
             ' the pitch is 0, so every series starts at the same x.
-            Dim seriesOffset As New Vector3D(vector3D_5.x - groupwidth / 2 - pitch * GraphListCollection.Items.Count * 0.5 + pitch * i, vector3D_5.y)
-            dataseriesList.Draw(gfx, vector3D_3, vector3D_4, seriesOffset, minScale, barwidth * (BlockWidthValue / 100), maxScale)
+            Dim seriesOffset As New Vector3D(_screenOffset.x - groupwidth / 2 - pitch * GraphListCollection.Items.Count * 0.5 + pitch * i, _screenOffset.y)
+            dataseriesList.Draw(gfx, _origin, _scale, seriesOffset, minScale, barwidth * (BlockWidthValue / 100), maxScale)
 
             i += 1
         Next
@@ -231,7 +231,7 @@ Friend Class ctrGraphBar
         If e.Button = Windows.Forms.MouseButtons.Right Then
             ' This runs on mouse move, so the menu opens while the right button is held, and no
             ' cursor line is drawn.
-            contextMenuStrip_0.Show(Me.picGraph, New Point(e.X, e.Y))
+            _contextMenu.Show(Me.picGraph, New Point(e.X, e.Y))
             Exit Sub
         End If
 
@@ -240,34 +240,34 @@ Friend Class ctrGraphBar
 
         ' The scale stays zero until DrawBars has run, so no cursor is drawn before the first
         ' render.
-        If vector3D_4.x = 0 Or vector3D_4.y = 0 Then Exit Sub
+        If _scale.x = 0 Or _scale.y = 0 Then Exit Sub
         Dim canvas As Graphics = Graphics.FromImage(_drawnImage)
 
         Dim top As Double, bottom As Double
 
         If _yAxisUpward Then
-            top = vector3D_3.y - (MinAxisScale.y * vector3D_4.y)
-            bottom = (vector3D_3.y - (MaxAxisScale.y * vector3D_4.y))
+            top = _origin.y - (MinAxisScale.y * _scale.y)
+            bottom = (_origin.y - (MaxAxisScale.y * _scale.y))
         Else
-            top = vector3D_3.y - (MinAxisScale.y * vector3D_4.y)
-            bottom = (vector3D_3.y + (MaxAxisScale.y * vector3D_4.y))
+            top = _origin.y - (MinAxisScale.y * _scale.y)
+            bottom = (_origin.y + (MaxAxisScale.y * _scale.y))
         End If
 
         Dim pointType As Choice
-        class69_0 = Me.FindNearestPoint(screenPoint, pointType)
+        _nearestPoint = Me.FindNearestPoint(screenPoint, pointType)
 
         ' The whole graph is redrawn first so the previous cursor line is erased before the new
         ' one is drawn.
         RenderToGraphics(canvas, Nothing)
         BuildDisplayImage(_drawnImage)
 
-        If Not class69_0 Is Nothing Then
+        If Not _nearestPoint Is Nothing Then
 
             If pointType = Choice.Line Then
                 ' The 6 px marker is offset by 3 so it is centred on the point.
-                canvas.FillEllipse(Brushes.Blue, CSng(vector3D_3.x + vector3D_5.x + class69_0.X1 * vector3D_4.x - 3), CSng(vector3D_3.y - vector3D_5.y - class69_0.Y1 * vector3D_4.y - 3), 6.0!, 6.0!)
+                canvas.FillEllipse(Brushes.Blue, CSng(_origin.x + _screenOffset.x + _nearestPoint.X1 * _scale.x - 3), CSng(_origin.y - _screenOffset.y - _nearestPoint.Y1 * _scale.y - 3), 6.0!, 6.0!)
             End If
-            canvas.DrawLine(Pens.DarkBlue, CSng(class69_0.X1Screen), CSng(top), CSng(class69_0.X1Screen), CSng(bottom))
+            canvas.DrawLine(Pens.DarkBlue, CSng(_nearestPoint.X1Screen), CSng(top), CSng(_nearestPoint.X1Screen), CSng(bottom))
         ElseIf graphPoint.x > CInt(MinAxisScale.x) And graphPoint.x < CInt(MaxAxisScale.x) Then
             canvas.DrawLine(Pens.DarkBlue, CSng(e.X), CSng(top), CSng(e.X), CSng(bottom))
         End If
@@ -277,26 +277,26 @@ Friend Class ctrGraphBar
 
     Protected Overrides Sub ApplyLegendLayout(ByVal gfx As Graphics, ByVal showLegend As Boolean)
         If showLegend Then
-            Select Case enum6_0
+            Select Case _keyPosition
                 Case ctrGraphBase.LegendPosition.Left
                     ' With a key 100 px wide, each side shrinks by 106 and the area moves right by
                     ' 50. That leaves 156 px on the left and 56 px on the right.
-                    _clientRect.Inflate(CInt(-56 - GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -78)
-                    _clientRect.Offset(CInt(GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -30)
+                    _clientRect.Inflate(CInt(-56 - GraphListCollection.Key.MeasureWidth(gfx, _fontFamily) * 0.5), -78)
+                    _clientRect.Offset(CInt(GraphListCollection.Key.MeasureWidth(gfx, _fontFamily) * 0.5), -30)
                 Case ctrGraphBase.LegendPosition.Right
-                    _clientRect.Inflate(CInt(-56 - GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -78)
-                    _clientRect.Offset(CInt(-GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -30)
+                    _clientRect.Inflate(CInt(-56 - GraphListCollection.Key.MeasureWidth(gfx, _fontFamily) * 0.5), -78)
+                    _clientRect.Offset(CInt(-GraphListCollection.Key.MeasureWidth(gfx, _fontFamily) * 0.5), -30)
                 Case ctrGraphBase.LegendPosition.Top
-                    Dim keyHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, fontFamily_0))
-                    Dim lineHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, fontFamily_0)) / GraphListCollection.Key.Items.Count
+                    Dim keyHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, _fontFamily))
+                    Dim lineHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, _fontFamily)) / GraphListCollection.Key.Items.Count
                     ' This is half the key height less one line, never negative. For a 60 px key
                     ' with 3 items, that is 30 - 20 = 10.
                     Dim shift As Double = Math.Max(keyHeight * 0.5 - lineHeight, 0)
                     _clientRect.Inflate(-55, CInt(-78.1 - shift))
                     _clientRect.Offset(0, CInt(shift - 30))
                 Case ctrGraphBase.LegendPosition.Bottom
-                    Dim keyHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, fontFamily_0))
-                    Dim lineHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, fontFamily_0)) / GraphListCollection.Key.Items.Count
+                    Dim keyHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, _fontFamily))
+                    Dim lineHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, _fontFamily)) / GraphListCollection.Key.Items.Count
                     Dim shift As Double = Math.Max(keyHeight * 0.5 - lineHeight, 0)
                     _clientRect.Inflate(-55, CInt(-78.1 - shift))
                     _clientRect.Offset(0, -CInt(shift + 30))

@@ -6,7 +6,7 @@ Namespace Graphing
 ''' Base of the graph controls. A subclass draws the graph into _drawnImage (_clientRect is the plot
 ''' area, shrunk in place for margins and the key), then hands it to BuildDisplayImage, which builds the
 ''' _displayedImage through the overridable hooks. The scale set by DrawBars maps graph values to
-''' pixels: screen = vector3D_3 + vector3D_5 + value * vector3D_4, with y flipped.
+''' pixels: screen = _origin + _screenOffset + value * _scale, with y flipped.
 ''' </summary>
 Friend MustInherit Class ctrGraphBase
     Inherits UserControl
@@ -38,7 +38,7 @@ Friend MustInherit Class ctrGraphBase
     End Enum
 
     Protected WithEvents picGraph As PictureBox
-    Protected contextMenuStrip_0 As ContextMenuStrip
+    Protected _contextMenu As ContextMenuStrip
     Private _toolTip As New ToolTip()
 
     ''' <summary>The plot area; drawing shrinks it in place for margins and key.</summary>
@@ -52,27 +52,27 @@ Friend MustInherit Class ctrGraphBase
     Protected _title As String
     Protected _xLabel As String
     Protected _yLabel As String
-    Protected class776_0 As GraphListBase
+    Protected _graphListCollection As GraphListBase
     ''' <summary>Background colour of the whole control.</summary>
-    Protected class574_0 As New Colour(Color.White)
+    Protected _backColour As New Colour(Color.White)
     ''' <summary>Background colour of the plot area.</summary>
-    Protected class574_1 As New Colour(Color.FromArgb(240, 240, 240))
-    Protected fontFamily_0 As FontFamily = SystemFonts.DefaultFont.FontFamily
-    Protected enum6_0 As LegendPosition = LegendPosition.Right
+    Protected _plotAreaColour As New Colour(Color.FromArgb(240, 240, 240))
+    Protected _fontFamily As FontFamily = SystemFonts.DefaultFont.FontFamily
+    Protected _keyPosition As LegendPosition = LegendPosition.Right
     ''' <summary>Axis intervals (x and y).</summary>
-    Protected vector3D_2 As New Vector3D(1, 1)
+    Protected _axisInterval As New Vector3D(1, 1)
     ''' <summary>Screen position of the graph origin.</summary>
-    Protected vector3D_3 As New Vector3D(0, 0)
+    Protected _origin As New Vector3D(0, 0)
     ''' <summary>Pixels per graph unit (x and y); zero until the first draw.</summary>
-    Protected vector3D_4 As New Vector3D(0, 0)
+    Protected _scale As New Vector3D(0, 0)
     ''' <summary>Screen offset added to every point.</summary>
-    Protected vector3D_5 As New Vector3D(0, 0)
+    Protected _screenOffset As New Vector3D(0, 0)
     ''' <summary>Minor ticks are drawn between labelled ticks.</summary>
     Protected _showMinorTicks As Boolean = True
     ''' <summary>Values grow up the screen (the origin is the bottom of the plot area).</summary>
     Protected _yAxisUpward As Boolean = True
     ''' <summary>The point nearest the mouse.</summary>
-    Protected class69_0 As GraphPoint
+    Protected _nearestPoint As GraphPoint
     ''' <summary>Length of one timestep, in the units of the x axis.</summary>
     Protected _timeStepLength As Double = 1
 
@@ -85,8 +85,8 @@ Friend MustInherit Class ctrGraphBase
         picGraph.Dock = DockStyle.Fill
         picGraph.BackColor = Color.White
         Controls.Add(picGraph)
-        contextMenuStrip_0 = New ContextMenuStrip()
-        contextMenuStrip_0.Items.Add(Localisation.Translator.Translate("Copy"), Nothing, Sub(sender, e) CopyToClipboard(ClipboardImageFormat.Bitmap))
+        _contextMenu = New ContextMenuStrip()
+        _contextMenu.Items.Add(Localisation.Translator.Translate("Copy"), Nothing, Sub(sender, e) CopyToClipboard(ClipboardImageFormat.Bitmap))
     End Sub
 
 #Region "Properties"
@@ -144,10 +144,10 @@ Friend MustInherit Class ctrGraphBase
 
     Public Property KeyPosition As LegendPosition
         Get
-            Return enum6_0
+            Return _keyPosition
         End Get
         Set(value As LegendPosition)
-            enum6_0 = value
+            _keyPosition = value
         End Set
     End Property
 
@@ -174,7 +174,7 @@ Friend MustInherit Class ctrGraphBase
 
     Public ReadOnly Property GraphListCollection As GraphListBase
         Get
-            Return class776_0
+            Return _graphListCollection
         End Get
     End Property
 
@@ -205,20 +205,20 @@ Friend MustInherit Class ctrGraphBase
     Protected Overridable Sub ApplyLegendLayout(ByVal gfx As Graphics, ByVal showLegend As Boolean)
         _clientRect.Inflate(-55, -45)
         _clientRect.Offset(0, -10)
-        If showLegend AndAlso class776_0 IsNot Nothing AndAlso class776_0.Key.Items.Count > 0 Then
-            Select Case enum6_0
+        If showLegend AndAlso _graphListCollection IsNot Nothing AndAlso _graphListCollection.Key.Items.Count > 0 Then
+            Select Case _keyPosition
                 Case LegendPosition.Left
-                    Dim width As Integer = CInt(class776_0.Key.MeasureWidth(gfx, fontFamily_0)) + 10
+                    Dim width As Integer = CInt(_graphListCollection.Key.MeasureWidth(gfx, _fontFamily)) + 10
                     _clientRect.Width -= width
                     _clientRect.X += width
                 Case LegendPosition.Right
-                    _clientRect.Width -= CInt(class776_0.Key.MeasureWidth(gfx, fontFamily_0)) + 10
+                    _clientRect.Width -= CInt(_graphListCollection.Key.MeasureWidth(gfx, _fontFamily)) + 10
                 Case LegendPosition.Top
-                    Dim height As Integer = CInt(class776_0.Key.MeasureHeight(gfx, fontFamily_0)) + 5
+                    Dim height As Integer = CInt(_graphListCollection.Key.MeasureHeight(gfx, _fontFamily)) + 5
                     _clientRect.Height -= height
                     _clientRect.Y += height
                 Case LegendPosition.Bottom
-                    _clientRect.Height -= CInt(class776_0.Key.MeasureHeight(gfx, fontFamily_0)) + 5
+                    _clientRect.Height -= CInt(_graphListCollection.Key.MeasureHeight(gfx, _fontFamily)) + 5
             End Select
         End If
         If _clientRect.Width < 0 Then _clientRect.Width = 0
@@ -259,7 +259,7 @@ Friend MustInherit Class ctrGraphBase
         If scaleStep.x <= 0 OrElse maxScale.x <= minScale.x Then Return
         Dim pixelsPerUnit As Double = GetXPixelsPerUnit(minScale.x, maxScale.x)
         Dim format As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Near}
-        Dim labelFont As New Font(fontFamily_0, 8)
+        Dim labelFont As New Font(_fontFamily, 8)
         Dim count As Integer = CInt(Math.Round((maxScale.x - minScale.x) / scaleStep.x))
         For i As Integer = 0 To count
             Dim value As Double = minScale.x + i * scaleStep.x
@@ -281,24 +281,24 @@ Friend MustInherit Class ctrGraphBase
         Dim spanY As Double = maxScale.y - minScale.y
         If spanX = 0 Then spanX = 10
         If spanY = 0 Then spanY = 10
-        vector3D_4 = New Vector3D(plot.Width / spanX, plot.Height / spanY)
+        _scale = New Vector3D(plot.Width / spanX, plot.Height / spanY)
         If _yAxisUpward Then
-            vector3D_3 = New Vector3D(plot.Left - minScale.x * vector3D_4.x, plot.Bottom + minScale.y * vector3D_4.y)
+            _origin = New Vector3D(plot.Left - minScale.x * _scale.x, plot.Bottom + minScale.y * _scale.y)
         Else
-            vector3D_3 = New Vector3D(plot.Left - minScale.x * vector3D_4.x, plot.Top + minScale.y * vector3D_4.y)
+            _origin = New Vector3D(plot.Left - minScale.x * _scale.x, plot.Top + minScale.y * _scale.y)
         End If
-        If class776_0 Is Nothing Then Return
+        If _graphListCollection Is Nothing Then Return
 
         gfx.SetClip(plot)
-        For Each series As GraphSeries In class776_0.Items
+        For Each series As GraphSeries In _graphListCollection.Items
             Dim points As List(Of GraphPoint) = series.Items.ToList()
             If points.Count = 0 Then Continue For
-            Dim columnWidth As Single = CSng(Math.Max(1.0, GetStepWidth(points) * vector3D_4.x))
+            Dim columnWidth As Single = CSng(Math.Max(1.0, GetStepWidth(points) * _scale.x))
             If series.GraphType = Choice.InOutProfile AndAlso points.All(Function(p) p.Point2 Is Nothing) Then
-                Dim baseLine As Double = vector3D_3.y - vector3D_5.y - Math.Max(0, minScale.y) * vector3D_4.y
+                Dim baseLine As Double = _origin.y - _screenOffset.y - Math.Max(0, minScale.y) * _scale.y
                 For Each point As GraphPoint In points
                     If Not point.ValidPoint Then Continue For
-                    point.ComputeScreen1(vector3D_3, vector3D_4, vector3D_5)
+                    point.ComputeScreen1(_origin, _scale, _screenOffset)
                     Dim top As Double = Math.Min(point.Y1Screen, baseLine)
                     Using brush As New SolidBrush(PointColour(series, point))
                         gfx.FillRectangle(brush, CSng(point.X1Screen - columnWidth / 2), CSng(top), columnWidth, CSng(Math.Abs(baseLine - point.Y1Screen)))
@@ -307,15 +307,15 @@ Friend MustInherit Class ctrGraphBase
             ElseIf points.All(Function(p) p.Point2 IsNot Nothing) Then
                 For Each point As GraphPoint In points
                     If Not point.ValidPoint Then Continue For
-                    point.ComputeScreen1(vector3D_3, vector3D_4, vector3D_5)
-                    point.ComputeScreen2(vector3D_3, vector3D_4, vector3D_5)
+                    point.ComputeScreen1(_origin, _scale, _screenOffset)
+                    point.ComputeScreen2(_origin, _scale, _screenOffset)
                     Dim top As Double = Math.Min(point.Y1Screen, point.Y2Screen)
                     Using brush As New SolidBrush(PointColour(series, point))
                         gfx.FillRectangle(brush, CSng(Math.Min(point.X1Screen, point.X2Screen) - columnWidth / 2), CSng(top), CSng(Math.Abs(point.X2Screen - point.X1Screen) + columnWidth), CSng(Math.Max(1, Math.Abs(point.Y2Screen - point.Y1Screen))))
                     End Using
                 Next
             Else
-                series.Draw(gfx, vector3D_3, vector3D_4, vector3D_5, minScale, 1, maxScale)
+                series.Draw(gfx, _origin, _scale, _screenOffset, minScale, 1, maxScale)
             End If
         Next
         gfx.ResetClip()
@@ -363,12 +363,12 @@ Friend MustInherit Class ctrGraphBase
     ''' </summary>
     Protected Overridable Sub OnGraphMouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
         If e.Button = MouseButtons.Right Then
-            contextMenuStrip_0.Show(picGraph, e.Location)
+            _contextMenu.Show(picGraph, e.Location)
             Return
         End If
-        If _displayedImage Is Nothing OrElse vector3D_4.x = 0 OrElse vector3D_4.y = 0 Then Return
+        If _displayedImage Is Nothing OrElse _scale.x = 0 OrElse _scale.y = 0 Then Return
         Dim pointType As Choice
-        class69_0 = FindNearestPoint(New Vector3D(e.X, e.Y), pointType)
+        _nearestPoint = FindNearestPoint(New Vector3D(e.X, e.Y), pointType)
         If ShowMousePositionVerticalLine Then
             Dim frame As New Bitmap(_displayedImage.Width, _displayedImage.Height)
             Using gfx As Graphics = Graphics.FromImage(frame)
@@ -378,8 +378,8 @@ Friend MustInherit Class ctrGraphBase
             picGraph.Image = frame
         End If
         If ShowToolTip Then
-            If class69_0 IsNot Nothing Then
-                _toolTip.Show(String.Format("{0}, {1}", class69_0.DisplayX, class69_0.DisplayY), picGraph, e.X + 12, e.Y + 12)
+            If _nearestPoint IsNot Nothing Then
+                _toolTip.Show(String.Format("{0}, {1}", _nearestPoint.DisplayX, _nearestPoint.DisplayY), picGraph, e.X + 12, e.Y + 12)
             Else
                 _toolTip.Hide(picGraph)
             End If
@@ -397,11 +397,11 @@ Friend MustInherit Class ctrGraphBase
         If axis = AxisKind.Horizontal Then
             _minAxisScale.x = range.Min
             _maxAxisScale.x = range.Max
-            vector3D_2.x = range.Interval
+            _axisInterval.x = range.Interval
         Else
             _minAxisScale.y = range.Min
             _maxAxisScale.y = range.Max
-            vector3D_2.y = range.Interval
+            _axisInterval.y = range.Interval
         End If
     End Sub
 
@@ -414,7 +414,7 @@ Friend MustInherit Class ctrGraphBase
         If scaleStep.y <= 0 OrElse maxScale.y <= minScale.y OrElse plot.Height = 0 Then Return
         Dim pixelsPerUnit As Double = plot.Height / (maxScale.y - minScale.y)
         Dim format As New StringFormat With {.Alignment = StringAlignment.Far, .LineAlignment = StringAlignment.Center}
-        Dim labelFont As New Font(fontFamily_0, 8)
+        Dim labelFont As New Font(_fontFamily, 8)
         Dim count As Integer = CInt(Math.Round((maxScale.y - minScale.y) / scaleStep.y))
         For i As Integer = 0 To count
             Dim value As Double = minScale.y + i * scaleStep.y
@@ -433,10 +433,10 @@ Friend MustInherit Class ctrGraphBase
         Dim centre As Single = CSng(GraphRectangle.Left + GraphRectangle.Width / 2)
         Dim text As String = Title
         If Not String.IsNullOrEmpty(GraphTitle) Then text = If(String.IsNullOrEmpty(text), GraphTitle, GraphTitle & vbNewLine & text)
-        If Not String.IsNullOrEmpty(text) Then gfx.DrawString(text, New Font(fontFamily_0, 10, FontStyle.Bold), Brushes.Black, centre, GraphRectangle.Top - 5, format)
+        If Not String.IsNullOrEmpty(text) Then gfx.DrawString(text, New Font(_fontFamily, 10, FontStyle.Bold), Brushes.Black, centre, GraphRectangle.Top - 5, format)
         If Not String.IsNullOrEmpty(DisplayMessage) Then
             Dim middle As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
-            gfx.DrawString(DisplayMessage, New Font(fontFamily_0, 9), Brushes.DarkRed, GraphRectangle, middle)
+            gfx.DrawString(DisplayMessage, New Font(_fontFamily, 9), Brushes.DarkRed, GraphRectangle, middle)
         End If
     End Sub
 
@@ -446,7 +446,7 @@ Friend MustInherit Class ctrGraphBase
     Protected Sub DrawXAxisLabel(ByVal gfx As Graphics)
         If Not ShowHorizontalAxisLabel OrElse String.IsNullOrEmpty(XLabel) Then Return
         Dim format As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Near}
-        gfx.DrawString(XLabel, New Font(fontFamily_0, 9, FontStyle.Bold), Brushes.Black, CSng(GraphRectangle.Left + GraphRectangle.Width / 2), CSng(GraphRectangle.Bottom + 18 + OffsetXAxisLabel), format)
+        gfx.DrawString(XLabel, New Font(_fontFamily, 9, FontStyle.Bold), Brushes.Black, CSng(GraphRectangle.Left + GraphRectangle.Width / 2), CSng(GraphRectangle.Bottom + 18 + OffsetXAxisLabel), format)
     End Sub
 
     ''' <summary>
@@ -454,7 +454,7 @@ Friend MustInherit Class ctrGraphBase
     ''' </summary>
     Protected Sub DrawFootnote(ByVal gfx As Graphics)
         If String.IsNullOrEmpty(Footnote) Then Return
-        gfx.DrawString(Footnote, New Font(fontFamily_0, 7), Brushes.Gray, 2, CSng(picGraph.Height - 14))
+        gfx.DrawString(Footnote, New Font(_fontFamily, 7), Brushes.Gray, 2, CSng(picGraph.Height - 14))
     End Sub
 
     ''' <summary>
@@ -466,7 +466,7 @@ Friend MustInherit Class ctrGraphBase
         gfx.TranslateTransform(CSng(GraphRectangle.Left - 45 - OffsetYAxisLabel), CSng(GraphRectangle.Top + GraphRectangle.Height / 2))
         gfx.RotateTransform(-90)
         Dim format As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
-        gfx.DrawString(YLabel, New Font(fontFamily_0, 9, FontStyle.Bold), Brushes.Black, 0, 0, format)
+        gfx.DrawString(YLabel, New Font(_fontFamily, 9, FontStyle.Bold), Brushes.Black, 0, 0, format)
         gfx.Restore(state)
     End Sub
 
@@ -474,20 +474,20 @@ Friend MustInherit Class ctrGraphBase
     ''' The key, on the side KeyPosition names.
     ''' </summary>
     Protected Sub DrawKey(ByVal gfx As Graphics)
-        If class776_0 Is Nothing Then Return
-        Dim key = class776_0.Key
+        If _graphListCollection Is Nothing Then Return
+        Dim key = _graphListCollection.Key
         If key.Items.Count = 0 Then Return
-        Dim width As Double = key.MeasureWidth(gfx, fontFamily_0)
-        Dim height As Double = key.MeasureHeight(gfx, fontFamily_0)
-        Select Case enum6_0
+        Dim width As Double = key.MeasureWidth(gfx, _fontFamily)
+        Dim height As Double = key.MeasureHeight(gfx, _fontFamily)
+        Select Case _keyPosition
             Case LegendPosition.Left
-                key.Draw(2, _clientRect.Top + (_clientRect.Height - height) / 2, gfx, fontFamily_0)
+                key.Draw(2, _clientRect.Top + (_clientRect.Height - height) / 2, gfx, _fontFamily)
             Case LegendPosition.Right
-                key.Draw(_clientRect.Right + 10, _clientRect.Top + (_clientRect.Height - height) / 2, gfx, fontFamily_0)
+                key.Draw(_clientRect.Right + 10, _clientRect.Top + (_clientRect.Height - height) / 2, gfx, _fontFamily)
             Case LegendPosition.Top
-                key.Draw(_clientRect.Left + (_clientRect.Width - width) / 2, _clientRect.Top - height - 2, gfx, fontFamily_0)
+                key.Draw(_clientRect.Left + (_clientRect.Width - width) / 2, _clientRect.Top - height - 2, gfx, _fontFamily)
             Case LegendPosition.Bottom
-                key.Draw(_clientRect.Left + (_clientRect.Width - width) / 2, picGraph.Height - height - 2, gfx, fontFamily_0)
+                key.Draw(_clientRect.Left + (_clientRect.Width - width) / 2, picGraph.Height - height - 2, gfx, _fontFamily)
         End Select
     End Sub
 
@@ -503,8 +503,8 @@ Friend MustInherit Class ctrGraphBase
     ''' The graph value under a screen position.
     ''' </summary>
     Protected Function ScreenToGraph(ByVal screenPoint As Vector3D) As Vector3D
-        If vector3D_4.x = 0 OrElse vector3D_4.y = 0 Then Return New Vector3D(0, 0)
-        Return New Vector3D((screenPoint.x - vector3D_3.x - vector3D_5.x) / vector3D_4.x, (vector3D_3.y - vector3D_5.y - screenPoint.y) / vector3D_4.y)
+        If _scale.x = 0 OrElse _scale.y = 0 Then Return New Vector3D(0, 0)
+        Return New Vector3D((screenPoint.x - _origin.x - _screenOffset.x) / _scale.x, (_origin.y - _screenOffset.y - screenPoint.y) / _scale.y)
     End Function
 
     ''' <summary>
@@ -514,8 +514,8 @@ Friend MustInherit Class ctrGraphBase
     Protected Function FindNearestPoint(ByVal screenPoint As Vector3D, ByRef pointType As Choice) As GraphPoint
         Dim nearest As GraphPoint = Nothing
         Dim nearestDistance As Double = 5
-        If class776_0 Is Nothing Then Return Nothing
-        For Each series As GraphSeries In class776_0.Items
+        If _graphListCollection Is Nothing Then Return Nothing
+        For Each series As GraphSeries In _graphListCollection.Items
             For Each point As GraphPoint In series.Items
                 If point.Screen1 Is Nothing Then Continue For
                 Dim distance As Double = Math.Abs(point.X1Screen - screenPoint.x)
@@ -599,7 +599,7 @@ Friend MustInherit Class ctrGraphBase
     ''' </summary>
     Protected Overrides Sub OnResize(ByVal e As EventArgs)
         MyBase.OnResize(e)
-        If class776_0 Is Nothing OrElse picGraph Is Nothing OrElse picGraph.Width <= 0 OrElse picGraph.Height <= 0 Then Return
+        If _graphListCollection Is Nothing OrElse picGraph Is Nothing OrElse picGraph.Width <= 0 OrElse picGraph.Height <= 0 Then Return
         _drawnImage = New Bitmap(picGraph.Width, picGraph.Height)
         Using gfx As Graphics = Graphics.FromImage(_drawnImage)
             RenderToGraphics(gfx)

@@ -23,30 +23,30 @@ Friend Class ctrGraphXY
         _title = graphTitle
         _xLabel = xAxisTitle
         _yLabel = yAxisTitle
-        class776_0 = seriesList
+        _graphListCollection = seriesList
         gfx.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
-        gfx.Clear(class574_0.GetColor)
+        gfx.Clear(_backColour.GetColor)
         ApplyLegendLayout(gfx, ShowKey)
         If ShowKey Then DrawKey(gfx)
         If _clientRect.Height = 0 Or _clientRect.Width = 0 Then Exit Sub
-        gfx.FillRectangle(New SolidBrush(class574_1.GetColor), _clientRect)
+        gfx.FillRectangle(New SolidBrush(_plotAreaColour.GetColor), _clientRect)
         ' With no series holding a counted point, Min and Max are Nothing and the axes run from 0.
         Dim minimum As Framework.GenericClasses.Geometry.Vector3D = If(seriesList.Min, New Framework.GenericClasses.Geometry.Vector3D(0, 0))
         Dim maximum As Framework.GenericClasses.Geometry.Vector3D = If(seriesList.Max, New Framework.GenericClasses.Geometry.Vector3D(10, 10))
         SetAxisRange(AxisKind.Horizontal, CreateAxisScale(AxisKind.Horizontal, minimum.x, maximum.x))
         SetAxisRange(AxisKind.Vertical, CreateAxisScale(AxisKind.Vertical, Math.Min(0, minimum.y), maximum.y))
-        DrawXAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2)
-        DrawYAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
+        DrawXAxis(gfx, MinAxisScale, MaxAxisScale, _axisInterval)
+        DrawYAxis(gfx, MinAxisScale, MaxAxisScale, _axisInterval, True, True, True, True)
         DrawTitle(gfx)
         DrawXAxisLabel(gfx)
         DrawYAxisLabel(gfx)
         DrawFootnote(gfx)
-        DrawBars(gfx, MinAxisScale, MaxAxisScale, vector3D_2)
+        DrawBars(gfx, MinAxisScale, MaxAxisScale, _axisInterval)
     End Sub
 
     Protected Overrides Sub RenderToGraphics(ByVal gfx As Graphics, Optional ByVal area As Nullable(Of Rectangle) = Nothing)
         _clientRect = If(area.HasValue, area.Value, picGraph.ClientRectangle)
-        DrawGraph(Title, XLabel, YLabel, class776_0, gfx)
+        DrawGraph(Title, XLabel, YLabel, _graphListCollection, gfx)
     End Sub
 
 End Class

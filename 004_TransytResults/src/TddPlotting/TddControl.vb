@@ -136,10 +136,10 @@ Friend Class TddControl
 
     Protected Overrides Sub RenderToGraphics(ByVal gfx As Graphics, Optional ByVal area As Nullable(Of Rectangle) = Nothing)
         _clientRect = If(area.HasValue, area.Value, picGraph.ClientRectangle)
-        gfx.Clear(class574_0.GetColor)
+        gfx.Clear(_backColour.GetColor)
         If _dataFile Is Nothing Then Return
         DisplayMessage = Nothing
-        class776_0 = Nothing
+        _graphListCollection = Nothing
         _rowLabels.Clear()
 
         Dim timeSegment As Integer = CurrentTimeSegment
@@ -153,7 +153,7 @@ Friend Class TddControl
         Else
             Dim groups As List(Of LinkGroup) = _itemController.BuildLinkGroups(network)
             Dim builder As New PlotBuilder(_dataFile, New GreenPeriodProvider(_dataFile, FlowMode, timeSegment), Me, _itemController)
-            class776_0 = builder.BuildPlot(groups, FlowMode, Not UseEffectiveGreens)
+            _graphListCollection = builder.BuildPlot(groups, FlowMode, Not UseEffectiveGreens)
             _rowLabels.Add(New KeyValuePair(Of Double, String)(0, groups(0).tddItem.ID))
             For Each group As LinkGroup In groups.Skip(1)
                 totalDistance += group.tddItem(_dataFile)
@@ -165,7 +165,7 @@ Friend Class TddControl
         _clientRect.Inflate(-40, -30)
         _clientRect.Offset(20, -5)
         If _clientRect.Width <= 0 OrElse _clientRect.Height <= 0 Then Return
-        gfx.FillRectangle(New SolidBrush(class574_1.GetColor), _clientRect)
+        gfx.FillRectangle(New SolidBrush(_plotAreaColour.GetColor), _clientRect)
         _graphSize = New Vector3D(_clientRect.Width, _clientRect.Height * Math.Max(1, BitmapScale))
 
         Dim cycles As Integer = Math.Max(1, numberOfCyclesToDisplay)
@@ -173,33 +173,33 @@ Friend Class TddControl
         SetAxisRange(AxisKind.Vertical, New Graphing.AxisRange(0, Math.Max(1, totalDistance), Math.Max(1, totalDistance)))
         ' The band renderer adds distance times the scale to the origin, so the scale is negative to
         ' draw distance up the plot.
-        vector3D_4 = New Vector3D(_clientRect.Width / (cycles * cycle), -_graphSize.y / Math.Max(1, totalDistance))
-        vector3D_3 = New Vector3D(_clientRect.Left, _clientRect.Bottom + VerticalOffset)
-        vector3D_5 = New Vector3D(0, 0)
+        _scale = New Vector3D(_clientRect.Width / (cycles * cycle), -_graphSize.y / Math.Max(1, totalDistance))
+        _origin = New Vector3D(_clientRect.Left, _clientRect.Bottom + VerticalOffset)
+        _screenOffset = New Vector3D(0, 0)
 
-        DrawXAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2)
+        DrawXAxis(gfx, MinAxisScale, MaxAxisScale, _axisInterval)
         gfx.DrawLine(Pens.Black, _clientRect.Left, _clientRect.Top, _clientRect.Left, _clientRect.Bottom)
 
         gfx.SetClip(_clientRect)
-        If class776_0 IsNot Nothing Then
-            For Each series As Graphing.GraphSeries In class776_0.Items
+        If _graphListCollection IsNot Nothing Then
+            For Each series As Graphing.GraphSeries In _graphListCollection.Items
                 ' One copy per cycle shown, plus one so a negative offset still fills the right.
                 For copy As Integer = 0 To cycles
                     Dim start As Double = copy * cycle + HorizontalOffset
-                    series.Draw(gfx, vector3D_3, vector3D_4, New Vector3D(start * vector3D_4.x, 0), New Vector3D(start, 0), 1, New Vector3D(start + cycle, 0))
+                    series.Draw(gfx, _origin, _scale, New Vector3D(start * _scale.x, 0), New Vector3D(start, 0), 1, New Vector3D(start + cycle, 0))
                 Next
             Next
         End If
         For Each row As KeyValuePair(Of Double, String) In _rowLabels
-            Dim y As Single = CSng(vector3D_3.y + row.Key * vector3D_4.y)
+            Dim y As Single = CSng(_origin.y + row.Key * _scale.y)
             gfx.DrawLine(Pens.Silver, _clientRect.Left, y, _clientRect.Right, y)
         Next
         gfx.ResetClip()
 
         Dim labelFormat As New StringFormat With {.Alignment = StringAlignment.Far, .LineAlignment = StringAlignment.Center}
         For Each row As KeyValuePair(Of Double, String) In _rowLabels
-            Dim y As Single = CSng(vector3D_3.y + row.Key * vector3D_4.y)
-            If y >= _clientRect.Top - 1 AndAlso y <= _clientRect.Bottom + 1 Then gfx.DrawString(row.Value, New Font(fontFamily_0, 8), Brushes.Black, _clientRect.Left - 3, y, labelFormat)
+            Dim y As Single = CSng(_origin.y + row.Key * _scale.y)
+            If y >= _clientRect.Top - 1 AndAlso y <= _clientRect.Bottom + 1 Then gfx.DrawString(row.Value, New Font(_fontFamily, 8), Brushes.Black, _clientRect.Left - 3, y, labelFormat)
         Next
         DrawTitle(gfx)
     End Sub
