@@ -12,16 +12,16 @@ Namespace LaneQueueModel
         ''' </summary>
         Public Sub Update(ByVal timeIn As Duration, ByVal drawingSettingsIn As SimulationSettings.DrawingStyleSettings, ByVal netconDataIn As DiagramRendering.NetconDataBase, ByVal buildSchedule As Boolean)
 
-            If netconDataIn IsNot Nothing Then parentNetconData_0 = netconDataIn
-            If drawingSettingsIn IsNot Nothing Then drawingSettings_0 = drawingSettingsIn
+            If netconDataIn IsNot Nothing Then _netconData = netconDataIn
+            If drawingSettingsIn IsNot Nothing Then _drawingSettings = drawingSettingsIn
 
-            If resultsSnapshot_0 Is Nothing OrElse resultsSnapshot_0.Animation Is Nothing Then Exit Sub
-            Dim events As IList(Of TimedEvent) = resultsSnapshot_0.Animation.Events
+            If _resultsSnapshot Is Nothing OrElse _resultsSnapshot.Animation Is Nothing Then Exit Sub
+            Dim events As IList(Of TimedEvent) = _resultsSnapshot.Animation.Events
 
             If buildSchedule Then
-                If trafficStream_0 Is Nothing AndAlso _lane IsNot Nothing Then trafficStream_0 = _lane.Parent.Parent
+                If _trafficStream Is Nothing AndAlso _lane IsNot Nothing Then _trafficStream = _lane.Parent.Parent
                 For eventIndex As Integer = 0 To events.Count - 1
-                    If ConcernsThisLane(events(eventIndex)) Then scheduledTimes_0.Add(eventIndex)
+                    If ConcernsThisLane(events(eventIndex)) Then _scheduledEventIndexes.Add(eventIndex)
                 Next
                 Exit Sub
             End If
@@ -30,22 +30,22 @@ Namespace LaneQueueModel
 
             ' Time running backwards (a rewind or a new loop of the animation) replays from the
             ' first event.
-            If timeIn < currentTime_0 Then ResetQueue()
-            currentTime_0 = timeIn
+            If timeIn < _currentTime Then ResetQueue()
+            _currentTime = timeIn
 
-            While scheduleIndex_0 < scheduledTimes_0.Count
-                Dim timedEvent As TimedEvent = events(nextScheduledTime_0)
+            While _scheduleIndex < _scheduledEventIndexes.Count
+                Dim timedEvent As TimedEvent = events(_nextEventIndex)
                 If timedEvent.Time > timeIn Then Exit While
                 ApplyEvent(timedEvent)
-                scheduleIndex_0 += 1
-                If scheduleIndex_0 < scheduledTimes_0.Count Then nextScheduledTime_0 = scheduledTimes_0.Item(scheduleIndex_0)
+                _scheduleIndex += 1
+                If _scheduleIndex < _scheduledEventIndexes.Count Then _nextEventIndex = _scheduledEventIndexes.Item(_scheduleIndex)
             End While
 
         End Sub
 
         Private ReadOnly Property StreamId As String
             Get
-                Return trafficStream_0.DisplayID.ToString()
+                Return _trafficStream.DisplayID.ToString()
             End Get
         End Property
 
@@ -54,20 +54,20 @@ Namespace LaneQueueModel
         ''' </summary>
         Private ReadOnly Property LaneId As String
             Get
-                Return (trafficStream_0.Lanes.Lanes.IndexOf(_lane) + 1).ToString()
+                Return (_trafficStream.Lanes.Lanes.IndexOf(_lane) + 1).ToString()
             End Get
         End Property
 
         Private Function ConcernsThisLane(ByVal timedEvent As TimedEvent) As Boolean
             If TypeOf timedEvent Is StageEvent Then
-                Return controllerID_0 <> "" AndAlso DirectCast(timedEvent, StageEvent).ControllerId = controllerID_0
+                Return _controllerID <> "" AndAlso DirectCast(timedEvent, StageEvent).ControllerId = _controllerID
             End If
-            If TypeOf timedEvent Is GreenEvent AndAlso crossingID_0 <> "" Then
-                Return timedEvent.CrossingId = crossingID_0
+            If TypeOf timedEvent Is GreenEvent AndAlso _crossingID <> "" Then
+                Return timedEvent.CrossingId = _crossingID
             End If
-            If trafficStream_0 Is Nothing OrElse timedEvent.TrafficStreamId <> StreamId Then Return False
+            If _trafficStream Is Nothing OrElse timedEvent.TrafficStreamId <> StreamId Then Return False
             If TypeOf timedEvent Is FlowEvent Then
-                Return movementString_0 <> "" AndAlso DirectCast(timedEvent, FlowEvent).MovementShortString = movementString_0
+                Return _movementString <> "" AndAlso DirectCast(timedEvent, FlowEvent).MovementShortString = _movementString
             End If
             Return timedEvent.LaneId = LaneId
         End Function
@@ -79,12 +79,12 @@ Namespace LaneQueueModel
                 Select Case queueEvent.EventType
                     Case QueueEvent.QueueEventType.Hold
                         ' The vehicle has left its upstream stream and is on its way here.
-                        pendingArrivals_0.Add(NewEntry(queueEvent))
+                        _pendingArrivals.Add(NewEntry(queueEvent))
                     Case QueueEvent.QueueEventType.Release
-                        pendingArrivals_0.RemoveAll(Function(entry) entry.VehicleId = queueEvent.VehicleId)
+                        _pendingArrivals.RemoveAll(Function(entry) entry.VehicleId = queueEvent.VehicleId)
                     Case QueueEvent.QueueEventType.Join
-                        Dim pending As QueueEntry = pendingArrivals_0.FirstOrDefault(Function(entry) entry.VehicleId = queueEvent.VehicleId)
-                        If pending IsNot Nothing Then pendingArrivals_0.Remove(pending)
+                        Dim pending As QueueEntry = _pendingArrivals.FirstOrDefault(Function(entry) entry.VehicleId = queueEvent.VehicleId)
+                        If pending IsNot Nothing Then _pendingArrivals.Remove(pending)
                         Dim joined As QueueEntry = If(pending, NewEntry(queueEvent))
                         joined.EndTime = queueEvent.Time
                         _queue.Enqueue(joined)
@@ -99,21 +99,21 @@ Namespace LaneQueueModel
 
             ElseIf TypeOf timedEvent Is GreenEvent Then
                 Dim greenEvent As GreenEvent = DirectCast(timedEvent, GreenEvent)
-                signalsActualGreen_0 = greenEvent.ActualGreen
-                signalsEffectiveGreen_0 = greenEvent.EffectiveGreen
-                If crossingID_0 = "" Then QueueTotal = Math.Max(greenEvent.BackOfQueuePcu, _queue.Count)
+                _signalsActualGreen = greenEvent.ActualGreen
+                _signalsEffectiveGreen = greenEvent.EffectiveGreen
+                If _crossingID = "" Then QueueTotal = Math.Max(greenEvent.BackOfQueuePcu, _queue.Count)
 
             ElseIf TypeOf timedEvent Is StageEvent Then
                 Dim stageEvent As StageEvent = DirectCast(timedEvent, StageEvent)
-                signalStageID_0 = stageEvent.StageId
-                signalStageStarted_0 = stageEvent.Time
+                _signalStageID = stageEvent.StageId
+                _signalStageStarted = stageEvent.Time
 
             ElseIf TypeOf timedEvent Is FlowEvent Then
                 Dim flowEvent As FlowEvent = DirectCast(timedEvent, FlowEvent)
-                flowMeasured_0 = flowEvent.FlowMeasured
-                flowResult_0 = flowEvent.FlowResult
-                flowMax_0 = flowEvent.FlowMax
-                flowLongTerm_0 = flowEvent.FlowLongTerm
+                _flowMeasured = flowEvent.FlowMeasured
+                _flowResult = flowEvent.FlowResult
+                _flowMax = flowEvent.FlowMax
+                _flowLongTerm = flowEvent.FlowLongTerm
             End If
 
         End Sub
@@ -121,7 +121,7 @@ Namespace LaneQueueModel
         Private Function NewEntry(ByVal queueEvent As QueueEvent) As QueueEntry
             Dim entry As New QueueEntry()
             entry.VehicleId = queueEvent.VehicleId
-            entry.Stream = trafficStream_0
+            entry.Stream = _trafficStream
             entry.ArrivalTime = queueEvent.Time.second
             entry.StartTime = queueEvent.Time
             entry.EndTime = queueEvent.Time
@@ -132,7 +132,7 @@ Namespace LaneQueueModel
             entry.DistanceToStop = 1.0
 
             Dim settings As AppGlobals.ReportSettings = Nothing
-            If parentNetconData_0 IsNot Nothing Then settings = TryCast(parentNetconData_0.DataFile, TRANSYT.DataFileNS.DataFileTransyt)._reportConfiguration
+            If _netconData IsNot Nothing Then settings = TryCast(_netconData.DataFile, TRANSYT.DataFileNS.DataFileTransyt)._reportConfiguration
 
             ' With "every 10th vehicle" only the travel time markers are picked out.
             entry.IsPriority = settings Is Nothing OrElse Not settings.ShowArrows OrElse queueEvent.IsMarker
