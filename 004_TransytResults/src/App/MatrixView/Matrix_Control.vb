@@ -44,14 +44,14 @@ Partial Friend Class Matrix_Control
 
         Dim data1 As New List(Of List(Of DataItemEditor))
         For Each element1 In elementsSorted
-            Dim data1_1 As New List(Of DataItemEditor)
+            Dim sortedRow As New List(Of DataItemEditor)
             For Each element2 In elementsSorted
                 Dim i = elementsList.IndexOf(element1)
                 Dim j = elementsList.IndexOf(element2)
                 Dim value = data(i)(j)
-                data1_1.Add(value)
+                sortedRow.Add(value)
             Next
-            data1.Add(data1_1)
+            data1.Add(sortedRow)
         Next
 
         Dim names As New List(Of String)
@@ -517,36 +517,36 @@ Partial Friend Class Matrix_Control
     ''' <summary>
     ''' Shades the cell if it is in the same row or column as a selected cell.
     ''' </summary>
-    ''' <param name="dataGridViewCell_1"></param>
-    Private Sub ShadeCell(dataGridViewCell_1 As DataGridViewCell)
+    ''' <param name="cell"></param>
+    Private Sub ShadeCell(cell As DataGridViewCell)
 
         Dim shade As Boolean = False
 
         Dim selectedCell As DataGridViewCell = Nothing
         ' Only the first entry of SelectedCells is used, so with several cells selected, just one
         ' row header and one column header are highlighted.
-        If dataGridViewCell_1.DataGridView.SelectedCells.Count > 0 Then
-            selectedCell = dataGridViewCell_1.DataGridView.SelectedCells(0)
+        If cell.DataGridView.SelectedCells.Count > 0 Then
+            selectedCell = cell.DataGridView.SelectedCells(0)
         End If
 
         'If we have a selected cell then we can test it
-        If selectedCell IsNot Nothing AndAlso (dataGridViewCell_1.RowIndex = 0 And dataGridViewCell_1.ColumnIndex > 0 And
-            dataGridViewCell_1.ColumnIndex = selectedCell.ColumnIndex) Then
+        If selectedCell IsNot Nothing AndAlso (cell.RowIndex = 0 And cell.ColumnIndex > 0 And
+            cell.ColumnIndex = selectedCell.ColumnIndex) Then
             shade = True
         End If
-        If selectedCell IsNot Nothing AndAlso (dataGridViewCell_1.ColumnIndex = 0 And dataGridViewCell_1.RowIndex > 0 And
-            dataGridViewCell_1.RowIndex = selectedCell.RowIndex) Then
+        If selectedCell IsNot Nothing AndAlso (cell.ColumnIndex = 0 And cell.RowIndex > 0 And
+            cell.RowIndex = selectedCell.RowIndex) Then
             shade = True
         End If
 
         If shade Then
             'select
-            dataGridViewCell_1.Style.BackColor = System.Drawing.SystemColors.Highlight
-            dataGridViewCell_1.Style.ForeColor = System.Drawing.SystemColors.HighlightText
+            cell.Style.BackColor = System.Drawing.SystemColors.Highlight
+            cell.Style.ForeColor = System.Drawing.SystemColors.HighlightText
         Else
             'unselect
-            dataGridViewCell_1.Style.BackColor = System.Drawing.SystemColors.Control
-            dataGridViewCell_1.Style.ForeColor = System.Drawing.SystemColors.ControlText
+            cell.Style.BackColor = System.Drawing.SystemColors.Control
+            cell.Style.ForeColor = System.Drawing.SystemColors.ControlText
         End If
 
     End Sub
