@@ -1131,12 +1131,12 @@ Namespace FlowOverlay
                         Return
                     End If
 
-                    Dim viewObjectLink_1 = DirectCast(selectedItem, ViewObjectLink)
-                    Dim viewObjectLink_2 = DirectCast(target, ViewObjectLink)
+                    Dim firstLink = DirectCast(selectedItem, ViewObjectLink)
+                    Dim secondLink = DirectCast(target, ViewObjectLink)
 
                     ' Equals is checked before the node comparison, so sharing a link with itself
                     ' gets its own message.
-                    If viewObjectLink_1.Equals(viewObjectLink_2) Then
+                    If firstLink.Equals(secondLink) Then
                         MsgBox(Translator.Translate("Error Sharing Links, cannot share links with themselves"), MsgBoxStyle.Exclamation)
                         connectState = DragState.Idle
                         Exit Sub
@@ -1146,12 +1146,12 @@ Namespace FlowOverlay
                     ' matches one without.
                     Dim trafficnode1 = "Nothing"
                     Dim trafficnode2 = "Nothing"
-                    If viewObjectLink_1.EndTrafficNode IsNot Nothing Then
-                        trafficnode1 = viewObjectLink_1.EndTrafficNode.TrafficNode.ID
+                    If firstLink.EndTrafficNode IsNot Nothing Then
+                        trafficnode1 = firstLink.EndTrafficNode.TrafficNode.ID
                     End If
 
-                    If viewObjectLink_2.EndTrafficNode IsNot Nothing Then
-                        trafficnode2 = viewObjectLink_2.EndTrafficNode.TrafficNode.ID
+                    If secondLink.EndTrafficNode IsNot Nothing Then
+                        trafficnode2 = secondLink.EndTrafficNode.TrafficNode.ID
                     End If
 
                     'Check that links have the same trafficnode
@@ -1162,15 +1162,15 @@ Namespace FlowOverlay
                     End If
 
                     'Force Major link to be the netcon selection
-                    If viewObjectLink_1.MajorLink IsNot Nothing Then
-                        viewObjectLink_1 = viewObjectLink_1.MajorLink
+                    If firstLink.MajorLink IsNot Nothing Then
+                        firstLink = firstLink.MajorLink
                     End If
                     Dim listLinks = New List(Of ViewObjectLink)
-                    listLinks.Add(viewObjectLink_2)
+                    listLinks.Add(secondLink)
                     For Each item In NetconDataTransyt.ViewWorldTransyt.Links
-                        If item.MajorLink IsNot Nothing AndAlso item.MajorLink.link.ID = viewObjectLink_2.link.ID Then
+                        If item.MajorLink IsNot Nothing AndAlso item.MajorLink.link.ID = secondLink.link.ID Then
                             listLinks.Add(item)
-                        ElseIf item.MajorLink IsNot Nothing AndAlso item.MajorLink.link.ID = viewObjectLink_1.link.ID Then
+                        ElseIf item.MajorLink IsNot Nothing AndAlso item.MajorLink.link.ID = firstLink.link.ID Then
                             listLinks.Add(item)
                         End If
                     Next
@@ -1192,7 +1192,7 @@ Namespace FlowOverlay
                         ' Every collected link is re-pointed to the first link, including minors
                         ' that used to follow the second link as their major. The two groups
                         ' therefore merge under one major.
-                        linkXDataNode.MajorLink.Value = viewObjectLink_1.link.ID
+                        linkXDataNode.MajorLink.Value = firstLink.link.ID
                     Next
 
                     NetconDataTransyt.DiagramDataTransyt.DataFile.RaiseRefresh(True, Me)

@@ -392,11 +392,11 @@ Public Class TransytNetconView
     ''' upstream connectors of the link or traffic stream it leads to. Connectors of any other type
     ''' are ignored, and no de-duplication is done.
     ''' </summary>
-    Private Function GetLinkDownstreamItems(ByVal viewObjectLink_0 As ViewObjectLink) As List(Of DiagramElement)
+    Private Function GetLinkDownstreamItems(ByVal viewLink As ViewObjectLink) As List(Of DiagramElement)
 
         Dim Links As New List(Of DiagramElement)
 
-        For Each downstream As SourceConnector In viewObjectLink_0.link.DownstreamConnections
+        For Each downstream As SourceConnector In viewLink.link.DownstreamConnections
 
             If TypeOf (downstream) Is LinkSourceConnector Then
 
@@ -430,11 +430,11 @@ Public Class TransytNetconView
     ''' Same matching as GetLinkDownstreamItems, but it starts from a traffic stream's downstream
     ''' connectors.
     ''' </summary>
-    Private Function GetTrafficStreamDownstreamItems(ByVal viewObjectTrafficStream_0 As ViewObjectTrafficStream) As List(Of DiagramElement)
+    Private Function GetTrafficStreamDownstreamItems(ByVal viewTrafficStream As ViewObjectTrafficStream) As List(Of DiagramElement)
 
         Dim Links As New List(Of DiagramElement)
 
-        For Each downstream As SourceConnector In viewObjectTrafficStream_0.Trafficstream.DownstreamConnections
+        For Each downstream As SourceConnector In viewTrafficStream.Trafficstream.DownstreamConnections
 
             If TypeOf (downstream) Is LinkSourceConnector Then
 

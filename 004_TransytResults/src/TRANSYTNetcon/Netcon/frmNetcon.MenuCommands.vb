@@ -553,14 +553,14 @@ Namespace TRANSYTNetcon.Netcon
 
         End Sub
 
-        Public Sub UpdateTrafficStreamControlMenu(trafficStream_0 As TrafficStream)
+        Public Sub UpdateTrafficStreamControlMenu(trafficStream As TrafficStream)
 
-            Dim hasRestrictedFlowTs As Boolean = trafficStream_0.HasRestrictedFlow.Value
-            Dim isGiveWayTs As Boolean = trafficStream_0.IsGiveWay.Value
-            Dim isSignalisedTs As Boolean = trafficStream_0.IsSignalControlled.Value
+            Dim hasRestrictedFlowTs As Boolean = trafficStream.HasRestrictedFlow.Value
+            Dim isGiveWayTs As Boolean = trafficStream.IsGiveWay.Value
+            Dim isSignalisedTs As Boolean = trafficStream.IsSignalControlled.Value
 
             ' Controlling phases can only be chosen for a signal-controlled stream.
-            mnuTrafficStreamControllingPhases.Enabled = trafficStream_0.IsSignalControlled.Value
+            mnuTrafficStreamControllingPhases.Enabled = trafficStream.IsSignalControlled.Value
 
             ' Cleared first so only one control type stays ticked. The filter skips separators,
             ' which have no Checked state.

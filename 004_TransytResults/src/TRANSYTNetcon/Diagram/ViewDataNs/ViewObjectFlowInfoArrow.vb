@@ -9,40 +9,40 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
     Public Class ViewObjectFlowInfoArrow
         Inherits DiagramElement
         Public VerticalOffset As Double = 0
-        Private netconData_0 As App.Views.TransytNetconView = Nothing
-        Private viewObjectFlowInfoBox_0 As ViewObjectFlowInfoBox
-        Private vertexFillColour_0 As New ArrowStyling.BoundingQuad
-        Private flowInfoArrow_0 As DiagramModel.FlowInfoArrow = Nothing
+        Private _netconData As App.Views.TransytNetconView = Nothing
+        Private _parentBox As ViewObjectFlowInfoBox
+        Private _boundingQuad As New ArrowStyling.BoundingQuad
+        Private _flowInfoArrow As DiagramModel.FlowInfoArrow = Nothing
         Public ReadOnly Property FlowInfoArrow As DiagramModel.FlowInfoArrow
             Get
-                Return flowInfoArrow_0
+                Return _flowInfoArrow
             End Get
 
         End Property
         Public Overrides ReadOnly Property Parent As DiagramElement
             Get
-                Return viewObjectFlowInfoBox_0
+                Return _parentBox
             End Get
         End Property
         Protected Overrides ReadOnly Property NetconData As NetconDataBase
             Get
-                Return netconData_0
+                Return _netconData
             End Get
         End Property
         Public Sub New(ByVal netconDataIn As App.Views.TransytNetconView, parentIn As ViewObjectFlowInfoBox, ByVal diagramFlowInfoArrowIn As DiagramModel.FlowInfoArrow)
             MyBase.New(netconDataIn, diagramFlowInfoArrowIn)
-            netconData_0 = netconDataIn
-            viewObjectFlowInfoBox_0 = parentIn
-            flowInfoArrow_0 = diagramFlowInfoArrowIn
+            _netconData = netconDataIn
+            _parentBox = parentIn
+            _flowInfoArrow = diagramFlowInfoArrowIn
 
-            CollisionObject.AddShape(vertexFillColour_0)
+            CollisionObject.AddShape(_boundingQuad)
         End Sub
 #Region "Manage Framework Class Instances Protected Overrides Sub"
         Protected Overrides Sub ClearReferences()
-            netconData_0 = Nothing
-            viewObjectFlowInfoBox_0 = Nothing
-            vertexFillColour_0 = Nothing
-            flowInfoArrow_0 = Nothing
+            _netconData = Nothing
+            _parentBox = Nothing
+            _boundingQuad = Nothing
+            _flowInfoArrow = Nothing
         End Sub
 #End Region
 #Region "Selection Protected Overrides Sub"
@@ -67,23 +67,23 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
         ''' </summary>
         Protected Overrides Sub Draw()
             ClearHighlight()
-            Dim vectorBox As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.Position
-            Dim flowBoxDirection As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.DirectionVector
-            Dim flowBoxYVector As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.PerpendicularVector
+            Dim vectorBox As Vector3D = _parentBox._arrowFrame.Position
+            Dim flowBoxDirection As Vector3D = _parentBox._arrowFrame.DirectionVector
+            Dim flowBoxYVector As Vector3D = _parentBox._arrowFrame.PerpendicularVector
             ' These locals take the box's head size, arrow length and box width. After
             ' LayoutArrows these are 1.45, 2.9 and 11.6.
-            Dim box_textHeight As Double = viewObjectFlowInfoBox_0.ArrowHeadSize
-            Dim box_borderWidth As Double = viewObjectFlowInfoBox_0.ArrowLength
-            Dim box_borderheight As Double = viewObjectFlowInfoBox_0.BoxWidth
+            Dim box_textHeight As Double = _parentBox.ArrowHeadSize
+            Dim box_borderWidth As Double = _parentBox.ArrowLength
+            Dim box_borderheight As Double = _parentBox.BoxWidth
 
             ' ArrowWidth is used as the text scale. With LayoutArrows' 2.9 and the 1.8 spacing
             ' below, the text gets 5.22 world units per font unit.
-            Dim box_ScaleWorldToView As Double = viewObjectFlowInfoBox_0.ArrowWidth
+            Dim box_ScaleWorldToView As Double = _parentBox.ArrowWidth
 
 
             ' Perpendicular to the arrow in the XY plane. It spreads the two base corners of the
             ' head to either side of the stem end.
-            Dim flowArrowDirection As Vector3D = flowInfoArrow_0.Direction.Cross(New Vector3D(0, 0, 1))
+            Dim flowArrowDirection As Vector3D = _flowInfoArrow.Direction.Cross(New Vector3D(0, 0, 1))
             OpenGL.GL.GLPushMatrix()
             Dim vertexFillColour As New App.Utilities.Colour(Color.FromArgb(0, 100, 0))
             vertexFillColour.ApplyGlColorWithAlpha(1)
@@ -93,7 +93,7 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
             Dim arrowPt1 As Vector3D = vectorBox + flowBoxYVector * VerticalOffset
             Dim arrowPt2 As Vector3D = vectorBox + flowBoxYVector * VerticalOffset + flowBoxDirection * box_borderheight
             Dim arrowPt3 As Vector3D = arrowPt2
-            Dim arrowPt4 As Vector3D = arrowPt2 + flowInfoArrow_0.Direction * box_borderWidth
+            Dim arrowPt4 As Vector3D = arrowPt2 + _flowInfoArrow.Direction * box_borderWidth
 
             Dim arrowHead1 As Vector3D = Nothing
             Dim arrowHead2 As Vector3D = Nothing
@@ -102,7 +102,7 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
             ' one head size beyond. For example, 1.45 gives a head 2.9 wide and 1.45 deep.
             arrowHead1 = arrowPt4 - flowArrowDirection * box_textHeight
             arrowHead2 = arrowPt4 + flowArrowDirection * box_textHeight
-            arrowHead3 = arrowPt4 + flowInfoArrow_0.Direction * box_textHeight
+            arrowHead3 = arrowPt4 + _flowInfoArrow.Direction * box_textHeight
 
             OpenGL.GL.GLBegin(OpenGL.GL.gl_TRIANGLES)
             OpenGL.GL.GLVertex2d(arrowHead1.x, arrowHead1.y)
@@ -131,7 +131,7 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
 
             OpenGL.GL.GLPushMatrix()
             Dim flowBoxDirectionInvert As Vector3D = Nothing
-            flowBoxDirectionInvert = viewObjectFlowInfoBox_0._arrowFrame.DirectionVector
+            flowBoxDirectionInvert = _parentBox._arrowFrame.DirectionVector
 
             Dim box_textDirectionAngle As Double = flowBoxDirectionInvert.SignedAngleX(New Vector3D(0, 1, 0))
             Dim arrowText_boxSpace As Double = 1.8
@@ -158,17 +158,17 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
             ' Option2, or any mode not listed, leaves the label empty, so only the trailing space
             ' is printed.
             Dim flowInfoArrowInfoString As String = ""
-            Select Case netconData_0.GraphicsOptionsTransyt.DisplayMode
+            Select Case _netconData.GraphicsOptionsTransyt.DisplayMode
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option0
-                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.Normal)
+                    flowInfoArrowInfoString = _flowInfoArrow(DiagramModel.FlowInfoArrow.ValidatorKind.Normal)
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option1
-                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.Bus)
+                    flowInfoArrowInfoString = _flowInfoArrow(DiagramModel.FlowInfoArrow.ValidatorKind.Bus)
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option2
                     flowInfoArrowInfoString = ""
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option3
-                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.Tram)
+                    flowInfoArrowInfoString = _flowInfoArrow(DiagramModel.FlowInfoArrow.ValidatorKind.Tram)
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option4
-                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.Total)
+                    flowInfoArrowInfoString = _flowInfoArrow(DiagramModel.FlowInfoArrow.ValidatorKind.Total)
             End Select
 
 

@@ -23,11 +23,11 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         '=======================================================================
         'link
         '=======================================================================
-        Private viewObjectLink_1 As ViewObjectLink
+        Private _parentLink As ViewObjectLink
 
         Public Overrides ReadOnly Property Parent As DiagramElement
             Get
-                Return viewObjectLink_1
+                Return _parentLink
             End Get
         End Property
         '=======================================================================
@@ -35,7 +35,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         '=======================================================================
         Public ReadOnly Property ParentLink As ViewObjectLink
             Get
-                Return viewObjectLink_1
+                Return _parentLink
             End Get
         End Property
 
@@ -61,7 +61,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
         Public Sub New(ByVal netconDataIn As TransytNetconView, ByVal parentIn As ViewObjectLink, ByVal doConnectorLink As LinkSourceConnector)
             MyBase.New(netconDataIn, doConnectorLink)
-            viewObjectLink_1 = parentIn
+            _parentLink = parentIn
             _valid = False
         End Sub
 
@@ -87,7 +87,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             MyBase.ClearReferences()
             ' After release, Parent and ParentLink return Nothing, and GetDescription dereferences
             ' ParentLink.
-            viewObjectLink_1 = Nothing
+            _parentLink = Nothing
         End Sub
 
         Protected Overrides Sub ComputeLayout()
