@@ -488,7 +488,7 @@ Class ProjectionPercentageTable
     ''' <summary>
     ''' The date argument is ignored, and every call receives the one shared table.
     ''' </summary>
-    Public Shared Function GetInstance(dateTime_0 As Date) As ProjectionPercentageTable
+    Public Shared Function GetInstance(baseDate As Date) As ProjectionPercentageTable
         If _instance Is Nothing Then
             _instance = New ProjectionPercentageTable
         End If

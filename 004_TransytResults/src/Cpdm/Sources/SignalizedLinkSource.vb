@@ -19,11 +19,11 @@ Public Class SignalizedLinkSource
         Dim startQ As Integer = CInt(InputData._dispersionStart.second / Network.InputData.TimestepLength.second)
         DownstreamSignal.PropagateFlow(startQ, UpstreamSignal, InputData.FlowMultiplier, InputData._dispersionFactor)
     End Sub
-    Public Sub ApplyOffsetWithCycle(ByVal iint32_0 As Integer)
+    Public Sub ApplyOffsetWithCycle(ByVal timestep As Integer)
         Dim intervalQ As Integer = CInt(InputData._dispersionStart.second / Network.InputData.TimestepLength.second)
         ' Dispersion factor comes before flow multiplier here, the reverse of PropagateFlow's
         ' order.
-        DownstreamSignal.PropagateGivewayFlow(iint32_0, UpstreamSignal, intervalQ, InputData._dispersionFactor, InputData.FlowMultiplier)
+        DownstreamSignal.PropagateGivewayFlow(timestep, UpstreamSignal, intervalQ, InputData._dispersionFactor, InputData.FlowMultiplier)
     End Sub
 End Class
 End Namespace
