@@ -77,8 +77,8 @@ Public Class GivewayCtmLink
         Next
 
 
-        ' Every cell but the last gets maximum struct26_0 and the last gets struct26_1; a one-cell
-        ' link has only struct26_1.
+        ' Every cell but the last gets maximum _segmentStorage and the last gets _totalSegmentStorage; a one-cell
+        ' link has only _totalSegmentStorage.
         For index = 0 To _network.InputData.TimeSteps - 1
             ReDim TimestepStates(index).Nodes(InputData.CtmParameters._travelSegments - 1)
             For cell As Integer = 0 To InputData.CtmParameters._travelSegments - 1
@@ -530,8 +530,8 @@ Public Class GivewayCtmLink
         If occupancy > InputData.CtmParameters._vehicleOccupancy.value Then
             capacity = CurrentState.Nodes(cell).MaxOccupancy - occupancy
 
-            ' A single cell is also the last cell, so its own maximum is struct26_1; with flares
-            ' the struct26_0 maximum is used instead.
+            ' A single cell is also the last cell, so its own maximum is _totalSegmentStorage; with flares
+            ' the _segmentStorage maximum is used instead.
             If cell = 0 And InputData.CtmParameters._travelSegments = 1 And _inputData._flares.Count > 0 Then
                 capacity = InputData.CtmParameters._segmentStorage.value - occupancy
             End If
@@ -1108,7 +1108,7 @@ Public Class GivewayCtmLink
     End Function
 
     ''' <summary>
-    ''' Both running capacities start from the intercept unitFlowPCU_0. A conflict counts as blocked
+    ''' Both running capacities start from the intercept MaxFlowOpposed. A conflict counts as blocked
     ''' only when flow remains on its opposing stopline and a downstream merge stopline reports a
     ''' State above zero for it. Blocked conflicts update opposed through ComputeBlockedCapacity;
     ''' the others update oppposed1 from the conflict flow and Offsets.Slope. The value reached

@@ -116,9 +116,9 @@ Friend Class OctreeNode
   End Function
 
   ''' <summary>
-  ''' For each of the six face planes this solves vector3D_0 + t·vector3D_1 on that plane, then
+  ''' For each of the six face planes this solves rayLine.Origin + t·rayLine.Direction on that plane, then
   ''' checks that the point lies within the face. The sign of t is not checked. For start (0,0,0),
-  ''' vector3D_1 (1,0,0) and a box spanning x 2 to 4, t is 4 and the point (4,0,0) is tested against
+  ''' rayLine.Direction (1,0,0) and a box spanning x 2 to 4, t is 4 and the point (4,0,0) is tested against
   ''' the y-z face.
   ''' </summary>
   Private Function CoinQuadRay(ByVal rayLine As App.Graphics.Ray) As Boolean

@@ -254,7 +254,7 @@ Friend Class PlotBuilder
             ' Only Approach and CtmLink targets are handled.
             Throw New NotImplementedException("Error, Unknown Type!")
         End If
-        ' The queue value is taken as a share of the stopline's struct26_0 value, scaled to the
+        ' The queue value is taken as a share of the stopline's _linkCapacity value, scaled to the
         ' link length in metres and converted to the file's unit. Example: 10 of 40 on a 200 m
         ' link gives 50 m.
         Return _dataFile.UnitManager.Distance.ToBaseUnit(value.value / mstotalm * lengthMetres)

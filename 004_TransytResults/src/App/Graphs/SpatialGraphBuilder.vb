@@ -221,7 +221,7 @@ Namespace App.Graphs
         Private Shared Function getD_Gap(dataFile As DataFileTransyt, distanceIn As UnitDistance, sltin As Object, SpatialGraphUnits As EnumSpatialGraphUnits) As Double
             Dim retd As Double
             ' A value of 0 plots metres formatted by the unit manager. Any other setting combines
-            ' the position with the length and struct26_0 of the approach or link.
+            ' the position with the length and _linkCapacity of the approach or link.
             If SpatialGraphUnits = 0 Then
                 retd = dataFile.UnitManager.Distance.ToBaseUnit(distanceIn.metre)
             Else
@@ -246,7 +246,7 @@ Namespace App.Graphs
         Private Shared Function get_Distance(dataFile As DataFileTransyt, distanceIn As Occupancy, sltin As Object, SpatialGraphUnits As EnumSpatialGraphUnits) As Double
 
             ' In PCU the stored value is used as is. Otherwise it is mapped in proportion to the
-            ' link length. With struct26_0 = 20 and a length of 100 m, a value of 5 becomes 25 m
+            ' link length. With _linkCapacity = 20 and a length of 100 m, a value of 5 becomes 25 m
             ' before formatting.
             If SpatialGraphUnits = EnumSpatialGraphUnits.PCU Then
                 Return distanceIn.value

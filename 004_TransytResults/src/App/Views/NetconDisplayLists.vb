@@ -228,7 +228,7 @@ Public Class NetconDisplayLists
         displayList.BeginRecording()
         GL.GLPushMatrix()
 
-        ' The radius is baked into the recorded disc, so a change to class375_0 only shows after
+        ' The radius is baked into the recorded disc, so a change to NodeSize only shows after
         ' the list is rebuilt.
         Dim dRadius As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value
 

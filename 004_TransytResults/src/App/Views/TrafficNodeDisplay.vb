@@ -508,7 +508,7 @@ Namespace App.Views
 
                         'text
                         GL.GLPushMatrix()
-                        ' Label scale is half of radius times class375_1, e.g. 4 * 0.5 / 2 = 1.0,
+                        ' Label scale is half of radius times NodeIdSize, e.g. 4 * 0.5 / 2 = 1.0,
                         ' applied on top of the fixed 4x scale.
                         Dim scaler As Double = (NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value * NetconDataTransyt.GraphicsOptionsFileTransyt.NodeIdSize.Value) / 2.0
                         GL.GLScaled(scaler, scaler, 1.0)

@@ -106,7 +106,7 @@ Public Class TrafficStreamFlareView
         Dim origin As Vector3D = ParentTrafficStream.ParentArm.line.EndBend.Bend.Position.Value + perpendicular * armOffset
 
         Dim halfThickness As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmWidth.Value / 2.0
-        ' Index is 1-based and is turned into a 0-based slot. Example: class375_22 = 4 gives a
+        ' Index is 1-based and is turned into a 0-based slot. Example: ArmWidth = 4 gives a
         ' half-thickness of 2, so flare 1 spans 0 to 2 from the origin and flare 3 spans 4 to 6.
         Dim flareIndex As Integer = Me.QuickFlare.xDataFlare.Index.Value - 1
 

@@ -649,7 +649,7 @@ Namespace TransytModel.TrafficModel.TRANSYT
 
         Public Function ComputeOffset(ByVal stopline As Cpdm.Stoplines.Approach) As Integer
             Dim offset As Integer
-            ' With exactly three downstreams, the stopline's own struct26_0 is returned without
+            ' With exactly three downstreams, the stopline's own _linkCapacity is returned without
             ' checking that it belongs to them.
             If Me._downstreams.Count = 3 Then
                 offset = CInt(stopline.InputData._linkCapacity.value)

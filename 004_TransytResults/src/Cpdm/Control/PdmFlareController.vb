@@ -798,7 +798,7 @@ Public Class PdmFlareController
                 state.Values((Clock.CurrentTimestep)) = demand - discharge
                 controller.CarryOver += discharge
                 released = (released + controller.CarryOver)
-                ' Backlog falls by the discharged rate times struct24_2.second, turning a rate
+                ' Backlog falls by the discharged rate times TimestepLength.second, turning a rate
                 ' into a per-step quantity.
                 state.Backlog = (state.Backlog - (discharge * _network.InputData.TimestepLength.second))
                 Me.CurrentStep.PotentialFlow = (Me.CurrentStep.PotentialFlow + state.Backlog)
@@ -863,7 +863,7 @@ Public Class PdmFlareController
             Next
         Next
         totalInflow /= _network.InputData.CycleLength.second
-        ' Both totals are divided by the same struct24_0 value, so only their ratio matters. Zero
+        ' Both totals are divided by the same CycleLength value, so only their ratio matters. Zero
         ' inflow gives 0. Zero flow gives 999999, which wins because it is checked last.
         Dim ratio As Double = (totalInflow / totalFlow)
         If (totalInflow = 0.0) Then ratio = 0.0

@@ -377,7 +377,7 @@ Namespace App.Traffic.Flow
             Dim total As Double = 0.0
             For Each internalLink As GivewayController In LinksPdm
                 ' Backlog grows by inflow times the timestep length. Example: inflow 0.5 with
-                ' struct24_2.second of 2 adds 1.
+                ' TimestepLength.second of 2 adds 1.
                 internalLink.CurrentState.Backlog = internalLink.PreviousState.Backlog + internalLink.CurrentState.Inflow * _network.InputData.TimestepLength.second
                 total += internalLink.CurrentState.Backlog
             Next
@@ -484,7 +484,7 @@ Namespace App.Traffic.Flow
             For i As Integer = 0 To Me._network.InputData.TimeSteps - 1
                 InstantaneousPdmClean += Me.Timesteps(i).ResultGoFlow
             Next
-            ' Both totals are divided by the same struct24_0.second, so that divisor cancels in
+            ' Both totals are divided by the same CycleLength.second, so that divisor cancels in
             ' the ratio.
             InstantaneousPdmClean = (InstantaneousPdmClean / Me._network.InputData.CycleLength.second)
             Dim pdmRecycled As Double = 0.0
@@ -628,7 +628,7 @@ Namespace App.Traffic.Flow
             Next
 
             ' Traffic due to leave is the previous backlog turned back into a per-step amount plus
-            ' this step's inflow. Example: backlog 10 with struct24_2.second of 2 gives 5, and
+            ' this step's inflow. Example: backlog 10 with TimestepLength.second of 2 gives 5, and
             ' inflow 3 makes 8. With a go flow of 6, only 6 depart.
             Dim PCUs_THAT_SHOULD_EXIT_THIS_LEAD_LINK As Double = Me.PreviousStep.PotentialFlow / Me._network.InputData.TimestepLength.second + TOTAL_DEPARTED_ACTIVATED
 
