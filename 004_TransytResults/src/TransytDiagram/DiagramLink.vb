@@ -308,31 +308,31 @@ Public Class DiagramLink
         ' Downstream connections are not disposed here. Each one is the same connector object that
         ' is held in another link's upstream dictionary, and that link disposes it.
         If Me._upstreamConnections IsNot Nothing Then
-            Dim enumerator As Dictionary(Of String, SourceConnector).ValueCollection.Enumerator = Nothing
+            Dim upstreamEnumerator As Dictionary(Of String, SourceConnector).ValueCollection.Enumerator = Nothing
             Try
-                enumerator = Me._upstreamConnections.Values.GetEnumerator()
-                While enumerator.MoveNext()
-                    Dim current As SourceConnector = enumerator.Current
+                upstreamEnumerator = Me._upstreamConnections.Values.GetEnumerator()
+                While upstreamEnumerator.MoveNext()
+                    Dim connection As SourceConnector = upstreamEnumerator.Current
                     ' Connections of any other SourceConnector type are not disposed here.
-                    Dim connector As LinkSourceConnector = TryCast(current, LinkSourceConnector)
+                    Dim connector As LinkSourceConnector = TryCast(connection, LinkSourceConnector)
                     If connector IsNot Nothing Then
                         connector.Dispose()
                     End If
                 End While
             Finally
-                enumerator.Dispose()
+                upstreamEnumerator.Dispose()
             End Try
         End If
         Me._upstreamConnections = Nothing
         If Me._brokenUpstreams IsNot Nothing Then
-            Dim enumerator2 As List(Of LinkSourceConnector).Enumerator = Nothing
+            Dim brokenUpstreamEnumerator As List(Of LinkSourceConnector).Enumerator = Nothing
             Try
-                enumerator2 = Me._brokenUpstreams.GetEnumerator()
-                While enumerator2.MoveNext()
-                    enumerator2.Current.Dispose()
+                brokenUpstreamEnumerator = Me._brokenUpstreams.GetEnumerator()
+                While brokenUpstreamEnumerator.MoveNext()
+                    brokenUpstreamEnumerator.Current.Dispose()
                 End While
             Finally
-                enumerator2.Dispose()
+                brokenUpstreamEnumerator.Dispose()
             End Try
         End If
         Me._brokenUpstreams = Nothing
@@ -363,14 +363,14 @@ Public Class DiagramLink
         If Me._uniformFlowSources Is Nothing Then
             Return
         End If
-        Dim enumerator3 As List(Of LinkSourceNode).Enumerator = Nothing
+        Dim uniformSourceEnumerator As List(Of LinkSourceNode).Enumerator = Nothing
         Try
-            enumerator3 = Me._uniformFlowSources.GetEnumerator()
-            While enumerator3.MoveNext()
-                enumerator3.Current.Dispose()
+            uniformSourceEnumerator = Me._uniformFlowSources.GetEnumerator()
+            While uniformSourceEnumerator.MoveNext()
+                uniformSourceEnumerator.Current.Dispose()
             End While
         Finally
-            enumerator3.Dispose()
+            uniformSourceEnumerator.Dispose()
         End Try
         Me._uniformFlowSources = Nothing
     End Sub
@@ -451,49 +451,49 @@ Public Class DiagramLink
     End Sub
 
     Protected Overrides Sub OnRebuilt()
-        Dim enumerator As Dictionary(Of String, SourceConnector).ValueCollection.Enumerator = Nothing
+        Dim downstreamEnumerator As Dictionary(Of String, SourceConnector).ValueCollection.Enumerator = Nothing
         Try
             ' A rebuild of this link recalculates its downstream connectors and then every
             ' priority junction, roundabout and crossroads in the network, not only those touching
             ' this link.
-            enumerator = Me._downstreamConnections.Values.GetEnumerator()
-            While enumerator.MoveNext()
-                enumerator.Current.Recalculate()
+            downstreamEnumerator = Me._downstreamConnections.Values.GetEnumerator()
+            While downstreamEnumerator.MoveNext()
+                downstreamEnumerator.Current.Recalculate()
             End While
         Finally
-            enumerator.Dispose()
+            downstreamEnumerator.Dispose()
         End Try
-        Dim enumerator2 As IEnumerator(Of JunctionNodeBase) = Nothing
+        Dim junctionEnumerator As IEnumerator(Of JunctionNodeBase) = Nothing
         Try
-            enumerator2 = Me.ParentWorld.PriorityJunctions.GetEnumerator()
-            While enumerator2.MoveNext()
-                enumerator2.Current.Recalculate()
+            junctionEnumerator = Me.ParentWorld.PriorityJunctions.GetEnumerator()
+            While junctionEnumerator.MoveNext()
+                junctionEnumerator.Current.Recalculate()
             End While
         Finally
-            If enumerator2 IsNot Nothing Then
-                enumerator2.Dispose()
+            If junctionEnumerator IsNot Nothing Then
+                junctionEnumerator.Dispose()
             End If
         End Try
-        Dim enumerator3 As IEnumerator(Of JunctionNodeBase) = Nothing
+        Dim roundaboutEnumerator As IEnumerator(Of JunctionNodeBase) = Nothing
         Try
-            enumerator3 = Me.ParentWorld.PriorityRoundabouts.GetEnumerator()
-            While enumerator3.MoveNext()
-                enumerator3.Current.Recalculate()
+            roundaboutEnumerator = Me.ParentWorld.PriorityRoundabouts.GetEnumerator()
+            While roundaboutEnumerator.MoveNext()
+                roundaboutEnumerator.Current.Recalculate()
             End While
         Finally
-            If enumerator3 IsNot Nothing Then
-                enumerator3.Dispose()
+            If roundaboutEnumerator IsNot Nothing Then
+                roundaboutEnumerator.Dispose()
             End If
         End Try
-        Dim enumerator4 As IEnumerator(Of JunctionNodeBase) = Nothing
+        Dim crossroadEnumerator As IEnumerator(Of JunctionNodeBase) = Nothing
         Try
-            enumerator4 = Me.ParentWorld.PriorityCrossroads.GetEnumerator()
-            While enumerator4.MoveNext()
-                enumerator4.Current.Recalculate()
+            crossroadEnumerator = Me.ParentWorld.PriorityCrossroads.GetEnumerator()
+            While crossroadEnumerator.MoveNext()
+                crossroadEnumerator.Current.Recalculate()
             End While
         Finally
-            If enumerator4 IsNot Nothing Then
-                enumerator4.Dispose()
+            If crossroadEnumerator IsNot Nothing Then
+                crossroadEnumerator.Dispose()
             End If
         End Try
     End Sub
@@ -511,34 +511,34 @@ Public Class DiagramLink
         If Me.stopline IsNot Nothing Then
             Me.stopline.Recalculate()
         End If
-        Dim enumerator As Dictionary(Of String, SourceConnector).ValueCollection.Enumerator = Nothing
+        Dim upstreamEnumerator As Dictionary(Of String, SourceConnector).ValueCollection.Enumerator = Nothing
         Try
-            enumerator = Me._upstreamConnections.Values.GetEnumerator()
-            While enumerator.MoveNext()
-                enumerator.Current.Recalculate()
+            upstreamEnumerator = Me._upstreamConnections.Values.GetEnumerator()
+            While upstreamEnumerator.MoveNext()
+                upstreamEnumerator.Current.Recalculate()
             End While
         Finally
-            enumerator.Dispose()
+            upstreamEnumerator.Dispose()
         End Try
-        Dim enumerator2 As IEnumerator(Of LinkSourceConnector) = Nothing
+        Dim brokenUpstreamEnumerator As IEnumerator(Of LinkSourceConnector) = Nothing
         Try
-            enumerator2 = Me.BrokenUpstreams.GetEnumerator()
-            While enumerator2.MoveNext()
-                enumerator2.Current.Recalculate()
+            brokenUpstreamEnumerator = Me.BrokenUpstreams.GetEnumerator()
+            While brokenUpstreamEnumerator.MoveNext()
+                brokenUpstreamEnumerator.Current.Recalculate()
             End While
         Finally
-            If enumerator2 IsNot Nothing Then
-                enumerator2.Dispose()
+            If brokenUpstreamEnumerator IsNot Nothing Then
+                brokenUpstreamEnumerator.Dispose()
             End If
         End Try
-        Dim enumerator3 As List(Of LinkSourceNode).Enumerator = Nothing
+        Dim uniformSourceEnumerator As List(Of LinkSourceNode).Enumerator = Nothing
         Try
-            enumerator3 = Me._uniformFlowSources.GetEnumerator()
-            While enumerator3.MoveNext()
-                enumerator3.Current.Recalculate()
+            uniformSourceEnumerator = Me._uniformFlowSources.GetEnumerator()
+            While uniformSourceEnumerator.MoveNext()
+                uniformSourceEnumerator.Current.Recalculate()
             End While
         Finally
-            enumerator3.Dispose()
+            uniformSourceEnumerator.Dispose()
         End Try
     End Sub
 
@@ -616,13 +616,13 @@ Public Class DiagramLink
     Public Sub ResolveStartNodeAndStopline()
         Dim upstreamNodes As List(Of TrafficNodeDiagram) = New List(Of TrafficNodeDiagram)()
         If Me.UpstreamConnections.Count > 0 Then
-            Dim enumerator As IEnumerator(Of LinkSourceConnector) = Nothing
+            Dim connectorEnumerator As IEnumerator(Of LinkSourceConnector) = Nothing
             Try
                 ' End nodes of upstream links may be added more than once. Trafficstream arm end
                 ' nodes are added only if they are not already in the list.
-                enumerator = Me.UpstreamConnections.OfType(Of LinkSourceConnector)().GetEnumerator()
-                While enumerator.MoveNext()
-                    Dim connector As LinkSourceConnector = enumerator.Current
+                connectorEnumerator = Me.UpstreamConnections.OfType(Of LinkSourceConnector)().GetEnumerator()
+                While connectorEnumerator.MoveNext()
+                    Dim connector As LinkSourceConnector = connectorEnumerator.Current
                     If connector.UpstreamLink IsNot Nothing AndAlso connector.UpstreamLink.EndTrafficNode IsNot Nothing Then
                         upstreamNodes.Add(connector.UpstreamLink.EndTrafficNode)
                     ElseIf connector.UpstreamTrafficstream IsNot Nothing AndAlso connector.UpstreamTrafficstream.ParentArm.EndTrafficNode IsNot Nothing AndAlso Not upstreamNodes.Contains(connector.UpstreamTrafficstream.ParentArm.EndTrafficNode) Then
@@ -630,21 +630,21 @@ Public Class DiagramLink
                     End If
                 End While
             Finally
-                If enumerator IsNot Nothing Then
-                    enumerator.Dispose()
+                If connectorEnumerator IsNot Nothing Then
+                    connectorEnumerator.Dispose()
                 End If
             End Try
         End If
         Dim chosenNode As TrafficNodeDiagram = Nothing
         Dim lastNode As TrafficNodeDiagram = Nothing
-        Dim enumerator2 As List(Of TrafficNodeDiagram).Enumerator = Nothing
+        Dim upstreamNodeEnumerator As List(Of TrafficNodeDiagram).Enumerator = Nothing
         Try
-            enumerator2 = upstreamNodes.GetEnumerator()
-            While enumerator2.MoveNext()
-                lastNode = enumerator2.Current
+            upstreamNodeEnumerator = upstreamNodes.GetEnumerator()
+            While upstreamNodeEnumerator.MoveNext()
+                lastNode = upstreamNodeEnumerator.Current
             End While
         Finally
-            enumerator2.Dispose()
+            upstreamNodeEnumerator.Dispose()
         End Try
 
         ' chosenNode is always Nothing at this point, so the start node is the last entry gathered

@@ -246,62 +246,62 @@ Public Class TransytNetwork
         Me._diagramData = Nothing
         Me._transytData = Nothing
         If Me._localMatrices IsNot Nothing Then
-            For Each current As OdMatrixNode In Me._localMatrices
-                current.Dispose()
+            For Each localMatrix As OdMatrixNode In Me._localMatrices
+                localMatrix.Dispose()
             Next
         End If
         Me._localMatrices = Nothing
         If Me._wideAreaMatrices IsNot Nothing Then
-            For Each current2 As AssignmentMatrixNode In Me._wideAreaMatrices
-                current2.Dispose()
+            For Each wideAreaMatrix As AssignmentMatrixNode In Me._wideAreaMatrices
+                wideAreaMatrix.Dispose()
             Next
         End If
         Me._wideAreaMatrices = Nothing
         If Me._links IsNot Nothing Then
-            For Each current3 As DiagramLink In Me._links.Values
-                current3.Dispose()
+            For Each link As DiagramLink In Me._links.Values
+                link.Dispose()
             Next
         End If
         Me._links = Nothing
         If Me._trafficNodes IsNot Nothing Then
-            For Each current4 As TrafficNodeDiagram In Me._trafficNodes.Values
-                current4.Dispose()
+            For Each trafficNode As TrafficNodeDiagram In Me._trafficNodes.Values
+                trafficNode.Dispose()
             Next
         End If
         Me._trafficNodes = Nothing
         If Me._controllerStreams IsNot Nothing Then
-            For Each current5 As SignalControllerNode In Me._controllerStreams.Values
-                current5.Dispose()
+            For Each controllerStream As SignalControllerNode In Me._controllerStreams.Values
+                controllerStream.Dispose()
             Next
         End If
         Me._controllerStreams = Nothing
         If Me._arms IsNot Nothing Then
-            For Each current6 As ArmDiagramItem In Me._arms.Values
-                current6.Dispose()
+            For Each arm As ArmDiagramItem In Me._arms.Values
+                arm.Dispose()
             Next
         End If
         Me._arms = Nothing
         If Me._models IsNot Nothing Then
-            For Each current7 As LineNode In Me._models
-                current7.Dispose()
+            For Each model As LineNode In Me._models
+                model.Dispose()
             Next
         End If
         Me._models = Nothing
         If Me._priorityJunctions IsNot Nothing Then
-            For Each current8 As JunctionNodeBase In Me._priorityJunctions.Values
-                current8.Dispose()
+            For Each junction As JunctionNodeBase In Me._priorityJunctions.Values
+                junction.Dispose()
             Next
         End If
         Me._priorityJunctions = Nothing
         If Me._priorityRoundabouts IsNot Nothing Then
-            For Each current9 As JunctionNodeBase In Me._priorityRoundabouts.Values
-                current9.Dispose()
+            For Each roundabout As JunctionNodeBase In Me._priorityRoundabouts.Values
+                roundabout.Dispose()
             Next
         End If
         Me._priorityRoundabouts = Nothing
         If Me._priorityCrossroads IsNot Nothing Then
-            For Each current10 As JunctionNodeBase In Me._priorityCrossroads.Values
-                current10.Dispose()
+            For Each crossroad As JunctionNodeBase In Me._priorityCrossroads.Values
+                crossroad.Dispose()
             Next
         End If
         Me._priorityCrossroads = Nothing
@@ -396,20 +396,20 @@ Public Class TransytNetwork
     ''' </summary>
     Public Overrides Sub OnLoaded()
         MyBase.OnLoaded()
-        For Each current As DiagramLink In Me.Links
-            current.UpdateLineGeometry()
+        For Each link As DiagramLink In Me.Links
+            link.UpdateLineGeometry()
         Next
-        For Each current2 As ArmDiagramItem In Me.Arms
-            current2.RefreshGeometry()
+        For Each arm As ArmDiagramItem In Me.Arms
+            arm.RefreshGeometry()
         Next
-        For Each current3 As PedestrianCrossingView In Me.pedestrians.PedestrianCrossings
-            current3.RefreshLine()
+        For Each crossing As PedestrianCrossingView In Me.pedestrians.PedestrianCrossings
+            crossing.RefreshLine()
         Next
-        For Each current4 As TrafficNodeDiagram In Me.TrafficNodes
-            current4.RefreshPosition()
+        For Each trafficNode As TrafficNodeDiagram In Me.TrafficNodes
+            trafficNode.RefreshPosition()
         Next
-        For Each current5 As SignalControllerNode In Me.ControllerStreams
-            current5.RefreshPosition()
+        For Each controllerStream As SignalControllerNode In Me.ControllerStreams
+            controllerStream.RefreshPosition()
         Next
         Me.Recalculate()
     End Sub
@@ -431,33 +431,33 @@ Public Class TransytNetwork
     ''' </summary>
     Protected Overrides Sub OnRecalculated()
         MyBase.OnRecalculated()
-        For Each current As SignalControllerNode In Me.ControllerStreams
-            current.Recalculate()
+        For Each controllerStream As SignalControllerNode In Me.ControllerStreams
+            controllerStream.Recalculate()
         Next
-        For Each current2 As TrafficNodeDiagram In Me.TrafficNodes
-            current2.Recalculate()
+        For Each trafficNode As TrafficNodeDiagram In Me.TrafficNodes
+            trafficNode.Recalculate()
         Next
-        For Each current3 As DiagramLink In Me.Links
-            current3.Recalculate()
+        For Each link As DiagramLink In Me.Links
+            link.Recalculate()
         Next
-        For Each current4 As ArmDiagramItem In Me.Arms
-            current4.Recalculate()
+        For Each arm As ArmDiagramItem In Me.Arms
+            arm.Recalculate()
         Next
         Me.pedestrians.Recalculate()
-        For Each current5 As OdMatrixNode In Me.LocalMatrices
-            current5.Recalculate()
+        For Each localMatrix As OdMatrixNode In Me.LocalMatrices
+            localMatrix.Recalculate()
         Next
-        For Each current6 As AssignmentMatrixNode In Me.WideAreaMatrices
-            current6.Recalculate()
+        For Each wideAreaMatrix As AssignmentMatrixNode In Me.WideAreaMatrices
+            wideAreaMatrix.Recalculate()
         Next
-        For Each current7 As JunctionNodeBase In Me.PriorityJunctions
-            current7.Recalculate()
+        For Each junction As JunctionNodeBase In Me.PriorityJunctions
+            junction.Recalculate()
         Next
-        For Each current8 As JunctionNodeBase In Me.PriorityCrossroads
-            current8.Recalculate()
+        For Each crossroad As JunctionNodeBase In Me.PriorityCrossroads
+            crossroad.Recalculate()
         Next
-        For Each current9 As JunctionNodeBase In Me.PriorityRoundabouts
-            current9.Recalculate()
+        For Each roundabout As JunctionNodeBase In Me.PriorityRoundabouts
+            roundabout.Recalculate()
         Next
 
         For Each model As LineNode In Me.models
@@ -471,17 +471,17 @@ Public Class TransytNetwork
     ''' connectors.
     ''' </summary>
     Public Sub ResolveUpstreamConnections()
-        For Each current As DiagramLink In Me.Links
-            current.UpdateTextLabels()
-            For Each current2 As LinkSourceConnector In current.UpstreamConnections
-                current2.UpdateConnectorText()
+        For Each link As DiagramLink In Me.Links
+            link.UpdateTextLabels()
+            For Each linkConnector As LinkSourceConnector In link.UpstreamConnections
+                linkConnector.UpdateConnectorText()
             Next
         Next
-        For Each current3 As ArmDiagramItem In Me.Arms
-            For Each current4 As TrafficstreamDiagramItem In current3.TrafficStreams
-                current4.UpdateTextLabels()
-                For Each current5 As TrafficStreamSourceConnector In current4.UpstreamConnections
-                    current5.UpdateConnectorText()
+        For Each arm As ArmDiagramItem In Me.Arms
+            For Each trafficStream As TrafficstreamDiagramItem In arm.TrafficStreams
+                trafficStream.UpdateTextLabels()
+                For Each streamConnector As TrafficStreamSourceConnector In trafficStream.UpstreamConnections
+                    streamConnector.UpdateConnectorText()
                 Next
             Next
         Next
