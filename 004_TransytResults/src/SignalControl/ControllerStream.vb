@@ -93,16 +93,16 @@ Namespace SignalControl
         Public Sub SpreadMultipleCycles(ByVal sourceStage As Stage)
             ' Example: 6 stages, 2 cycles, CycleTime 90 gives 3 stages and 45 s per sub-cycle.
             ' Stage 2 starting at 10 sets stage 5 to start at 55.
-            Dim num As Integer = CInt(TRANSYTStages.Count / NumberOfCycles)
-            Dim num2 As Integer = CInt(CycleTime / NumberOfCycles)
+            Dim stagesPerCycle As Integer = CInt(TRANSYTStages.Count / NumberOfCycles)
+            Dim subCycleLength As Integer = CInt(CycleTime / NumberOfCycles)
             If EqualLengthMultipleCycling Then
                 For i = 1 To NumberOfCycles - 1
                     ' Subtracting 1 before Mod and adding it back keeps target Ids in 1..Count.
                     ' For example, (5+3-1) Mod 6 + 1 = 2.
-                    Dim num3 As Integer = (sourceStage.Id + i * num - 1) Mod TRANSYTStages.Count + 1
-                    Dim targetStage = TRANSYTStages.Item(num3)
-                    Dim num4 As Integer = (sourceStage.StartTime + i * num2) Mod CycleTime
-                    targetStage.SetStartTime(num4)
+                    Dim targetStageId As Integer = (sourceStage.Id + i * stagesPerCycle - 1) Mod TRANSYTStages.Count + 1
+                    Dim targetStage = TRANSYTStages.Item(targetStageId)
+                    Dim targetStartTime As Integer = (sourceStage.StartTime + i * subCycleLength) Mod CycleTime
+                    targetStage.SetStartTime(targetStartTime)
                 Next
             End If
         End Sub
@@ -112,16 +112,16 @@ Namespace SignalControl
         ''' lengths 60,60,60, summing to 180.
         ''' </summary>
         Private Function AreStagesValid() As Boolean
-            For Each current As Stage In TRANSYTStages.Values
-                If current.SpareLength < 0 Then
+            For Each stage As Stage In TRANSYTStages.Values
+                If stage.SpareLength < 0 Then
                     Return False
                 End If
             Next
-            Dim num As Integer = 0
-            For Each current2 As Stage In TRANSYTStages.Values
-                num += current2.Length
+            Dim totalLength As Integer = 0
+            For Each stage As Stage In TRANSYTStages.Values
+                totalLength += stage.Length
             Next
-            If num <> CycleTime Then
+            If totalLength <> CycleTime Then
                 Return False
             End If
             Return True
@@ -144,15 +144,15 @@ Namespace SignalControl
         ''' </summary>
         Public Function BuildReport() As String
             Dim text As String = String.Format("Signal Controller: {0}{1}{1}", Id, ControlChars.NewLine)
-            For Each current As Stage In TRANSYTStages.Values
-                text += String.Format("Stage: {0} - Start Time: {1} - End Time: {2} - Length: {3} - Spare length: {4} - Previous Stage: {5} - Next Stage: {6} - Minimum: {7} - Maximum: {8}", New Object() {current.Id, current.StartTime, current.EndTime, current.Length, current.SpareLength, current.PreviousStage.Id, current.NextStage.Id, current.MinimumLength, -1})
+            For Each stage As Stage In TRANSYTStages.Values
+                text += String.Format("Stage: {0} - Start Time: {1} - End Time: {2} - Length: {3} - Spare length: {4} - Previous Stage: {5} - Next Stage: {6} - Minimum: {7} - Maximum: {8}", New Object() {stage.Id, stage.StartTime, stage.EndTime, stage.Length, stage.SpareLength, stage.PreviousStage.Id, stage.NextStage.Id, stage.MinimumLength, -1})
                 text += ControlChars.NewLine
             Next
             text += ControlChars.NewLine
-            For Each current2 As ControllerStreamPhase In Phases.Values
-                For Each current3 As PhaseGreenPeriod In current2.GreenPeriods
-                    current3.ComputeTimes()
-                    text += String.Format("Phase: {0} - GreenPeriod - Start Time: {1} - End Time: {2} - Duration: {3} - Minimum: {4} - Maximum: {5} - Effective Start Time: {6} - Effective End Time: {7}", New Object() {current2.Id, current3.ActualStartTime, current3.ActualEndTime, current3.ActualDuration, current2.MinimumGreen, current2.MaximumGreen, current3.EffectiveStartTime, current3.EffectiveEndTime})
+            For Each phase As ControllerStreamPhase In Phases.Values
+                For Each greenPeriod As PhaseGreenPeriod In phase.GreenPeriods
+                    greenPeriod.ComputeTimes()
+                    text += String.Format("Phase: {0} - GreenPeriod - Start Time: {1} - End Time: {2} - Duration: {3} - Minimum: {4} - Maximum: {5} - Effective Start Time: {6} - Effective End Time: {7}", New Object() {phase.Id, greenPeriod.ActualStartTime, greenPeriod.ActualEndTime, greenPeriod.ActualDuration, phase.MinimumGreen, phase.MaximumGreen, greenPeriod.EffectiveStartTime, greenPeriod.EffectiveEndTime})
                     text += ControlChars.NewLine
                 Next
             Next
@@ -169,9 +169,9 @@ Namespace SignalControl
                 Dim stgInCycle As Integer = CInt(TRANSYTStages.Count / NumberOfCycles)
 
                 For stgNum = 0 To stgInCycle - 1
-                    Dim num7 As Integer = stgNum Mod TRANSYTStages.Count + 1
-                    Dim current2 As Stage = TRANSYTStages.Item(num7)
-                    freeTime -= current2.Length
+                    Dim stageId As Integer = stgNum Mod TRANSYTStages.Count + 1
+                    Dim stage As Stage = TRANSYTStages.Item(stageId)
+                    freeTime -= stage.Length
                 Next
 
                 Dim minFreeTimeReq As Integer
@@ -182,9 +182,9 @@ Namespace SignalControl
                 Else
                     Dim totalMin As Integer = 0
                     For stgNum = 0 To stgInCycle - 1
-                        Dim num7 As Integer = stgNum Mod TRANSYTStages.Count + 1
-                        Dim current2 As Stage = TRANSYTStages.Item(num7)
-                        totalMin += current2.MinimumLength
+                        Dim stageId As Integer = stgNum Mod TRANSYTStages.Count + 1
+                        Dim stage As Stage = TRANSYTStages.Item(stageId)
+                        totalMin += stage.MinimumLength
                     Next
                     ' Example: minimums 10 and 15 in the first cycle, 2 cycles: 25 s must be free.
                     minFreeTimeReq = totalMin * (NumberOfCycles - 1)
@@ -194,18 +194,18 @@ Namespace SignalControl
                 ' minimums from the first stage's start. This relies on Values enumerating in Id
                 ' order, and the last stage absorbs the remainder.
                 If freeTime < minFreeTimeReq Then
-                    Dim num9 As Integer = -1
-                    For Each current As Stage In TRANSYTStages.Values
-                        If num9 < 0 Then
-                            num9 = current.StartTime
+                    Dim nextStartTime As Integer = -1
+                    For Each stage As Stage In TRANSYTStages.Values
+                        If nextStartTime < 0 Then
+                            nextStartTime = stage.StartTime
                         End If
-                        current.SetStartTime(num9)
-                        num9 += current.MinimumLength
+                        stage.SetStartTime(nextStartTime)
+                        nextStartTime += stage.MinimumLength
                     Next
                 End If
 
-                For Each current As Stage In TRANSYTStages.Values
-                    SpreadMultipleCycles(current)
+                For Each stage As Stage In TRANSYTStages.Values
+                    SpreadMultipleCycles(stage)
                 Next
 
             End If
@@ -327,10 +327,10 @@ Namespace SignalControl
         ''' after start times change.
         ''' </summary>
         Public Sub ApplyGreenPeriods()
-            For Each current As ControllerStream2 In controllerStreamsDictionary.Values
-                For Each current2 As ControllerStreamPhase In current.Phases.Values
-                    For Each current3 As PhaseGreenPeriod In current2.GreenPeriods
-                        current3.ComputeTimes()
+            For Each stream As ControllerStream2 In controllerStreamsDictionary.Values
+                For Each phase As ControllerStreamPhase In stream.Phases.Values
+                    For Each greenPeriod As PhaseGreenPeriod In phase.GreenPeriods
+                        greenPeriod.ComputeTimes()
                     Next
                 Next
             Next
@@ -380,32 +380,32 @@ Namespace SignalControl
         ''' ends.
         ''' </summary>
         Public Function CalculateOverlapPenalty(ByVal controllerStream As ControllerStream2) As Integer
-            Dim num As Integer = 0
-            For Each current As ControllerStreamPhase In controllerStream.Phases.Values
-                For Each current2 As ControllerStreamPhase In controllerStream.Phases.Values
+            Dim totalOverlap As Integer = 0
+            For Each phase As ControllerStreamPhase In controllerStream.Phases.Values
+                For Each otherPhase As ControllerStreamPhase In controllerStream.Phases.Values
                     ' Every phase pair needs an entry, or the lookup throws. A negative value
                     ' means no intergreen applies.
-                    Dim num2 As Integer = controllerStream.Intergreens(current)(current2)
-                    If num2 >= 0 Then
-                        For Each current3 As PhaseGreenPeriod In current.GreenPeriods
-                            Dim num3 As Integer = current3.ActualEndTime
+                    Dim intergreen As Integer = controllerStream.Intergreens(phase)(otherPhase)
+                    If intergreen >= 0 Then
+                        For Each greenPeriod As PhaseGreenPeriod In phase.GreenPeriods
+                            Dim greenEnd As Integer = greenPeriod.ActualEndTime
                             ' Example: CycleTime 90, green ending at 85, intergreen 8 gives a
                             ' window of 85 to 3.
-                            Dim num4 As Integer = (num3 + num2) Mod controllerStream.CycleTime
-                            For Each current4 As PhaseGreenPeriod In current2.GreenPeriods
-                                If CircularRangeMath.RangesOverlap(num3, num4, current4.ActualStartTime, current4.ActualEndTime) Then
-                                    Dim array = CircularRangeMath.GetOverlapSegment(num3, num4, current4.ActualStartTime, current4.ActualEndTime)
+                            Dim intergreenEnd As Integer = (greenEnd + intergreen) Mod controllerStream.CycleTime
+                            For Each otherGreenPeriod As PhaseGreenPeriod In otherPhase.GreenPeriods
+                                If CircularRangeMath.RangesOverlap(greenEnd, intergreenEnd, otherGreenPeriod.ActualStartTime, otherGreenPeriod.ActualEndTime) Then
+                                    Dim array = CircularRangeMath.GetOverlapSegment(greenEnd, intergreenEnd, otherGreenPeriod.ActualStartTime, otherGreenPeriod.ActualEndTime)
                                     ' Adding CycleTime before Mod handles segments that cross the
                                     ' cycle end: 88 to 3 gives 5.
-                                    Dim num5 As Integer = (array(1) - array(0) + controllerStream.CycleTime) Mod controllerStream.CycleTime
-                                    num += num5
+                                    Dim overlapLength As Integer = (array(1) - array(0) + controllerStream.CycleTime) Mod controllerStream.CycleTime
+                                    totalOverlap += overlapLength
                                 End If
                             Next
                         Next
                     End If
                 Next
             Next
-            Return num
+            Return totalOverlap
         End Function
         ''' <summary>
         ''' Totals the seconds by which constrained stage pairs miss their required start and end
