@@ -291,7 +291,7 @@ Namespace TransytResults
         ''' PermittedTrafficChecker rejects this section's schema element.
         ''' </summary>
         Public Sub WriteText(ByVal writer As IO.StreamWriter) Implements Core.IModelObject.WriteText
-            Dim str1 As String
+            Dim xmlValue As String
 
             '--------------------------
 
@@ -302,62 +302,62 @@ Namespace TransytResults
             ' A value whose ToXmlValue is empty is written as a self-closing tag rather than being
             ' left out, so every one of the eight elements always appears once the wrapper is
             ' written.
-            str1 = _FuelConsumptionCruise.ToXmlValue
-            If str1 = "" Then
+            xmlValue = _FuelConsumptionCruise.ToXmlValue
+            If xmlValue = "" Then
                 ' The child elements use Write, not WriteLine, so all eight end up on one line
                 ' between the opening and closing wrapper lines.
                 writer.Write("<FuelConsumptionCruise/>")
             Else
-                writer.Write("<FuelConsumptionCruise>" & str1 & "</FuelConsumptionCruise>")
+                writer.Write("<FuelConsumptionCruise>" & xmlValue & "</FuelConsumptionCruise>")
             End If
 
-            str1 = _FuelConsumptionDelay.ToXmlValue
-            If str1 = "" Then
+            xmlValue = _FuelConsumptionDelay.ToXmlValue
+            If xmlValue = "" Then
                 writer.Write("<FuelConsumptionDelay/>")
             Else
-                writer.Write("<FuelConsumptionDelay>" & str1 & "</FuelConsumptionDelay>")
+                writer.Write("<FuelConsumptionDelay>" & xmlValue & "</FuelConsumptionDelay>")
             End If
 
-            str1 = _FuelConsumptionStops.ToXmlValue
-            If str1 = "" Then
+            xmlValue = _FuelConsumptionStops.ToXmlValue
+            If xmlValue = "" Then
                 writer.Write("<FuelConsumptionStops/>")
             Else
-                writer.Write("<FuelConsumptionStops>" & str1 & "</FuelConsumptionStops>")
+                writer.Write("<FuelConsumptionStops>" & xmlValue & "</FuelConsumptionStops>")
             End If
 
-            str1 = _FuelConsumptionTotal.ToXmlValue
-            If str1 = "" Then
+            xmlValue = _FuelConsumptionTotal.ToXmlValue
+            If xmlValue = "" Then
                 writer.Write("<FuelConsumptionTotal/>")
             Else
-                writer.Write("<FuelConsumptionTotal>" & str1 & "</FuelConsumptionTotal>")
+                writer.Write("<FuelConsumptionTotal>" & xmlValue & "</FuelConsumptionTotal>")
             End If
 
-            str1 = _FuelEconomyCruise.ToXmlValue
-            If str1 = "" Then
+            xmlValue = _FuelEconomyCruise.ToXmlValue
+            If xmlValue = "" Then
                 writer.Write("<FuelEconomyCruise/>")
             Else
-                writer.Write("<FuelEconomyCruise>" & str1 & "</FuelEconomyCruise>")
+                writer.Write("<FuelEconomyCruise>" & xmlValue & "</FuelEconomyCruise>")
             End If
 
-            str1 = _FuelEconomyDelay.ToXmlValue
-            If str1 = "" Then
+            xmlValue = _FuelEconomyDelay.ToXmlValue
+            If xmlValue = "" Then
                 writer.Write("<FuelEconomyDelay/>")
             Else
-                writer.Write("<FuelEconomyDelay>" & str1 & "</FuelEconomyDelay>")
+                writer.Write("<FuelEconomyDelay>" & xmlValue & "</FuelEconomyDelay>")
             End If
 
-            str1 = _FuelEconomyStops.ToXmlValue
-            If str1 = "" Then
+            xmlValue = _FuelEconomyStops.ToXmlValue
+            If xmlValue = "" Then
                 writer.Write("<FuelEconomyStops/>")
             Else
-                writer.Write("<FuelEconomyStops>" & str1 & "</FuelEconomyStops>")
+                writer.Write("<FuelEconomyStops>" & xmlValue & "</FuelEconomyStops>")
             End If
 
-            str1 = _FuelEconomyTotal.ToXmlValue
-            If str1 = "" Then
+            xmlValue = _FuelEconomyTotal.ToXmlValue
+            If xmlValue = "" Then
                 writer.Write("<FuelEconomyTotal/>")
             Else
-                writer.Write("<FuelEconomyTotal>" & str1 & "</FuelEconomyTotal>")
+                writer.Write("<FuelEconomyTotal>" & xmlValue & "</FuelEconomyTotal>")
             End If
 
             writer.WriteLine("</FuelConsumption>")
