@@ -604,32 +604,32 @@ Namespace SignalModel
         Private Sub SaveLibraryStages()
             Dim stageLibrary As TransytResults.StageLibraryCollection = _controllerStream.StageLibrary
 
-            Dim list As List(Of PlanLibraryStage) = New List(Of PlanLibraryStage)
+            Dim nonDummyStages As List(Of PlanLibraryStage) = New List(Of PlanLibraryStage)
 
             For Each libraryStage As PlanLibraryStage In _libraryStages.Values
                 If libraryStage.Dummy = False Then
-                    list.Add(libraryStage)
+                    nonDummyStages.Add(libraryStage)
                 End If
             Next
 
-            Dim list2 As List(Of TRANSYTDataModel.TRANSYTData.LibraryStage) = New List(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(stageLibrary.LibraryStages)
+            Dim unusedLibraryStages As List(Of TRANSYTDataModel.TRANSYTData.LibraryStage) = New List(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(stageLibrary.LibraryStages)
 
-            For Each htmlgDTLibraryStage As PlanLibraryStage In list
+            For Each htmlgDTLibraryStage As PlanLibraryStage In nonDummyStages
                 If htmlgDTLibraryStage.XLibraryStage Is Nothing Then
                     htmlgDTLibraryStage.AttachLibraryStage(Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(stageLibrary))
 
                     htmlgDTLibraryStage.XLibraryStage.UniqueID.Value = htmlgDTLibraryStage.Id
                     Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me.DataFile, htmlgDTLibraryStage.XLibraryStage, True, False, False, True)
                 Else
-                    list2.Remove(htmlgDTLibraryStage.XLibraryStage)
+                    unusedLibraryStages.Remove(htmlgDTLibraryStage.XLibraryStage)
                 End If
             Next
 
-            For Each libraryStage As TRANSYTDataModel.TRANSYTData.LibraryStage In list2
+            For Each libraryStage As TRANSYTDataModel.TRANSYTData.LibraryStage In unusedLibraryStages
                 stageLibrary.LibraryStages.Remove(libraryStage)
             Next
 
-            For Each htmlgDTLibraryStage As PlanLibraryStage In list
+            For Each htmlgDTLibraryStage As PlanLibraryStage In nonDummyStages
                 htmlgDTLibraryStage.SaveToLibraryStage()
             Next
         End Sub
@@ -757,11 +757,11 @@ Namespace SignalModel
         Private Sub SaveGreenPeriods()
             For Each phase As PlanPhase In _phases.Values
                 Dim greenPeriodsStream As TransytResults.GreenPeriodCollection = phase.XPhase.GreenPeriods
-                Dim list As List(Of TRANSYTDataModel.TRANSYTData.GreenPeriod) = New List(Of TRANSYTDataModel.TRANSYTData.GreenPeriod)(greenPeriodsStream.GreenPeriods)
+                Dim unusedGreenPeriods As List(Of TRANSYTDataModel.TRANSYTData.GreenPeriod) = New List(Of TRANSYTDataModel.TRANSYTData.GreenPeriod)(greenPeriodsStream.GreenPeriods)
 
                 For Each htmlgDTGreenPeriod As PhaseGreenPeriod In phase.GreenPeriods
                     If htmlgDTGreenPeriod.XGreenPeriod IsNot Nothing AndAlso Not htmlgDTGreenPeriod.XGreenPeriod.IsDisposed Then
-                        list.Remove(htmlgDTGreenPeriod.XGreenPeriod)
+                        unusedGreenPeriods.Remove(htmlgDTGreenPeriod.XGreenPeriod)
                     End If
                 Next
 
@@ -770,9 +770,9 @@ Namespace SignalModel
                     If greenPeriod.XGreenPeriod Is Nothing OrElse greenPeriod.XGreenPeriod.IsDisposed Then
                         Dim greenPeriodA As TRANSYTDataModel.TRANSYTData.GreenPeriod = greenPeriodsStream.GreenPeriods(index)
 
-                        If greenPeriodA IsNot Nothing AndAlso list.Contains(greenPeriodA) Then
+                        If greenPeriodA IsNot Nothing AndAlso unusedGreenPeriods.Contains(greenPeriodA) Then
                             greenPeriod.AttachGreenPeriod(greenPeriodA)
-                            list.Remove(greenPeriodA)
+                            unusedGreenPeriods.Remove(greenPeriodA)
                         Else
                             greenPeriod.AttachGreenPeriod(Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.GreenPeriod)(greenPeriodsStream))
 
@@ -783,17 +783,17 @@ Namespace SignalModel
                     index += 1
                 Next
 
-                For Each greenPeriodB As TRANSYTDataModel.TRANSYTData.GreenPeriod In list
+                For Each greenPeriodB As TRANSYTDataModel.TRANSYTData.GreenPeriod In unusedGreenPeriods
                     greenPeriodsStream.GreenPeriods.Remove(greenPeriodB)
                 Next
 
-                Dim list2 As List(Of Framework.DataModel.IHasIndex) = New List(Of Framework.DataModel.IHasIndex)
+                Dim indexedGreenPeriods As List(Of Framework.DataModel.IHasIndex) = New List(Of Framework.DataModel.IHasIndex)
 
                 For Each greenPeriod As PhaseGreenPeriod In phase.GreenPeriods
-                    list2.Add(greenPeriod.XGreenPeriod)
+                    indexedGreenPeriods.Add(greenPeriod.XGreenPeriod)
                 Next
 
-                Me.RenumberIndexes(list2)
+                Me.RenumberIndexes(indexedGreenPeriods)
 
                 For Each greenPeriod As PhaseGreenPeriod In phase.GreenPeriods
                     greenPeriod.SaveToGreenPeriod()
@@ -837,11 +837,11 @@ Namespace SignalModel
             Dim stageIds As IList(Of String) = stageSequence.StageIDs.ValueCsv
             Dim stageEnds As IList(Of String) = stageSequence.StageEnds.ValueCsv
 
-            Dim num As Integer = App.SignalDefaults.StreamSettingsConverter.GetMultipleCyclingCount(stageSequence)
+            Dim cycleCount As Integer = App.SignalDefaults.StreamSettingsConverter.GetMultipleCyclingCount(stageSequence)
 
             Dim list As List(Of String) = New List(Of String)
 
-            For num2 As Integer = 1 To num - 1
+            For cycle As Integer = 1 To cycleCount - 1
                 For Each item As String In stageIds
                     list.Add(item)
                 Next
@@ -855,14 +855,14 @@ Namespace SignalModel
             If cyclingStageEnds.Count <> list.Count Then
                 cyclingStageEnds.Clear()
 
-                Dim num3 As Integer = 0
+                Dim lastEnd As Integer = 0
                 If stageEnds.Count > 0 Then
-                    num3 = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(stageEnds(stageEnds.Count - 1))
+                    lastEnd = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(stageEnds(stageEnds.Count - 1))
                 End If
 
-                For num4 As Integer = 1 To list.Count
-                    num3 += 1
-                    Dim endTime As Integer = Me.WrapToCycle(num3)
+                For stageIndex As Integer = 1 To list.Count
+                    lastEnd += 1
+                    Dim endTime As Integer = Me.WrapToCycle(lastEnd)
                     cyclingStageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(endTime))
                 Next
             End If
@@ -922,27 +922,27 @@ Namespace SignalModel
         ''' StartTime, so UpdateStartTimes must run first.
         ''' </summary>
         Public Sub ComputeStageMinimums()
-            For Each transytSignalsGuiResultantStage1 As TransytSignals.Model.GuiResultantStage In Me.ResultantStages
-                Dim transytSignalsGuiResultantStage2 As TransytSignals.Model.GuiResultantStage = transytSignalsGuiResultantStage1.FindNextStage(Me.ResultantStages)
+            For Each stage As TransytSignals.Model.GuiResultantStage In Me.ResultantStages
+                Dim nextStage As TransytSignals.Model.GuiResultantStage = stage.FindNextStage(Me.ResultantStages)
 
-                Dim num As Integer = 0
+                Dim stageMinimum As Integer = 0
 
                 For Each htmlgDTPhase As PlanPhase In Me.Phases.Values
                     For Each htmlgDTGreenPeriod As PhaseGreenPeriod In htmlgDTPhase.GreenPeriods
-                        If (htmlgDTGreenPeriod.StartStage.Equals(transytSignalsGuiResultantStage1)) And (htmlgDTGreenPeriod.EndStage.Equals(transytSignalsGuiResultantStage2)) Then
-                            Dim num2 As Integer = Me.WrapToCycle(transytSignalsGuiResultantStage1.StartTime - htmlgDTGreenPeriod.StartTime)
-                            Dim num3 As Integer = Me.WrapToCycle(htmlgDTGreenPeriod.EndTime - transytSignalsGuiResultantStage1.EndTime)
-                            Dim number = (htmlgDTPhase.Minimum - num2 - num3)
+                        If (htmlgDTGreenPeriod.StartStage.Equals(stage)) And (htmlgDTGreenPeriod.EndStage.Equals(nextStage)) Then
+                            Dim greenBeforeStart As Integer = Me.WrapToCycle(stage.StartTime - htmlgDTGreenPeriod.StartTime)
+                            Dim greenAfterEnd As Integer = Me.WrapToCycle(htmlgDTGreenPeriod.EndTime - stage.EndTime)
+                            Dim number = (htmlgDTPhase.Minimum - greenBeforeStart - greenAfterEnd)
 
-                            num = Math.Max(num, number)
+                            stageMinimum = Math.Max(stageMinimum, number)
                         End If
                     Next
                 Next
 
 
                 'Artificial minimum if relative delays go into negative values for user-defined stages
-                num = Math.Max(transytSignalsGuiResultantStage1.LibraryStage.UserStageMinimum, num)
-                transytSignalsGuiResultantStage1.SetStageMinimum(num)
+                stageMinimum = Math.Max(stage.LibraryStage.UserStageMinimum, stageMinimum)
+                stage.SetStageMinimum(stageMinimum)
 
             Next
 
@@ -954,20 +954,19 @@ Namespace SignalModel
         ''' for this stage, wrapped to the cycle.
         ''' </summary>
         Public Sub UpdateStartTimes()
-            For Each transytSignalsGuiResultantStage1 As TransytSignals.Model.GuiResultantStage In Me.ResultantStages
+            For Each stage As TransytSignals.Model.GuiResultantStage In Me.ResultantStages
 
-                Dim transytSignalsGuiResultantStage2 As TransytSignals.Model.GuiResultantStage = transytSignalsGuiResultantStage1.FindPreviousStage(Me.ResultantStages)
-                Dim transytSignalsGuiResultantStage3 As TransytSignals.Model.GuiResultantStage = transytSignalsGuiResultantStage1
-                Dim num As Integer = App.SignalDefaults.DelayCalculator.GetLostTimeToNext(Me, transytSignalsGuiResultantStage3)
-                Dim num2 As Integer = Me.WrapToCycle(transytSignalsGuiResultantStage3.EndTime - transytSignalsGuiResultantStage2.EndTime)
+                Dim previousStage As TransytSignals.Model.GuiResultantStage = stage.FindPreviousStage(Me.ResultantStages)
+                Dim lostTime As Integer = App.SignalDefaults.DelayCalculator.GetLostTimeToNext(Me, stage)
+                Dim endGap As Integer = Me.WrapToCycle(stage.EndTime - previousStage.EndTime)
 
                 ' Clamps so the stage keeps at least 1 s of its own. Example: previous end 20,
                 ' this end 25, lost time 7 → lost time 4, start 24.
-                If num >= num2 Then
-                    num = num2 - 1
+                If lostTime >= endGap Then
+                    lostTime = endGap - 1
                 End If
 
-                transytSignalsGuiResultantStage3.StartTime = Me.WrapToCycle(transytSignalsGuiResultantStage2.EndTime + num)
+                stage.StartTime = Me.WrapToCycle(previousStage.EndTime + lostTime)
             Next
         End Sub
 
@@ -1118,14 +1117,14 @@ Namespace SignalModel
         ''' Sum over all resultant stages of the stage minimum plus its lost time to the next stage.
         ''' </summary>
         Public Function TotalStageTime() As Integer
-            Dim num As Integer = 0
+            Dim totalTime As Integer = 0
 
             For Each transytSignalsGuiResultantStage As TransytSignals.Model.GuiResultantStage In ResultantStages
-                Dim num2 As Integer = App.SignalDefaults.DelayCalculator.GetLostTimeToNext(Me, transytSignalsGuiResultantStage)
-                num += transytSignalsGuiResultantStage.StageMinimum + num2
+                Dim lostTime As Integer = App.SignalDefaults.DelayCalculator.GetLostTimeToNext(Me, transytSignalsGuiResultantStage)
+                totalTime += transytSignalsGuiResultantStage.StageMinimum + lostTime
             Next
 
-            Return num
+            Return totalTime
         End Function
 
         Public Overrides Function ToString() As String
