@@ -137,20 +137,20 @@ Partial Public Class DataGridFileBound
         Dim toolStripItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_Del")
         Dim addItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_Add")
         Dim addNewItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_AddNew")
-        Dim list As New List(Of IModelObject)()
+        Dim removableNodes As New List(Of IModelObject)()
         For Each entry3_Node As IModelObject In nodes
             ' Each node is replaced by the last entry GetAncestorChain returns, as in the single-row
             ' menu. Nodes with an empty result, or that CanRemove rejects, are left out.
-            Dim list2 As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(entry3_Node, False)
-            If list2.Count > 0 Then
-                Dim entry3_Node2 As IModelObject = list2.Item(list2.Count - 1)
-                If RuleRegistry.AddRemoveRules.CanRemove(Me._dataFile, entry3_Node2) Then
-                    list.Add(entry3_Node2)
+            Dim ancestorChain As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(entry3_Node, False)
+            If ancestorChain.Count > 0 Then
+                Dim targetNode As IModelObject = ancestorChain.Item(ancestorChain.Count - 1)
+                If RuleRegistry.AddRemoveRules.CanRemove(Me._dataFile, targetNode) Then
+                    removableNodes.Add(targetNode)
                 End If
             End If
         Next
         ' The delete item's Tag holds a List, which CtxDel_Click tells apart from a single node.
-        Dim removeitems As Boolean = (list.Count > 0)
+        Dim removeitems As Boolean = (removableNodes.Count > 0)
         If Not removeitems Then
             toolStripItem.Enabled = False
             toolStripItem.Text = Translator.Translate("Unable to delete")
@@ -158,7 +158,7 @@ Partial Public Class DataGridFileBound
         Else
             toolStripItem.Enabled = True
             toolStripItem.Text = Translator.Translate("Delete multiple")
-            toolStripItem.Tag = list
+            toolStripItem.Tag = removableNodes
         End If
         ' Copy and add-new apply to one row only, so they are hidden for a multi-row selection.
         addNewItem.Visible = False
@@ -408,8 +408,8 @@ Partial Public Class DataGridFileBound
 
     Private Sub RefreshGridCore(ByVal fullRefresh As Boolean)
 
-        Dim list As New List(Of SchemaColumn)
-        Dim list2 As New List(Of DataNodeRow)
+        Dim schemaColumns As New List(Of SchemaColumn)
+        Dim dataRows As New List(Of DataNodeRow)
         Dim showTotals As Boolean = False
 
         ' With no layout, an empty grid is loaded and totals stay hidden.
@@ -418,13 +418,13 @@ Partial Public Class DataGridFileBound
                 ' Only items of the layout's own schema become rows; other items in the filtered
                 ' set are ignored.
                 If activeItem.DataNode.Schema.Lookup = Me._datagridFields.xschema.Lookup Then
-                    list2.Add(New DataNodeRow(activeItem.DataNode))
+                    dataRows.Add(New DataNodeRow(activeItem.DataNode))
                 End If
             Next
             For Each field As DataGridXmlField In Me._datagridFields.Fields
                 Dim text As String = Me._datagridFields.xschema.Lookup & "/" & field.XPath
                 Dim schema As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(text)
-                list.Add(New SchemaColumn(
+                schemaColumns.Add(New SchemaColumn(
                                   _dataFile,
                                   schema,
                                   field.XPath,
@@ -436,17 +436,17 @@ Partial Public Class DataGridFileBound
                 ' Rows hidden by the section rules are dropped before columns are tested, so
                 ' hidden rows cannot keep a column alive. Looping over a copy lets items be
                 ' removed during the loop.
-                For Each item As DataNodeRow In New List(Of DataNodeRow)(list2)
+                For Each item As DataNodeRow In New List(Of DataNodeRow)(dataRows)
                     Dim rule_object As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._dataFile, item._dataNode)
                     If Not rule_object.VisibleInReport Then
-                        list2.Remove(item)
+                        dataRows.Remove(item)
                     End If
                 Next
                 ' A column stays only if at least one remaining row shows that field as visible.
                 ' With no rows left, every column is removed unless ForceShow is set.
-                For Each column As SchemaColumn In New List(Of SchemaColumn)(list)
+                For Each column As SchemaColumn In New List(Of SchemaColumn)(schemaColumns)
                     Dim flag As Boolean = False
-                    For Each row As DataNodeRow In list2
+                    For Each row As DataNodeRow In dataRows
                         Dim eNTRY3_Child As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectValue(row._dataNode, column._xPath)
                         Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(Me._dataFile, eNTRY3_Child)
                         If rule_object.IsVisible Then
@@ -454,7 +454,7 @@ Partial Public Class DataGridFileBound
                         End If
                     Next
                     If Not flag Then
-                        list.Remove(column)
+                        schemaColumns.Remove(column)
                     End If
                 Next
             End If
@@ -464,14 +464,14 @@ Partial Public Class DataGridFileBound
         ' The totals row needs both the schema rule and AllowShowTotalRow. The second marker is
         ' always HideTotals.
         If showTotals And Me.AllowShowTotalRow Then
-            MyBase.LoadDataModel(list, list2, MarkerStyle.ShowTotals, MarkerStyle.HideTotals)
+            MyBase.LoadDataModel(schemaColumns, dataRows, MarkerStyle.ShowTotals, MarkerStyle.HideTotals)
         Else
-            MyBase.LoadDataModel(list, list2, MarkerStyle.HideTotals, MarkerStyle.HideTotals)
+            MyBase.LoadDataModel(schemaColumns, dataRows, MarkerStyle.HideTotals, MarkerStyle.HideTotals)
         End If
 
         ' This is worked out from the final column list, so columns removed above do not count.
         Me._containsComboField = False
-        For Each column As SchemaColumn In list
+        For Each column As SchemaColumn In schemaColumns
             If column._schema.GetInternalType = ReportKind.Combo Then
                 Me._containsComboField = True
             End If
@@ -594,7 +594,7 @@ Partial Public Class DataGridFileBound
                 ' Sorting by DisplayIndex puts the fields that have a column into on-screen order.
                 ' For example, fields A, B, C, D with columns for A, C and D at display indices 2,
                 ' 0 and 1 give C, D, A.
-                Dim list2 As List(Of DataGridXmlField) = (From k In orderList Order By k.Index Select k.Name).ToList()
+                Dim orderedFields As List(Of DataGridXmlField) = (From k In orderList Order By k.Index Select k.Name).ToList()
                 ' Fields without a column go back in just after the last matched field, so they
                 ' keep their place next to their neighbours. In the example B follows A, and the
                 ' result is C, D, A, B. If the first field has no column it goes to position 0,
@@ -602,8 +602,8 @@ Partial Public Class DataGridFileBound
                 Dim index As Integer = -1
                 For Each field As DataGridXmlField In Me.DatagridFields.Fields
                     Dim found As Boolean = False
-                    For i As Integer = 0 To list2.Count - 1
-                        If list2(i).XPath.Equals(field.XPath) Then
+                    For i As Integer = 0 To orderedFields.Count - 1
+                        If orderedFields(i).XPath.Equals(field.XPath) Then
                             found = True
                             index = i
                             Exit For
@@ -611,18 +611,18 @@ Partial Public Class DataGridFileBound
                     Next
                     If Not found Then
                         index += 1
-                        list2.Insert(index, field)
+                        orderedFields.Insert(index, field)
                     End If
                 Next
 
                 If AppState.DebugMode Then
                     ' The counts differ, for example, when one field matches more than one column
                     ' and is added twice.
-                    If Me.DatagridFields.Fields.Count <> list2.Count Then
+                    If Me.DatagridFields.Fields.Count <> orderedFields.Count Then
                         Throw New System.Exception("SOME FIELDS HAVE GONE MISSING")
                     End If
                 End If
-                Me.DatagridFields.Fields = list2
+                Me.DatagridFields.Fields = orderedFields
 
             End If
         End If
