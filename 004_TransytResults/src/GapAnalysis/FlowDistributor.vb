@@ -49,20 +49,20 @@ Namespace GapAnalysis
 
                     Dim qualityPcu As FrameworkModelUnits.Flow.UnitFlowPCU = queuLength(i)
                     Dim distanceQueueStructPcu As New Occupancy(queuLength(i).second * timeOfTimestepVehicleTravelBetweenTimesteps)
-                    Dim DistanceOFlowsStruct26 As New Dictionary(Of LinkSource, FrameworkModelUnits.Flow.UnitFlowPCU)
-                    Dim inflowDistanceStruct26 As New Dictionary(Of LinkSource, Occupancy)
+                    Dim inflowsBySource As New Dictionary(Of LinkSource, FrameworkModelUnits.Flow.UnitFlowPCU)
+                    Dim occupanciesBySource As New Dictionary(Of LinkSource, Occupancy)
 
                     ' Dictionary.Add throws if UpstreamSources holds the same source twice.
                     For Each item As LinkSource In InputData.InputData.UpstreamSources
-                        DistanceOFlowsStruct26.Add(item, inflows(item)(i))
-                        inflowDistanceStruct26.Add(item,
+                        inflowsBySource.Add(item, inflows(item)(i))
+                        occupanciesBySource.Add(item,
                             New Occupancy(inflows(item)(i).second * timeOfTimestepVehicleTravelBetweenTimesteps))
                     Next
 
                     allDischargingPcus(i).Add(New SourceStoplineTimestep(qualityPcu,
                                                                          distanceQueueStructPcu,
-                                                                         DistanceOFlowsStruct26,
-                                                                         inflowDistanceStruct26, UseLimitFunction))
+                                                                         inflowsBySource,
+                                                                         occupanciesBySource, UseLimitFunction))
 
                 Next
 
@@ -78,7 +78,7 @@ Namespace GapAnalysis
 
             For Each networklink As LinkSource In InputData.InputData.UpstreamSources
                 ' VB array bounds are upper indices, so this has TimeSteps + 1 slots and the last
-                ' is not copied into array0.
+                ' is not copied into sourceInflows.
                 Dim SumOfInflows(InputData.InputData.Stopline._network.TimeSteps) As Double
                 For i As Integer = 0 To InputData.InputData.Stopline._network.TimeSteps - 1
                     SumOfInflows(i) = 0
@@ -110,18 +110,18 @@ Namespace GapAnalysis
                                     SumOfInflows)
                 End If
 
-                Dim array0(InputData.InputData.Stopline._network.TimeSteps) As FrameworkModelUnits.Flow.UnitFlowPCU
+                Dim sourceInflows(InputData.InputData.Stopline._network.TimeSteps) As FrameworkModelUnits.Flow.UnitFlowPCU
                 If InputData.InputData.UpstreamSources.Count() = 0 Then
                     For i As Integer = 0 To InputData.InputData.Stopline._network.TimeSteps - 1
-                        array0(i) = InputData.timesteps(i).EntryFlow
+                        sourceInflows(i) = InputData.timesteps(i).EntryFlow
                     Next
                 Else
 
                     For i As Integer = 0 To InputData.InputData.Stopline._network.TimeSteps - 1
-                        array0(i) = New FrameworkModelUnits.Flow.UnitFlowPCU(SumOfInflows(i), Kind.Hours)
+                        sourceInflows(i) = New FrameworkModelUnits.Flow.UnitFlowPCU(SumOfInflows(i), Kind.Hours)
                     Next
                 End If
-                AllInflows.Add(networklink, array0)
+                AllInflows.Add(networklink, sourceInflows)
             Next
             Return AllInflows
         End Function
@@ -133,7 +133,7 @@ Namespace GapAnalysis
         ''' down and keeps 60.
         ''' </summary>
         Private Shared Sub AddDischargePcu(ByVal simulatorIn As NetworkSimulator,
-                                           ByVal array0 As LinkTimestepBase(), ByVal timestepsTime As Integer,
+                                           ByVal upstreamTimesteps As LinkTimestepBase(), ByVal timestepsTime As Integer,
                                            ByVal partialTimestep As Double, ByVal linkmultiplier As Double,
                                            ByRef SumOfInflows As Double())
             Dim vn = 0.0005
@@ -145,7 +145,7 @@ Namespace GapAnalysis
 
                 steps = ModuloWrapper.WrapIntoRange(i + timestepsTime, LaneCount)
 
-                Dim lastinflow As FrameworkModelUnits.Flow.UnitFlowPCU = array0(i).OutFlow
+                Dim lastinflow As FrameworkModelUnits.Flow.UnitFlowPCU = upstreamTimesteps(i).OutFlow
                 Dim countk As Double = (lastinflow.hour * linkmultiplier)
                 lastFlow += countk
 
@@ -168,7 +168,7 @@ Namespace GapAnalysis
             SumOfInflows(steps) += lastFlow
         End Sub
 
-        Private Shared Sub AddSplitDischargePcu(ByVal simulatorIn As NetworkSimulator, ByVal array0 As LinkTimestepBase(),
+        Private Shared Sub AddSplitDischargePcu(ByVal simulatorIn As NetworkSimulator, ByVal upstreamTimesteps As LinkTimestepBase(),
                                                 ByVal timestepsTime As Integer, ByVal partialTimestep As Double,
                                                 ByVal linkmultiplier As Double, ByRef SumOfInflows As Double())
             Dim LaneCount = simulatorIn.InputData.TimeSteps
@@ -199,15 +199,15 @@ Namespace GapAnalysis
                 ' 3, 6 + 6 + 4 = 16 and 16/16 = 1. Each shifted step receives the upstream outflow
                 ' times the multiplier.
                 For l As Integer = 1 To MaximumAmountOfTimestepsforOutflows + 1
-                    it = array0(i).OutFlow.hour * linkmultiplier
+                    it = upstreamTimesteps(i).OutFlow.hour * linkmultiplier
                     Dim kd As Double = (MaximumAmountOfTimestepsforOutflows + 1 - l) * it
                     SumOfFirstTimesteps += kd
-                    it = array0(i).OutFlow.hour * linkmultiplier
+                    it = upstreamTimesteps(i).OutFlow.hour * linkmultiplier
                     Dim fld As Double = (MaximumAmountOfTimestepsforOutflows + 1 - l) * it
                     SumOfPreviousTimesteps += fld
                 Next
 
-                it = array0(i).OutFlow.hour * linkmultiplier
+                it = upstreamTimesteps(i).OutFlow.hour * linkmultiplier
                 SumOfLastTimestep = (MaximumAmountOfTimestepsforOutflows + 1) * it
                 result = fraction * (SumOfFirstTimesteps + SumOfPreviousTimesteps + SumOfLastTimestep)
 
@@ -246,19 +246,19 @@ Namespace GapAnalysis
                                 Data)
             Next
 
-            Dim array0(InputData.InputData.Stopline._network.TimeSteps) As FrameworkModelUnits.Flow.UnitFlowPCU
+            Dim nodeFlows(InputData.InputData.Stopline._network.TimeSteps) As FrameworkModelUnits.Flow.UnitFlowPCU
 
             If InputData.InputData.UpstreamSources.Count() = 0 Then
                 For i As Integer = 0 To InputData.InputData.Stopline._network.TimeSteps - 1
-                    array0(i) = InputData.timesteps(i).EntryFlow
+                    nodeFlows(i) = InputData.timesteps(i).EntryFlow
                 Next
             Else
 
                 For i As Integer = 0 To InputData.InputData.Stopline._network.TimeSteps - 1
-                    array0(i) = New FrameworkModelUnits.Flow.UnitFlowPCU(Data(i), Kind.Hours)
+                    nodeFlows(i) = New FrameworkModelUnits.Flow.UnitFlowPCU(Data(i), Kind.Hours)
                 Next
             End If
-            Return array0
+            Return nodeFlows
         End Function
     End Class
 End Namespace
