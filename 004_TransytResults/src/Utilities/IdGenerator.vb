@@ -72,24 +72,24 @@ Namespace Utilities
                     End If
                 End If
 
-                Dim id1 As String = ""
-                Dim id2 As String = ""
+                Dim highestId As String = ""
+                Dim newId As String = ""
                 If Me.GetIdScheme(node) = IdScheme.Alphabetic Then
-                    id1 = FindHighestAlphabeticId(parent, node.Schema)
-                    id2 = IncrementAlphabeticId(id1)
+                    highestId = FindHighestAlphabeticId(parent, node.Schema)
+                    newId = IncrementAlphabeticId(highestId)
                 Else
-                    id1 = FindHighestNumericId(parent, node.Schema, "")
-                    id2 = IncrementNumericId(id1)
+                    highestId = FindHighestNumericId(parent, node.Schema, "")
+                    newId = IncrementNumericId(highestId)
                 End If
 
                 ' Falls back to the numeric scheme if the alphabetic step yields an empty string.
-                If id2 = "" Then
-                    id1 = FindHighestNumericId(parent, node.Schema, "")
-                    id2 = IncrementNumericId(id1)
+                If newId = "" Then
+                    highestId = FindHighestNumericId(parent, node.Schema, "")
+                    newId = IncrementNumericId(highestId)
                 End If
                 ' This final pass ensures no case-insensitive clash with siblings.
-                id2 = MakeUniqueId(parent, node.Schema, id2, 0)
-                metaUniqueID.Value = id2
+                newId = MakeUniqueId(parent, node.Schema, newId, 0)
+                metaUniqueID.Value = newId
             End If
         End Sub
 
@@ -104,16 +104,16 @@ Namespace Utilities
             Dim dictionary As IDictionary(Of IModelObject, String) = GetExistingIds(parent, schema)
             Dim list As List(Of String) = New List(Of String)
             Dim num As Integer = 0
-            For Each current As String In dictionary.Values
+            For Each id As String In dictionary.Values
                 ' Only all-uppercase IDs of the greatest length compete, so "AA" ranks above "Z".
-                If current.Length > num And IsAllUpperCase(current) Then
-                    num = current.Length
+                If id.Length > num And IsAllUpperCase(id) Then
+                    num = id.Length
                 End If
             Next
 
-            For Each current2 As String In dictionary.Values
-                If current2.Length = num And IsAllUpperCase(current2) Then
-                    list.Add(current2)
+            For Each id As String In dictionary.Values
+                If id.Length = num And IsAllUpperCase(id) Then
+                    list.Add(id)
                 End If
             Next
 
@@ -182,27 +182,27 @@ Namespace Utilities
             ' Splits off the trailing run of digits and adds one: "R9" gives "R10" and "12" gives
             ' "13". Leading zeros are lost, so "B007" gives "B8". With no trailing digits a space
             ' and 1 are appended: "R" gives "R 1", and "" gives "1".
-            Dim text As String = StrReverse(id)
-            Dim text2 As String = ""
+            Dim reversedId As String = StrReverse(id)
+            Dim numberSuffix As String = ""
             Dim flag As Boolean = True
             Dim i As Integer = 1
-            While flag And i <= Len(text)
-                Dim text3 As String = Mid(text, i, 1)
-                flag = IsNumeric(text3)
+            While flag And i <= Len(reversedId)
+                Dim character As String = Mid(reversedId, i, 1)
+                flag = IsNumeric(character)
                 If flag Then
-                    text2 = text3 & text2
+                    numberSuffix = character & numberSuffix
                 End If
                 i += 1
             End While
 
-            Dim text4 As String = Left(id, Len(id) - Len(text2))
-            If Len(text2) = 0 Then
-                text2 = " 1"
+            Dim prefix As String = Left(id, Len(id) - Len(numberSuffix))
+            If Len(numberSuffix) = 0 Then
+                numberSuffix = " 1"
             Else
-                text2 = CDbl(text2) + 1.0
+                numberSuffix = CDbl(numberSuffix) + 1.0
             End If
 
-            Return (text4 & text2).Trim()
+            Return (prefix & numberSuffix).Trim()
         End Function
 
         Public Function SanitiseId(ByVal id As String, Optional ByVal removeBrackets As Boolean = False) As String
