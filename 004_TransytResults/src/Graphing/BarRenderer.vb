@@ -18,24 +18,24 @@ Friend Class BarRenderer
     End Property
 
     Public Overrides Sub Draw(gfx As System.Drawing.Graphics, series As GraphSeries, minScale As Global.Framework.GenericClasses.Geometry.Vector3D, barWidth As Double)
-        Dim val1 As Double
-        Dim val2 As Double
-        Dim val4 As Double
-        Dim brush1 As SolidBrush = Nothing
+        Dim barX As Double
+        Dim barStartY As Double
+        Dim barEndY As Double
+        Dim brush As SolidBrush = Nothing
         If Not TypeOf series Is ScatterSeries Then Throw (New System.Exception("The Graphlist cannot be converted to the CYOPlist"))
-        Dim list1 As ScatterSeries = DirectCast(series, ScatterSeries)
-        ' These are the screen y values of the floored axis minimum (val5) and the ceilinged
-        ' MaxScale.y (val6). A single-value bar starts at val5 when Y1 is 0 or above and at val6
+        Dim scatterSeries As ScatterSeries = DirectCast(series, ScatterSeries)
+        ' These are the screen y values of the floored axis minimum (axisMinY) and the ceilinged
+        ' MaxScale.y (axisMaxY). A single-value bar starts at axisMinY when Y1 is 0 or above and at axisMaxY
         ' otherwise.
-        Dim val5 As Double = Origin.y - Math.Floor(minScale.y) * Scale.y
-        Dim val6 As Double = Origin.y - Math.Ceiling(MaxScale.y) * Scale.y
-        For Each entry As DataPoint In list1.Items
+        Dim axisMinY As Double = Origin.y - Math.Floor(minScale.y) * Scale.y
+        Dim axisMaxY As Double = Origin.y - Math.Ceiling(MaxScale.y) * Scale.y
+        For Each entry As DataPoint In scatterSeries.Items
             ' A per-point colour overrides the series colour. A new brush is made and disposed for
             ' each point.
             If Not entry.Colour Is Nothing Then
-                brush1 = New SolidBrush(entry.Colour.GetColor)
+                brush = New SolidBrush(entry.Colour.GetColor)
             Else
-                brush1 = New SolidBrush(list1.PointColour)
+                brush = New SolidBrush(scatterSeries.PointColour)
             End If
             entry.ComputeScreen1(Origin, Scale, Offset)
             If Not entry.Point2 Is Nothing Then
@@ -44,37 +44,37 @@ Friend Class BarRenderer
             If entry.ValidPoint Then
                 ' With a second point the bar spans from Y1 to Y2 rather than from an axis line.
                 If Not entry.Point2 Is Nothing Then
-                    val1 = Origin.x + Offset.x + entry.X1 * Scale.x
-                    val2 = (Origin.y - Offset.y) - entry.Y1 * Scale.y
-                    val4 = (Origin.y - Offset.y) - entry.Y2 * Scale.y
+                    barX = Origin.x + Offset.x + entry.X1 * Scale.x
+                    barStartY = (Origin.y - Offset.y) - entry.Y1 * Scale.y
+                    barEndY = (Origin.y - Offset.y) - entry.Y2 * Scale.y
                 Else
-                    val1 = Origin.x + Offset.x + entry.X1 * Scale.x
+                    barX = Origin.x + Offset.x + entry.X1 * Scale.x
                     If entry.Y1 >= 0 Then
-                        val2 = val5
+                        barStartY = axisMinY
                     Else
-                        val2 = val6
+                        barStartY = axisMaxY
                     End If
-                    val4 = (Origin.y - Offset.y) - entry.Y1 * Scale.y
+                    barEndY = (Origin.y - Offset.y) - entry.Y1 * Scale.y
                 End If
                 ' Coordinates are held within plus or minus 99,999,999 before they are converted
                 ' to Single for FillRectangle.
-                Dim num4 As Integer = -99999999
-                Dim num5 As Integer = 99999999
+                Dim minCoordinate As Integer = -99999999
+                Dim maxCoordinate As Integer = 99999999
                 ' Screen y grows downward, so the smaller value is the top edge and the height is
                 ' never negative.
-                If val2 > val4 Then
-                    Dim single1 As Single = CSng(Math.Min(CDbl(num5), Math.Max(CDbl(num4), val1 - 2)))
-                    Dim single2 As Single = CSng(Math.Min(CDbl(num5), Math.Max(CDbl(num4), val4)))
-                    Dim single3 As Single = CSng(Math.Min(CDbl(num5), Math.Max(CDbl(num4), val2 - val4)))
-                    gfx.FillRectangle(brush1, single1, single2, CInt(Scale.x), single3)
+                If barStartY > barEndY Then
+                    Dim barLeft As Single = CSng(Math.Min(CDbl(maxCoordinate), Math.Max(CDbl(minCoordinate), barX - 2)))
+                    Dim barTop As Single = CSng(Math.Min(CDbl(maxCoordinate), Math.Max(CDbl(minCoordinate), barEndY)))
+                    Dim barHeight As Single = CSng(Math.Min(CDbl(maxCoordinate), Math.Max(CDbl(minCoordinate), barStartY - barEndY)))
+                    gfx.FillRectangle(brush, barLeft, barTop, CInt(Scale.x), barHeight)
                 Else
-                    Dim single4 As Single = CSng(Math.Min(CDbl(num5), Math.Max(CDbl(num4), val1 - 2)))
-                    Dim single5 As Single = CSng(Math.Min(CDbl(num5), Math.Max(CDbl(num4), val2)))
-                    Dim single6 As Single = CSng(Math.Min(CDbl(num5), Math.Max(CDbl(num4), val4 - val2)))
-                    gfx.FillRectangle(brush1, single4, single5, CInt(Scale.x), single6)
+                    Dim barLeft As Single = CSng(Math.Min(CDbl(maxCoordinate), Math.Max(CDbl(minCoordinate), barX - 2)))
+                    Dim barTop As Single = CSng(Math.Min(CDbl(maxCoordinate), Math.Max(CDbl(minCoordinate), barStartY)))
+                    Dim barHeight As Single = CSng(Math.Min(CDbl(maxCoordinate), Math.Max(CDbl(minCoordinate), barEndY - barStartY)))
+                    gfx.FillRectangle(brush, barLeft, barTop, CInt(Scale.x), barHeight)
                 End If
             End If
-            brush1.Dispose()
+            brush.Dispose()
         Next
     End Sub
 End Class
