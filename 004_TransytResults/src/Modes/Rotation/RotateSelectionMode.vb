@@ -381,28 +381,28 @@ Public Class RotateSelectionMode
 
     Private Sub RotateSelection(ByVal transform As Matrix4)
         If currentRotateScope = RotateScope.SelectionOnly Then
-            Dim list As List(Of PositionVector) = New List(Of PositionVector)()
-            Dim list2 As List(Of DiagramNode) = New List(Of DiagramNode)()
+            Dim positions As List(Of PositionVector) = New List(Of PositionVector)()
+            Dim nodes As List(Of DiagramNode) = New List(Of DiagramNode)()
             For Each selectedItem In NetconData.SelectionManager.SelectedRenderableItems
-                For Each item In GetPositions(selectedItem)
+                For Each position In GetPositions(selectedItem)
                     ' Duplicates are skipped because selected items can share a position, such as
                     ' a bend held by two selected segments. Without this the shared point would be
                     ' rotated twice.
-                    If Not list.Contains(item) Then list.Add(item)
+                    If Not positions.Contains(position) Then positions.Add(position)
                 Next
-                For Each item2 In GetNodes(selectedItem)
-                    If Not list2.Contains(item2) Then list2.Add(item2)
+                For Each node In GetNodes(selectedItem)
+                    If Not nodes.Contains(node) Then nodes.Add(node)
                 Next
             Next
-            For Each item3 In list
-                item3.RawValue = item3.RawValue * transform
-                item3.Commit()
+            For Each position In positions
+                position.RawValue = position.RawValue * transform
+                position.Commit()
             Next
-            For Each item4 In list2
-                item4.Rebuild()
+            For Each node In nodes
+                node.Rebuild()
             Next
-            For Each item5 In list2
-                item5.Rebuild()
+            For Each node In nodes
+                node.Rebuild()
             Next
 
         End If
