@@ -650,23 +650,23 @@ Namespace TransytImport
 
         End Sub
         Private Sub ReadGraphCard()
-            Dim item1 As Integer = _importSettings.GetIntField(6, 5)
-            Dim item2 As Integer = _importSettings.GetIntField(11, 5)
-            Dim item3 As Integer = _importSettings.GetIntField(16, 5)
-            Dim item4 As Integer = _importSettings.GetIntField(21, 5)
+            Dim firstItemId As Integer = _importSettings.GetIntField(6, 5)
+            Dim secondItemId As Integer = _importSettings.GetIntField(11, 5)
+            Dim thirdItemId As Integer = _importSettings.GetIntField(16, 5)
+            Dim fourthItemId As Integer = _importSettings.GetIntField(21, 5)
 
             ' A graph is added only when at least one id is positive. Each graph is appended after
             ' the existing ones.
-            If item1 > 0 Or item2 > 0 Or item3 > 0 Or item4 > 0 Then
+            If firstItemId > 0 Or secondItemId > 0 Or thirdItemId > 0 Or fourthItemId > 0 Then
                 'Make new graph
                 Dim graphIndex As Integer = _dataFile.TransytData.Options.Reporting.CFPGraphs.CFPGraphs.Count
                 Dim graph As CFPGraph = GetOrAddCfpGraph(graphIndex)
                 graph.LayoutType.Value = LayoutTypeSetting.LayoutType.TwoByTwo
                 Dim items As New List(Of String)
-                items.Add(item1)
-                items.Add(item2)
-                items.Add(item3)
-                items.Add(item4)
+                items.Add(firstItemId)
+                items.Add(secondItemId)
+                items.Add(thirdItemId)
+                items.Add(fourthItemId)
                 graph.LinksAndTrafficStreams.ValueCsv = items
             End If
         End Sub
