@@ -344,14 +344,14 @@ Public Class ModelResultsSettings
     End Function
 
     ''' <summary>
-    ''' Despite its name, nothing is added here: each switch of item0 overwrites the value of the
-    ''' matching switch in this instance. item0 must be a ModelResultsSettings, or DirectCast throws
+    ''' Despite its name, nothing is added here: each switch of source overwrites the value of the
+    ''' matching switch in this instance. source must be a ModelResultsSettings, or DirectCast throws
     ''' InvalidCastException. Nothing, or a disposed instance, fails with NullReferenceException on
     ''' the first member access.
     ''' </summary>
-    Public Sub AddChild(item0 As IHierarchyNode) Implements IHierarchyNode.AddChild
+    Public Sub AddChild(source As IHierarchyNode) Implements IHierarchyNode.AddChild
 
-        With DirectCast(item0, ModelResultsSettings)
+        With DirectCast(source, ModelResultsSettings)
             _EnableControllerOffsets.CopyFrom(._EnableControllerOffsets)
             _EnableFuelConsumption.CopyFrom(._EnableFuelConsumption)
             _EnableQuickFlares.CopyFrom(._EnableQuickFlares)
@@ -603,7 +603,7 @@ Public Class ModelResultsSettings
     ''' The item's own sender is forwarded, not Me, so listeners can tell which switch changed. A
     ''' new switch must be added to this Handles list, or its changes stop here.
     ''' </summary>
-    Private Sub PropagateDataChanged(item0 As IHierarchyNode, item1 As IDataChangeArgs) Handles _
+    Private Sub PropagateDataChanged(sender As IHierarchyNode, args As IDataChangeArgs) Handles _
         _EnableControllerOffsets.DataChangedEvent, _
         _EnableFuelConsumption.DataChangedEvent, _
         _EnableQuickFlares.DataChangedEvent, _
@@ -621,7 +621,7 @@ Public Class ModelResultsSettings
         _DisplayEndOfGreenAmber.DataChangedEvent, _
         _DisplayControllerPhaseMinimums.DataChangedEvent
 
-        RaiseEvent DataChangedEvent(item0, item1)
+        RaiseEvent DataChangedEvent(sender, args)
 
     End Sub
 #End Region 'Handle Changes inside items in ModelResultsSettings Collection

@@ -169,29 +169,29 @@ Namespace TransytResults
             GC.SuppressFinalize(Me)
         End Sub
 
-        Public Function Merge(parent2 As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
+        Public Function Merge(newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
             ' DirectCast throws InvalidCastException if the new parent is not a FuelParameters.
-            Dim parentGroup = DirectCast(parent2, FuelParameters)
+            Dim parentGroup = DirectCast(newParent, FuelParameters)
             ' The clone constructor builds new fields from the same schema elements but copies no
             ' values. This AddChild call is what carries A to E and the mode across to the clone.
-            Dim Clone2 = New PsvGroup(parentGroup, Me)
+            Dim clone = New PsvGroup(parentGroup, Me)
 
-            Clone2.AddChild(Me)
+            clone.AddChild(Me)
 
-            Return Clone2
+            Return clone
         End Function
 
         Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
             ' The source must be another PsvGroup, or DirectCast throws InvalidCastException. Only
             ' values are copied; this instance keeps its own field objects, so their event hookups
             ' stay in place.
-            Dim item1 = DirectCast(source, PsvGroup)
-            Me._A.CopyFrom(item1._A)
-            Me._B.CopyFrom(item1._B)
-            Me._C.CopyFrom(item1._C)
-            Me._D.CopyFrom(item1._D)
-            Me._E.CopyFrom(item1._E)
-            Me._ECoefficientMode.CopyFrom(item1._ECoefficientMode)
+            Dim sourceGroup = DirectCast(source, PsvGroup)
+            Me._A.CopyFrom(sourceGroup._A)
+            Me._B.CopyFrom(sourceGroup._B)
+            Me._C.CopyFrom(sourceGroup._C)
+            Me._D.CopyFrom(sourceGroup._D)
+            Me._E.CopyFrom(sourceGroup._E)
+            Me._ECoefficientMode.CopyFrom(sourceGroup._ECoefficientMode)
         End Sub
 
         Public Sub WriteXml(ByVal xmlNode1 As Xml.XmlNode) Implements Core.IModelObject.WriteXml
