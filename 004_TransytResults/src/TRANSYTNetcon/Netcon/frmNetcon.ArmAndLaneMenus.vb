@@ -40,11 +40,11 @@ Partial Public Class frmNetcon
             ' Matching on the arm ID finds the view arm for the new copy, and only connections
             ' leaving its streams have their bends reset. The query runs when the loop enumerates
             ' it, after the copy exists.
-            Dim ConStreams = From item In NetconDataTransyt.ViewWorldTransyt.Arms _
-                             Where item.Arm.ID = DirectCast(armOutput, IUniquelyIdentified).UniqueID.Value _
-                             From item2 In item.TrafficStreams _
-                             From item3 In item2.Upstreams.Values _
-                             Select item3.Connection
+            Dim ConStreams = From arm In NetconDataTransyt.ViewWorldTransyt.Arms _
+                             Where arm.Arm.ID = DirectCast(armOutput, IUniquelyIdentified).UniqueID.Value _
+                             From stream In arm.TrafficStreams _
+                             From upstream In stream.Upstreams.Values _
+                             Select upstream.Connection
             For Each connection In ConStreams
 
                 SourceConnector.ResetBendsDense(connection.xDataNodeItemSourceNetcon, DataFileTransyt)
@@ -179,11 +179,11 @@ Partial Public Class frmNetcon
             Dim streamOutput As TrafficStream = newtrafficstream
             ' Matches the new stream by display ID and resets only the bends of connections leaving
             ' it.
-            Dim ConStreams = From item In NetconDataTransyt.ViewWorldTransyt.Arms _
-                             From item2 In item.TrafficStreams _
-                             Where item2.TrafficStream.DisplayIDString = streamOutput.DisplayID.ToString() _
-                             From item3 In item2.Upstreams.Values _
-                             Select item3.Connection
+            Dim ConStreams = From arm In NetconDataTransyt.ViewWorldTransyt.Arms _
+                             From stream In arm.TrafficStreams _
+                             Where stream.TrafficStream.DisplayIDString = streamOutput.DisplayID.ToString() _
+                             From upstream In stream.Upstreams.Values _
+                             Select upstream.Connection
             For Each connection In ConStreams
 
                 SourceConnector.ResetBendsDense(connection.xDataNodeItemSourceNetcon, DataFileTransyt)
