@@ -120,17 +120,17 @@ Public MustInherit Class CameraControllerBase
 
     Public Function IsFacing(direction As Vector3D) As Boolean
         Dim angleFromVertical As Double = Me.AngleFromVertical
-        Dim num As Double = direction.SignedAngleX(New Vector3D(0, 1, 0))
-        Dim num2 As Double = angleFromVertical - num
+        Dim directionAngle As Double = direction.SignedAngleX(New Vector3D(0, 1, 0))
+        Dim angleDifference As Double = angleFromVertical - directionAngle
         ' One wrap by 2π brings the difference within ±π. The camera counts as facing the
         ' direction when the result lies in [0, π].
-        If num2 < -Math.PI Then
-            num2 = 6.283185307179586 + num2
+        If angleDifference < -Math.PI Then
+            angleDifference = 6.283185307179586 + angleDifference
         End If
-        If num2 > Math.PI Then
-            num2 -= 6.283185307179586
+        If angleDifference > Math.PI Then
+            angleDifference -= 6.283185307179586
         End If
-        If num2 > Math.PI Or num2 < 0.0 Then
+        If angleDifference > Math.PI Or angleDifference < 0.0 Then
             Return False
         End If
         Return True
