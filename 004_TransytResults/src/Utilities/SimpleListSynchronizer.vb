@@ -7,28 +7,28 @@ Friend Class SimpleListSynchronizer(Of T As Core.IModelObject, U As Core.IModelO
     ''' values.
     ''' </summary>
     Public Shared Sub SynchronizeStrings(ByVal values As List(Of String), ByVal parent As T, ByVal items As ICollection(Of U), ByVal factory As ValueFactory, ByVal keySelector As ValueKeySelector)
-        Dim list As New List(Of String)
-        For Each str As String In values
-            If Not list.Contains(str) Then
-                list.Add(str)
+        Dim unmatchedValues As New List(Of String)
+        For Each value As String In values
+            If Not unmatchedValues.Contains(value) Then
+                unmatchedValues.Add(value)
             End If
         Next
-        Dim list2 As New List(Of U)
+        Dim itemsToRemove As New List(Of U)
         For Each tagger As U In items
             Dim item As String = keySelector(tagger)
-            If Not list.Contains(item) Then
-                list2.Add(tagger)
+            If Not unmatchedValues.Contains(item) Then
+                itemsToRemove.Add(tagger)
             Else
-                list.Remove(item)
+                unmatchedValues.Remove(item)
             End If
         Next
         ' Removal waits until enumeration ends, since changing items during the loop would throw.
-        For Each tagger2 As U In list2
-            items.Remove(tagger2)
-            tagger2.Dispose()
+        For Each tagger As U In itemsToRemove
+            items.Remove(tagger)
+            tagger.Dispose()
         Next
-        For Each str2 As String In list
-            items.Add(factory(parent, str2))
+        For Each value As String In unmatchedValues
+            items.Add(factory(parent, value))
         Next
     End Sub
 
