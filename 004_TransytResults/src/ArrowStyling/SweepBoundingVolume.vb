@@ -199,23 +199,23 @@ Namespace ArrowStyling
         End Function
 
         'Check if listCheck includes type1 or typ2 and if so then check if is in correct order
-        Public Shared Function ComparePriority(ilist As IList(Of Type), obj0 As Object, obj1 As Object) As Boolean
-            If obj0 Is Nothing Or obj1 Is Nothing Then
+        Public Shared Function ComparePriority(ilist As IList(Of Type), best As Object, candidate As Object) As Boolean
+            If best Is Nothing Or candidate Is Nothing Then
                 Return False
             End If
-            If obj0.Equals(obj1) Then
+            If best.Equals(candidate) Then
                 Return False
             End If
 
             ' Types are matched by their short name, so classes with the same name in different
             ' namespaces rank alike.
-            Dim obj0Type = obj0.GetType().Name
-            Dim obj1Type = obj1.GetType().Name
+            Dim bestTypeName = best.GetType().Name
+            Dim candidateTypeName = candidate.GetType().Name
 
             For Each item In ilist
-                If obj0Type = item.Name Then
+                If bestTypeName = item.Name Then
                     Return True
-                ElseIf obj1Type = item.Name Then
+                ElseIf candidateTypeName = item.Name Then
                     Return False
                 End If
             Next

@@ -226,17 +226,17 @@ Public Class SpatialNode
         If Me.IsDisabled Then
             result = -1
         Else
-            Dim num As Double = -1
+            Dim nearestDistance As Double = -1
             For Each shape As ArrowStyling.BoundingVolume In Me._shapes
-                Dim num2 As Double = shape.GetRayDistance(ray)
-                If num < 0 Then
-                    num = num2
+                Dim distance As Double = shape.GetRayDistance(ray)
+                If nearestDistance < 0 Then
+                    nearestDistance = distance
                 End If
-                If num2 > 0 Then
-                    num = Math.Min(num2, num)
+                If distance > 0 Then
+                    nearestDistance = Math.Min(distance, nearestDistance)
                 End If
             Next
-            result = num
+            result = nearestDistance
         End If
         Return result
     End Function
