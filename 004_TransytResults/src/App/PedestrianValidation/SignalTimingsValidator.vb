@@ -15,9 +15,9 @@ Friend Class SignalTimingsValidator
             For Each sequence As StageSequence In stream.StageSequences.StageSequences
                 Dim sequenceId As String = sequence.UniqueID.Value
                 ' Each stage ID in each sequence must exist in the stream's stage library.
-                For Each current As String In sequence.StageIDs.ValueCsv
-                    If stream.getLibraryStageObjByID(current) Is Nothing Then
-                        issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, String.Format(Translator.Translate("Signal Timings"), New Object(-1) {}), String.Format(Translator.Translate("Stage Sequence {0}: Library Stage {1} is missing."), sequenceId, current), "Signal Timings", sequence)
+                For Each stageId As String In sequence.StageIDs.ValueCsv
+                    If stream.getLibraryStageObjByID(stageId) Is Nothing Then
+                        issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, String.Format(Translator.Translate("Signal Timings"), New Object(-1) {}), String.Format(Translator.Translate("Stage Sequence {0}: Library Stage {1} is missing."), sequenceId, stageId), "Signal Timings", sequence)
                     End If
                 Next
             Next
@@ -28,9 +28,9 @@ Friend Class SignalTimingsValidator
             End If
 
             For Each stage As LibraryStage In stream.StageLibrary.LibraryStages
-                For Each current2 As String In stage.PhasesInStage.ValueCsv
-                    If stream.getPhaseObj(current2) Is Nothing Then
-                        issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, String.Format(Translator.Translate("Signal Timings"), New Object(-1) {}), String.Format(Translator.Translate("Controller Stream {0}: The phase {1} specified in Library Stage {2} is missing"), streamId, current2, stage.UniqueID.Value), "Signal Timings", stage)
+                For Each phaseId As String In stage.PhasesInStage.ValueCsv
+                    If stream.getPhaseObj(phaseId) Is Nothing Then
+                        issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, String.Format(Translator.Translate("Signal Timings"), New Object(-1) {}), String.Format(Translator.Translate("Controller Stream {0}: The phase {1} specified in Library Stage {2} is missing"), streamId, phaseId, stage.UniqueID.Value), "Signal Timings", stage)
                     End If
                 Next
             Next

@@ -275,14 +275,14 @@ Namespace App.SignalStages
       For row As Integer = 1 To Phases
         For col As Integer = 1 To row
           'set elements from the intergreen matrix
-          Dim item1 As IGelement = controllerStream.IntergreenMatrix.FromToElement(PhsIDs(row - 1), PhsIDs(col - 1))
-          Dim item2 As IGelement = controllerStream.IntergreenMatrix.FromToElement(PhsIDs(col - 1), PhsIDs(row - 1))
+          Dim rowToColIntergreen As IGelement = controllerStream.IntergreenMatrix.FromToElement(PhsIDs(row - 1), PhsIDs(col - 1))
+          Dim colToRowIntergreen As IGelement = controllerStream.IntergreenMatrix.FromToElement(PhsIDs(col - 1), PhsIDs(row - 1))
 
           Dim v1 As Integer = -1
           Dim v2 As Integer = -1
           ' A missing entry counts as -1, no intergreen.
-          If item1 IsNot Nothing Then v1 = item1.Value.Value
-          If item2 IsNot Nothing Then v2 = item2.Value.Value
+          If rowToColIntergreen IsNot Nothing Then v1 = rowToColIntergreen.Value.Value
+          If colToRowIntergreen IsNot Nothing Then v2 = colToRowIntergreen.Value.Value
 
           If (v2 >= 0) And (v1 < 0) Then
             v1 = 0 'Zero clearance must be longer than negative so if value2 >= zero and value1 is negative then set value1 to zero.
