@@ -728,15 +728,15 @@ Namespace DiagramNodes
         ''' outside the bounds are snapped but not clamped. A quotient outside the Integer range
         ''' makes CInt throw OverflowException.
         ''' </summary>
-        Public Function Snap(point2 As Vector3D, Optional applyGridFine As Boolean = True) As Vector3D
+        Public Function Snap(point As Vector3D, Optional applyGridFine As Boolean = True) As Vector3D
             If Not applyGridFine OrElse SnapEnabled Then
-                Dim num As Integer = CInt((point2.x - SizeMin.x) / Spacing)
-                Dim xVal As Double = SizeMin.x + Spacing * CDbl(num)
-                Dim num2 As Integer = CInt((point2.y - SizeMin.y) / Spacing)
-                Dim yVal As Double = SizeMin.y + Spacing * CDbl(num2)
-                Return New Vector3D(xVal, yVal, point2.z)
+                Dim xSteps As Integer = CInt((point.x - SizeMin.x) / Spacing)
+                Dim xVal As Double = SizeMin.x + Spacing * CDbl(xSteps)
+                Dim ySteps As Integer = CInt((point.y - SizeMin.y) / Spacing)
+                Dim yVal As Double = SizeMin.y + Spacing * CDbl(ySteps)
+                Return New Vector3D(xVal, yVal, point.z)
             Else
-                Return point2
+                Return point
             End If
         End Function
 

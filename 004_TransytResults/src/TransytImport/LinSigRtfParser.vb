@@ -247,12 +247,12 @@ Namespace TransytImport
         Public Overrides Sub OnKeywordIgnored(ByVal keyword As String, ByVal hasParameter As Boolean, ByVal parameter As Integer)
         End Sub
 
-        Public Overrides Sub OnText(ByVal text1 As String)
-            _mensajes.Add(String.Format("Text: {0}", text1))
+        Public Overrides Sub OnText(ByVal text As String)
+            _mensajes.Add(String.Format("Text: {0}", text))
 
             ' Each fragment gets a leading space, and Trim at par or cell removes the outer ones:
             ' "Stage" then "1" builds " Stage 1", stored as "Stage 1".
-            _varTexto &= " " + text1
+            _varTexto &= " " + text
         End Sub
 
     End Class

@@ -510,9 +510,9 @@ Partial Public Class AutomaticNamer
     Private Function NextCopyTag() As String
         ' The counter starts at 1 and lives as long as this instance, so tags run xyz00001,
         ' xyz00002 and so on without repeating.
-        Dim num1 As String = "xyz" & CopyTagCounter.ToString("d5")
+        Dim copyTag As String = "xyz" & CopyTagCounter.ToString("d5")
         Me.CopyTagCounter += 1
-        Return num1
+        Return copyTag
     End Function
 
 
