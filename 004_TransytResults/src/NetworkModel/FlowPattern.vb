@@ -34,16 +34,15 @@ Public Class FlowPattern
     ''' the factor is unused.
     ''' </summary>
     Public Sub New(flowPatterIn As FlowPattern, flowIn As FrameworkModelUnits.Flow.UnitFlowPCU)
-        Dim num As Double = flowIn.hour / flowPatterIn.AverageFlow.hour
-        Dim flag As Boolean = flowPatterIn.AverageFlow.hour = 0.0 Or flowIn.hour = 0.0
+        Dim scaleFactor As Double = flowIn.hour / flowPatterIn.AverageFlow.hour
+        Dim hasZeroFlow As Boolean = flowPatterIn.AverageFlow.hour = 0.0 Or flowIn.hour = 0.0
 
-        Dim num2 As Integer = flowPatterIn._flows.Count
         ReDim _flows(flowPatterIn._flows.Count - 1)
         For i = 0 To flowPatterIn._flows.Count - 1
-            If flag Then
+            If hasZeroFlow Then
                 _flows(i) = flowIn
             Else
-                _flows(i) = flowPatterIn._flows(i) * num
+                _flows(i) = flowPatterIn._flows(i) * scaleFactor
             End If
         Next
         ComputeAverage()

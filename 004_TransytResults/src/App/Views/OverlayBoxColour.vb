@@ -187,13 +187,13 @@ Namespace App.Views
 
             Dim timestepPairs As New List(Of Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean))
 
-            For Each current As NetworkModel.Approach In stream.Links
+            For Each approach As NetworkModel.Approach In stream.Links
 
                 Dim upstreamSourceOnRouteOfInterest As Boolean = False
 
-                For Each current2 As LinkSource In current.UpstreamSources
+                For Each source As LinkSource In approach.UpstreamSources
 
-                    If (current2._upstreamLink.Id.StartsWith(sourceId & "/")) Then
+                    If (source._upstreamLink.Id.StartsWith(sourceId & "/")) Then
 
                         upstreamSourceOnRouteOfInterest = True
                     End If
@@ -201,7 +201,7 @@ Namespace App.Views
 
                 If (upstreamSourceOnRouteOfInterest) Then
 
-                    Dim stoplineSet As IStoplineSet = view.DataFileTransyt(segment)(current)
+                    Dim stoplineSet As IStoplineSet = view.DataFileTransyt(segment)(approach)
                     Dim currentLink As App.Stopline.Timesteps.LinkTimestepBase = stoplineSet.Results.timesteps(currentStep)
                     Dim nextLink As App.Stopline.Timesteps.LinkTimestepBase = stoplineSet.Results.timesteps(nextStep)
                     timestepPairs.Add(New Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean)(currentLink, nextLink, False))
@@ -246,14 +246,14 @@ Namespace App.Views
                 For Each current As Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean) In timestepPairs
 
                     Dim cell As CellTimestepBase = current.Item1.Cells(i)
-                    Dim cell2 As CellTimestepBase = current.Item2.Cells(i)
+                    Dim nextCell As CellTimestepBase = current.Item2.Cells(i)
 
                     flow += cell.Flow.hour
-                    nextFlow += cell2.Flow.hour
+                    nextFlow += nextCell.Flow.hour
                     occupancy += cell.Occupancy.value
-                    nextOccupancy += cell2.Occupancy.value
+                    nextOccupancy += nextCell.Occupancy.value
                     queue += cell.Queue.value
-                    nextQueue += cell2.Queue.value
+                    nextQueue += nextCell.Queue.value
                 Next
 
                 ' Blending happens after summing. The result therefore equals the sum of the
