@@ -270,7 +270,7 @@ Partial Public Class DataGridFileBound
                            ByVal mouseArgs As MouseEventArgs)
 
         Dim toolStripItem As ToolStripItem = Me._contextMenuColumnHeader.Items.Item("ctx_DelField")
-        Dim menuItem2 As ToolStripMenuItem = CType(Me._contextMenuColumnHeader.Items.Item("ctx_AddField"), ToolStripMenuItem)
+        Dim addFieldItem As ToolStripMenuItem = CType(Me._contextMenuColumnHeader.Items.Item("ctx_AddField"), ToolStripMenuItem)
 
         If Not column.Tag Is Nothing Then
             Dim dataGridField As SchemaColumn = DirectCast(column.Tag, SchemaColumn)
@@ -292,9 +292,9 @@ Partial Public Class DataGridFileBound
         ' The add menu is rebuilt on every open, after the previous items' handlers are unhooked.
         Me.ResetAddFieldMenu()
         Dim schema As SchemaElement = DatagridFields.xschema
-        Me.BuildAddFieldMenu(schema, True, Nothing, menuItem2)
+        Me.BuildAddFieldMenu(schema, True, Nothing, addFieldItem)
         'Define the "add new" column menu
-        menuItem2.Visible = UtilityRegistry.UtilDataGrid.CanAddColumns(Me._dataFile)
+        addFieldItem.Visible = UtilityRegistry.UtilDataGrid.CanAddColumns(Me._dataFile)
         Me._contextMenuColumnHeader.Show(CType(Me._datagridview, Windows.Forms.Control), mouseArgs.X, mouseArgs.Y)
 
     End Sub
@@ -303,12 +303,12 @@ Partial Public Class DataGridFileBound
         'Should I show the parent tag in here?
         If includeParent And Not schema.Parent Is Nothing Then
             'Yes show it as an extra option
-            Dim toolStripMenuItem As ToolStripMenuItem = New ToolStripMenuItem()
-            toolStripMenuItem.Text = Translator.Translate("[Parent item]")
-            parentMenu.DropDownItems.Add(toolStripMenuItem)
+            Dim parentMenuItem As ToolStripMenuItem = New ToolStripMenuItem()
+            parentMenuItem.Text = Translator.Translate("[Parent item]")
+            parentMenu.DropDownItems.Add(parentMenuItem)
             ' The parent submenu passes the current schema as the excluded child, so it does not
             ' list the branch the user came from. It goes on offering parents up to the root.
-            Me.BuildAddFieldMenu(schema.Parent, True, schema, toolStripMenuItem)
+            Me.BuildAddFieldMenu(schema.Parent, True, schema, parentMenuItem)
         End If
         For Each child As SchemaElement In schema.Children.Values
             ' Elements with MinMaxPresent are never offered as columns.
@@ -316,22 +316,22 @@ Partial Public Class DataGridFileBound
                 If child.Children.Count > 0 Then
                     Dim rule_object As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.BuildOutlineNode(Me._dataFile, child)
                     If rule_object.VisibleInReport Then
-                        Dim toolStripMenuItem2 As ToolStripMenuItem = New ToolStripMenuItem()
-                        toolStripMenuItem2.Text = rule_object.Heading
-                        parentMenu.DropDownItems.Add(toolStripMenuItem2)
+                        Dim sectionMenuItem As ToolStripMenuItem = New ToolStripMenuItem()
+                        sectionMenuItem.Text = rule_object.Heading
+                        parentMenu.DropDownItems.Add(sectionMenuItem)
                         ' Child sections are built without a parent entry, so the recursion only
                         ' moves down from here and cannot loop back up.
-                        Me.BuildAddFieldMenu(child, False, Nothing, toolStripMenuItem2)
+                        Me.BuildAddFieldMenu(child, False, Nothing, sectionMenuItem)
                     End If
                 Else
                     Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.BuildField(Me._dataFile, child)
                     If rule_object.IsVisible Then
-                        Dim toolStripMenuItem3 As ToolStripMenuItem = New ToolStripMenuItem()
-                        toolStripMenuItem3.Text = String.Format(Translator.Translate("Add '{0}'"), rule_object.DisplayName)
+                        Dim fieldMenuItem As ToolStripMenuItem = New ToolStripMenuItem()
+                        fieldMenuItem.Text = String.Format(Translator.Translate("Add '{0}'"), rule_object.DisplayName)
                         ' The Tag carries the schema element that AddFieldMenuItem_Click adds.
-                        toolStripMenuItem3.Tag = child
-                        parentMenu.DropDownItems.Add(toolStripMenuItem3)
-                        AddHandler toolStripMenuItem3.Click, AddressOf Me.AddFieldMenuItem_Click
+                        fieldMenuItem.Tag = child
+                        parentMenu.DropDownItems.Add(fieldMenuItem)
+                        AddHandler fieldMenuItem.Click, AddressOf Me.AddFieldMenuItem_Click
                     End If
                 End If
             End If
@@ -522,8 +522,8 @@ Partial Public Class DataGridFileBound
                 ' In table mode the items run across row 0: column c holds item c - 1, and column
                 ' 0 holds no item. For example, column 3 maps to item 2.
                 If hti.RowIndex = 0 And hti.ColumnIndex > 0 And hti.ColumnIndex <= Me._currentItemSet.FilteredItems.ActiveDataItems.Count Then
-                    Dim firstEntry3 As IModelObject = Me._currentItemSet.FilteredItems.ActiveDataItems(hti.ColumnIndex - 1).DataNode
-                    Me.ShowRowContextMenu(firstEntry3, e)
+                    Dim clickedNode As IModelObject = Me._currentItemSet.FilteredItems.ActiveDataItems(hti.ColumnIndex - 1).DataNode
+                    Me.ShowRowContextMenu(clickedNode, e)
                 End If
             Else
                 ' The clicked item is read from the row's own DataNodeRow tag, so grid rows need
@@ -532,7 +532,7 @@ Partial Public Class DataGridFileBound
                     'Get the originating item
                     Dim clickedRow As DataNodeRow = TryCast(DirectCast(sender, DataGridView).Rows(hti.RowIndex).Tag, DataNodeRow)
                     If clickedRow Is Nothing OrElse clickedRow._dataNode Is Nothing Then Exit Sub
-                    Dim firstEntry3 As IModelObject = clickedRow._dataNode
+                    Dim clickedNode As IModelObject = clickedRow._dataNode
                     'Is this part of a multiple section?
                     Dim list As New List(Of IModelObject)
                     For Each row As DataGridViewRow In DirectCast(sender, DataGridView).SelectedRows
@@ -540,11 +540,11 @@ Partial Public Class DataGridFileBound
                     Next
                     ' The multi-row menu is used only when the clicked row is itself one of two or
                     ' more selected rows. Otherwise the clicked row gets the single-row menu.
-                    If list.Count > 1 AndAlso list.Contains(firstEntry3) Then
+                    If list.Count > 1 AndAlso list.Contains(clickedNode) Then
                         'Show a different context menu
                         Me.ShowMultiRowContextMenu(list, e)
                     Else
-                        Me.ShowRowContextMenu(firstEntry3, e)
+                        Me.ShowRowContextMenu(clickedNode, e)
                     End If
                 End If
             End If
