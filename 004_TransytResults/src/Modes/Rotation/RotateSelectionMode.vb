@@ -262,8 +262,8 @@ Public Class RotateSelectionMode
 
 
         If TypeOf element Is ViewObjectLocalLocation Then
-            Dim viewObjectLocalLocation2 = DirectCast(element, ViewObjectLocalLocation)
-            Return {viewObjectLocalLocation2.Location.Position}
+            Dim localLocationView = DirectCast(element, ViewObjectLocalLocation)
+            Return {localLocationView.Location.Position}
         End If
 
         If TypeOf element Is MatrixViewObject Then
@@ -342,8 +342,8 @@ Public Class RotateSelectionMode
         End If
 
         If TypeOf element Is ViewObjectLocalLocation Then
-            Dim viewObjectLocalLocation2 = DirectCast(element, ViewObjectLocalLocation)
-            Return {viewObjectLocalLocation2.Location}
+            Dim localLocationView = DirectCast(element, ViewObjectLocalLocation)
+            Return {localLocationView.Location}
         End If
 
         If TypeOf element Is MatrixViewObject Then
@@ -465,15 +465,15 @@ Public Class RotateSelectionMode
         GL.GLBegin(GL.gl_TRIANGLE_FAN)
         GL.GLVertex3d(0.0, 0.0, 0.0)
         GL.GLVertex3d(Math.Sin(angle) * radius, Math.Cos(angle) * radius, 0.0)
-        Dim i2 = 50
+        Dim fanStep = 50
 
-        While i2 >= 0
-            If (i2 + 0) * stepAngle < angle Then
-                GL.GLVertex3d(Math.Sin((i2 + 0) * stepAngle) * radius, Math.Cos((i2 + 0) * stepAngle) * radius, 0.0)
+        While fanStep >= 0
+            If (fanStep + 0) * stepAngle < angle Then
+                GL.GLVertex3d(Math.Sin((fanStep + 0) * stepAngle) * radius, Math.Cos((fanStep + 0) * stepAngle) * radius, 0.0)
 
             End If
 
-            i2 -= 1
+            fanStep -= 1
         End While
 
         GL.GLEnd()

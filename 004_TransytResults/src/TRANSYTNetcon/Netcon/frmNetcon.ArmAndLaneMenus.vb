@@ -82,14 +82,14 @@ Partial Public Class frmNetcon
         Dim armCopy As Arm = CType(InsertElement(armToSplit, True), Arm)
         If armCopy Is Nothing Then Exit Sub
 
-        Dim p1 As Framework.GenericClasses.Geometry.Vector3D = armToSplit.Netcon.Bends.Bends.ToSortedList.First().Position.Value
-        Dim p2 As Framework.GenericClasses.Geometry.Vector3D = armToSplit.Netcon.Bends.Bends.ToSortedList.Last().Position.Value
-        Dim p0 As Framework.GenericClasses.Geometry.Vector3D = (p2 - p1).Normalized() * DataFileTransyt.TransytData.Netcon.Settings.Links.LinkArrowSize.Value * 5
-        Dim p5 As Framework.GenericClasses.Geometry.Vector3D = (p2 + p1) / 2
-        armToSplit.Netcon.Bends.Bends.ToSortedList.First().Position.Value = p5 + p0
+        Dim startPoint As Framework.GenericClasses.Geometry.Vector3D = armToSplit.Netcon.Bends.Bends.ToSortedList.First().Position.Value
+        Dim endPoint As Framework.GenericClasses.Geometry.Vector3D = armToSplit.Netcon.Bends.Bends.ToSortedList.Last().Position.Value
+        Dim halfGap As Framework.GenericClasses.Geometry.Vector3D = (endPoint - startPoint).Normalized() * DataFileTransyt.TransytData.Netcon.Settings.Links.LinkArrowSize.Value * 5
+        Dim midPoint As Framework.GenericClasses.Geometry.Vector3D = (endPoint + startPoint) / 2
+        armToSplit.Netcon.Bends.Bends.ToSortedList.First().Position.Value = midPoint + halfGap
         ' The copy, set off as copies are, runs from the old start, as a split link's copy does.
-        armCopy.Netcon.Bends.Bends.ToSortedList.First().Position.Value = p1
-        armCopy.Netcon.Bends.Bends.ToSortedList.Last().Position.Value = p5 - p0
+        armCopy.Netcon.Bends.Bends.ToSortedList.First().Position.Value = startPoint
+        armCopy.Netcon.Bends.Bends.ToSortedList.Last().Position.Value = midPoint - halfGap
 
         Dim copyStreams = armCopy.TrafficStreams.TrafficStreams.ToList()
         Dim index As Integer = 0
