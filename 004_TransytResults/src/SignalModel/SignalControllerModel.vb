@@ -335,46 +335,46 @@ Namespace SignalModel
         ''' </summary>
         Private Sub InitIntergreens()
             _intergreens = New Dictionary(Of PlanPhase, Dictionary(Of PlanPhase, Integer))
-            For Each mdmPhaseB1 As PlanPhase In _phases.Values
-                Intergreens.Add(mdmPhaseB1, New Dictionary(Of PlanPhase, Integer))
-                For Each mdmPhaseB2 As PlanPhase In _phases.Values
-                    Intergreens(mdmPhaseB1).Add(mdmPhaseB2, -1)
+            For Each fromPhase As PlanPhase In _phases.Values
+                Intergreens.Add(fromPhase, New Dictionary(Of PlanPhase, Integer))
+                For Each toPhase As PlanPhase In _phases.Values
+                    Intergreens(fromPhase).Add(toPhase, -1)
                 Next
             Next
         End Sub
 
         Private Sub InitClearanceTimes()
             _clearanceTimes = New Dictionary(Of PlanPhase, Dictionary(Of PlanPhase, Integer))
-            For Each mdmPhaseB1 As PlanPhase In _phases.Values
-                _clearanceTimes.Add(mdmPhaseB1, New Dictionary(Of PlanPhase, Integer))
-                For Each mdmPhaseB2 As PlanPhase In _phases.Values
-                    _clearanceTimes(mdmPhaseB1).Add(mdmPhaseB2, -1)
+            For Each fromPhase As PlanPhase In _phases.Values
+                _clearanceTimes.Add(fromPhase, New Dictionary(Of PlanPhase, Integer))
+                For Each toPhase As PlanPhase In _phases.Values
+                    _clearanceTimes(fromPhase).Add(toPhase, -1)
                 Next
             Next
         End Sub
 
         Private Sub LoadIntergreens()
             For Each igElement As TRANSYTDataModel.TRANSYTData.IGelement In XSignalController.IntergreenMatrix.IGelements
-                Dim mdmPhaseId1 = igElement.FromPhase.Value
-                Dim mdmPhaseId2 = igElement.ToPhase.Value
+                Dim fromPhaseId = igElement.FromPhase.Value
+                Dim toPhaseId = igElement.ToPhase.Value
 
                 ' Elements naming unknown phases are ignored here and when saving. Negative stored
                 ' values leave the pair unset, but DeriveClearance still runs for them.
-                If Me.Phases.ContainsKey(mdmPhaseId1) AndAlso Me.Phases.ContainsKey(mdmPhaseId2) Then
-                    Dim mdmPhase1 = Me.Phases(mdmPhaseId1)
-                    Dim mdmPhase2 = Me.Phases(mdmPhaseId2)
+                If Me.Phases.ContainsKey(fromPhaseId) AndAlso Me.Phases.ContainsKey(toPhaseId) Then
+                    Dim fromPhase = Me.Phases(fromPhaseId)
+                    Dim toPhase = Me.Phases(toPhaseId)
 
                     Dim singleClearanceInt = igElement.Value.Value
                     If singleClearanceInt >= 0 Then
-                        Me.Intergreens(mdmPhase1)(mdmPhase2) = singleClearanceInt
+                        Me.Intergreens(fromPhase)(toPhase) = singleClearanceInt
                     End If
 
                     Dim singleAllRedInt = igElement.ClearanceTime.Value
                     If singleAllRedInt >= 0 Then
-                        Me._clearanceTimes(mdmPhase1)(mdmPhase2) = singleAllRedInt
+                        Me._clearanceTimes(fromPhase)(toPhase) = singleAllRedInt
                     End If
 
-                    Me.DeriveClearance(mdmPhase1, mdmPhase2, singleClearanceInt, singleAllRedInt)
+                    Me.DeriveClearance(fromPhase, toPhase, singleClearanceInt, singleAllRedInt)
                 End If
 
             Next
@@ -401,11 +401,11 @@ Namespace SignalModel
 
 
                 If LibraryStages.ContainsKey(fromStageId) AndAlso LibraryStages.ContainsKey(toStageId) Then
-                    Dim gpmLibraryStage1 = LibraryStages(fromStageId)
-                    Dim gpmLibraryStage2 = LibraryStages(toStageId)
+                    Dim fromStage = LibraryStages(fromStageId)
+                    Dim toStage = LibraryStages(toStageId)
 
                     Dim banned As Boolean = interstageElement.Banned.Value
-                    _bannedStageChanges(gpmLibraryStage1)(gpmLibraryStage2) = banned
+                    _bannedStageChanges(fromStage)(toStage) = banned
                 End If
             Next
         End Sub
@@ -543,10 +543,10 @@ Namespace SignalModel
 
 
                 If _libraryStages.ContainsKey(fromStageId) AndAlso _libraryStages.ContainsKey(toStageId) Then
-                    Dim gpmLibraryStage1 = _libraryStages(fromStageId)
-                    Dim gpmLibraryStage2 = _libraryStages(toStageId)
+                    Dim fromStage = _libraryStages(fromStageId)
+                    Dim toStage = _libraryStages(toStageId)
 
-                    Dim num As Integer = App.SignalDefaults.DelayCalculator.CalculateInterstageTime(Me, gpmLibraryStage1, gpmLibraryStage2)
+                    Dim num As Integer = App.SignalDefaults.DelayCalculator.CalculateInterstageTime(Me, fromStage, toStage)
                     interstageElement.Value.Value = num
                 End If
             Next
@@ -554,14 +554,14 @@ Namespace SignalModel
 
         Private Sub SaveIntergreens()
             For Each igElement As TRANSYTDataModel.TRANSYTData.IGelement In XSignalController.IntergreenMatrix.IGelements
-                Dim mdmPhaseId1 = igElement.FromPhase.Value
-                Dim mdmPhaseId2 = igElement.ToPhase.Value
+                Dim fromPhaseId = igElement.FromPhase.Value
+                Dim toPhaseId = igElement.ToPhase.Value
 
-                If Me.Phases.ContainsKey(mdmPhaseId1) AndAlso Me.Phases.ContainsKey(mdmPhaseId2) Then
-                    Dim mdmPhase1 = Me.Phases(mdmPhaseId1)
-                    Dim mdmPhase2 = Me.Phases(mdmPhaseId2)
+                If Me.Phases.ContainsKey(fromPhaseId) AndAlso Me.Phases.ContainsKey(toPhaseId) Then
+                    Dim fromPhase = Me.Phases(fromPhaseId)
+                    Dim toPhase = Me.Phases(toPhaseId)
 
-                    igElement.Value.Value = Me.Intergreens(mdmPhase1)(mdmPhase2)
+                    igElement.Value.Value = Me.Intergreens(fromPhase)(toPhase)
                 End If
 
             Next
@@ -570,14 +570,14 @@ Namespace SignalModel
 
         Private Sub SaveClearanceTimes()
             For Each igElement As TRANSYTDataModel.TRANSYTData.IGelement In XSignalController.IntergreenMatrix.IGelements
-                Dim mdmPhaseId1 = igElement.FromPhase.Value
-                Dim mdmPhaseId2 = igElement.ToPhase.Value
+                Dim fromPhaseId = igElement.FromPhase.Value
+                Dim toPhaseId = igElement.ToPhase.Value
 
-                If Me.Phases.ContainsKey(mdmPhaseId1) AndAlso Me.Phases.ContainsKey(mdmPhaseId2) Then
-                    Dim mdmPhase1 = Me.Phases(mdmPhaseId1)
-                    Dim mdmPhase2 = Me.Phases(mdmPhaseId2)
+                If Me.Phases.ContainsKey(fromPhaseId) AndAlso Me.Phases.ContainsKey(toPhaseId) Then
+                    Dim fromPhase = Me.Phases(fromPhaseId)
+                    Dim toPhase = Me.Phases(toPhaseId)
 
-                    igElement.ClearanceTime.Value = Me._clearanceTimes(mdmPhase1)(mdmPhase2)
+                    igElement.ClearanceTime.Value = Me._clearanceTimes(fromPhase)(toPhase)
                 End If
 
             Next
@@ -975,15 +975,15 @@ Namespace SignalModel
         ''' which length is kept and which is derived from the phase transition time.
         ''' </summary>
         Public Sub UpdateDelayLengths()
-            For Each delaysGeneral1 As PhaseDelayBase In Me.Delays
-                If TypeOf delaysGeneral1 Is GainingDelay AndAlso Me._libraryStages.ContainsKey(delaysGeneral1.FromStage) AndAlso Me._libraryStages.ContainsKey(delaysGeneral1.ToStage) AndAlso Me._phases.ContainsKey(delaysGeneral1.Phase) Then
+            For Each delay As PhaseDelayBase In Me.Delays
+                If TypeOf delay Is GainingDelay AndAlso Me._libraryStages.ContainsKey(delay.FromStage) AndAlso Me._libraryStages.ContainsKey(delay.ToStage) AndAlso Me._phases.ContainsKey(delay.Phase) Then
 
-                    Dim delaysGaining As GainingDelay = TryCast(delaysGeneral1, GainingDelay)
+                    Dim delaysGaining As GainingDelay = TryCast(delay, GainingDelay)
 
                     If Me._gainingDelayType = Flag.Absolute Then
-                        Dim fromStage As PlanLibraryStage = _libraryStages(delaysGeneral1.FromStage)
-                        Dim toStage As PlanLibraryStage = _libraryStages(delaysGeneral1.ToStage)
-                        Dim phase As PlanPhase = _phases(delaysGeneral1.Phase)
+                        Dim fromStage As PlanLibraryStage = _libraryStages(delay.FromStage)
+                        Dim toStage As PlanLibraryStage = _libraryStages(delay.ToStage)
+                        Dim phase As PlanPhase = _phases(delay.Phase)
                         Dim num As Integer = App.SignalDefaults.DelayCalculator.CalculatePhaseTransitionTime(Me, fromStage, toStage, phase, False)
 
                         ' Example: transition 4, absolute 7 → relative 3; absolute 2 → relative 0.
@@ -992,9 +992,9 @@ Namespace SignalModel
 
 
                     If Me.GainingDelayType = Flag.Relative Then
-                        Dim fromStage As PlanLibraryStage = _libraryStages(delaysGeneral1.FromStage)
-                        Dim toStage As PlanLibraryStage = _libraryStages(delaysGeneral1.ToStage)
-                        Dim phase As PlanPhase = _phases(delaysGeneral1.Phase)
+                        Dim fromStage As PlanLibraryStage = _libraryStages(delay.FromStage)
+                        Dim toStage As PlanLibraryStage = _libraryStages(delay.ToStage)
+                        Dim phase As PlanPhase = _phases(delay.Phase)
 
                         'relative = absolute - count
                         'absolute = count + relative
@@ -1057,22 +1057,22 @@ Namespace SignalModel
 
             For Each transytSignalsGuiInterstageElement As TransytResults.InterstageElement In XSignalController.InterstageMatrix.ISelements
                 'Only stages present in the stage library are taken into account
-                Dim mdmStageId1 = transytSignalsGuiInterstageElement.FromStage.Value
-                Dim mdmStageId2 = transytSignalsGuiInterstageElement.ToStage.Value
+                Dim fromStageId = transytSignalsGuiInterstageElement.FromStage.Value
+                Dim toStageId = transytSignalsGuiInterstageElement.ToStage.Value
 
-                If LibraryStages.ContainsKey(mdmStageId1) AndAlso LibraryStages.ContainsKey(mdmStageId2) Then
-                    Dim mdmStage1 = LibraryStages(mdmStageId1)
-                    Dim mdmStage2 = LibraryStages(mdmStageId2)
+                If LibraryStages.ContainsKey(fromStageId) AndAlso LibraryStages.ContainsKey(toStageId) Then
+                    Dim fromStage = LibraryStages(fromStageId)
+                    Dim toStage = LibraryStages(toStageId)
 
                     'toId should not be equals to from
-                    If mdmStage1.Id <> mdmStage2.Id Then
-                        If _bannedStageChanges(mdmStage1)(mdmStage2) = False Then
+                    If fromStage.Id <> toStage.Id Then
+                        If _bannedStageChanges(fromStage)(toStage) = False Then
                             ' A change that appears in no stage sequence is skipped only when the
                             ' option says to assume it banned. And does not short-circuit, so
                             ' _missingStageTransitions is indexed whenever the option exists. It
                             ' must already contain both stages, as Rebuild arranges.
-                            If (_missingStageTransitionOptions Is Nothing) OrElse Not (_missingStageTransitions(mdmStage1)(mdmStage2) And (_missingStageTransitionOptions.Value = BendContracts.StageTransitionSetting.StageTransitionOptions.AssumeBanned)) Then
-                                For Each phaseId As String In mdmStage1.PhaseIds
+                            If (_missingStageTransitionOptions Is Nothing) OrElse Not (_missingStageTransitions(fromStage)(toStage) And (_missingStageTransitionOptions.Value = BendContracts.StageTransitionSetting.StageTransitionOptions.AssumeBanned)) Then
+                                For Each phaseId As String In fromStage.PhaseIds
                                     If Phases.Keys.Contains(phaseId) Then
                                         Dim mdmPhase = Phases(phaseId)
                                         'Those phases with no greenperiods are excluded
@@ -1082,7 +1082,7 @@ Namespace SignalModel
                                             If Not ((mdmPhase.GreenPeriods.Count = 1) And (mdmPhase.GreenPeriods.First.Length = _cycleTime)) Then
                                                 Dim delayLength As Integer = 0
 
-                                                Dim item As LosingDelay = App.SignalDefaults.DelayCalculator.FindClearanceDelay(Me, mdmPhase.Id, mdmStage1.Id, mdmStage2.Id)
+                                                Dim item As LosingDelay = App.SignalDefaults.DelayCalculator.FindClearanceDelay(Me, mdmPhase.Id, fromStage.Id, toStage.Id)
 
                                                 ' A change with no clearance delay counts as 0,
                                                 ' which leaves the controller minimum equal to the
