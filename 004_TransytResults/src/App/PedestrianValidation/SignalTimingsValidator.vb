@@ -38,17 +38,17 @@ Friend Class SignalTimingsValidator
             ' A delay's phase may be blank, but its from and to stages must always exist. Each
             ' missing reference is reported separately, so one delay can give three errors.
             For Each delay As PhaseDelay In stream.Delays.Delays
-                Dim value As String = delay.Phase.Value
-                Dim value2 As String = delay.FromStage.Value
-                Dim value3 As String = delay.ToStage.Value
-                If value <> "" AndAlso stream.getPhaseObj(value) Is Nothing Then
-                    issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, Translator.Translate("Signal Timings"), String.Format(Translator.Translate("Controller Stream {0}: Delay {1}->{2}; Phase ""{3}"" is missing"), New Object() {streamId, value2, value3, value}), "Signal Timings", delay)
+                Dim phaseId As String = delay.Phase.Value
+                Dim fromStageId As String = delay.FromStage.Value
+                Dim toStageId As String = delay.ToStage.Value
+                If phaseId <> "" AndAlso stream.getPhaseObj(phaseId) Is Nothing Then
+                    issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, Translator.Translate("Signal Timings"), String.Format(Translator.Translate("Controller Stream {0}: Delay {1}->{2}; Phase ""{3}"" is missing"), New Object() {streamId, fromStageId, toStageId, phaseId}), "Signal Timings", delay)
                 End If
-                If stream.getLibraryStageObjByID(value2) Is Nothing Then
-                    issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, Translator.Translate("Signal Timings"), String.Format(Translator.Translate("Controller Stream {0}: Delay {1}->{2}; 'From' Stage ""{3}"" is missing"), New Object() {streamId, value2, value3, value2}), "Signal Timings", delay)
+                If stream.getLibraryStageObjByID(fromStageId) Is Nothing Then
+                    issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, Translator.Translate("Signal Timings"), String.Format(Translator.Translate("Controller Stream {0}: Delay {1}->{2}; 'From' Stage ""{3}"" is missing"), New Object() {streamId, fromStageId, toStageId, fromStageId}), "Signal Timings", delay)
                 End If
-                If stream.getLibraryStageObjByID(value3) Is Nothing Then
-                    issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, Translator.Translate("Signal Timings"), String.Format(Translator.Translate("Controller Stream {0}: Delay {1}->{2}; 'To' Stage ""{3}"" is missing"), New Object() {streamId, value2, value3, value3}), "Signal Timings", delay)
+                If stream.getLibraryStageObjByID(toStageId) Is Nothing Then
+                    issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, Translator.Translate("Signal Timings"), String.Format(Translator.Translate("Controller Stream {0}: Delay {1}->{2}; 'To' Stage ""{3}"" is missing"), New Object() {streamId, fromStageId, toStageId, toStageId}), "Signal Timings", delay)
                 End If
             Next
         Next

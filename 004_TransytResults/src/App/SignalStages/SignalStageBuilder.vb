@@ -34,8 +34,8 @@ Namespace App.SignalStages
       For Each phase As SignalPhase In phases.Phases
         Dim col As Integer = 1
         Phs.Add(cur, phase.UniqueID.Value)
-        For Each phase2 As SignalPhase In phases.Phases
-          Dim val As IGelement = controllerStream.IntergreenMatrix.FromToElement(phase.UniqueID.Value, phase2.UniqueID.Value)
+        For Each otherPhase As SignalPhase In phases.Phases
+          Dim val As IGelement = controllerStream.IntergreenMatrix.FromToElement(phase.UniqueID.Value, otherPhase.UniqueID.Value)
           ' True only for an intergreen of exactly -1, meaning no intergreen for that ordered
           ' pair.
           conmat(cur, col) = (val.Value.Value = -1)
