@@ -360,17 +360,17 @@ Partial Public Class AutomaticNamer
                     If trafficStreamSource.SourceType.Value = SourceTypeNode.SourceKind.TrafficStream Then
                         ' Only upstream streams that belong to no node and are still unused are
                         ' pulled in next to the current arm.
-                        Dim ri2 As RenamingItem = Me.FindUnnodedTrafficStreamItem(trafficStreamSource.SourceTrafficStream.Value, unusedItems)
-                        If Not ri2 Is Nothing Then
-                            Dim existingLinkName As String = ri2.GetIdentifierFor(parentItem.ItemType)
+                        Dim sourceItem As RenamingItem = Me.FindUnnodedTrafficStreamItem(trafficStreamSource.SourceTrafficStream.Value, unusedItems)
+                        If Not sourceItem Is Nothing Then
+                            Dim existingLinkName As String = sourceItem.GetIdentifierFor(parentItem.ItemType)
                             ' A source already tied to another parent ends the walk for all
                             ' remaining sources of this arm.
                             If Not String.IsNullOrEmpty(existingLinkName) AndAlso Not existingLinkName = parentItem.ExistingName Then Exit Sub
                             ' Inserting right after the current item keeps each chain of sources
                             ' together; later sources end up ahead of earlier ones.
-                            orderedItems.Insert(orderedItems.IndexOf(currentItem) + 1, ri2)
-                            unusedItems.Remove(ri2)
-                            FollowArmSources(ri2, orderedItems, unusedItems, parentItem)
+                            orderedItems.Insert(orderedItems.IndexOf(currentItem) + 1, sourceItem)
+                            unusedItems.Remove(sourceItem)
+                            FollowArmSources(sourceItem, orderedItems, unusedItems, parentItem)
                         End If
                     End If
                 Next
@@ -378,10 +378,10 @@ Partial Public Class AutomaticNamer
                 ' A stream with no sources but an entry is paired with its origin-destination exit
                 ' instead.
                 If Not stream.Sources.Entry Is Nothing Then
-                    Dim ri2 As RenamingItem = Me.FindExitItem(stream.DisplayID.ToString, unusedItems, Region2.Arm)
-                    If Not ri2 Is Nothing Then
-                        currentItem.AssociatedExit = ri2
-                        unusedItems.Remove(ri2)
+                    Dim exitItem As RenamingItem = Me.FindExitItem(stream.DisplayID.ToString, unusedItems, Region2.Arm)
+                    If Not exitItem Is Nothing Then
+                        currentItem.AssociatedExit = exitItem
+                        unusedItems.Remove(exitItem)
                     End If
                 End If
             End If
@@ -399,15 +399,15 @@ Partial Public Class AutomaticNamer
         If currentLink.Sources.Sources.Count > 0 Then
             For Each linkSource In currentLink.Sources.Sources
                 If linkSource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link Then
-                    Dim ri2 As RenamingItem = Me.FindUnnodedLinkItem(linkSource.SourceLink.Value, unusedItems)
-                    If Not ri2 Is Nothing Then
-                        Dim existingLinkName As String = ri2.GetIdentifierFor(parentItem.ItemType)
+                    Dim sourceItem As RenamingItem = Me.FindUnnodedLinkItem(linkSource.SourceLink.Value, unusedItems)
+                    If Not sourceItem Is Nothing Then
+                        Dim existingLinkName As String = sourceItem.GetIdentifierFor(parentItem.ItemType)
                         ' A source already tied to a different parent ends the walk for all
                         ' remaining sources of this link.
                         If Not String.IsNullOrEmpty(existingLinkName) AndAlso Not existingLinkName = parentItem.ExistingName Then Exit Sub
-                        orderedItems.Insert(orderedItems.IndexOf(currentItem) + 1, ri2)
-                        unusedItems.Remove(ri2)
-                        FollowLinkSources(ri2, orderedItems, unusedItems, parentItem)
+                        orderedItems.Insert(orderedItems.IndexOf(currentItem) + 1, sourceItem)
+                        unusedItems.Remove(sourceItem)
+                        FollowLinkSources(sourceItem, orderedItems, unusedItems, parentItem)
                     End If
                 End If
             Next
@@ -415,10 +415,10 @@ Partial Public Class AutomaticNamer
             ' A link with no sources but an entry is paired with its origin-destination exit,
             ' which is later named with the "x" suffix.
             If Not currentLink.Sources.Entry Is Nothing Then
-                Dim ri2 As RenamingItem = Me.FindExitItem(currentLink.UniqueID.Value, unusedItems, Region2.Link)
-                If Not ri2 Is Nothing Then
-                    currentItem.AssociatedExit = ri2
-                    unusedItems.Remove(ri2)
+                Dim exitItem As RenamingItem = Me.FindExitItem(currentLink.UniqueID.Value, unusedItems, Region2.Link)
+                If Not exitItem Is Nothing Then
+                    currentItem.AssociatedExit = exitItem
+                    unusedItems.Remove(exitItem)
                 End If
             End If
         End If
