@@ -564,11 +564,11 @@ Namespace DiagramNodes
         ''' </summary>
         Protected Overrides Sub OnRecalculated()
 
-            Dim Distance12 As Double = (Position.Value - _topNode.Position.Value).Length()
+            Dim topDistance As Double = (Position.Value - _topNode.Position.Value).Length()
 
             'FORCE DISTANCE BETWEEN NODES
-            If Distance12 < 10 Then
-                If Distance12 = 0 Then
+            If topDistance < 10 Then
+                If topDistance = 0 Then
 
                     ' With no direction to keep, the top is placed 10 units in +y from the centre.
                     _topNode.Position.RawValue = Position.RawValue + New Vector3D(0, 10, 0)

@@ -113,7 +113,7 @@ Namespace App.Views
                 Dim occupancy As Double = 0.0R
                 Dim nextOccupancy As Double = 0.0R
                 Dim cell As CellTimestepBase = currentLink.Cells(i)
-                Dim cell2 As CellTimestepBase = nextLink.Cells(i)
+                Dim nextCell As CellTimestepBase = nextLink.Cells(i)
 
                 ' Only SourceStoplineTimestep cells carry a per-source split. Other cells add 0 to
                 ' both series, so the series length still equals the cell count. The next
@@ -122,13 +122,13 @@ Namespace App.Views
                 If (TypeOf cell Is SourceStoplineTimestep) Then
 
                     Dim sourceCell As SourceStoplineTimestep = DirectCast(cell, SourceStoplineTimestep)
-                    Dim sourceCell2 As SourceStoplineTimestep = DirectCast(cell2, SourceStoplineTimestep)
+                    Dim nextSourceCell As SourceStoplineTimestep = DirectCast(nextCell, SourceStoplineTimestep)
 
                     flow += sourceCell.FlowBySource(source).hour
-                    nextFlow += sourceCell2.FlowBySource(source).hour
+                    nextFlow += nextSourceCell.FlowBySource(source).hour
 
                     occupancy += sourceCell.OccupancyBySource(source).value
-                    nextOccupancy += sourceCell2.OccupancyBySource(source).value
+                    nextOccupancy += nextSourceCell.OccupancyBySource(source).value
                 End If
 
                 ' With smoothing on, a fraction of 0.25 moving from 400 to 800 gives 400 + 0.25 *
@@ -406,9 +406,9 @@ Namespace App.Views
             For Each current As NetworkModel.Approach In stream.Links
 
                 Dim stoplineSet As IStoplineSet = view.DataFileTransyt(segment)(current)
-                Dim timestep0 As App.Stopline.Timesteps.LinkTimestepBase = stoplineSet.Results.timesteps(currentStep)
-                Dim timestep1 As App.Stopline.Timesteps.LinkTimestepBase = stoplineSet.Results.timesteps(nextStep)
-                timestepPairs.Add(New Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean)(timestep0, timestep1, False))
+                Dim currentTimestep As App.Stopline.Timesteps.LinkTimestepBase = stoplineSet.Results.timesteps(currentStep)
+                Dim nextTimestep As App.Stopline.Timesteps.LinkTimestepBase = stoplineSet.Results.timesteps(nextStep)
+                timestepPairs.Add(New Tuple(Of App.Stopline.Timesteps.LinkTimestepBase, App.Stopline.Timesteps.LinkTimestepBase, Boolean)(currentTimestep, nextTimestep, False))
             Next
 
             Return CombineTimesteps(view, timestepPairs, fraction)
