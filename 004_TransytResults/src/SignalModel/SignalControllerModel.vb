@@ -416,8 +416,8 @@ Namespace SignalModel
         Private Sub LoadPhases()
             _phases = New Dictionary(Of String, PlanPhase)
             For Each signalPhase As TRANSYTDataModel.TRANSYTData.SignalPhase In XSignalController.Phases.Phases
-                Dim htmlgDTPhase As PlanPhase = New PlanPhase(Me, signalPhase)
-                _phases.Add(htmlgDTPhase.Id, htmlgDTPhase)
+                Dim phase As PlanPhase = New PlanPhase(Me, signalPhase)
+                _phases.Add(phase.Id, phase)
             Next
         End Sub
 
@@ -430,11 +430,11 @@ Namespace SignalModel
             For Each phaseDelay As TRANSYTDataModel.TRANSYTData.PhaseDelay In XSignalController.Delays.Delays
                 Select Case PhaseDelayBase.GetDelayKind(phaseDelay)
                     Case Rank.Losing
-                        Dim htmlgDTDifferentialDelay As LosingDelay = New LosingDelay(phaseDelay)
-                        Me._delays.Add(htmlgDTDifferentialDelay)
+                        Dim delay As LosingDelay = New LosingDelay(phaseDelay)
+                        Me._delays.Add(delay)
                     Case Rank.Gaining
-                        Dim htmlgDTGainingDelay As GainingDelay = New GainingDelay(phaseDelay)
-                        Me._delays.Add(htmlgDTGainingDelay)
+                        Dim delay As GainingDelay = New GainingDelay(phaseDelay)
+                        Me._delays.Add(delay)
                 End Select
             Next
         End Sub
@@ -614,14 +614,14 @@ Namespace SignalModel
 
             Dim unusedLibraryStages As List(Of TRANSYTDataModel.TRANSYTData.LibraryStage) = New List(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(stageLibrary.LibraryStages)
 
-            For Each htmlgDTLibraryStage As PlanLibraryStage In nonDummyStages
-                If htmlgDTLibraryStage.XLibraryStage Is Nothing Then
-                    htmlgDTLibraryStage.AttachLibraryStage(Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(stageLibrary))
+            For Each stage As PlanLibraryStage In nonDummyStages
+                If stage.XLibraryStage Is Nothing Then
+                    stage.AttachLibraryStage(Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(stageLibrary))
 
-                    htmlgDTLibraryStage.XLibraryStage.UniqueID.Value = htmlgDTLibraryStage.Id
-                    Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me.DataFile, htmlgDTLibraryStage.XLibraryStage, True, False, False, True)
+                    stage.XLibraryStage.UniqueID.Value = stage.Id
+                    Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me.DataFile, stage.XLibraryStage, True, False, False, True)
                 Else
-                    unusedLibraryStages.Remove(htmlgDTLibraryStage.XLibraryStage)
+                    unusedLibraryStages.Remove(stage.XLibraryStage)
                 End If
             Next
 
@@ -629,8 +629,8 @@ Namespace SignalModel
                 stageLibrary.LibraryStages.Remove(libraryStage)
             Next
 
-            For Each htmlgDTLibraryStage As PlanLibraryStage In nonDummyStages
-                htmlgDTLibraryStage.SaveToLibraryStage()
+            For Each stage As PlanLibraryStage In nonDummyStages
+                stage.SaveToLibraryStage()
             Next
         End Sub
 
@@ -693,8 +693,8 @@ Namespace SignalModel
 
             Me.RenumberIndexes(list)
 
-            For Each htmlgDTDelay As PhaseDelayBase In Me.Delays
-                htmlgDTDelay.Apply()
+            For Each delay As PhaseDelayBase In Me.Delays
+                delay.Apply()
             Next
 
 
@@ -759,9 +759,9 @@ Namespace SignalModel
                 Dim greenPeriodsStream As TransytResults.GreenPeriodCollection = phase.XPhase.GreenPeriods
                 Dim unusedGreenPeriods As List(Of TRANSYTDataModel.TRANSYTData.GreenPeriod) = New List(Of TRANSYTDataModel.TRANSYTData.GreenPeriod)(greenPeriodsStream.GreenPeriods)
 
-                For Each htmlgDTGreenPeriod As PhaseGreenPeriod In phase.GreenPeriods
-                    If htmlgDTGreenPeriod.XGreenPeriod IsNot Nothing AndAlso Not htmlgDTGreenPeriod.XGreenPeriod.IsDisposed Then
-                        unusedGreenPeriods.Remove(htmlgDTGreenPeriod.XGreenPeriod)
+                For Each greenPeriod As PhaseGreenPeriod In phase.GreenPeriods
+                    If greenPeriod.XGreenPeriod IsNot Nothing AndAlso Not greenPeriod.XGreenPeriod.IsDisposed Then
+                        unusedGreenPeriods.Remove(greenPeriod.XGreenPeriod)
                     End If
                 Next
 
@@ -873,8 +873,8 @@ Namespace SignalModel
 
 
         Public Sub UpdatePhaseGreenPeriods()
-            For Each htmlgDTPhase As PlanPhase In _phases.Values
-                htmlgDTPhase.SyncGreenPeriods()
+            For Each phase As PlanPhase In _phases.Values
+                phase.SyncGreenPeriods()
             Next
         End Sub
 
@@ -927,12 +927,12 @@ Namespace SignalModel
 
                 Dim stageMinimum As Integer = 0
 
-                For Each htmlgDTPhase As PlanPhase In Me.Phases.Values
-                    For Each htmlgDTGreenPeriod As PhaseGreenPeriod In htmlgDTPhase.GreenPeriods
-                        If (htmlgDTGreenPeriod.StartStage.Equals(stage)) And (htmlgDTGreenPeriod.EndStage.Equals(nextStage)) Then
-                            Dim greenBeforeStart As Integer = Me.WrapToCycle(stage.StartTime - htmlgDTGreenPeriod.StartTime)
-                            Dim greenAfterEnd As Integer = Me.WrapToCycle(htmlgDTGreenPeriod.EndTime - stage.EndTime)
-                            Dim number = (htmlgDTPhase.Minimum - greenBeforeStart - greenAfterEnd)
+                For Each phase As PlanPhase In Me.Phases.Values
+                    For Each greenPeriod As PhaseGreenPeriod In phase.GreenPeriods
+                        If (greenPeriod.StartStage.Equals(stage)) And (greenPeriod.EndStage.Equals(nextStage)) Then
+                            Dim greenBeforeStart As Integer = Me.WrapToCycle(stage.StartTime - greenPeriod.StartTime)
+                            Dim greenAfterEnd As Integer = Me.WrapToCycle(greenPeriod.EndTime - stage.EndTime)
+                            Dim number = (phase.Minimum - greenBeforeStart - greenAfterEnd)
 
                             stageMinimum = Math.Max(stageMinimum, number)
                         End If
@@ -1050,15 +1050,15 @@ Namespace SignalModel
             ' below, so a delay length of 9999 or more counts as none.
             Dim maxValue As Integer = 9999
 
-            For Each htmlgDTPhase As PlanPhase In _phases.Values
-                dictionary.Add(htmlgDTPhase.Id, maxValue)
+            For Each phase As PlanPhase In _phases.Values
+                dictionary.Add(phase.Id, maxValue)
             Next
 
 
-            For Each transytSignalsGuiInterstageElement As TransytResults.InterstageElement In XSignalController.InterstageMatrix.ISelements
+            For Each interstageElement As TransytResults.InterstageElement In XSignalController.InterstageMatrix.ISelements
                 'Only stages present in the stage library are taken into account
-                Dim fromStageId = transytSignalsGuiInterstageElement.FromStage.Value
-                Dim toStageId = transytSignalsGuiInterstageElement.ToStage.Value
+                Dim fromStageId = interstageElement.FromStage.Value
+                Dim toStageId = interstageElement.ToStage.Value
 
                 If LibraryStages.ContainsKey(fromStageId) AndAlso LibraryStages.ContainsKey(toStageId) Then
                     Dim fromStage = LibraryStages(fromStageId)
@@ -1104,12 +1104,12 @@ Namespace SignalModel
                 End If
             Next
 
-            For Each transytSignalsGuiPhase As PlanPhase In _phases.Values
-                If dictionary(transytSignalsGuiPhase.Id) >= maxValue Then
-                    dictionary(transytSignalsGuiPhase.Id) = 0
+            For Each phase As PlanPhase In _phases.Values
+                If dictionary(phase.Id) >= maxValue Then
+                    dictionary(phase.Id) = 0
                 End If
 
-                transytSignalsGuiPhase.ControllerMinimum = Math.Max((transytSignalsGuiPhase.Minimum - dictionary(transytSignalsGuiPhase.Id)), 1)
+                phase.ControllerMinimum = Math.Max((phase.Minimum - dictionary(phase.Id)), 1)
             Next
         End Sub
 
@@ -1119,9 +1119,9 @@ Namespace SignalModel
         Public Function TotalStageTime() As Integer
             Dim totalTime As Integer = 0
 
-            For Each transytSignalsGuiResultantStage As TransytSignals.Model.GuiResultantStage In ResultantStages
-                Dim lostTime As Integer = App.SignalDefaults.DelayCalculator.GetLostTimeToNext(Me, transytSignalsGuiResultantStage)
-                totalTime += transytSignalsGuiResultantStage.StageMinimum + lostTime
+            For Each resultantStage As TransytSignals.Model.GuiResultantStage In ResultantStages
+                Dim lostTime As Integer = App.SignalDefaults.DelayCalculator.GetLostTimeToNext(Me, resultantStage)
+                totalTime += resultantStage.StageMinimum + lostTime
             Next
 
             Return totalTime

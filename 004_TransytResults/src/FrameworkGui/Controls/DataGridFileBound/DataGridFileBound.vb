@@ -138,10 +138,10 @@ Partial Public Class DataGridFileBound
         Dim addItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_Add")
         Dim addNewItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_AddNew")
         Dim removableNodes As New List(Of IModelObject)()
-        For Each entry3_Node As IModelObject In nodes
+        For Each node As IModelObject In nodes
             ' Each node is replaced by the last entry GetAncestorChain returns, as in the single-row
             ' menu. Nodes with an empty result, or that CanRemove rejects, are left out.
-            Dim ancestorChain As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(entry3_Node, False)
+            Dim ancestorChain As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(node, False)
             If ancestorChain.Count > 0 Then
                 Dim targetNode As IModelObject = ancestorChain.Item(ancestorChain.Count - 1)
                 If RuleRegistry.AddRemoveRules.CanRemove(Me._dataFile, targetNode) Then
@@ -170,32 +170,32 @@ Partial Public Class DataGridFileBound
     ''' Handles a right-click event in the Row Header by showing the row menu.
     ''' Checks to see whether the rule protects against add-duplication etc
     ''' </summary>
-    ''' <param name="entry3_Node"></param>
+    ''' <param name="node"></param>
     ''' <param name="mouseArgs"></param>
-    Private Sub ShowRowContextMenu(ByVal entry3_Node As IModelObject, ByVal mouseArgs As MouseEventArgs)
+    Private Sub ShowRowContextMenu(ByVal node As IModelObject, ByVal mouseArgs As MouseEventArgs)
         Dim toolStripItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_Add")
         Dim addNewItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_AddNew")
         Dim toolStripItem2 As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_Del")
-        Me.ConfigureRowMenuItems(entry3_Node, toolStripItem, addNewItem, toolStripItem2)
+        Me.ConfigureRowMenuItems(node, toolStripItem, addNewItem, toolStripItem2)
 
         Me._contextMenuRowHeader.Show(CType(Me._datagridview, Windows.Forms.Control), mouseArgs.X, mouseArgs.Y)
 
     End Sub
 
-    Private Sub ConfigureRowMenuItems(ByVal entry3_Node As IModelObject, ByVal addItem As ToolStripItem, ByVal addNewItem As ToolStripItem, ByVal deleteItem As ToolStripItem)
+    Private Sub ConfigureRowMenuItems(ByVal node As IModelObject, ByVal addItem As ToolStripItem, ByVal addNewItem As ToolStripItem, ByVal deleteItem As ToolStripItem)
         'temporary fix until we get multiselect on row headers working
-        Dim list As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(entry3_Node, False)
+        Dim list As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(node, False)
         If list.Count > 0 Then
             ' An empty result leaves the clicked node unchanged.
-            entry3_Node = list.Item(list.Count - 1)
+            node = list.Item(list.Count - 1)
         End If
 
 
-        Dim entry3_Schema As SchemaElement = entry3_Node.Schema
-        Dim text As String = DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(Me._dataFile, entry3_Node, True)
+        Dim schema As SchemaElement = node.Schema
+        Dim text As String = DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(Me._dataFile, node, True)
         ' Both add items depend on CanAdd; only delete uses CanRemove.
-        Dim copies_ok As Boolean = RuleRegistry.AddRemoveRules.CanAdd(Me._dataFile, entry3_Node)
-        Dim flag As Boolean = RuleRegistry.AddRemoveRules.CanRemove(Me._dataFile, entry3_Node)
+        Dim copies_ok As Boolean = RuleRegistry.AddRemoveRules.CanAdd(Me._dataFile, node)
+        Dim flag As Boolean = RuleRegistry.AddRemoveRules.CanRemove(Me._dataFile, node)
         'Add a copy menu item
 
         If copies_ok Then
@@ -204,7 +204,7 @@ Partial Public Class DataGridFileBound
             addItem.Text = String.Format(Translator.Translate("Add a copy of {0}"), text)
             ' The Tag carries the node to the click handler and is Nothing whenever the item is
             ' disabled.
-            addItem.Tag = entry3_Node
+            addItem.Tag = node
         Else
             addItem.Enabled = False
             addItem.Visible = True
@@ -216,8 +216,8 @@ Partial Public Class DataGridFileBound
         If copies_ok Then
             addNewItem.Enabled = True
             addNewItem.Visible = True
-            addNewItem.Text = String.Format(Translator.Translate("Add a new {0}"), entry3_Schema.DisplayName)
-            addNewItem.Tag = entry3_Node
+            addNewItem.Text = String.Format(Translator.Translate("Add a new {0}"), schema.DisplayName)
+            addNewItem.Tag = node
         Else
             addNewItem.Enabled = False
             addNewItem.Visible = True
@@ -229,7 +229,7 @@ Partial Public Class DataGridFileBound
         If flag Then
             deleteItem.Enabled = True
             deleteItem.Text = String.Format(Translator.Translate("Delete {0}"), text)
-            deleteItem.Tag = entry3_Node
+            deleteItem.Tag = node
         Else
             deleteItem.Enabled = False
             deleteItem.Text = Translator.Translate("Unable to delete")
@@ -237,22 +237,22 @@ Partial Public Class DataGridFileBound
         End If
     End Sub
     Private Sub CtxAdd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ctxAdd.Click
-        Dim entry3_Node As IModelObject = CType(CType(sender, ToolStripItem).Tag, IModelObject)
-        Dim copy_from As IModelObject = DataModelUtilities.UtilDataModelGenericModification.ResolveNodeFromParent(entry3_Node)
+        Dim node As IModelObject = CType(CType(sender, ToolStripItem).Tag, IModelObject)
+        Dim copy_from As IModelObject = DataModelUtilities.UtilDataModelGenericModification.ResolveNodeFromParent(node)
         DataModelUtilities.UtilDataModelGenericModification.AddNode(Me._dataFile, copy_from, False, True, True, True, Nothing)
     End Sub
     Private Sub CtxAddNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ctxAddNew.Click
-        Dim entry3_Node As IModelObject = CType(CType(sender, ToolStripItem).Tag, IModelObject)
-        Dim entry3_Schema As SchemaElement = entry3_Node.Schema
-        DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(Me._dataFile, entry3_Node.Parent, entry3_Schema, False, True)
+        Dim node As IModelObject = CType(CType(sender, ToolStripItem).Tag, IModelObject)
+        Dim schema As SchemaElement = node.Schema
+        DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(Me._dataFile, node.Parent, schema, False, True)
     End Sub
 
     Private Sub CtxDel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ctxDel.Click
         Dim toolStripItem As ToolStripItem = DirectCast(sender, ToolStripItem)
         ' The Tag is either one node from the single-row menu or a list from the multi-row menu.
-        Dim entry3_Node As IModelObject = TryCast(toolStripItem.Tag, IModelObject)
-        If entry3_Node IsNot Nothing Then
-            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me._dataFile, entry3_Node, False)
+        Dim node As IModelObject = TryCast(toolStripItem.Tag, IModelObject)
+        If node IsNot Nothing Then
+            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me._dataFile, node, False)
         Else
             Dim list As List(Of IModelObject) = TryCast(toolStripItem.Tag, List(Of IModelObject))
             If list IsNot Nothing Then
@@ -447,8 +447,8 @@ Partial Public Class DataGridFileBound
                 For Each column As SchemaColumn In New List(Of SchemaColumn)(schemaColumns)
                     Dim flag As Boolean = False
                     For Each row As DataNodeRow In dataRows
-                        Dim eNTRY3_Child As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectValue(row._dataNode, column._xPath)
-                        Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(Me._dataFile, eNTRY3_Child)
+                        Dim child As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectValue(row._dataNode, column._xPath)
+                        Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(Me._dataFile, child)
                         If rule_object.IsVisible Then
                             flag = True
                         End If
@@ -563,9 +563,9 @@ Partial Public Class DataGridFileBound
                 ' item c - 1. Each matching cell sets the active node in turn, so the last one in
                 ' SelectedCells wins.
                 If dataGridViewCell.RowIndex = 0 And dataGridViewCell.ColumnIndex > 0 AndAlso Me._currentItemSet.ActiveDataItems.Count > dataGridViewCell.ColumnIndex - 1 Then
-                    Dim entry3_Node As IModelObject = Me._currentItemSet.FilteredItems.ActiveDataItems(dataGridViewCell.ColumnIndex - 1).DataNode
+                    Dim node As IModelObject = Me._currentItemSet.FilteredItems.ActiveDataItems(dataGridViewCell.ColumnIndex - 1).DataNode
                     If Me.AllowProgramUpdates Then
-                        Me._dataFile.SelectedItems.SetActiveDataNode(Me, entry3_Node)
+                        Me._dataFile.SelectedItems.SetActiveDataNode(Me, node)
                     End If
                 End If
             Next
