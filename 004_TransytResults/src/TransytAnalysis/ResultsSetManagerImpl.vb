@@ -4,7 +4,7 @@ Namespace TransytAnalysis
 ''' timings, and the first starts at the start time of the current demand set.
 ''' </summary>
 Friend Class ResultsSetManagerImpl
-    Inherits Animation.TimeSegmentManager2
+    Inherits Animation.TimeSegmentController
 
     Public Sub New(ByVal dataFileIn As Framework.DataFileNS.DataFile)
         MyBase.New(dataFileIn)

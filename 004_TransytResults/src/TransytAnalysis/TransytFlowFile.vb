@@ -10,7 +10,7 @@ Imports Cpdm.Units
 
 Namespace TransytAnalysis
     Class TransytFlowFile
-        Inherits DemandSetManager2
+        Inherits DemandDataSetManager
 
         Public Sub New(dataFileIn As Framework.DataFileNS.DataFile)
             MyBase.New(dataFileIn)

@@ -4,7 +4,7 @@ Namespace TransytAnalysis
 Friend Class TransytResultSetManager
     Inherits Framework.DataFileNS.DataSets.ResultDataSetManager
 
-    Public Sub New(ByVal datafileIn As Framework.DataFileNS.DataFile, ByVal demandSetManagerIn As DemandSets.DemandSetManager2, ByVal analysisSetManagerIn As Framework.DataFileNS.DataSets.AnalysisDataSetManager)
+    Public Sub New(ByVal datafileIn As Framework.DataFileNS.DataFile, ByVal demandSetManagerIn As DemandSets.DemandDataSetManager, ByVal analysisSetManagerIn As Framework.DataFileNS.DataSets.AnalysisDataSetManager)
         MyBase.New(datafileIn, demandSetManagerIn, analysisSetManagerIn)
     End Sub
 

@@ -37,12 +37,12 @@ Namespace Framework.DataFileNS
         ''' WithEvents connects the undo stack events to OnUndoStackChanged. The number of undo
         ''' points comes from the application settings.
         ''' </summary>
-        Protected WithEvents _undoManager As New UndoManager2(AppHost2.SettingsFramework.MaxUndoPoints, Me)
+        Protected WithEvents _undoManager As New NetworkUndoManager(AppHost2.SettingsFramework.MaxUndoPoints, Me)
         Private _dirty As Boolean = False
         Protected _analysisSetManager As AnalysisDataSetManager = Nothing
-        Protected _demandSetCollection As New DemandSetManager2(Me)
+        Protected _demandSetCollection As New DemandDataSetManager(Me)
         Protected _resultsSetManager As ResultDataSetManager = Nothing
-        Protected _timeSegmentController As TimeSegmentManager2
+        Protected _timeSegmentController As TimeSegmentController
         Protected _animationController As SimulationClock = Nothing
         Protected _unitRegistry As New UnitsCatalogue()
         Private _validator As New FileValidator(Me)
@@ -174,7 +174,7 @@ Namespace Framework.DataFileNS
             End Get
         End Property
 
-        Public ReadOnly Property UndoManager() As UndoManager2
+        Public ReadOnly Property UndoManager() As NetworkUndoManager
             Get
                 Return Me._undoManager
             End Get
@@ -192,7 +192,7 @@ Namespace Framework.DataFileNS
             End Get
         End Property
 
-        Public ReadOnly Property DemandSetManager() As DemandSetManager2
+        Public ReadOnly Property DemandSetManager() As DemandDataSetManager
             Get
                 Return Me._demandSetCollection
             End Get
@@ -204,7 +204,7 @@ Namespace Framework.DataFileNS
             End Get
         End Property
 
-        Public ReadOnly Property TimeSegmentManager() As TimeSegmentManager2
+        Public ReadOnly Property TimeSegmentManager() As TimeSegmentController
             Get
                 Return Me._timeSegmentController
             End Get

@@ -58,7 +58,7 @@ Partial Public Class frmMain
 	''' Like the current file, the undo manager is WithEvents. Swapping it changes which instance
 	''' the undo and redo handlers listen to.
 	''' </summary>
-	Private WithEvents _undoManager As UndoManager2
+	Private WithEvents _undoManager As NetworkUndoManager
 	Private WithEvents _selectedItems As ActiveDataFieldNavigator
 
 	Private WithEvents _licenceManager As LicenceManager

@@ -10,11 +10,11 @@ Namespace Framework.DataFileNS.DataSets
     Public MustInherit Class ResultDataSetManager
 
         Private ReadOnly _dataFile As DataFile
-        Private ReadOnly _demandSetManager As DemandSets.DemandSetManager2
+        Private ReadOnly _demandSetManager As DemandSets.DemandDataSetManager
         Private ReadOnly _analysisSetManager As AnalysisDataSetManager
         Private _suspended As Boolean = False
 
-        Protected Sub New(ByVal dataFileIn As DataFile, ByVal demandSetManagerIn As DemandSets.DemandSetManager2, ByVal analysisSetManagerIn As AnalysisDataSetManager)
+        Protected Sub New(ByVal dataFileIn As DataFile, ByVal demandSetManagerIn As DemandSets.DemandDataSetManager, ByVal analysisSetManagerIn As AnalysisDataSetManager)
             _dataFile = dataFileIn
             _demandSetManager = demandSetManagerIn
             _analysisSetManager = analysisSetManagerIn

@@ -18,7 +18,7 @@ Namespace DemandSets
     ''' Holds the demand sets of a data file. Composite sets need a subclass that overrides
     ''' UpdateCompositeDemandSet and ApplyToMatchedNodes.
     ''' </summary>
-    Public Class DemandSetManager2
+    Public Class DemandDataSetManager
         Inherits FlippingDataSetManager(Of IFrameworkDemandSet)
 
         Public Sub New(dataFileIn As DataFile)

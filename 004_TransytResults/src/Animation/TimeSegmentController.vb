@@ -5,7 +5,7 @@ Imports Localisation
 
 
 Namespace Animation
-Public Class TimeSegmentManager2
+Public Class TimeSegmentController
 
     ''' <summary>
     ''' Object should generate an event if current time segment is changed
@@ -69,7 +69,7 @@ Public Class TimeSegmentManager2
     End Sub
 
     Public Function FormatTimeSegment(ByVal timesegment As Integer, Optional ByVal drawInStep As Boolean = False) As String
-        Return TimeSegmentManager2.FormatTimeSegmentLabel(_timeSegmentLength, _startTime, timesegment, drawInStep)
+        Return TimeSegmentController.FormatTimeSegmentLabel(_timeSegmentLength, _startTime, timesegment, drawInStep)
     End Function
 
     ''' <summary>

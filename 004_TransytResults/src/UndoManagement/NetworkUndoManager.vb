@@ -6,7 +6,7 @@ Namespace UndoManagement
 ''' Undo history of the data file's network model. Each point stores the result of
 ''' Data.Merge(Nothing).
 ''' </summary>
-Public Class UndoManager2
+Public Class NetworkUndoManager
     Inherits UndoStack(Of INetworkFile)
 
     Public Event EventUndoStackStore As UndoStoreHandler
