@@ -24,12 +24,12 @@ Public Class LibraryFileTests
         Dim image As Drawing.Bitmap = Global.App.FileLoading.FileIo.LoadBitmap(file.Data.FileDescription.TemplateImage.Value)
         Assert.Equal(New Drawing.Size(700, 600), image.Size)
 
-        Dim settings = Global.App.Common.AppHost2.SettingsFramework
+        Dim settings = Global.App.Common.AppHost.SettingsFramework
         Dim libraryFolder As String = settings.LibraryFileFolderPath
         Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "LibraryFiles" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(folder)
         Try
-            file.Data.AttVersionLastSavedFrom.Value = Global.App.Common.AppHost2.ElvitroApplication.Version.VersionText()
+            file.Data.AttVersionLastSavedFrom.Value = Global.App.Common.AppHost.ElvitroApplication.Version.VersionText()
             Framework.DataFileNS.DataFile.WriteFile(IO.Path.Combine(folder, "Two links.t16"), Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(file.Data))
             settings.LibraryFileFolderPath = folder
 

@@ -13,7 +13,7 @@ Public Class DataFileTests
 
     ''' <summary>What Save stamps and writes once past the demo check.</summary>
     Private Shared Sub WriteBehindTheDemoGate(ByVal file As DataFileTransyt, ByVal path As String)
-        file.Data.AttVersionLastSavedFrom.Value = App.Common.AppHost2.ElvitroApplication.Version.VersionText()
+        file.Data.AttVersionLastSavedFrom.Value = App.Common.AppHost.ElvitroApplication.Version.VersionText()
         Framework.DataFileNS.DataFile.WriteFile(path, Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(file.Data))
     End Sub
 
@@ -65,7 +65,7 @@ Public Class DataFileTests
 
     <Fact>
     Public Sub HandMadePlainFileIsOpenedWithItsValues()
-        Dim version As String = App.Common.AppHost2.ElvitroApplication.Version.VersionText()
+        Dim version As String = App.Common.AppHost.ElvitroApplication.Version.VersionText()
         Dim text As String =
             "<?xml version='1.0'?>" &
             "<x:TRANSYTDATA Version=""" & version & """ VersionLastSavedFrom=""" & version & """ FileOrigin=""Hand"" xmlns:x=""http://www.schemas.example/schemas/TRANSYT13FILE"">" &

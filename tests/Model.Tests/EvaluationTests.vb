@@ -146,7 +146,7 @@ Public Class RunAllSetsTests
         file.PrepareSetsForSave()
         ' Save stamps the version with updates off, so the stamp marks no results changed.
         file.UpdatesEnabled = False
-        file.Data.AttVersionLastSavedFrom.Value = Global.App.Common.AppHost2.ElvitroApplication.Version.VersionText()
+        file.Data.AttVersionLastSavedFrom.Value = Global.App.Common.AppHost.ElvitroApplication.Version.VersionText()
         file.UpdatesEnabled = True
         Framework.DataFileNS.DataFile.WriteFile(path, Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(file.Data))
         Return path
@@ -239,7 +239,7 @@ Public Class RunAllSetsTests
             Dim document As New Xml.XmlDocument()
             document.Load(Framework.DataFileNS.DataFile.OpenFileStream(path))
             Dim changes As New Global.App.Serialization.XmlDocumentNormalizer.ChangeLog()
-            Global.App.Serialization.XmlHelpers.UtilXmlValidation.SyncNodeWithSchema(document, document.DocumentElement, Global.App.Common.AppHost2.ElvitroApplication.Schema.Root, changes)
+            Global.App.Serialization.XmlHelpers.UtilXmlValidation.SyncNodeWithSchema(document, document.DocumentElement, Global.App.Common.AppHost.ElvitroApplication.Schema.Root, changes)
             Assert.Equal(0, changes.GetChangeCount())
 
             ' Reopened as File > Open opens it; each set picked in the main window's demand set box.

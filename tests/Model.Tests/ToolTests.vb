@@ -198,7 +198,7 @@ Public Class BatchRunTests
         Dim paths As New List(Of String)
         For i As Integer = 1 To 2
             Dim file As DataFileTransyt = TwoJunctions.Load()
-            file.Data.AttVersionLastSavedFrom.Value = Global.App.Common.AppHost2.ElvitroApplication.Version.VersionText()
+            file.Data.AttVersionLastSavedFrom.Value = Global.App.Common.AppHost.ElvitroApplication.Version.VersionText()
             paths.Add(ProgramServices.TempFileName())
             Framework.DataFileNS.DataFile.WriteFile(paths.Last(), Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(file.Data))
         Next

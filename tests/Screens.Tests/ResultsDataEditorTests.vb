@@ -48,7 +48,7 @@ Partial Public Class ResultsDataEditorTests
             End Function)
         mainWindow.ctlDemandSets.SelectedIndex = 0
         ' Opened as a double click in the data outline opens it.
-        App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(file, App.Common.AppHost2.SettingsFramework.DefaultEditor, file.TransytData.Network.NetworkResultss(1), Nothing)
+        App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(file, App.Common.AppHost.SettingsFramework.DefaultEditor, file.TransytData.Network.NetworkResultss(1), Nothing)
         Application.DoEvents()
         Dim editor = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of FrameworkGui.Forms.frmDataEditor)().Last()
 

@@ -45,8 +45,8 @@ Friend Module ProgramServices
         Global.App.Base.UtilityRegistry.UtilDataOutline = New Global.App.Presentation.DataOutlineProvider
         Global.App.Base.UtilityRegistry.UtilAuditTrail = New Global.App.Presentation.ProjectStatusOptions
         Global.Localisation.Translator.AppSpecificTranslations = New Global.App.Presentation.PhaseStageTermTranslator
-        Global.App.Common.AppHost2.SettingsFramework = New Global.TRANSYT_GUI.Utilities.App_Options_TRANSYT_GUI
-        Global.App.Common.AppHost2.ElvitroApplication = New Global.App.Startup.ElvitroApplicationInfo
+        Global.App.Common.AppHost.SettingsFramework = New Global.TRANSYT_GUI.Utilities.App_Options_TRANSYT_GUI
+        Global.App.Common.AppHost.ElvitroApplication = New Global.App.Startup.ElvitroApplicationInfo
         Global.TransytImport.ImportUtilityHolder.UtilImport = New Global.Dialogues.WinFormsDialogueService
 
         Global.App.Common.AppState.ParseCommandLineFlags()
@@ -54,7 +54,7 @@ Friend Module ProgramServices
         Global.App.Managers.AppManagers.Initialize()
         Global.AppGlobals.GlobalSettings.Initialize()
         Global.App.Startup.AppState.InitializeLayoutAndNetcon()
-        Global.App.Common.AppHost2.ElvitroApplication.Log.AddSink(New Global.App.Diagnostics.SupportReportProvider)
+        Global.App.Common.AppHost.ElvitroApplication.Log.AddSink(New Global.App.Diagnostics.SupportReportProvider)
         Global.App.Base.UtilityRegistry.UtilUsageTracking = New Global.TRANSYT_GUI.Utilities.UtilUsageTrackingTRANSYT
         _started = True
     End Sub

@@ -12,7 +12,7 @@ Public Class SavedFileVersionTests
         ProgramServices.Start()
         Dim created As New DataFileTransyt(False)
         created.TransytData.Network.NetworkOptions.TrafficOptions.UseChileanPDM.Value = True
-        created.Data.AttVersionLastSavedFrom.Value = App.Common.AppHost2.ElvitroApplication.Version.VersionText()
+        created.Data.AttVersionLastSavedFrom.Value = App.Common.AppHost.ElvitroApplication.Version.VersionText()
         Dim path As String = ProgramServices.TempFileName()
         Try
             Framework.DataFileNS.DataFile.WriteFile(path, Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(created.Data))

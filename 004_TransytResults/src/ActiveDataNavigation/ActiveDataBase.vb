@@ -57,7 +57,7 @@ Namespace ActiveDataNavigation
             For Each Item In f_DataList
                 list &= Item.XPath & ", "
             Next
-            AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("Active Data Items Changed: {0}", list), True)
+            AppHost.ElvitroApplication.Log.WriteEntry(String.Format("Active Data Items Changed: {0}", list), True)
 
             Dim fullNodeObjectList As New List(Of IModelObject)
             Dim fullNodeList As New List(Of ActiveElement)

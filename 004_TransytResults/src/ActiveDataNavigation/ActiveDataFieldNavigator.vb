@@ -45,9 +45,9 @@ Namespace ActiveDataNavigation
             End If
 
             If field Is Nothing Then
-                AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("Active Data Field Changed to Nothing"), True)
+                AppHost.ElvitroApplication.Log.WriteEntry(String.Format("Active Data Field Changed to Nothing"), True)
             Else
-                AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("Active Data Field Changed to: {0}", field.Schema.Name), True)
+                AppHost.ElvitroApplication.Log.WriteEntry(String.Format("Active Data Field Changed to: {0}", field.Schema.Name), True)
             End If
             f_ActiveDataField = field
             RaiseEvent ActiveDataFieldChanged(sender)

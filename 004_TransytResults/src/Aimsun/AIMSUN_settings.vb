@@ -172,7 +172,7 @@ Partial Friend Class AIMSUN_settings
 
             ' The tab Name is the section's schema name, set in InitialiseAimsunResults.
             Dim resultItems As Core.IModelObject = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectNode(resultsList, selectedTabName)
-            Dim resultItemSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.GetChildSchemaNodeByProvider(resultItems, "ResultItem")
+            Dim resultItemSchema As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.GetChildSchemaNodeByProvider(resultItems, "ResultItem")
 
             Dim layout As New DataGridLayouts.FieldLayout(dataFile, resultItemSchema)
             layout.LoadDefaultFields()

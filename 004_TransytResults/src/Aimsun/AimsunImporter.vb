@@ -449,7 +449,7 @@ Friend Class AimsunImporter
         Dim EnableRedistributionOfFlows = True
 
         Try
-            If Not AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2", False, True) Then
+            If Not AppHost.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2", False, True) Then
                 Throw New Exception("TRANSYT-AIMSUN Not Licenced")
             End If
         Catch

@@ -43,7 +43,7 @@ Public Class ModelRunner
 
     Public Function Execute(ByVal enableValidation As Boolean, ByVal trigger As RunMode, ByVal showExpanded As Boolean, Optional ByVal callback As IWorkerBase = Nothing, Optional ByVal enableCalibration As Boolean = True) As Boolean
 
-        If AppHost2.ElvitroApplication.Demo AndAlso Not AppHost2.ElvitroApplication.AllowModelRunsInDemoMode Then
+        If AppHost.ElvitroApplication.Demo AndAlso Not AppHost.ElvitroApplication.AllowModelRunsInDemoMode Then
             FileRunnerProvider.UtilDataFileRunner.ShowDemoModeMessage()
             Return False
         End If

@@ -30,7 +30,7 @@ Friend Class GlobalSettings
     Public Shared ReadOnly Property settings As TRANSYT.Utilities.App_Options_TRANSYT
         Get
             ' Reads through to SettingsFramework on every access; nothing is cached here.
-            Return App.Common.AppHost2.SettingsFramework
+            Return App.Common.AppHost.SettingsFramework
         End Get
     End Property
 

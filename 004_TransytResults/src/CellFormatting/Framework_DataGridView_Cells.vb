@@ -204,7 +204,7 @@ Namespace CellFormatting
             cell.Style = Nothing
             cell.ReadOnly = True
             If Not AppState.ShowHiddenItems Then
-                cell.Style.Font = New Font(cell.DataGridView.Font, If(AppHost2.SettingsFramework.WindowFontBold, FontStyle.Bold, FontStyle.Regular))
+                cell.Style.Font = New Font(cell.DataGridView.Font, If(AppHost.SettingsFramework.WindowFontBold, FontStyle.Bold, FontStyle.Regular))
             End If
             ' With the one-argument constructor this is NotSet, the enum's default.
             cell.Style.Alignment = Me._alignment

@@ -99,7 +99,7 @@ Public Class FilteredGridItems
             Next
         End If
 
-        items.Sort(AppHost2.ElvitroApplication.ComparerUniversal)
+        items.Sort(AppHost.ElvitroApplication.ComparerUniversal)
         Me.AddDataNodes(Me, items, True)
     End Sub
 
@@ -159,7 +159,7 @@ Public Class FilteredGridItems
             Next
             Dim useFilterItem As IModelObject = filterList(0)
 
-            Dim NSBuild As IModelObject = DataModelUtilities.UtilDataModel.FindInsertionPoint(Me.CurrentDataFile, AppHost2.ElvitroApplication.Schema, useFilterItem, useDataNode, True)
+            Dim NSBuild As IModelObject = DataModelUtilities.UtilDataModel.FindInsertionPoint(Me.CurrentDataFile, AppHost.ElvitroApplication.Schema, useFilterItem, useDataNode, True)
             If Not NSBuild Is Nothing Then
                 For Each tvd As ActiveElement In ActiveDataItems
                     For Each filternode In filterList

@@ -168,9 +168,9 @@ Friend Class DebugLog
 		Try
 			If App.Common.AppState.FileManager.CurrentFile IsNot Nothing Then
 				' Create a copy of the current data file and attach this.
-				Dim fileExtension As String = App.Common.AppHost2.ElvitroApplication.FileExtension
+				Dim fileExtension As String = App.Common.AppHost.ElvitroApplication.FileExtension
 				Dim fileName As String = App.Common.AppState.FileManager.CurrentFile.FileName.FileName
-				Dim dataFile As String = App.Common.AppHost2.ElvitroApplication.TempFolder.TempFolder & "\" & "Error_Report_File" & fileExtension
+				Dim dataFile As String = App.Common.AppHost.ElvitroApplication.TempFolder.TempFolder & "\" & "Error_Report_File" & fileExtension
 				' SaveAs points the file at the copy, so the copy's path is read back for
 				' attaching, the original name is restored and the file is marked dirty.
 				App.Common.AppState.FileManager.CurrentFile.SaveAs(dataFile, False)
@@ -183,7 +183,7 @@ Friend Class DebugLog
 
 		Dim smodDescription As String = App.FileLoading.SystemInfo.PlatformDescription()
 
-		App.FileLoading.OutlookMailer.CreateAndDisplayEmail("error-reports@vendor.example", App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName & " " & smodDescription & " Automated Error Report", "", fileList)
+		App.FileLoading.OutlookMailer.CreateAndDisplayEmail("error-reports@vendor.example", App.Common.AppHost.ElvitroApplication.ApplicationDisplayName & " " & smodDescription & " Automated Error Report", "", fileList)
 	End Sub
 End Class
 End Namespace

@@ -89,11 +89,11 @@ Class HourUnit
     Public Overrides Function SecondaryComponent(perHour As Double) As Double
         ' Math.Round with a digit count rounds half to even and throws if the count is outside 0
         ' to 15. For example, at 2 places 0.125 gives 0.12.
-        Return Math.Round(New DelayMetrics.AverageDelayPerVeh(perHour, Cpdm.Units.Kind.Hours).second, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(New DelayMetrics.AverageDelayPerVeh(perHour, Cpdm.Units.Kind.Hours).second, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function PrimaryComponent(perHour As Double) As Double
-        Return Math.Round(New DelayMetrics.AverageDelayPerVeh(perHour, Cpdm.Units.Kind.Seconds).hour, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(New DelayMetrics.AverageDelayPerVeh(perHour, Cpdm.Units.Kind.Seconds).hour, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Protected Overrides Function UnitLabel() As String
@@ -127,11 +127,11 @@ Class MinuteUnit
     ''' reads .minute, so the pair is inverse.
     ''' </summary>
     Public Overrides Function SecondaryComponent(perHour As Double) As Double
-        Return Math.Round(New DelayMetrics.AverageDelayPerVeh(perHour, Cpdm.Units.Kind.Minutes).second, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(New DelayMetrics.AverageDelayPerVeh(perHour, Cpdm.Units.Kind.Minutes).second, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function PrimaryComponent(perHour As Double) As Double
-        Return Math.Round(New DelayMetrics.AverageDelayPerVeh(perHour, Cpdm.Units.Kind.Seconds).minute, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(New DelayMetrics.AverageDelayPerVeh(perHour, Cpdm.Units.Kind.Seconds).minute, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Protected Overrides Function UnitLabel() As String
@@ -160,11 +160,11 @@ Class SecondUnit
     ''' direction.
     ''' </summary>
     Public Overrides Function SecondaryComponent(perHour As Double) As Double
-        Return Math.Round(New DelayMetrics.AverageDelayPerVeh(perHour, Cpdm.Units.Kind.Seconds).second, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(New DelayMetrics.AverageDelayPerVeh(perHour, Cpdm.Units.Kind.Seconds).second, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function PrimaryComponent(perHour As Double) As Double
-        Return Math.Round(New DelayMetrics.AverageDelayPerVeh(perHour, Cpdm.Units.Kind.Seconds).second, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(New DelayMetrics.AverageDelayPerVeh(perHour, Cpdm.Units.Kind.Seconds).second, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Protected Overrides Function UnitLabel() As String
@@ -234,11 +234,11 @@ Class DelayPerHour
     Public Overrides Function ConvertTotalDelayToRate(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim internalValue As Double = Me.TotalDelayUnits.TrafficResultsUnits.ToDisplayValue(item, perSecond)
         Dim thisSecond As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(internalValue, Cpdm.Units.Kind.Hours), Cpdm.Units.Kind.Hours)
-        Return Math.Round(thisSecond.hour.hour, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(thisSecond.hour.hour, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ConvertRateToTotalDelay(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim thisSecond As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(perSecond, Cpdm.Units.Kind.Hours), Cpdm.Units.Kind.Hours)
-        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisSecond.hour.hour), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisSecond.hour.hour), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     ''' <summary>
     ''' Only the rate's time base appears in this label; the total-delay part comes from the wrapped
@@ -264,11 +264,11 @@ Class DelayPerMinute
     Public Overrides Function ConvertTotalDelayToRate(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim internalValue As Double = Me.TotalDelayUnits.TrafficResultsUnits.ToDisplayValue(item, perSecond)
         Dim thisHour As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(internalValue, Cpdm.Units.Kind.Hours), Cpdm.Units.Kind.Minutes)
-        Return Math.Round(thisHour.hour.hour, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(thisHour.hour.hour, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ConvertRateToTotalDelay(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim thisHour As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(perSecond, Cpdm.Units.Kind.Hours), Cpdm.Units.Kind.Hours)
-        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisHour.min.hour), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisHour.min.hour), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return String.Format(Localisation.Translator.Translate("{0}/min"), Me.TotalDelayUnits.GetUnitsLabel())
@@ -286,11 +286,11 @@ Class DelayPerSecond
     Public Overrides Function ConvertTotalDelayToRate(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim internalValue As Double = Me.TotalDelayUnits.TrafficResultsUnits.ToDisplayValue(item, perSecond)
         Dim thisHour As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(internalValue, Cpdm.Units.Kind.Hours), Cpdm.Units.Kind.Seconds)
-        Return Math.Round(thisHour.hour.hour, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(thisHour.hour.hour, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ConvertRateToTotalDelay(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim thisHour As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(perSecond, Cpdm.Units.Kind.Hours), Cpdm.Units.Kind.Hours)
-        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisHour.second.hour), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisHour.second.hour), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return String.Format(Localisation.Translator.Translate("{0}/s"), Me.TotalDelayUnits.GetUnitsLabel())
@@ -309,11 +309,11 @@ Class DelayPerHourMinuteBased
     Public Overrides Function ConvertTotalDelayToRate(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim internalValue As Double = Me.TotalDelayUnits.TrafficResultsUnits.ToDisplayValue(item, perSecond)
         Dim thisMinute As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(internalValue, Cpdm.Units.Kind.Minutes), Cpdm.Units.Kind.Hours)
-        Return Math.Round(thisMinute.hour.hour, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(thisMinute.hour.hour, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ConvertRateToTotalDelay(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim thisMinute As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(perSecond, Cpdm.Units.Kind.Hours), Cpdm.Units.Kind.Hours)
-        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisMinute.hour.minute), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisMinute.hour.minute), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return String.Format(Localisation.Translator.Translate("{0}/hr"), Me.TotalDelayUnits.GetUnitsLabel())
@@ -331,11 +331,11 @@ Class DelayPerMinuteMinuteBased
     Public Overrides Function ConvertTotalDelayToRate(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim internalValue As Double = Me.TotalDelayUnits.TrafficResultsUnits.ToDisplayValue(item, perSecond)
         Dim thisMinute As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(internalValue, Cpdm.Units.Kind.Minutes), Cpdm.Units.Kind.Minutes)
-        Return Math.Round(thisMinute.hour.hour, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(thisMinute.hour.hour, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ConvertRateToTotalDelay(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim thisMinute As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(perSecond, Cpdm.Units.Kind.Hours), Cpdm.Units.Kind.Hours)
-        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisMinute.min.minute), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisMinute.min.minute), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return String.Format(Localisation.Translator.Translate("{0}/min"), Me.TotalDelayUnits.GetUnitsLabel())
@@ -353,11 +353,11 @@ Class DelayPerSecondMinuteBased
     Public Overrides Function ConvertTotalDelayToRate(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim internalValue As Double = Me.TotalDelayUnits.TrafficResultsUnits.ToDisplayValue(item, perSecond)
         Dim thisMinute As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(internalValue, Cpdm.Units.Kind.Minutes), Cpdm.Units.Kind.Seconds)
-        Return Math.Round(thisMinute.hour.hour, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(thisMinute.hour.hour, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ConvertRateToTotalDelay(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim thisMinute As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(perSecond, Cpdm.Units.Kind.Hours), Cpdm.Units.Kind.Hours)
-        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisMinute.second.minute), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisMinute.second.minute), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return String.Format(Localisation.Translator.Translate("{0}/s"), Me.TotalDelayUnits.GetUnitsLabel())
@@ -376,11 +376,11 @@ Class DelayPerHourSecondBased
     Public Overrides Function ConvertTotalDelayToRate(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim internalValue As Double = Me.TotalDelayUnits.TrafficResultsUnits.ToDisplayValue(item, perSecond)
         Dim thisSecond As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(internalValue, Cpdm.Units.Kind.Seconds), Cpdm.Units.Kind.Hours)
-        Return Math.Round(thisSecond.hour.hour, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(thisSecond.hour.hour, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ConvertRateToTotalDelay(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim thisSecond As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(perSecond, Cpdm.Units.Kind.Hours), Cpdm.Units.Kind.Hours)
-        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisSecond.hour.second), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisSecond.hour.second), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return String.Format(Localisation.Translator.Translate("{0}/hr"), Me.TotalDelayUnits.GetUnitsLabel())
@@ -398,11 +398,11 @@ Class DelayPerMinuteSecondBased
     Public Overrides Function ConvertTotalDelayToRate(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim internalValue As Double = Me.TotalDelayUnits.TrafficResultsUnits.ToDisplayValue(item, perSecond)
         Dim thisSecond As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(internalValue, Cpdm.Units.Kind.Seconds), Cpdm.Units.Kind.Minutes)
-        Return Math.Round(thisSecond.hour.hour, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(thisSecond.hour.hour, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ConvertRateToTotalDelay(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim thisSecond As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(perSecond, Cpdm.Units.Kind.Hours), Cpdm.Units.Kind.Hours)
-        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisSecond.min.second), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisSecond.min.second), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return String.Format(Localisation.Translator.Translate("{0}/min"), Me.TotalDelayUnits.GetUnitsLabel())
@@ -420,11 +420,11 @@ Class DelayPerSecondSecondBased
     Public Overrides Function ConvertTotalDelayToRate(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim internalValue As Double = Me.TotalDelayUnits.TrafficResultsUnits.ToDisplayValue(item, perSecond)
         Dim thisSecond As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(internalValue, Cpdm.Units.Kind.Seconds), Cpdm.Units.Kind.Seconds)
-        Return Math.Round(thisSecond.hour.hour, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(thisSecond.hour.hour, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ConvertRateToTotalDelay(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim thisSecond As New DelayMetrics.PcuDelayRate(New DelayMetrics.PcuTotalDelay(perSecond, Cpdm.Units.Kind.Hours), Cpdm.Units.Kind.Hours)
-        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisSecond.second.second), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(Me.TotalDelayUnits.TrafficResultsUnits.ToInternalValue(item, thisSecond.second.second), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return String.Format(Localisation.Translator.Translate("{0}/s"), Me.TotalDelayUnits.GetUnitsLabel())
@@ -478,11 +478,11 @@ Class HourTotalDelayUnit
     ''' reads .second; the way back builds as Seconds and reads .hour.
     ''' </summary>
     Public Overrides Function FromTrafficResults(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
-        Return Math.Round(New DelayMetrics.PcuTotalDelay(Me.ResultsUnits.ToDisplayValue(item, perSecond), Cpdm.Units.Kind.Hours).second, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(New DelayMetrics.PcuTotalDelay(Me.ResultsUnits.ToDisplayValue(item, perSecond), Cpdm.Units.Kind.Hours).second, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ToTrafficResultsBase(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim thisHour As Double = New DelayMetrics.PcuTotalDelay(perSecond, Cpdm.Units.Kind.Seconds).hour
-        Return Math.Round(Me.ResultsUnits.ToInternalValue(item, thisHour), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(Me.ResultsUnits.ToInternalValue(item, thisHour), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     ''' <summary>
     ''' If the results label were X and the template translated to itself, this would read X-hr.
@@ -502,11 +502,11 @@ Class MinuteTotalDelayUnit
     ''' Built as Minutes and read as .second here; the way back builds as Seconds and reads .minute.
     ''' </summary>
     Public Overrides Function FromTrafficResults(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
-        Return Math.Round(New DelayMetrics.PcuTotalDelay(Me.ResultsUnits.ToDisplayValue(item, perSecond), Cpdm.Units.Kind.Minutes).second, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(New DelayMetrics.PcuTotalDelay(Me.ResultsUnits.ToDisplayValue(item, perSecond), Cpdm.Units.Kind.Minutes).second, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ToTrafficResultsBase(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim thisHour As Double = New DelayMetrics.PcuTotalDelay(perSecond, Cpdm.Units.Kind.Seconds).minute
-        Return Math.Round(Me.ResultsUnits.ToInternalValue(item, thisHour), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(Me.ResultsUnits.ToInternalValue(item, thisHour), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return String.Format(Localisation.Translator.Translate("{0}-min"), Me.ResultsUnits.GetUnitsLabel())
@@ -524,11 +524,11 @@ Class SecondTotalDelayUnit
     ''' Seconds in and out on both sides, so only the results-units conversion and rounding apply.
     ''' </summary>
     Public Overrides Function FromTrafficResults(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
-        Return Math.Round(New DelayMetrics.PcuTotalDelay(Me.ResultsUnits.ToDisplayValue(item, perSecond), Cpdm.Units.Kind.Seconds).second, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(New DelayMetrics.PcuTotalDelay(Me.ResultsUnits.ToDisplayValue(item, perSecond), Cpdm.Units.Kind.Seconds).second, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ToTrafficResultsBase(ByVal item As Core.IXmlTextSerializable, ByVal perSecond As Double) As Double
         Dim thissecond As Double = New DelayMetrics.PcuTotalDelay(perSecond, Cpdm.Units.Kind.Seconds).second
-        Return Math.Round(Me.ResultsUnits.ToInternalValue(item, thissecond), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(Me.ResultsUnits.ToInternalValue(item, thissecond), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return String.Format(Localisation.Translator.Translate("{0}-s"), Me.ResultsUnits.GetUnitsLabel())
@@ -578,7 +578,7 @@ Class BusLengthUnit
         Return cars * 8.4
     End Function
     Public Overrides Function ToBaseUnit(ByVal buses As Double) As Double
-        Return Math.Round(buses / 8.4, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(buses / 8.4, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return Localisation.Translator.Translate("buses")
@@ -595,10 +595,10 @@ Class FeetUnit
     ''' before rounding, and ToDisplayUnit of that gives 10 again.
     ''' </summary>
     Public Overrides Function ToDisplayUnit(ByVal metres As Double) As Double
-        Return Math.Round(metres / 3.2808399, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(metres / 3.2808399, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ToBaseUnit(ByVal feet As Double) As Double
-        Return Math.Round(feet * 3.2808399, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(feet * 3.2808399, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return Localisation.Translator.Translate("ft")
@@ -616,10 +616,10 @@ Class InchUnit
     ''' The factor is the feet factor times 12, so ToBaseUnit(1) is 39.3700788 before rounding.
     ''' </summary>
     Public Overrides Function ToDisplayUnit(ByVal metres As Double) As Double
-        Return Math.Round(metres / 3.2808399 / 12, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(metres / 3.2808399 / 12, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ToBaseUnit(ByVal unitvalue As Double) As Double
-        Return Math.Round(unitvalue * 3.2808399 * 12, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(unitvalue * 3.2808399 * 12, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return Localisation.Translator.Translate("in")
@@ -635,10 +635,10 @@ Class MetreUnit
     ''' Only rounds, so a value already at the data-file precision passes through unchanged.
     ''' </summary>
     Public Overrides Function ToDisplayUnit(ByVal metres As Double) As Double
-        Return Math.Round(metres, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(metres, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ToBaseUnit(ByVal unitvalue As Double) As Double
-        Return Math.Round(unitvalue, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(unitvalue, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return Localisation.Translator.Translate("m")
@@ -655,10 +655,10 @@ Class MillimetreUnit
     ''' the other direction, ToBaseUnit(2.5) gives 2500.
     ''' </summary>
     Public Overrides Function ToDisplayUnit(ByVal metres As Double) As Double
-        Return Math.Round(metres / 1000, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(metres / 1000, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ToBaseUnit(ByVal kilometres As Double) As Double
-        Return Math.Round(kilometres * 1000, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(kilometres * 1000, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return Localisation.Translator.Translate("mm")

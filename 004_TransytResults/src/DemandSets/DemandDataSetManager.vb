@@ -26,7 +26,7 @@ Namespace DemandSets
         End Sub
 
         Protected Overrides Sub ShowActiveSetDeletedMessage()
-            MsgBox(Translator.Translate("You have deleted the currently active Demand Set. The first remaining Demand Set will be activated."), vbInformation + vbOKOnly, AppHost2.ElvitroApplication.ApplicationDisplayName)
+            MsgBox(Translator.Translate("You have deleted the currently active Demand Set. The first remaining Demand Set will be activated."), vbInformation + vbOKOnly, AppHost.ElvitroApplication.ApplicationDisplayName)
         End Sub
 
         Protected Overrides Function GetDataItems() As IEnumerable(Of ISimpleDataSource)

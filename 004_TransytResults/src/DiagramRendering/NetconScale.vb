@@ -215,7 +215,7 @@ Public Class NetconScale
                 GL.GLScaled(CDbl(2), CDbl(2), CDbl(2))
                 ' TextFlip comes from the segment's OnPrepare. Its sign shifts and orients the
                 ' text to match the 180-degree turn added to TextAngle.
-                NetconData.OpenGLView.FontBold.Print(String.Concat(scaleLength.ToString(App.Common.AppHost2.ElvitroApplication.DecimalPlacesDisplayFormat), " ", unitName), CInt((-segment.TextFlip)), segment.TextFlip)
+                NetconData.OpenGLView.FontBold.Print(String.Concat(scaleLength.ToString(App.Common.AppHost.ElvitroApplication.DecimalPlacesDisplayFormat), " ", unitName), CInt((-segment.TextFlip)), segment.TextFlip)
                 GL.GLPopMatrix()
             End If
             ' The camera's normal width is restored after the 2-unit drawing above.

@@ -491,7 +491,7 @@ Namespace FlowOverlay
         ''' </summary>
         Private Sub create_template(ByVal pLoc As Vector3D)
             'Check if action is allowable
-            If AppHost2.ElvitroApplication.Demo Then
+            If AppHost.ElvitroApplication.Demo Then
                 DemoMode.ShowDemoMessage()
             Else
                 NetconDataTransyt.OnObjectMoved.Invoke(NetconData.DataFile, pLoc, NetconDataTransyt.Camera.Position)

@@ -16,13 +16,13 @@ Namespace FlowRateUnits
         ''' </summary>
         Public Overrides Function ConvertForward(ByVal source As IXmlTextSerializable, ByVal decIn As Double) As Double
 
-            Return System.Math.Round(decIn / 1.0, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+            Return System.Math.Round(decIn / 1.0, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
 
         End Function
 
         Public Overrides Function ConvertBackward(ByVal source As IXmlTextSerializable, ByVal decIn As Double) As Double
 
-            Return System.Math.Round(decIn * 1.0, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+            Return System.Math.Round(decIn * 1.0, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
 
         End Function
 

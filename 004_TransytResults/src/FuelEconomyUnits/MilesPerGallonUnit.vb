@@ -22,7 +22,7 @@ Namespace FuelEconomyUnits
                 returnValue = 0
             Else
                 ' Both directions round, so a round trip may not give back the exact input.
-                returnValue = Round(1.0 / decIn * (VolumeDistanceUnitsBase.MilesPerKilometre / VolumeDistanceUnitsBase.GallonsPerLitre), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+                returnValue = Round(1.0 / decIn * (VolumeDistanceUnitsBase.MilesPerKilometre / VolumeDistanceUnitsBase.GallonsPerLitre), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
             End If
             Return returnValue
 
@@ -32,7 +32,7 @@ Namespace FuelEconomyUnits
 
             ' Zero stays zero instead of becoming infinity from 1 / 0.
             If decIn = 0 Then Return 0
-            Return Round(1.0 / decIn * (VolumeDistanceUnitsBase.MilesPerKilometre / VolumeDistanceUnitsBase.GallonsPerLitre), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+            Return Round(1.0 / decIn * (VolumeDistanceUnitsBase.MilesPerKilometre / VolumeDistanceUnitsBase.GallonsPerLitre), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
 
         End Function
 

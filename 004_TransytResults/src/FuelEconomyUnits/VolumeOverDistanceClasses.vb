@@ -8,7 +8,7 @@ Friend Class GallonsPerMileUnits
 #Region " CONVERSIONS "
 
     Public Overrides Function ToInternalValue(ByVal uc As IXmlTextSerializable, ByVal value As Double) As Double
-        Return Math.Round(value * VolumeDistanceUnitsBase.GallonsPerLitre, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * VolumeDistanceUnitsBase.GallonsPerLitre, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal value As Double) As Double
@@ -40,11 +40,11 @@ Friend Class LitresPer100KmUnits
     ''' 5.
     ''' </summary>
     Public Overrides Function ToInternalValue(ByVal uc As IXmlTextSerializable, ByVal value As Double) As Double
-        Return Math.Round(value * 100, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * 100, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal value As Double) As Double
-        Return Math.Round(value / 100, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / 100, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -72,7 +72,7 @@ Friend Class LitresPerKmUnits
     ''' displayed values differ only by rounding.
     ''' </summary>
     Public Overrides Function ToInternalValue(ByVal uc As IXmlTextSerializable, ByVal value As Double) As Double
-        Return Math.Round(value * 1, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * 1, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     ''' <summary>
@@ -80,7 +80,7 @@ Friend Class LitresPerKmUnits
     ''' from rounding.
     ''' </summary>
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal value As Double) As Double
-        Return Math.Round(value / 1, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / 1, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS

@@ -153,12 +153,12 @@ Module GraphFactory
     ''' </summary>
     Private Function GetNumberFormat(ByVal objParameter As OptimiserAnalysis.ParameterBase) As String
         If objParameter Is Nothing Then
-            Return AppHost2.ElvitroApplication.DecimalPlacesDisplayFormat
+            Return AppHost.ElvitroApplication.DecimalPlacesDisplayFormat
         Else
             If objParameter.XSchemaNode.NumberFormatPresent Then
                 Return objParameter.XSchemaNode.NumberFormat
             Else
-                Return AppHost2.ElvitroApplication.DecimalPlacesDisplayFormat
+                Return AppHost.ElvitroApplication.DecimalPlacesDisplayFormat
             End If
         End If
     End Function
@@ -562,10 +562,10 @@ Module GraphFactory
 
         ' Labels use the node's number format when present, else the application default, as
         ' GetNumberFormat does.
-        Dim Xformatting As String = AppHost2.ElvitroApplication.DecimalPlacesDisplayFormat
+        Dim Xformatting As String = AppHost.ElvitroApplication.DecimalPlacesDisplayFormat
         If XParameterIn.XSchemaNode.NumberFormatPresent Then Xformatting = XParameterIn.XSchemaNode.NumberFormat
 
-        Dim Yformatting As String = AppHost2.ElvitroApplication.DecimalPlacesDisplayFormat
+        Dim Yformatting As String = AppHost.ElvitroApplication.DecimalPlacesDisplayFormat
         If YParameterIn.XSchemaNode.NumberFormatPresent Then Yformatting = YParameterIn.XSchemaNode.NumberFormat
 
         'Adds in the point.

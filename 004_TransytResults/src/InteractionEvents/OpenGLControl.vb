@@ -197,7 +197,7 @@ Partial Public Class OpenGLControl
             Try
                 CreateRenderingContext()
             Catch myException As Exception
-                AppHost2.ElvitroApplication.Log.LogException(myException, False)
+                AppHost.ElvitroApplication.Log.LogException(myException, False)
             End Try
         End Set
     End Property
@@ -438,7 +438,7 @@ Partial Public Class OpenGLControl
             ' the context current follows only if regeneration did not throw.
             CreateRenderingContext()
         Catch myException As Exception
-            AppHost2.ElvitroApplication.Log.LogException(myException, False)
+            AppHost.ElvitroApplication.Log.LogException(myException, False)
             Return False
         End Try
 
@@ -581,7 +581,7 @@ Partial Public Class OpenGLControl
                     myErrorMessage = "Unknown GL error.  This should never happen."
             End Select
 
-            AppHost2.ElvitroApplication.Log.WriteEntry(myErrorMessage, False)
+            AppHost.ElvitroApplication.Log.WriteEntry(myErrorMessage, False)
             If AppState.DebugMode Or System.Diagnostics.Debugger.IsAttached Then
                 MessageBox.Show(myErrorMessage, "OpenGL Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If

@@ -57,7 +57,7 @@ Friend Class ColourItemEditor
         Catch
 
             If Not bIgnoreErrors Then
-                MsgBox(Localisation.Translator.Translate("Invalid colour."), MsgBoxStyle.Critical, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+                MsgBox(Localisation.Translator.Translate("Invalid colour."), MsgBoxStyle.Critical, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
             End If
 
             Return False

@@ -247,7 +247,7 @@ Public MustInherit Class DataItemEditor
         ' Log in text log (always log - for now).
         ' --------------------------------------
 
-        App.Common.AppHost2.ElvitroApplication.Log.LogDataNodeXPath(String.Format("User Change Item: {0} From: {1} To: {2}", Me.DataItem.Schema.Name, str_OldToLog, str_NewToLog), App.Common.AppHost2.ElvitroApplication.Schema, Me.DataItem.Parent, True)
+        App.Common.AppHost.ElvitroApplication.Log.LogDataNodeXPath(String.Format("User Change Item: {0} From: {1} To: {2}", Me.DataItem.Schema.Name, str_OldToLog, str_NewToLog), App.Common.AppHost.ElvitroApplication.Schema, Me.DataItem.Parent, True)
 
         ' --------------------
         ' Log in the EventLog.

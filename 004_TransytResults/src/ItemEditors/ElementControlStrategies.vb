@@ -78,7 +78,7 @@ Namespace ItemEditors
                 bool_Value = CBool(text)
             Catch
                 If silent = False Then
-                    MsgBox(Localisation.Translator.Translate("Invalid value - true/false expected."), MsgBoxStyle.Critical, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+                    MsgBox(Localisation.Translator.Translate("Invalid value - true/false expected."), MsgBoxStyle.Critical, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
                 End If
 
                 Return False
@@ -331,7 +331,7 @@ Namespace ItemEditors
                 date_Value = CDate(text)
             Catch
                 If silent = False Then
-                    MsgBox(Localisation.Translator.Translate("This is not a recognised date value.  Please try again."), MsgBoxStyle.Exclamation, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+                    MsgBox(Localisation.Translator.Translate("This is not a recognised date value.  Please try again."), MsgBoxStyle.Exclamation, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
                 End If
 
                 Return False
@@ -376,7 +376,7 @@ Namespace ItemEditors
         Protected _hasMinimum As Boolean = False
         Protected _maxNumber As Double = 999999
         Protected _hasMaximum As Boolean = False
-        Protected _numberFormat As String = App.Common.AppHost2.ElvitroApplication.DecimalPlacesDisplayFormat
+        Protected _numberFormat As String = App.Common.AppHost.ElvitroApplication.DecimalPlacesDisplayFormat
         Public Overrides ReadOnly Property DataItem() As Core.IDataItem
             Get
                 Return _numberItem
@@ -493,7 +493,7 @@ Namespace ItemEditors
                 End If
             Catch
                 If silent = False Then
-                    MsgBox(Localisation.Translator.Translate("Please enter a valid decimal value."), MsgBoxStyle.Exclamation, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+                    MsgBox(Localisation.Translator.Translate("Please enter a valid decimal value."), MsgBoxStyle.Exclamation, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
                 End If
 
                 Return False
@@ -680,7 +680,7 @@ Namespace ItemEditors
                 End If
             Else
                 If newText = "" Then
-                    MsgBox(Localisation.Translator.Translate("The value you entered is invalid.  Please try again."), MsgBoxStyle.Exclamation, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+                    MsgBox(Localisation.Translator.Translate("The value you entered is invalid.  Please try again."), MsgBoxStyle.Exclamation, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
                     Return False
                 End If
             End If
@@ -829,7 +829,7 @@ Namespace ItemEditors
                 int_Value = Integer.Parse(text)
             Catch
                 If silent = False Then
-                    MsgBox(Localisation.Translator.Translate("Please enter a valid integer value (whole number)."), MsgBoxStyle.Exclamation, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+                    MsgBox(Localisation.Translator.Translate("Please enter a valid integer value (whole number)."), MsgBoxStyle.Exclamation, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
                 End If
 
                 Return False
@@ -1016,12 +1016,12 @@ Namespace ItemEditors
                 End If
             Else
                 If Me._hasMinLength = True And newText.Length < Me._minLength Then
-                    MsgBox(String.Format(Localisation.Translator.Translate("Please enter a string of at least {0} characters. "), Me._minLength), MsgBoxStyle.Exclamation, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+                    MsgBox(String.Format(Localisation.Translator.Translate("Please enter a string of at least {0} characters. "), Me._minLength), MsgBoxStyle.Exclamation, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
                     Return False
                 End If
 
                 If Me._hasMaxLength = True And newText.Length > Me._maxLength Then
-                    MsgBox(String.Format(Localisation.Translator.Translate("Please enter a string of less than {0} characters. "), Me._maxLength), MsgBoxStyle.Exclamation, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+                    MsgBox(String.Format(Localisation.Translator.Translate("Please enter a string of less than {0} characters. "), Me._maxLength), MsgBoxStyle.Exclamation, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
                     Return False
                 End If
             End If

@@ -109,7 +109,7 @@ Friend Class IntegerItemEditor
             Catch ex As Exception
 
                 If bIgnoreErrors = False Then
-                    MsgBox(Localisation.Translator.Translate("Please enter a valid integer value (whole number)."), 48, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+                    MsgBox(Localisation.Translator.Translate("Please enter a valid integer value (whole number)."), 48, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
                     Return False
                 Else
                     ' With bIgnoreErrors, unparseable text is treated like empty input instead of

@@ -75,7 +75,7 @@ Friend Class MinuteItemEditor
                 ' With bIgnoreErrors, unparseable text returns False silently and leaves the value
                 ' unchanged, unlike IntegerItemEditor, which stores -1.
                 If bIgnoreErrors = True Then Return False
-                MsgBox(Localisation.Translator.Translate("This is not a recognised time value.  Please try again."), 48, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+                MsgBox(Localisation.Translator.Translate("This is not a recognised time value.  Please try again."), 48, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
                 Return False
             End Try
 
@@ -98,7 +98,7 @@ Friend Class MinuteItemEditor
                 int_In = CInt(strIn)
             Catch
                 If bIgnoreErrors = True Then Return False
-                MsgBox(Localisation.Translator.Translate("Please enter a valid integer value."), 48, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+                MsgBox(Localisation.Translator.Translate("Please enter a valid integer value."), 48, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
                 Return False
             End Try
 

@@ -65,7 +65,7 @@ Friend Class TimeItemEditor
             ' With bIgnoreErrors, rejected input returns False without a message and leaves the
             ' value unchanged.
             If bIgnoreErrors = True Then Return False
-            MsgBox(Localisation.Translator.Translate("This is not a recognised time value.  Please try again."), 48, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+            MsgBox(Localisation.Translator.Translate("This is not a recognised time value.  Please try again."), 48, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
             Return False
         End Try
 

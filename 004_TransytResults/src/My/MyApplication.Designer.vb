@@ -28,7 +28,7 @@ Namespace My
         End Sub
 
         Private Sub MyApplication_UnhandledException(sender As Object, e As Global.Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs) Handles Me.UnhandledException
-            Global.App.Common.AppHost2.ElvitroApplication.Log.LogException(e.Exception)
+            Global.App.Common.AppHost.ElvitroApplication.Log.LogException(e.Exception)
             Using frm As New Global.FrameworkGui.Forms.frmErrorLog(e.Exception)
                 ' Its Close button (Abort) ends the program; Continue / Ignore goes on.
                 e.ExitApplication = (frm.ShowDialog() = Global.System.Windows.Forms.DialogResult.Abort)

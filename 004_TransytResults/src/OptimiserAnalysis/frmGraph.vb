@@ -32,7 +32,7 @@ Friend Class frmGraph
     ''' </summary>
     Public Shared Function NumberFormatOf(ByVal parameter As OptimiserAnalysis.ParameterBase) As String
         If parameter IsNot Nothing AndAlso parameter.XSchemaNode.NumberFormatPresent Then Return parameter.XSchemaNode.NumberFormat
-        Return App.Common.AppHost2.ElvitroApplication.DecimalPlacesDisplayFormat
+        Return App.Common.AppHost.ElvitroApplication.DecimalPlacesDisplayFormat
     End Function
 
 End Class

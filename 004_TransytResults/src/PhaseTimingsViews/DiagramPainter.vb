@@ -884,8 +884,8 @@ Friend Class DiagramPainter
         DrawTimeAxis(g)
         DrawPhaseLabels(g)
         If ShowLegend And ShowPhaseTypes Then DrawLegend(g, False)
-        If AppHost2.ElvitroApplication.Demo Then DrawWatermark(g, Translator.Translate("DEMO"), Color.FromArgb(100, 255, 255, 255))
-        If AppHost2.ElvitroApplication.Student Then DrawWatermark(g, Translator.Translate("STUDENT"), Color.FromArgb(15, 255, 255, 255))
+        If AppHost.ElvitroApplication.Demo Then DrawWatermark(g, Translator.Translate("DEMO"), Color.FromArgb(100, 255, 255, 255))
+        If AppHost.ElvitroApplication.Student Then DrawWatermark(g, Translator.Translate("STUDENT"), Color.FromArgb(15, 255, 255, 255))
         ' The whole-diagram region is added after all the element regions, carrying the controller
         ' itself.
         Dim region As Region = New Region(Bounds)

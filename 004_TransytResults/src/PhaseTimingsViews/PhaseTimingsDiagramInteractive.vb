@@ -511,7 +511,7 @@ Friend Class PhaseTimingsDiagramInteractive
 
     Private Sub AsBitmapToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AsBitmapToolStripMenuItem.Click
         ' In demo mode nothing is copied to the clipboard.
-        If App.Common.AppHost2.ElvitroApplication.Demo Then
+        If App.Common.AppHost.ElvitroApplication.Demo Then
             App.Base.DemoMode.ShowDemoMessage()
             Return
         End If
@@ -521,7 +521,7 @@ Friend Class PhaseTimingsDiagramInteractive
     End Sub
 
     Private Sub AsMetafileToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AsMetafileToolStripMenuItem.Click
-        If App.Common.AppHost2.ElvitroApplication.Demo Then
+        If App.Common.AppHost.ElvitroApplication.Demo Then
             App.Base.DemoMode.ShowDemoMessage()
             Return
         End If

@@ -672,7 +672,7 @@ Namespace App.FileLoading
                 ' object cannot be created, the user is told and nothing else happens.
                 outlookApp = CreateObject("Outlook.Application")
             Catch
-                MsgBox(Localisation.Translator.Translate("You do not appear to have Microsoft Outlook installed on this PC.  Unable to launch e-mail client."), MsgBoxStyle.Critical, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+                MsgBox(Localisation.Translator.Translate("You do not appear to have Microsoft Outlook installed on this PC.  Unable to launch e-mail client."), MsgBoxStyle.Critical, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
                 Exit Sub
             End Try
 
@@ -695,7 +695,7 @@ Namespace App.FileLoading
 
                 outlookMessage = Nothing
             Catch ex As Exception
-                MsgBox(String.Format(Localisation.Translator.Translate("Unable to create email: {0}{1}{2}"), vbCrLf, vbCrLf, ex.Message), MsgBoxStyle.Critical, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+                MsgBox(String.Format(Localisation.Translator.Translate("Unable to create email: {0}{1}{2}"), vbCrLf, vbCrLf, ex.Message), MsgBoxStyle.Critical, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
             End Try
 
         End Sub

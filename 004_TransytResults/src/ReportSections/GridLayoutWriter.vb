@@ -32,7 +32,7 @@ Friend Class GridLayoutWriter
 
         'Get location walk for the given layout, and the columns for that location walk.
         Dim Location_Walk As String = App.Managers.AppManagers.GridLayoutManager.GetXPath(LayoutKey)
-        Dim sName As String = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode(Location_Walk).DisplayName
+        Dim sName As String = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode(Location_Walk).DisplayName
         Dim C As List(Of GridWriter.GridColumn) = New List(Of GridWriter.GridColumn)
 
         Dim LocationsContainer As Core.IModelObject = UtilDataModelXPathHelper.SelectNode(F.Data, Location_Walk)

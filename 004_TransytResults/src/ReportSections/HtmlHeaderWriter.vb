@@ -49,7 +49,7 @@ Friend Class ReportPageWriter
     bodyInfoIn.WriteLine("<html xmlns:v='urn:schemas-microsoft-com:vml'>")
     bodyInfoIn.WriteLine("<head>")
     Dim styles As String = "?"
-    Select Case App.Common.AppHost2.SettingsFramework.ReportsFontSize
+    Select Case App.Common.AppHost.SettingsFramework.ReportsFontSize
       Case Framework.Utilities.App_Options.EnumReportFontScheme.Small
         styles = FrameworkGui.Resources2.report_styles_SMALL
       Case Framework.Utilities.App_Options.EnumReportFontScheme.Medium
@@ -151,12 +151,12 @@ Friend Class ReportPageWriter
 
     moDelegate.Invoke(bodyInfoIn, runSet)
 
-    Dim sDescription As String = App.Common.AppHost2.ElvitroApplication.AssemblyDescription
+    Dim sDescription As String = App.Common.AppHost.ElvitroApplication.AssemblyDescription
     If sDescription <> "" Then
       sDescription = "[" & sDescription & "]"
     End If
-    bodyInfoIn.WriteLine(String.Format("<tr><td  {0} class='bannernormal' colspan='3'>{1} {2} {3} ", "", Translator.Translate("Version:"), App.Common.AppHost2.ElvitroApplication.Version.ToString(), sDescription))
-    If App.Common.AppHost2.ElvitroApplication.Student Then
+    bodyInfoIn.WriteLine(String.Format("<tr><td  {0} class='bannernormal' colspan='3'>{1} {2} {3} ", "", Translator.Translate("Version:"), App.Common.AppHost.ElvitroApplication.Version.ToString(), sDescription))
+    If App.Common.AppHost.ElvitroApplication.Student Then
       bodyInfoIn.WriteLine(String.Format("<h2>{0}</h2>", Translator.Translate("STUDENT EDITION")))
     Else
       bodyInfoIn.WriteLine("")

@@ -142,7 +142,7 @@ Namespace Totalling
             ''' </summary>
             Public Sub New(resultIn As Double, resultDisplayIn As Double)
                 Me._internalResult = resultIn
-                Me._displayResult = resultDisplayIn.[ToString](AppHost2.ElvitroApplication.DecimalPlacesDisplayFormat)
+                Me._displayResult = resultDisplayIn.[ToString](AppHost.ElvitroApplication.DecimalPlacesDisplayFormat)
             End Sub
 
             Public Sub New(resultIn As Double, resultDisplayIn As String)

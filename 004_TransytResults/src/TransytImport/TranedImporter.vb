@@ -117,7 +117,7 @@ Namespace TransytImport
             Try
                 _dataFile = New DataFileTransyt(False)
                 _dataFile.FileName.FileName = fileName
-                Dim newFileName As String = String.Format(Translator.Translate("Import of {0}{1}"), _dataFile.FileName.FileNameNoExtensionOrPath, AppHost2.ElvitroApplication.FileExtension)
+                Dim newFileName As String = String.Format(Translator.Translate("Import of {0}{1}"), _dataFile.FileName.FileNameNoExtensionOrPath, AppHost.ElvitroApplication.FileExtension)
                 newFileName = AppState.FileManager.GetAFileName(System.IO.Path.Combine(_dataFile.FileName.Path, newFileName))
                 _dataFile.FileName.FileName = newFileName
                 _dataFile.SetDirty()

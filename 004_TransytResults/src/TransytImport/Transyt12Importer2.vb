@@ -163,7 +163,7 @@ Namespace TransytImport
 
                 ' The imported model gets a new name in the folder of the source file.
                 Dim newFileName As String = String.Format(Translator.Translate("Import of {0}{1}"), _dataFile.FileName.FileNameNoExtensionOrPath,
-                    AppHost2.ElvitroApplication.FileExtension)
+                    AppHost.ElvitroApplication.FileExtension)
                 newFileName = AppState.FileManager.GetAFileName(IO.Path.Combine(_dataFile.FileName.Path, newFileName))
                 _dataFile.FileName.FileName = newFileName
 

@@ -29,7 +29,7 @@ Namespace TransytImport
                 ' The new name comes from the imported file's name without path or extension.
                 ' "junction.t7f" gives "Import of junction" plus the application extension, in the
                 ' same folder.
-                Dim fileName As String = String.Format(Translator.Translate("Import of {0}{1}"), _dataFile.FileName.FileNameNoExtensionOrPath, AppHost2.ElvitroApplication.FileExtension)
+                Dim fileName As String = String.Format(Translator.Translate("Import of {0}{1}"), _dataFile.FileName.FileNameNoExtensionOrPath, AppHost.ElvitroApplication.FileExtension)
                 fileName = AppState.FileManager.GetAFileName(System.IO.Path.Combine(_dataFile.FileName.Path, fileName))
                 _dataFile.FileName.FileName = fileName
                 _dataFile.SetDirty()

@@ -49,12 +49,12 @@ Friend Class FileSummaryReports
 
         ' Only the analysis set currently selected in the file is reported, looked up by its
         ' AttIndex.
-        GridWriter.WriteNode(context, runSetItem, Translator.Translate("Analysis Set Details"), ReportPartialHelpers.GetAnalysisSetById(transytFile.TransytData, transytFile.AnalysisSetManager.CurrentDataSet.Index.Value), AppHost2.ElvitroApplication.ComparerUniversal, Nothing, Nothing, Nothing, False, False, 0, BasicTableWriter.TableSectionMode.Full, "", False, False)
+        GridWriter.WriteNode(context, runSetItem, Translator.Translate("Analysis Set Details"), ReportPartialHelpers.GetAnalysisSetById(transytFile.TransytData, transytFile.AnalysisSetManager.CurrentDataSet.Index.Value), AppHost.ElvitroApplication.ComparerUniversal, Nothing, Nothing, Nothing, False, False, 0, BasicTableWriter.TableSectionMode.Full, "", False, False)
         columns = New List(Of GridWriter.GridColumn)()
         ' Demand set details use this single "Demand Set" column, whereas the analysis set grid
         ' passes Nothing for its columns.
         columns.Add(New GridWriter.GridColumn(".", Translator.Translate("Demand Set"), True, CType(Nothing, Report.TimeSegmentDelegate), ""))
-        GridWriter.WriteNode(context, runSetItem, Translator.Translate("Demand Set Details"), ReportPartialHelpers.GetDemandSetById(transytFile.TransytData, transytFile.DemandSetManager.CurrentDataSet.Index.Value), AppHost2.ElvitroApplication.ComparerUniversal, columns, Nothing, Nothing, False, False, 0, BasicTableWriter.TableSectionMode.Full, "", False, False)
+        GridWriter.WriteNode(context, runSetItem, Translator.Translate("Demand Set Details"), ReportPartialHelpers.GetDemandSetById(transytFile.TransytData, transytFile.DemandSetManager.CurrentDataSet.Index.Value), AppHost.ElvitroApplication.ComparerUniversal, columns, Nothing, Nothing, False, False, 0, BasicTableWriter.TableSectionMode.Full, "", False, False)
 
     End Sub
 

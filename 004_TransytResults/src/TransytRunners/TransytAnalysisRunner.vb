@@ -132,7 +132,7 @@ Friend Class TransytAnalysisRunner
             ErrMsg = ErrMsg & vbNewLine & excep.Message
 
             ' Logged in every mode before deciding how to report.
-            App.Common.AppHost2.ElvitroApplication.Log.LogException(excep, False)
+            App.Common.AppHost.ElvitroApplication.Log.LogException(excep, False)
             If silentIn = True Then
                 App.FileLoading.Logger.Log("TRANSYT ANALYSIS ERROR - " & ErrMsg)
 

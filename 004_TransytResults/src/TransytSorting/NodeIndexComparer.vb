@@ -47,7 +47,7 @@ Namespace TransytSorting
             If _sortMode = NodeSortMode.ByParentLink Then
                 Dim parentCompareResult As Integer
                 ' This compares the items' own parents, not the parents of their Sources.
-                parentCompareResult = App.Common.AppHost2.ElvitroApplication.ComparerUniversal.Compare(x.Parent, y.Parent)
+                parentCompareResult = App.Common.AppHost.ElvitroApplication.ComparerUniversal.Compare(x.Parent, y.Parent)
                 If parentCompareResult <> 0 Then
                     Return parentCompareResult
                 End If

@@ -44,7 +44,7 @@ Namespace Utilities
             Dim newObj As T = constructor.Invoke(args)
             ' Reads newObj.Schema right after construction, so T's constructor must leave Schema
             ' set.
-            App.Common.AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("Creating Class: {0}", newObj.Schema.Lookup), True)
+            App.Common.AppHost.ElvitroApplication.Log.WriteEntry(String.Format("Creating Class: {0}", newObj.Schema.Lookup), True)
             Return newObj
         End Function
 

@@ -28,7 +28,7 @@ Friend Class DataFileValidationRunner
 
         ' In demo mode this warning is added before any other issue. Its message is upper-cased
         ' after translation.
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             errors.AddIssue(dataFile, ViewMode.Warning, "DEMO MODE",
                        Translator.Translate("The product is running in demo mode.  Some input and output data will be randomised or set to zero.  Traffic model results are not real.  Flow inconsistency messages are due to randomised traffic flows.").ToUpper,
                        "", transytFile.TransytData.Network)

@@ -14,7 +14,7 @@ Friend Class FileCommands
             Exit Sub
         End If
 
-        Dim dlg = New OpenFileDialog() With {.InitialDirectory = AppState.FileManager.LastFileFolder, .Filter = AppHost2.ElvitroApplication.FileNameExtensionOpen}
+        Dim dlg = New OpenFileDialog() With {.InitialDirectory = AppState.FileManager.LastFileFolder, .Filter = AppHost.ElvitroApplication.FileNameExtensionOpen}
 
         Dim resp As DialogResult = dlg.ShowDialog(AppManagers.MainForm)
 
@@ -45,7 +45,7 @@ Friend Class FileCommands
     ''' </summary>
     Shared Sub SaveFile(ByVal dataFile As DataFile, ByVal forceNameChange As Boolean, Optional ByVal bQuiet As Boolean = False, Optional ByVal exemplarFileName As String = Nothing, Optional saveAsLibraryFile As Boolean = False)
 
-        If AppHost2.ElvitroApplication.Demo = True Then
+        If AppHost.ElvitroApplication.Demo = True Then
             DemoMode.ShowDemoMessage()
             Exit Sub
         End If
@@ -59,7 +59,7 @@ Friend Class FileCommands
             ' Open dialog
             Dim dlg As New SaveFileDialogHelper()
             dlg.AddExtension = True
-            dlg.Filter = AppHost2.ElvitroApplication.FileNameExtensionSave
+            dlg.Filter = AppHost.ElvitroApplication.FileNameExtensionSave
 
             If exemplarFileName <> Nothing Then
 

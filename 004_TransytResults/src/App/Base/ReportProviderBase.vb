@@ -65,7 +65,7 @@ Namespace App.Base
 
         Public Overridable Function ValidateSelection(ByVal comparisonGroup As ComparisonGroup) As Boolean
             If comparisonGroup.CompareFiles.Count < 1 Then
-                MsgBox(Translator.Translate("You must select at least two files to compare!"), MsgBoxStyle.Exclamation, AppHost2.ElvitroApplication.ApplicationDisplayName)
+                MsgBox(Translator.Translate("You must select at least two files to compare!"), MsgBoxStyle.Exclamation, AppHost.ElvitroApplication.ApplicationDisplayName)
                 Return False
             End If
             Return True

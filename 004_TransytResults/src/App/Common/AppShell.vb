@@ -2,7 +2,7 @@ Namespace App.Common
 ''' <summary>
 ''' The running application as the framework sees it: its licences and demo mode, log, data-file
 ''' schema, version, temp folder, file types, help files and number formats. A product subclass
-''' gives the product's own values; AppHost2.ElvitroApplication holds the one instance.
+''' gives the product's own values; AppHost.ElvitroApplication holds the one instance.
 ''' </summary>
 Friend MustInherit Class AppShell
 
@@ -13,14 +13,14 @@ Friend MustInherit Class AppShell
     Private ReadOnly _schema As SchemaModel.SchemaLoader
 
     ''' <summary>
-    ''' The licences are checked before anything else reads Demo. Needs AppHost2.SettingsFramework,
+    ''' The licences are checked before anything else reads Demo. Needs AppHost.SettingsFramework,
     ''' where the licence registration settings are kept.
     ''' </summary>
     Protected Sub New()
         _tempFolder = New App.Utilities.TempDirectory
         _version = New App.Utilities.AppVersion(GetType(AppShell).Assembly.GetName().Version)
 
-        _licences = New Licensing.LicenceManager(AppHost2.SettingsFramework, New Licensing.NetworkLicenceServer, MajorProducts, ProductModules)
+        _licences = New Licensing.LicenceManager(AppHost.SettingsFramework, New Licensing.NetworkLicenceServer, MajorProducts, ProductModules)
         _licences.CheckLicences()
 
         _log = New DebugLogging.DebugLog(_tempFolder, _version, AssemblyDescription)

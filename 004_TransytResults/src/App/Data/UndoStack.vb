@@ -70,7 +70,7 @@ Public Class UndoStack(Of T As IDisposable)
     ''' Any new point discards the redo history.
     ''' </summary>
     Public Sub PushUndoPoint(ByVal undoName As String, ByVal data As T)
-        AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("User Store Undo: {0}", undoName), True)
+        AppHost.ElvitroApplication.Log.WriteEntry(String.Format("User Store Undo: {0}", undoName), True)
         Me._undoStack.Push(New NamedData(Of T)(undoName, data))
         'remove old undo points
         If Me._undoStack.Count > Me._maxPoints Then
@@ -108,7 +108,7 @@ Public Class UndoStack(Of T As IDisposable)
             Throw New Exception("No Undo Point")
         End If
         Dim undoPoint As NamedData(Of T) = Me._undoStack.Pop()
-        AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("User Called Undo: {0}", undoPoint.name), True)
+        AppHost.ElvitroApplication.Log.WriteEntry(String.Format("User Called Undo: {0}", undoPoint.name), True)
         Me._redoStack.Push(New NamedData(Of T)(undoPoint.name, currentData))
         Return undoPoint.data
     End Function
@@ -121,7 +121,7 @@ Public Class UndoStack(Of T As IDisposable)
             Throw New Exception("No Redo Point")
         End If
         Dim redoPoint As NamedData(Of T) = Me._redoStack.Pop()
-        AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("User Called Redo: {0}", redoPoint.name), True)
+        AppHost.ElvitroApplication.Log.WriteEntry(String.Format("User Called Redo: {0}", redoPoint.name), True)
         Me._undoStack.Push(New NamedData(Of T)(redoPoint.name, currentData))
         Return redoPoint.data
     End Function

@@ -80,7 +80,7 @@ Friend Class SupportReportProvider
         str += vbNewLine
 
         ' Licence status
-        For Each lic In AppHost2.ElvitroApplication.Licences.Licences.Values
+        For Each lic In AppHost.ElvitroApplication.Licences.Licences.Values
             ' Only registered licences are listed.
             If lic.Registered Then
                 str += String.Format("{0} - {1}", lic.ProductName, lic.RegistrationStatus)
@@ -95,7 +95,7 @@ Friend Class SupportReportProvider
 #Region " Screen Shot "
     Private ReadOnly Property ScreenShotFilename As String
         Get
-            Return IO.Path.Combine(AppHost2.ElvitroApplication.TempFolder.TempFolder, AppHost2.ElvitroApplication.ApplicationDisplayName & "_screenshot.jpg")
+            Return IO.Path.Combine(AppHost.ElvitroApplication.TempFolder.TempFolder, AppHost.ElvitroApplication.ApplicationDisplayName & "_screenshot.jpg")
         End Get
 
     End Property

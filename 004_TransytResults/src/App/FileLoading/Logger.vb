@@ -5,7 +5,7 @@ Namespace App.FileLoading
 Friend Class Logger
 
     Public Shared Sub Log(ByVal message As String)
-        App.Common.AppHost2.ElvitroApplication.Log.WriteEntry(message, True)
+        App.Common.AppHost.ElvitroApplication.Log.WriteEntry(message, True)
     End Sub
 
     ''' <summary>

@@ -58,7 +58,7 @@ Friend Class PrintHelper
         Dim top As Single = Math.Max(0, bounds.Top - 40)
         Dim heading As New Font(FontFamily.GenericSansSerif, 10, FontStyle.Bold)
         Dim small As New Font(FontFamily.GenericSansSerif, 7)
-        gfx.DrawString(String.Format("{0} {1}", My.Application.Info.Title, AppHost2.ElvitroApplication.Version), small, Brushes.Black, bounds.Left, top)
+        gfx.DrawString(String.Format("{0} {1}", My.Application.Info.Title, AppHost.ElvitroApplication.Version), small, Brushes.Black, bounds.Left, top)
         Dim centre As New StringFormat With {.Alignment = StringAlignment.Center}
         Dim text As String = If(String.IsNullOrEmpty(subtitle), title, title & " - " & subtitle)
         gfx.DrawString(text, heading, Brushes.Black, bounds.Left + bounds.Width / 2.0F, top, centre)

@@ -22,7 +22,7 @@ Public Class OpenFileManager
     Private _lastFiles As RecentFilesTracker
 
     ''' <summary>
-    ''' Reads the recent files from AppHost2.SettingsFramework, which must be set.
+    ''' Reads the recent files from AppHost.SettingsFramework, which must be set.
     ''' </summary>
     Public Sub New()
         _lastFiles = New RecentFilesTracker(Me)

@@ -35,7 +35,7 @@ Public Class RecentFilesTracker
         Dim xnd As New Xml.XmlDocument
         Try
             ' A missing, malformed or unavailable setting is ignored and leaves the list empty.
-            xnd.InnerXml = AppHost2.SettingsFramework.Last_Files
+            xnd.InnerXml = AppHost.SettingsFramework.Last_Files
         Catch ex As Exception
 
         End Try
@@ -55,8 +55,8 @@ Public Class RecentFilesTracker
             stringL &= "<Filename>" & Security.SecurityElement.Escape(file.FileName) & "</Filename>"
         Next
         stringL &= "</Filenames>"
-        AppHost2.SettingsFramework.Last_Files = stringL
-        AppHost2.SettingsFramework.Save()
+        AppHost.SettingsFramework.Last_Files = stringL
+        AppHost.SettingsFramework.Save()
     End Sub
 
     Public Sub Dispose()

@@ -266,9 +266,9 @@ Friend Class GridLayoutStore
         For Each layoutName In New List(Of String)(AllLayouts)
             Dim xpath = GetXPath(layoutName)
             Try
-                AppHost2.ElvitroApplication.Schema.FindSchemaNode(xpath)
+                AppHost.ElvitroApplication.Schema.FindSchemaNode(xpath)
                 For Each fieldLookup In GetLayoutFields(layoutName)
-                    If AppHost2.ElvitroApplication.Schema.FindSchemaNode(xpath & "/" & fieldLookup) Is Nothing Then
+                    If AppHost.ElvitroApplication.Schema.FindSchemaNode(xpath & "/" & fieldLookup) Is Nothing Then
                         Throw New Exception("bad layout")
                     End If
                 Next

@@ -695,7 +695,7 @@ Public Class FrmNetcon
     ''' The demo edition copies, exports and prints nothing; it shows the demo message instead.
     ''' </summary>
     Private Shared Function IsDemoRefused() As Boolean
-        If App.Common.AppHost2.ElvitroApplication.Demo Then
+        If App.Common.AppHost.ElvitroApplication.Demo Then
             App.Base.DemoMode.ShowDemoMessage()
             Return True
         End If

@@ -13,8 +13,8 @@ Namespace App.Managers
 		''' GridLayoutManager, WindowLayoutsManager and WindowManagerManager return Nothing.
 		''' </summary>
 		Public Shared Sub Initialize()
-			windowLayouts = New WindowLayoutStore(AppHost2.SettingsFramework, AppHost2.ElvitroApplication.DefaultWindowLayouts)
-			gridLayouts = New GridLayoutStore(AppHost2.SettingsFramework)
+			windowLayouts = New WindowLayoutStore(AppHost.SettingsFramework, AppHost.ElvitroApplication.DefaultWindowLayouts)
+			gridLayouts = New GridLayoutStore(AppHost.SettingsFramework)
 			managerRegistry = New WindowManagerRegistry(AppState.FileManager)
 		End Sub
 

@@ -108,8 +108,8 @@ Friend Class NetworkFilterProvider
         Dim dataGridFieldPropertyList As List(Of DataGridXmlField) = MyBase.GetDataGridFields(dataFile, schema)
 
         If schema.Lookup = "*/TRANSYTNetwork/Links/Link/Sources/Source" Then
-            Dim totalFlowBase As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(String.Format("{0}/Flows/TotalFlow", schema.Lookup))
-            Dim pcuFactorBase As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(String.Format("{0}/Flows/PCUFactor", schema.Lookup))
+            Dim totalFlowBase As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode(String.Format("{0}/Flows/TotalFlow", schema.Lookup))
+            Dim pcuFactorBase As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode(String.Format("{0}/Flows/PCUFactor", schema.Lookup))
 
             Dim timeSegments As Integer = dataFile.TimeSegmentManager.NumberOfTimeSegments
             ' The loop includes NumberOfTimeSegments itself, and index 0 is skipped only when
@@ -134,8 +134,8 @@ Friend Class NetworkFilterProvider
         ' Builds the same columns as the Source block above, so keep the two blocks in step when
         ' changing either.
         If schema.Lookup = "*/TRANSYTNetwork/Links/Link/Flows" Then
-            Dim totalFlowBase As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(String.Format("{0}/Flows/TotalFlow", schema.Lookup))
-            Dim pcuFactorBase As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(String.Format("{0}/Flows/PCUFactor", schema.Lookup))
+            Dim totalFlowBase As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode(String.Format("{0}/Flows/TotalFlow", schema.Lookup))
+            Dim pcuFactorBase As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode(String.Format("{0}/Flows/PCUFactor", schema.Lookup))
 
             Dim timeSegments As Integer = dataFile.TimeSegmentManager.NumberOfTimeSegments
             For i As Integer = 0 To timeSegments
@@ -152,7 +152,7 @@ Friend Class NetworkFilterProvider
         End If
 
         If schema.Lookup = "*/TRANSYTNetwork/PedestrianCrossings/PedestrianCrossing/Side/EntryLink/Flows" Then
-            Dim totalFlowBase As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(String.Format("{0}/Flows/TotalFlow", schema.Lookup))
+            Dim totalFlowBase As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode(String.Format("{0}/Flows/TotalFlow", schema.Lookup))
         End If
 
         Return dataGridFieldPropertyList

@@ -27,7 +27,7 @@ Namespace App.Presentation
                     ' Only library files are adapted to the user's defaults. Other templates are
                     ' returned as loaded.
                     If welcomeDialog.LibraryFile Then
-                        If App.Common.AppHost2.SettingsFramework.AdvancedModeByDefault Then
+                        If App.Common.AppHost.SettingsFramework.AdvancedModeByDefault Then
                             newFile.TransytData.Mode.AdvancedMode.Value = True
                         End If
 
@@ -43,7 +43,7 @@ Namespace App.Presentation
                         Dim defaultDrivingSide As TransytResults.DrivingSideSetting.DrivingSide = TransytResults.DrivingSideSetting.DrivingSide.Left
                         ' Any setting other than the two known sides throws, so no file is
                         ' returned.
-                        Select Case App.Common.AppHost2.SettingsFramework.DefaultDrivingSide
+                        Select Case App.Common.AppHost.SettingsFramework.DefaultDrivingSide
                             Case Framework.Utilities.App_Options.EnumDefaultDrivingSide.DriveOnRight
                                 defaultDrivingSide = TransytResults.DrivingSideSetting.DrivingSide.Right
                             Case Framework.Utilities.App_Options.EnumDefaultDrivingSide.DriveOnLeft

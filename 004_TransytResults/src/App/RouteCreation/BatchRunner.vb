@@ -38,9 +38,9 @@ Class BatchRunner
         strBatchRunFileLog = strNow.Replace(":", "-")
 
         ' The log name uses only the first seven characters of the application display name.
-        strPath = String.Format("{0}/Log - {1} - {2}.csv", path, Left(AppHost2.ElvitroApplication.ApplicationDisplayName, 7), strBatchRunFileLog)
+        strPath = String.Format("{0}/Log - {1} - {2}.csv", path, Left(AppHost.ElvitroApplication.ApplicationDisplayName, 7), strBatchRunFileLog)
         Dim output As New IO.StreamWriter(strPath, True)
-        output.WriteLine(String.Format("{0} Batch Running Files in {1}", AppHost2.ElvitroApplication.ApplicationDisplayName, path))
+        output.WriteLine(String.Format("{0} Batch Running Files in {1}", AppHost.ElvitroApplication.ApplicationDisplayName, path))
         output.Close()
 
         Dim dirInfo As IO.DirectoryInfo = New IO.DirectoryInfo(path)

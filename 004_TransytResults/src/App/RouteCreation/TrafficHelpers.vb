@@ -33,17 +33,17 @@ Friend Class TrafficHelpers
     End Function
 
     Public Shared Function HasArcadyLicence() As Boolean
-        Dim arcady7 As Boolean = AppHost2.ElvitroApplication.Licences.IsLicensed("ARCADY 7")
-        Dim arcady8RabModule As Boolean = AppHost2.ElvitroApplication.Licences.IsLicensed("ARCADY 8 - Roundabout Module")
-        Dim arcady9RabModule As Boolean = AppHost2.ElvitroApplication.Licences.IsLicensed("ARCADY 9 - Roundabout Module")
+        Dim arcady7 As Boolean = AppHost.ElvitroApplication.Licences.IsLicensed("ARCADY 7")
+        Dim arcady8RabModule As Boolean = AppHost.ElvitroApplication.Licences.IsLicensed("ARCADY 8 - Roundabout Module")
+        Dim arcady9RabModule As Boolean = AppHost.ElvitroApplication.Licences.IsLicensed("ARCADY 9 - Roundabout Module")
         ' Any one of the three product names is enough. Or still runs all three checks.
         Return arcady7 Or arcady8RabModule Or arcady9RabModule
     End Function
 
     Public Shared Function HasPicadyLicence() As Boolean
-        Dim picady5 As Boolean = AppHost2.ElvitroApplication.Licences.IsLicensed("PICADY 5")
-        Dim picady8 As Boolean = AppHost2.ElvitroApplication.Licences.IsLicensed("PICADY 8 - Priority Intersection Module")
-        Dim picady9 As Boolean = AppHost2.ElvitroApplication.Licences.IsLicensed("PICADY 9 - Priority Intersection Module")
+        Dim picady5 As Boolean = AppHost.ElvitroApplication.Licences.IsLicensed("PICADY 5")
+        Dim picady8 As Boolean = AppHost.ElvitroApplication.Licences.IsLicensed("PICADY 8 - Priority Intersection Module")
+        Dim picady9 As Boolean = AppHost.ElvitroApplication.Licences.IsLicensed("PICADY 9 - Priority Intersection Module")
         Return picady5 Or picady8 Or picady9
     End Function
 

@@ -97,7 +97,7 @@ Public Class RunSetBuilder
         If includeAllAnalysisSets Then
             listAnalysisSets.AddRange(runData.MasterFile.DataFile.Data.AnalysisSets.AnalysisSet)
             ' The sort fixes the order of the run set items and so of their ids.
-            listAnalysisSets.Sort(AppHost2.ElvitroApplication.ComparerUniversal)
+            listAnalysisSets.Sort(AppHost.ElvitroApplication.ComparerUniversal)
         Else
             listAnalysisSets.Add(runData.MasterFile.AnalysisSet)
         End If
@@ -106,7 +106,7 @@ Public Class RunSetBuilder
 
         If includeAllDemandSets Then
             listDemandSets.AddRange(runData.MasterFile.DataFile.Data.DemandSets.DemandSet)
-            listDemandSets.Sort(AppHost2.ElvitroApplication.ComparerUniversal)
+            listDemandSets.Sort(AppHost.ElvitroApplication.ComparerUniversal)
         Else
             listDemandSets.Add(runData.MasterFile.DemandSet)
         End If
@@ -164,7 +164,7 @@ Public Class RunSetBuilder
         Dim listAnalysisSets As New List(Of IFrameworkAnalysisSet)
         If includeAllAnalysisSets Then
             listAnalysisSets.AddRange(runData.MasterFile.DataFile.Data.AnalysisSets.AnalysisSet)
-            listAnalysisSets.Sort(AppHost2.ElvitroApplication.ComparerUniversal)
+            listAnalysisSets.Sort(AppHost.ElvitroApplication.ComparerUniversal)
         Else
             listAnalysisSets.Add(runData.MasterFile.AnalysisSet)
         End If
@@ -173,7 +173,7 @@ Public Class RunSetBuilder
 
         If includeAllDemandSets Then
             listDemandSets.AddRange(runData.MasterFile.DataFile.Data.DemandSets.DemandSet)
-            listDemandSets.Sort(AppHost2.ElvitroApplication.ComparerUniversal)
+            listDemandSets.Sort(AppHost.ElvitroApplication.ComparerUniversal)
         Else
             listDemandSets.Add(runData.MasterFile.DemandSet)
         End If

@@ -71,10 +71,10 @@ Namespace App.Serialization
             ' Schema elements go through GetDefaultValueForSchema; xs:attribute nodes are read
             ' straight from their XSD attributes.
             If xmlNode.Name <> "xs:attribute" Then
-                Dim xmlSchemaSpec As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchemaNode(xmlNode)
+                Dim xmlSchemaSpec As SchemaElement = AppHost.ElvitroApplication.Schema.GetSchemaNode(xmlNode)
                 Return GetDefaultValueForSchema(xmlSchemaSpec)
             Else
-                Dim schema As SchemaLoader = AppHost2.ElvitroApplication.Schema
+                Dim schema As SchemaLoader = AppHost.ElvitroApplication.Schema
                 Dim navigator As XPathNavigator = xmlNode.CreateNavigator()
                 Dim typeName As String = navigator.GetAttribute("type", "")
                 Dim value As String = ""

@@ -47,11 +47,11 @@ Namespace App.Serialization
         Public Sub FixIfRequired(ByVal silent As Boolean, ByVal xmlDocument As XmlDocument)
             Dim savedNode As XmlNode = xmlDocument.DocumentElement.Attributes("VersionLastSavedFrom")
             Dim versionSavedFrom As String = If(savedNode Is Nothing, "", savedNode.Value)
-            Dim level As MessageLevel = CompareVersions(versionSavedFrom, App.Common.AppHost2.ElvitroApplication.Version.VersionText())
+            Dim level As MessageLevel = CompareVersions(versionSavedFrom, App.Common.AppHost.ElvitroApplication.Version.VersionText())
             If level <> MessageLevel.None Then UpgradeXml(xmlDocument)
 
             Dim changeLog As New XmlDocumentNormalizer.ChangeLog
-            Dim root As SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.Root
+            Dim root As SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.Root
             XmlHelpers.UtilXmlValidation.SyncNodeWithSchema(xmlDocument, xmlDocument.DocumentElement, root, changeLog)
             XmlHelpers.UtilXmlValidation.NormalizeNodeValues(xmlDocument.DocumentElement, changeLog)
 

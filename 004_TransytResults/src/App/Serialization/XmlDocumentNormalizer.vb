@@ -43,7 +43,7 @@ Namespace App.Serialization
             If Not xmlSchemaSpec.ComplexSchemaNode Is Nothing Then
                 ' Only attributes absent from the node are added, with the schema default;
                 ' existing attribute values are left as they are.
-                For Each xmlSchemaNode As XmlNode In xmlSchemaSpec.ComplexSchemaNode.SelectNodes("xs:attribute", AppHost2.ElvitroApplication.Schema.DocNameSpaceManager)
+                For Each xmlSchemaNode As XmlNode In xmlSchemaSpec.ComplexSchemaNode.SelectNodes("xs:attribute", AppHost.ElvitroApplication.Schema.DocNameSpaceManager)
                     Dim attributeName As String = xmlSchemaNode.Attributes("name").Value
                     If xmlNode.Attributes(attributeName) Is Nothing Then
                         ' DirectCast requires the node to be an XmlElement.
@@ -167,7 +167,7 @@ Namespace App.Serialization
             If xmlNode.NodeType = XmlNodeType.Text Then Exit Sub
 
             ' Get The Schema
-            Dim xmlSchemaSpec As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchemaNode(xmlNode)
+            Dim xmlSchemaSpec As SchemaElement = AppHost.ElvitroApplication.Schema.GetSchemaNode(xmlNode)
             Dim xmlElementName As String = xmlSchemaSpec.ElementType
 
             ' Any failure is rethrown with the element type prefixed; only the message is carried
@@ -319,7 +319,7 @@ Namespace App.Serialization
         Public Function ValidateDocument(ByVal raiseErrors As Boolean, ByVal suppressFeedback As Boolean, ByVal xmlDocument As XmlDocument) As Boolean
 
             ' Validation Schema
-            xmlDocument.Schemas.Add(AppHost2.ElvitroApplication.Schema.XmlSchema)
+            xmlDocument.Schemas.Add(AppHost.ElvitroApplication.Schema.XmlSchema)
             Try
                 xmlDocument.Schemas.Compile()
             Catch ex As Exception
@@ -328,7 +328,7 @@ Namespace App.Serialization
             End Try
 
             ' Check for the Top Node to have a name matching the namespace
-            If xmlDocument.SelectSingleNode("*").NamespaceURI <> AppHost2.ElvitroApplication.Schema.XmlNamespace Then
+            If xmlDocument.SelectSingleNode("*").NamespaceURI <> AppHost.ElvitroApplication.Schema.XmlNamespace Then
                 If raiseErrors Then MsgBox("Error with first element and namespace", MsgBoxStyle.Critical)
                 Return False
             End If

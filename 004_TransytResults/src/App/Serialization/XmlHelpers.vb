@@ -70,8 +70,8 @@ Namespace App.Serialization
             ''' <summary>Decimal places kept in the data file.</summary>
             Private Shared ReadOnly Property DecimalPlaces As Integer
                 Get
-                    If App.Common.AppHost2.ElvitroApplication Is Nothing Then Return 6
-                    Return App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal
+                    If App.Common.AppHost.ElvitroApplication Is Nothing Then Return 6
+                    Return App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal
                 End Get
             End Property
 
@@ -215,7 +215,7 @@ Namespace App.Serialization
             ''' withParent is set, and followed by its units in brackets when withUnits is set.
             ''' </summary>
             Public Shared Function XmlDisplayName(ByVal xmlNode As XmlNode, ByVal withParent As Boolean, ByVal withUnits As Boolean) As String
-                Dim xmlSchemaSpec As SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.GetSchemaNode(xmlNode)
+                Dim xmlSchemaSpec As SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.GetSchemaNode(xmlNode)
                 Dim text As String = xmlSchemaSpec.DisplayName
                 If withParent AndAlso xmlSchemaSpec.Parent IsNot Nothing Then
                     text = xmlSchemaSpec.Parent.DisplayName & " - " & text

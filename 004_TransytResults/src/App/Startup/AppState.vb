@@ -16,7 +16,7 @@ Friend Class AppState
         Get
             ' Returns Nothing before SettingsFramework is assigned, and throws if it holds any
             ' other options type.
-            Return DirectCast(App.Common.AppHost2.SettingsFramework, TRANSYT_GUI.Utilities.App_Options_TRANSYT_GUI)
+            Return DirectCast(App.Common.AppHost.SettingsFramework, TRANSYT_GUI.Utilities.App_Options_TRANSYT_GUI)
         End Get
     End Property
 

@@ -83,10 +83,10 @@ Friend Class StartupRunner
 #End Region
 
         'App domain
-        App.Common.AppHost2.SettingsFramework = New TRANSYT_GUI.Utilities.App_Options_TRANSYT_GUI
+        App.Common.AppHost.SettingsFramework = New TRANSYT_GUI.Utilities.App_Options_TRANSYT_GUI
 
         'ELVITRO application
-        App.Common.AppHost2.ElvitroApplication = New ElvitroApplicationInfo
+        App.Common.AppHost.ElvitroApplication = New ElvitroApplicationInfo
 
         '------- UTILITY FACTORY ----------------------
         TransytImport.ImportUtilityHolder.UtilImport = New Dialogues.WinFormsDialogueService
@@ -99,7 +99,7 @@ Friend Class StartupRunner
         AppGlobals.GlobalSettings.Initialize()
         AppState.InitializeLayoutAndNetcon()
 
-        App.Common.AppHost2.ElvitroApplication.Log.AddSink(New App.Diagnostics.SupportReportProvider)
+        App.Common.AppHost.ElvitroApplication.Log.AddSink(New App.Diagnostics.SupportReportProvider)
 
         'TRANSYT specific
         CheckFiles()
@@ -111,7 +111,7 @@ Friend Class StartupRunner
         If AppState.settings.FeatureUsageTrackingEnabled Then App.Base.UtilityRegistry.UtilUsageTracking.Start()
 
         'Demo mode...
-        If App.Common.AppHost2.ElvitroApplication.Demo Then
+        If App.Common.AppHost.ElvitroApplication.Demo Then
             'A demo of this application has been requested?
             If demo Then
                 'Exception will be dealt with by fail safe in form load
@@ -139,10 +139,10 @@ Friend Class StartupRunner
     ''' set whenever this check passes. If startup failed earlier, nothing is done.
     ''' </summary>
     Public Shared Sub ShutdownServices()
-        If App.Common.AppHost2.ElvitroApplication IsNot Nothing Then
-            App.Common.AppHost2.SettingsFramework.Save()
-            App.Common.AppHost2.ElvitroApplication.Licences.ReleaseLicences()
-            App.Common.AppHost2.ElvitroApplication.Log.Dispose()
+        If App.Common.AppHost.ElvitroApplication IsNot Nothing Then
+            App.Common.AppHost.SettingsFramework.Save()
+            App.Common.AppHost.ElvitroApplication.Licences.ReleaseLicences()
+            App.Common.AppHost.ElvitroApplication.Log.Dispose()
             ' The tracker is registered late in RunStartup, so it can still be Nothing if startup
             ' stopped before that point.
             If App.Base.UtilityRegistry.UtilUsageTracking IsNot Nothing Then

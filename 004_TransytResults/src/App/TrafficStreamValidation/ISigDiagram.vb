@@ -476,7 +476,7 @@ Namespace App.TrafficStreamValidation
             End If
 
             'DEMO FEATURE
-            If AppHost2.ElvitroApplication.Demo Then display.MakeReadOnly()
+            If AppHost.ElvitroApplication.Demo Then display.MakeReadOnly()
 
             Return display
         End Function

@@ -933,7 +933,7 @@ Public Class TransytNetconView
 
             End If
 
-            m_KeyItems.Add(New KeyItem(String.Format(Localisation.Translator.Translate("Diagram produced using {0}"), AppHost2.ElvitroApplication.ApplicationDisplayName)))
+            m_KeyItems.Add(New KeyItem(String.Format(Localisation.Translator.Translate("Diagram produced using {0}"), AppHost.ElvitroApplication.ApplicationDisplayName)))
 
         Else
 

@@ -544,7 +544,7 @@ Friend Class VissimImporter
 
         ' Any exception, including one thrown by IsLicensed itself, makes the result False.
         Try
-            If Not AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM", False, True) Then
+            If Not AppHost.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM", False, True) Then
                 Throw New Exception("TRANSYT-VISSIM Not Licenced")
             End If
         Catch

@@ -212,7 +212,7 @@ Friend Class VissimSettings
 
             ' The columns come from the schema of the group's ResultItem child, so each tab can
             ' show a different layout.
-            Dim resultItemSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.GetChildSchemaNodeByProvider(groupNode, "ResultItem")
+            Dim resultItemSchema As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.GetChildSchemaNodeByProvider(groupNode, "ResultItem")
             Dim gridControl As New DataGridLayouts.FieldLayout(Me.dataFile, resultItemSchema)
             gridControl.LoadDefaultFields()
             Me.dgResults.SetDatagridFields(gridControl)

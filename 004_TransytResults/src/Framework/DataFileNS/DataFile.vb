@@ -37,7 +37,7 @@ Namespace Framework.DataFileNS
         ''' WithEvents connects the undo stack events to OnUndoStackChanged. The number of undo
         ''' points comes from the application settings.
         ''' </summary>
-        Protected WithEvents _undoManager As New NetworkUndoManager(AppHost2.SettingsFramework.MaxUndoPoints, Me)
+        Protected WithEvents _undoManager As New NetworkUndoManager(AppHost.SettingsFramework.MaxUndoPoints, Me)
         Private _dirty As Boolean = False
         Protected _analysisSetManager As AnalysisDataSetManager = Nothing
         Protected _demandSetCollection As New DemandDataSetManager(Me)
@@ -236,7 +236,7 @@ Namespace Framework.DataFileNS
         Protected Sub New(ByVal generateHelloWorld As Boolean)
             MyBase.New()
 
-            AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("User Create Data File from Blank"), True)
+            AppHost.ElvitroApplication.Log.WriteEntry(String.Format("User Create Data File from Blank"), True)
             Me.Initialise(hard:=True, silent:=False, xmlDocument:=Nothing, data:=Nothing)
 
             ' Defaults and OnCreated apply only to new files that request them. Plain blank files
@@ -258,7 +258,7 @@ Namespace Framework.DataFileNS
 
             MyBase.New()
 
-            AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("User Create Data File from Real File: {0}", fileName), True)
+            AppHost.ElvitroApplication.Log.WriteEntry(String.Format("User Create Data File from Real File: {0}", fileName), True)
             ' The path is stored before the existence check, so it is kept even when loading
             ' fails.
             Me.FileName.FileName = fileName
@@ -274,7 +274,7 @@ Namespace Framework.DataFileNS
             Catch ex As Exception
                 ' Any failure other than an XML parse error is reported as a file in the wrong
                 ' format, pointing the user to Import.
-                Throw New Exception(String.Format(Translator.Translate("Error loading data file.{0}{0}The file does not appear to be in {1} format. (To open a {2} file please use the File>Import menu.){0}{0}Internal Error: {3}"), vbCrLf, My.Application.Info.Title, AppHost2.ElvitroApplication.VersionsThatMustBeImported, ex.Message))
+                Throw New Exception(String.Format(Translator.Translate("Error loading data file.{0}{0}The file does not appear to be in {1} format. (To open a {2} file please use the File>Import menu.){0}{0}Internal Error: {3}"), vbCrLf, My.Application.Info.Title, AppHost.ElvitroApplication.VersionsThatMustBeImported, ex.Message))
             End Try
 
             ' Initialise the data based on the xml data given
@@ -291,7 +291,7 @@ Namespace Framework.DataFileNS
         Private Sub New(ByVal fileData As XmlDocument, ByVal silent As Boolean)
             MyBase.New()
 
-            AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("User Create Data File from existing XML Document"), True)
+            AppHost.ElvitroApplication.Log.WriteEntry(String.Format("User Create Data File from existing XML Document"), True)
 
             ' Initialise the data based on the xml data given
             Me.Initialise(hard:=True, silent:=silent, xmlDocument:=fileData, data:=Nothing)
@@ -305,7 +305,7 @@ Namespace Framework.DataFileNS
         ''' <remarks></remarks>
         Public Sub New(ByVal dataFileIn As DataFile, ByVal silent As Boolean)
 
-            AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("User Create Data File from existing Data File"), True)
+            AppHost.ElvitroApplication.Log.WriteEntry(String.Format("User Create Data File from existing Data File"), True)
 
             ' No XML is passed, so hard:=False changes nothing here. The dirty flag is not reset
             ' on this path, unlike the other constructors.
@@ -358,10 +358,10 @@ Namespace Framework.DataFileNS
                 Me.CreateNewData()
 
                 ' Setup some User Variable Defaults
-                Me.Data.AttVersion.Value = AppHost2.ElvitroApplication.Version.VersionText()
+                Me.Data.AttVersion.Value = AppHost.ElvitroApplication.Version.VersionText()
                 ' Marks the file as created from scratch rather than loaded.
                 Me.Data.AttFileOrigin.Value = "New"
-                Me.Data.Mode.AdvancedMode.Value = AppHost2.SettingsFramework.AdvancedModeByDefault
+                Me.Data.Mode.AdvancedMode.Value = AppHost.SettingsFramework.AdvancedModeByDefault
 
             Else
                 ' We are initialising with something.
@@ -425,7 +425,7 @@ Namespace Framework.DataFileNS
         Public Sub CheckEdition(ByVal silent As Boolean)
 
             ' Check this is not a student file
-            If Not AppHost2.ElvitroApplication.Student Then
+            If Not AppHost.ElvitroApplication.Student Then
                 ' Only non-student builds reject student files. When silent, the message is
                 ' skipped but the exception is still thrown.
                 If Me.Data.Mode.StudentVersion.Value Then
@@ -670,7 +670,7 @@ Namespace Framework.DataFileNS
         Public Sub Save(Optional ByVal hard As Boolean = False)
 
             ' Demo mode throws before any set is trimmed or any attribute is stamped.
-            If AppHost2.ElvitroApplication.Demo Then Throw New Exception("Cannot Save in Demo Mode")
+            If AppHost.ElvitroApplication.Demo Then Throw New Exception("Cannot Save in Demo Mode")
 
             Me.PrepareSetsForSave()
 
@@ -678,9 +678,9 @@ Namespace Framework.DataFileNS
 
             ' The current build's student flag is written into every saved file. A non-student
             ' build's CheckEdition then rejects files saved by a student build.
-            Me.Data.Mode.StudentVersion.Value = AppHost2.ElvitroApplication.Student
+            Me.Data.Mode.StudentVersion.Value = AppHost.ElvitroApplication.Student
 
-            Me.Data.AttVersionLastSavedFrom.Value = AppHost2.ElvitroApplication.Version.VersionText()
+            Me.Data.AttVersionLastSavedFrom.Value = AppHost.ElvitroApplication.Version.VersionText()
 
             ' Reinstate save events
             Me.UpdatesEnabled = True

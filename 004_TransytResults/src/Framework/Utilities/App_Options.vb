@@ -576,20 +576,20 @@ Namespace Framework.Utilities
         End Property
 
         ''' <summary>
-        ''' Values are read from AppHost2.SettingsFramework, not from this instance, and copied into
+        ''' Values are read from AppHost.SettingsFramework, not from this instance, and copied into
         ''' AppState at the time of the call. AppState does not follow later changes to these
         ''' settings until this runs again. Each colour is wrapped in a new Colour object on every
         ''' call.
         ''' </summary>
         Public Overridable Sub PushSettingsIntoGlobalsWhereRequired()
-            AppState.TitleTextColor = New Colour(AppHost2.SettingsFramework.StatusErrorColour)
-            AppState.LabelTextColor = New Colour(AppHost2.SettingsFramework.StatusWarningColour)
-            AppState.HeaderTextColor = New Colour(AppHost2.SettingsFramework.StatusInfoColour)
-            AppState.DefaultTextColor = New Colour(AppHost2.SettingsFramework.StatusGoodColour)
-            AppState.ShowMarkers = AppHost2.SettingsFramework.NetCon_SafeMode
-            AppState.KeyTextColor = New Colour(AppHost2.SettingsFramework.Netcon_Selection)
-            AppState.LastMessage = AppHost2.SettingsFramework.FolderFor3DModels
-            AppState.IsRendering = AppHost2.SettingsFramework.USTerminology
+            AppState.TitleTextColor = New Colour(AppHost.SettingsFramework.StatusErrorColour)
+            AppState.LabelTextColor = New Colour(AppHost.SettingsFramework.StatusWarningColour)
+            AppState.HeaderTextColor = New Colour(AppHost.SettingsFramework.StatusInfoColour)
+            AppState.DefaultTextColor = New Colour(AppHost.SettingsFramework.StatusGoodColour)
+            AppState.ShowMarkers = AppHost.SettingsFramework.NetCon_SafeMode
+            AppState.KeyTextColor = New Colour(AppHost.SettingsFramework.Netcon_Selection)
+            AppState.LastMessage = AppHost.SettingsFramework.FolderFor3DModels
+            AppState.IsRendering = AppHost.SettingsFramework.USTerminology
         End Sub
 
         ''' <summary>

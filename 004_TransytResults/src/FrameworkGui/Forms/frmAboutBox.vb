@@ -119,11 +119,11 @@ Partial Friend Class frmAboutBox
         ' Without an application host the form keeps its designer text, square corners and full
         ' opacity, and no licence events are hooked.
         If ( _
-           AppHost2.ElvitroApplication Is Nothing) _
+           AppHost.ElvitroApplication Is Nothing) _
            Then Exit Sub
 
         'Load the manager class for licences to the form variable
-        Me._licences = AppHost2.ElvitroApplication.Licences
+        Me._licences = AppHost.ElvitroApplication.Licences
 
         ' Cause the form to appear
         Me.StartDisplay()
@@ -133,20 +133,20 @@ Partial Friend Class frmAboutBox
 
         'Get the current version of the current app
         Me.lblVersion.Text = _
-            AppHost2.ElvitroApplication.Version.ToString & _
-            " (" & AppHost2.ElvitroApplication.BuildDate & ")"
+            AppHost.ElvitroApplication.Version.ToString & _
+            " (" & AppHost.ElvitroApplication.BuildDate & ")"
 
         'Set the version extra info
         Me.lblVersionExtraInfo.Text = _
-            AppHost2.ElvitroApplication.AssemblyDescription
+            AppHost.ElvitroApplication.AssemblyDescription
 
         'Has debug info
         If Me._mode = AboutMode.Standard Then
             ' Standard mode replaces the text set just above, putting the build info in front of
             ' the description.
             Me.lblVersionExtraInfo.Text = _
-                AppHost2.ElvitroApplication.BuildInfo + _
-                " " + AppHost2.ElvitroApplication.AssemblyDescription
+                AppHost.ElvitroApplication.BuildInfo + _
+                " " + AppHost.ElvitroApplication.AssemblyDescription
         End If
 
         'draw the form with rounded edges
@@ -157,7 +157,7 @@ Partial Friend Class frmAboutBox
 
         'Should the timer to hide this form be started?
         If (Not Me._licences.IsCheckInProgress Or _
-            AppHost2.ElvitroApplication.Demo _
+            AppHost.ElvitroApplication.Demo _
             ) Then Me.StartHideTimer()
 
     End Sub

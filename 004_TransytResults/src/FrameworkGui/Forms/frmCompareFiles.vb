@@ -22,7 +22,7 @@ Friend Class frmCompareFiles
         Translator.TranslateFormAndComponents(Me, components)
 
         ' Setting this raises CheckedChanged, which writes the same value back to the setting.
-        chkOnlyShowDifferences.Checked = AppHost2.SettingsFramework.Compare_show_only_differences
+        chkOnlyShowDifferences.Checked = AppHost.SettingsFramework.Compare_show_only_differences
 
         Initialise()
     End Sub
@@ -101,7 +101,7 @@ Friend Class frmCompareFiles
         If canAddAllSetsOtherFiles Then
             Dim sets As New List(Of Framework.FrameworkData.IFrameworkAnalysisSet)
             sets.AddRange(dataFile.Data.AnalysisSets.AnalysisSet)
-            sets.Sort(AppHost2.ElvitroApplication.ComparerUniversal)
+            sets.Sort(AppHost.ElvitroApplication.ComparerUniversal)
 
             For Each c As IFrameworkAnalysisSet In sets
                 cmbAnalysis.Items.Add(New AnalysisSetChoice(dataFile, c))
@@ -155,7 +155,7 @@ Friend Class frmCompareFiles
         If canAddAllSetsOtherFiles Then
             Dim sets As New List(Of Framework.FrameworkData.IFrameworkDemandSet)
             sets.AddRange(dataFile.Data.DemandSets.DemandSet)
-            sets.Sort(AppHost2.ElvitroApplication.ComparerUniversal)
+            sets.Sort(AppHost.ElvitroApplication.ComparerUniversal)
 
             For Each c As IFrameworkDemandSet In sets
                 cmbDemand.Items.Add(New DemandSetChoice(dataFile, c))
@@ -213,7 +213,7 @@ Friend Class frmCompareFiles
     Private Sub chkOnlyShowDifferences_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkOnlyShowDifferences.CheckedChanged
         ' The setting is saved as soon as the box is toggled, even if the dialog is later
         ' cancelled.
-        AppHost2.SettingsFramework.Compare_show_only_differences = chkOnlyShowDifferences.Checked
+        AppHost.SettingsFramework.Compare_show_only_differences = chkOnlyShowDifferences.Checked
     End Sub
 
     Private Sub btnAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAdd.Click

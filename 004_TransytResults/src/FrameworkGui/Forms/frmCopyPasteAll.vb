@@ -31,7 +31,7 @@ Public Class frmCopyPasteAll
     ''' CopyAllDemandSets writes.
     ''' </summary>
     Private Sub PasteAllDemandSets()
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
         End If
@@ -94,7 +94,7 @@ Public Class frmCopyPasteAll
     ''' "DEMAND SET:" line, a blank line, the data, then three line breaks.
     ''' </summary>
     Private Sub CopyAllDemandSets()
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
         End If
@@ -139,7 +139,7 @@ Public Class frmCopyPasteAll
     End Function
 
     Private Sub CopyAllTimeSegments()
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
         End If
@@ -155,7 +155,7 @@ Public Class frmCopyPasteAll
     ''' BuildAllTimeSegmentsText writes.
     ''' </summary>
     Private Sub PasteAllTimeSegments()
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
         End If
@@ -212,7 +212,7 @@ Public Class frmCopyPasteAll
     ''' side by side on the same rows.
     ''' </summary>
     Private Sub CopyEverything()
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
         End If
@@ -266,7 +266,7 @@ Public Class frmCopyPasteAll
     ''' split by columns into one paste per demand set.
     ''' </summary>
     Private Sub PasteEverything()
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
         End If

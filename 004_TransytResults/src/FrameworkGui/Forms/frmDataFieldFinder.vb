@@ -75,7 +75,7 @@ Partial Public Class frmDataFieldFinder
         If found Is Nothing Then Return
         dataFile.SelectedItems.SetActiveDataNode(Me, found.Owner)
         dataFile.SelectedItems.SetActiveDataField(Me, found.Field)
-        App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(dataFile, AppHost2.SettingsFramework.DefaultEditor, found.Owner, Nothing)
+        App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(dataFile, AppHost.SettingsFramework.DefaultEditor, found.Owner, Nothing)
     End Sub
 
 End Class

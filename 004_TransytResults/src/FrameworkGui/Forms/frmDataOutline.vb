@@ -81,7 +81,7 @@ Partial Public Class frmDataOutline
 
     Private Sub OnNodeDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvMain.NodeMouseDoubleClick
         If e.Node.Tag Is Nothing Then Return
-        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFile, AppHost2.SettingsFramework.DefaultEditor, CType(e.Node.Tag, IModelObject), Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFile, AppHost.SettingsFramework.DefaultEditor, CType(e.Node.Tag, IModelObject), Nothing)
     End Sub
 
     Public ReadOnly Property CanMoveUpDown As Boolean

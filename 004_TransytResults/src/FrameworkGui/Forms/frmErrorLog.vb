@@ -1,6 +1,6 @@
 Imports System.IO
 Imports Localisation.Translator
-Imports App.Common.AppHost2
+Imports App.Common.AppHost
 
 Namespace FrameworkGui.Forms
 Friend Class frmErrorLog

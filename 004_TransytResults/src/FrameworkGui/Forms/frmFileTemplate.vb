@@ -94,7 +94,7 @@ Class frmFileTemplate
 
         ' Load from the library and the the common app data template location.
         Dim appDataLibraryFolder As String = My.Application.Info.DirectoryPath + "/LibraryFiles"
-        Dim userLibraryFolder As String = AppHost2.SettingsFramework.LibraryFileFolderPath
+        Dim userLibraryFolder As String = AppHost.SettingsFramework.LibraryFileFolderPath
 
         Dim Folders As New List(Of String)
 
@@ -138,7 +138,7 @@ Class frmFileTemplate
                 For Each file As String In IO.Directory.GetFiles(directory)
 
                     ' The extension is compared case-insensitively.
-                    If file.ToLower.EndsWith(AppHost2.ElvitroApplication.FileExtension.ToLower()) Then
+                    If file.ToLower.EndsWith(AppHost.ElvitroApplication.FileExtension.ToLower()) Then
                         Dim fileUri As New DocumentFile
                         fileUri.FileName = file
 
@@ -257,7 +257,7 @@ Class frmFileTemplate
 
         Dim FileSelect As New OpenFileDialog()
         FileSelect.InitialDirectory = AppState.FileManager.LastFileFolder
-        FileSelect.Filter = AppHost2.ElvitroApplication.FileNameExtensionOpen
+        FileSelect.Filter = AppHost.ElvitroApplication.FileNameExtensionOpen
         Dim result = FileSelect.ShowDialog(Me)
         ' Read before Dispose so the chosen name is not lost.
         Dim filename As String = FileSelect.FileName

@@ -28,7 +28,7 @@ Friend Class frmGlossary
     Public Sub New(ByVal dataFileIn As Framework.DataFileNS.DataFile)
         MyBase.New(dataFileIn)
 
-        glossaryText = AppHost2.ElvitroApplication.GlossaryFile
+        glossaryText = AppHost.ElvitroApplication.GlossaryFile
 
         'Call to update the user interface (UI) if the user has changed language
         'This call is required by the Windows Form Designer.

@@ -121,7 +121,7 @@ Partial Public Class frmMain
     Protected Sub InitializeMainWindow()
         If Not DesignMode Then
             AppManagers.SetMainForm(Me)
-            Me._licenceManager = AppHost2.ElvitroApplication.Licences
+            Me._licenceManager = AppHost.ElvitroApplication.Licences
             Me._layoutManager = AppManagers.WindowLayoutsManager
             MainMenu.Visible = False
             toolstripMain.Visible = False
@@ -182,9 +182,9 @@ Partial Public Class frmMain
         ' is Nothing.
         Dim refreshNews As Boolean = Not IsUpdateSuppressed
         If Not _updateInfo Is Nothing Then
-            _updateInfo.CheckForUpdates(AppHost2.ElvitroApplication.ApplicationNewsFeederName,
-                                AppHost2.ElvitroApplication.Version.Clone(),
-                                AppHost2.ElvitroApplication.Demo, refreshNews)
+            _updateInfo.CheckForUpdates(AppHost.ElvitroApplication.ApplicationNewsFeederName,
+                                AppHost.ElvitroApplication.Version.Clone(),
+                                AppHost.ElvitroApplication.Demo, refreshNews)
         End If
     End Sub
 
@@ -201,7 +201,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub ShowNewsFeeder()
-        Dim news As New NewsUpdates.frmUpdate(AppHost2.ElvitroApplication.ApplicationNewsFeederName, AppHost2.ElvitroApplication.Version.Clone(), AppHost2.ElvitroApplication.Demo)
+        Dim news As New NewsUpdates.frmUpdate(AppHost.ElvitroApplication.ApplicationNewsFeederName, AppHost.ElvitroApplication.Version.Clone(), AppHost.ElvitroApplication.Demo)
         news.StartPosition = FormStartPosition.CenterParent
         news.ShowDialog(Me)
     End Sub
@@ -334,7 +334,7 @@ Partial Public Class frmMain
     Private Sub frmMain_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
         ' Files are closed here only in the Trial state. A True result from CloseAllFiles cancels
         ' the close and keeps the window open.
-        If AppHost2.ElvitroApplication.Licences.Registered = RegisterState.Trial Then
+        If AppHost.ElvitroApplication.Licences.Registered = RegisterState.Trial Then
             If Not _currentFileManager Is Nothing Then
                 e.Cancel = FileCommands.CloseAllFiles(True)
                 If Not e.Cancel Then _currentFileManager.Dispose()
@@ -343,7 +343,7 @@ Partial Public Class frmMain
     End Sub
 
     Protected Overridable Function GetAppTitle() As String
-        Return "MyApp " + AppHost2.ElvitroApplication.Version.ToString()
+        Return "MyApp " + AppHost.ElvitroApplication.Version.ToString()
     End Function
 
 
@@ -356,7 +356,7 @@ Partial Public Class frmMain
     End Sub
 
     Public Sub InvokeChildPrimaryAction()
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
         Else
             If Not Me.ActiveMdiChild Is Nothing Then
@@ -372,7 +372,7 @@ Partial Public Class frmMain
     End Sub
 
     Public Sub InvokeChildSecondaryAction()
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
         Else
             If Not Me.ActiveMdiChild Is Nothing Then
@@ -404,7 +404,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub OnCopySignalsClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuCopy.Click, cmdCopy.Click
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
         Else
             If Not Me.ActiveMdiChild Is Nothing Then
@@ -420,7 +420,7 @@ Partial Public Class frmMain
 
 
     Private Sub OnPasteSignalsClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuPaste.Click, cmdPaste.Click
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
         Else
             If Not Me.ActiveMdiChild Is Nothing Then
@@ -478,14 +478,14 @@ Partial Public Class frmMain
     End Sub
 
     Protected Overridable Sub ShowHelpFile()
-        HelpLauncher.OpenHelpFile(AppHost2.ElvitroApplication.HelpFilePdf, "help file", "", 0)
+        HelpLauncher.OpenHelpFile(AppHost.ElvitroApplication.HelpFilePdf, "help file", "", 0)
     End Sub
 
     Private Sub OpenOnlineHelp(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuOnlineHelp.Click
         Try
             ' Errors from launching the address are shown with the reason on a new line rather
             ' than thrown.
-            System.Diagnostics.Process.Start(AppHost2.ElvitroApplication.HelpOnlineUrl)
+            System.Diagnostics.Process.Start(AppHost.ElvitroApplication.HelpOnlineUrl)
         Catch ex As Exception
             MessageBox.Show(String.Format(Localisation.Translator.Translate("Unable to load Online Help:{0}{1}"), vbCrLf, ex.Message), Localisation.Translator.Translate("Online Help"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -495,7 +495,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub EmailDataFile(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEmailDataFileToELVITRO.Click
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
         Else
             ' An empty file name means the file has never been saved, so there is nothing on disk

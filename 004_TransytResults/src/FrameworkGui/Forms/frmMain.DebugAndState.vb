@@ -111,7 +111,7 @@ Partial Public Class frmMain
     Private Sub OpenXmlFileInExplorer(sender As Object, e As System.EventArgs) Handles mnuViewXMLofFile.Click
 
         Dim fo As New OpenFileDialog
-        fo.Filter = AppHost2.ElvitroApplication.FileNameExtensionOpen
+        fo.Filter = AppHost.ElvitroApplication.FileNameExtensionOpen
         Dim result As DialogResult = fo.ShowDialog(AppManagers.MainForm)
 
         ' The file name is read before the dialog is disposed. The result was already captured
@@ -199,7 +199,7 @@ Partial Public Class frmMain
 
         writer.WriteLine("<br/><br/>")
 
-        WriteFullTreeNode(writer, AppHost2.ElvitroApplication.Schema.Root, 1)
+        WriteFullTreeNode(writer, AppHost.ElvitroApplication.Schema.Root, 1)
 
         writer.Close()
 
@@ -338,7 +338,7 @@ Partial Public Class frmMain
 
         writer.WriteLine("<br/><br/>")
 
-        WriteSimpleTreeNode(writer, AppHost2.ElvitroApplication.Schema.Root, 1)
+        WriteSimpleTreeNode(writer, AppHost.ElvitroApplication.Schema.Root, 1)
 
         writer.Close()
 
@@ -753,7 +753,7 @@ Partial Public Class frmMain
             If Not hasRunner Then
                 cmdAutorun.Enabled = False
             Else
-                cmdAutorun.Enabled = hasFile And Not AppHost2.ElvitroApplication.Demo
+                cmdAutorun.Enabled = hasFile And Not AppHost.ElvitroApplication.Demo
                 cmdAutorun.Checked = hasFile AndAlso _currentFile.Runner.RunRequested
             End If
             mnuLicenceManager.Enabled = True
@@ -768,7 +768,7 @@ Partial Public Class frmMain
             pnlAnalysisSets.Enabled = hasFile
             mnuGlossary.Enabled = hasFile
             cmdGlossary.Enabled = hasFile
-            mnuTranslator.Enabled = hasFile And Not AppHost2.ElvitroApplication.Demo
+            mnuTranslator.Enabled = hasFile And Not AppHost.ElvitroApplication.Demo
             mnuTranslator.Visible = DebugFlags.IsEnabled()
             cmdXyGraph.Enabled = hasFile
             mnuXYGraph.Enabled = hasFile

@@ -191,13 +191,13 @@ Namespace FrameworkGui.Forms
 
     Private Sub EditAnalysisSetClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAnalysisSet.Click
       If Not Me.IsRunning Then
-        UtilityRegistry.UtilFormDisplayer.OpenItem(Me.CurrentFile, AppHost2.SettingsFramework.DefaultEditor, Me.CurrentFile.AnalysisSetManager.CurrentDataSet, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(Me.CurrentFile, AppHost.SettingsFramework.DefaultEditor, Me.CurrentFile.AnalysisSetManager.CurrentDataSet, Nothing)
       End If
     End Sub
 
     Private Sub EditDemandSetClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDemandSet.Click
       If Not Me.IsUpdateInProgress Then
-        UtilityRegistry.UtilFormDisplayer.OpenItem(Me.CurrentFile, AppHost2.SettingsFramework.DefaultEditor, Me.CurrentFile.DemandSetManager.CurrentDataSet, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(Me.CurrentFile, AppHost.SettingsFramework.DefaultEditor, Me.CurrentFile.DemandSetManager.CurrentDataSet, Nothing)
       End If
     End Sub
 
@@ -267,7 +267,7 @@ Namespace FrameworkGui.Forms
           End If
         End If
       End If
-      UtilityRegistry.UtilFormDisplayer.OpenItem(Me.CurrentFile, AppHost2.SettingsFramework.DefaultEditor, ddmi, Nothing)
+      UtilityRegistry.UtilFormDisplayer.OpenItem(Me.CurrentFile, AppHost.SettingsFramework.DefaultEditor, ddmi, Nothing)
     End Sub
 
 #End Region
@@ -576,7 +576,7 @@ Namespace FrameworkGui.Forms
 
     Private Sub SaveFileClick(sender As Object, e As EventArgs) Handles mnuCopySignals.Click
       ' Does nothing in demo mode.
-      If AppHost2.ElvitroApplication.Demo Then
+      If AppHost.ElvitroApplication.Demo Then
         Exit Sub
       End If
       Me.CurrentFile.ApplyPendingChanges()
@@ -584,7 +584,7 @@ Namespace FrameworkGui.Forms
 
     Private Sub SaveFileAsClick(sender As Object, e As EventArgs) Handles mnuPasteSignals.Click
       ' Does nothing in demo mode.
-      If AppHost2.ElvitroApplication.Demo Then
+      If AppHost.ElvitroApplication.Demo Then
         Exit Sub
       End If
       Me.CurrentFile.OnClosing()
@@ -614,7 +614,7 @@ Namespace FrameworkGui.Forms
       Dim types As String = "" ' tab delim
       Dim lastFullNameAdded As String = ""
 
-      Dim elvitroApplicationSchema As SchemaLoader = AppHost2.ElvitroApplication.Schema
+      Dim elvitroApplicationSchema As SchemaLoader = AppHost.ElvitroApplication.Schema
 
       ' Header of ten tab-separated columns. Every row below appends exactly one value or empty
       ' cell per column, in this order, so keep header and rows in step.

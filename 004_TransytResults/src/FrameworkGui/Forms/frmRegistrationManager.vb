@@ -32,7 +32,7 @@ Friend Class frmRegistrationManager
 
         ' Without an application host the constructor returns before _licences is set, and
         ' everything below reads _licences.
-        If AppHost2.ElvitroApplication Is Nothing Then
+        If AppHost.ElvitroApplication Is Nothing Then
             Return
         End If
 
@@ -152,7 +152,7 @@ Friend Class frmRegistrationManager
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        HelpLauncher.OpenHelpFile(AppHost2.ElvitroApplication.RegistrationHelpPdf, "help file", "", 0)
+        HelpLauncher.OpenHelpFile(AppHost.ElvitroApplication.RegistrationHelpPdf, "help file", "", 0)
     End Sub
 End Class
 End Namespace

@@ -92,13 +92,13 @@ Friend Class frmReportViewer
         Dim allSetsInOneReport As Boolean = UtilityRegistry.UtilReport.GetScope() = ReportProviderBase.ReportScope.Unscoped
         Using runSet As RunSetBuilder = RunSetBuilder.BuildRunSets(group, runIfNotUpToDate, allSetsInOneReport)
             If runSet.RunSetItems.Count = 0 Then
-                MsgBox(UtilityRegistry.UtilReport.GetNoSetsMessage(), MsgBoxStyle.Exclamation, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+                MsgBox(UtilityRegistry.UtilReport.GetNoSetsMessage(), MsgBoxStyle.Exclamation, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
                 Return
             End If
             Dim outcome As App.RunResults.RunOutcome = report.RunWithProgress(runSet, onlyShowDifferences)
             If outcome Is Nothing OrElse Not outcome.Succeeded Then
                 Dim message As String = If(outcome IsNot Nothing AndAlso outcome.Error IsNot Nothing, outcome.Error.Message, Translator.Translate("The report could not be written."))
-                MsgBox(message, MsgBoxStyle.Exclamation, App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName)
+                MsgBox(message, MsgBoxStyle.Exclamation, App.Common.AppHost.ElvitroApplication.ApplicationDisplayName)
                 Return
             End If
         End Using

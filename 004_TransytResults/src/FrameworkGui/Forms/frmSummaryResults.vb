@@ -89,7 +89,7 @@ Friend MustInherit Class frmSummaryResults
         Dim node As Core.IModelObject = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectNode(dataFile.Data, path)
         If node Is Nothing Then Return
         dataFile.SelectedItems.SetActiveDataNode(Me, node)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFile, AppHost2.SettingsFramework.DefaultEditor, node, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFile, AppHost.SettingsFramework.DefaultEditor, node, Nothing)
     End Sub
 
     Public Overrides ReadOnly Property CanPrint() As Boolean

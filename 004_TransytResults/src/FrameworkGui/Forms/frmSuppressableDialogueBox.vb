@@ -62,14 +62,14 @@ Friend Class frmSuppressableDialogueBox
 
     Public Function IsSuppressed() As Boolean
         Dim ourDOM As New XmlDocument
-        ourDOM.LoadXml(AppHost2.SettingsFramework.DialogBoxStates)
+        ourDOM.LoadXml(AppHost.SettingsFramework.DialogBoxStates)
         ' The settings must hold XML with a Dialogs root. A Dialog entry named by the option means
         ' suppressed.
         Return (ourDOM.SelectSingleNode("Dialogs").SelectSingleNode(String.Format("Dialog[@name='{0}']", mstring_optionName)) IsNot Nothing)
     End Function
     Public Function ShowOrRecallResult() As DialogResult
         Dim ourDOM As New XmlDocument
-        ourDOM.LoadXml(AppHost2.SettingsFramework.DialogBoxStates)
+        ourDOM.LoadXml(AppHost.SettingsFramework.DialogBoxStates)
 
         Dim ourRoot As XmlNode = ourDOM.SelectSingleNode("Dialogs")
 
@@ -91,7 +91,7 @@ Friend Class frmSuppressableDialogueBox
 
                 ' Store result in the DOM:
                 ourRoot.InnerXml &= String.Format("<Dialog name='{0}'>{1}</Dialog>", mstring_optionName, CInt(storedResult))
-                AppHost2.SettingsFramework.DialogBoxStates = ourRoot.OuterXml
+                AppHost.SettingsFramework.DialogBoxStates = ourRoot.OuterXml
             End If
 
             Return foundResult

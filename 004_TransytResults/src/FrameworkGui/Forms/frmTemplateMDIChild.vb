@@ -44,7 +44,7 @@ Partial Public Class frmTemplateMDIChild
         Set(ByVal toStyle As System.Windows.Forms.FormBorderStyle)
             ' When no application host is running, the border style, boxes and icon are left
             ' unchanged.
-            If AppHost2.ElvitroApplication IsNot Nothing Then
+            If AppHost.ElvitroApplication IsNot Nothing Then
                 Dim sizable As Boolean = False 'sizable=can be resized and moved in MDI
                 If toStyle = Windows.Forms.FormBorderStyle.Sizable _
                 Or toStyle = Windows.Forms.FormBorderStyle.SizableToolWindow Then
@@ -90,7 +90,7 @@ Partial Public Class frmTemplateMDIChild
              Optional ByVal forceNewTab As Boolean = False, _
                 Optional ByVal focusWindow As Boolean = True, _
             Optional ByVal firstUnlockedView As Boolean = True) As frmTemplateMDIChild
-        AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("User Load Form: {0}", (type.ToString)), True)
+        AppHost.ElvitroApplication.Log.WriteEntry(String.Format("User Load Form: {0}", (type.ToString)), True)
         Dim window As frmTemplateMDIChild = Nothing
         Dim onlyWindow As frmTemplateMDIChild = Nothing
         Dim mngr As DataFileNS.WindowManager = AppManagers.WindowManagerManager.GetWindowManager(dataFile)
@@ -207,7 +207,7 @@ Partial Public Class frmTemplateMDIChild
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        If AppHost2.ElvitroApplication IsNot Nothing Then
+        If AppHost.ElvitroApplication IsNot Nothing Then
             Me.MdiParent = AppManagers.MainForm
         End If
     End Sub
@@ -222,7 +222,7 @@ Partial Public Class frmTemplateMDIChild
         _selectedItems = _dataFile.SelectedItems
         AppManagers.WindowManagerManager.GetWindowManager(dataFile).AddWindow(Me)
         InitializeComponent()
-        If AppHost2.ElvitroApplication IsNot Nothing Then
+        If AppHost.ElvitroApplication IsNot Nothing Then
             Try
                 Me.MdiParent = AppManagers.MainForm
             Catch ex As ArgumentException
@@ -483,7 +483,7 @@ Partial Public Class frmTemplateMDIChild
     Public Shared Function ShowForm(ByVal dataFile As DataFile, ByVal type As Type, _
                 Optional ByVal forceNewTab As Boolean = False, _
                 Optional ByVal focusWindow As Boolean = True) As frmTemplateMDIChild
-        AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("User Load Form: {0}", (type.ToString)), True)
+        AppHost.ElvitroApplication.Log.WriteEntry(String.Format("User Load Form: {0}", (type.ToString)), True)
 
         Dim window As frmTemplateMDIChild = Nothing
         Dim mngr As DataFileNS.WindowManager = AppManagers.WindowManagerManager.GetWindowManager(dataFile)

@@ -15,8 +15,8 @@ Class frmUserPreferences
     Private Sub frmUserPreferences_Load(sender As Object, e As System.EventArgs) Handles Me.Load
         ' Runs before the grid is given the settings object, because the grid builds its rows when
         ' SelectedObject is assigned.
-        App.Common.AppHost2.SettingsFramework.ChooseWhichSettingsUserShouldSee()
-        PropertyGrid1.SelectedObject = App.Common.AppHost2.SettingsFramework
+        App.Common.AppHost.SettingsFramework.ChooseWhichSettingsUserShouldSee()
+        PropertyGrid1.SelectedObject = App.Common.AppHost.SettingsFramework
 
         PropertyGrid1.PropertySort = System.Windows.Forms.PropertySort.CategorizedAlphabetical
 
@@ -34,7 +34,7 @@ Class frmUserPreferences
         Try
             ' The grid edits the settings object directly, so reloading is what throws away
             ' unsaved edits. Errors are ignored so the dialog always closes.
-            App.Common.AppHost2.SettingsFramework.Reload()
+            App.Common.AppHost.SettingsFramework.Reload()
         Catch
         End Try
         Me.Close()
@@ -44,7 +44,7 @@ Class frmUserPreferences
         Try
             ' A failed save is reported to the user. The dialog still closes, because the OK
             ' button's DialogResult closes it.
-            App.Common.AppHost2.SettingsFramework.Save()
+            App.Common.AppHost.SettingsFramework.Save()
         Catch ex As Exception
             MsgBox(Localisation.Translator.Translate("The settings could not be saved.") & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, My.Application.Info.Title)
         End Try
@@ -68,22 +68,22 @@ Class frmUserPreferences
     Private Sub ResetSettings_Click(sender As System.Object, e As System.EventArgs) Handles cmdDefaults.Click
         If MsgBox(Localisation.Translator.Translate("Reset all settings to built-in defaults? (Note this is not cancellable)"), MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, My.Application.Info.Title) = MsgBoxResult.Yes Then
             'don't wipe out sticky stuff like splitter positions...
-            Dim DialogBoxStates As String = App.Common.AppHost2.SettingsFramework.DialogBoxStates
+            Dim DialogBoxStates As String = App.Common.AppHost.SettingsFramework.DialogBoxStates
             ' These values are read before Reset wipes them and are written back afterwards.
-            Dim Window_Layouts As String = App.Common.AppHost2.SettingsFramework.Window_Layouts
-            Dim Grid_Layouts As String = App.Common.AppHost2.SettingsFramework.Grid_Layouts
-            Dim Registration As String = App.Common.AppHost2.SettingsFramework.Registration_Settings
+            Dim Window_Layouts As String = App.Common.AppHost.SettingsFramework.Window_Layouts
+            Dim Grid_Layouts As String = App.Common.AppHost.SettingsFramework.Grid_Layouts
+            Dim Registration As String = App.Common.AppHost.SettingsFramework.Registration_Settings
 
-            App.Common.AppHost2.SettingsFramework.Reset()
+            App.Common.AppHost.SettingsFramework.Reset()
 
-            App.Common.AppHost2.SettingsFramework.DialogBoxStates = DialogBoxStates
-            App.Common.AppHost2.SettingsFramework.Window_Layouts = Window_Layouts
-            App.Common.AppHost2.SettingsFramework.Grid_Layouts = Grid_Layouts
-            App.Common.AppHost2.SettingsFramework.Registration_Settings = Registration
+            App.Common.AppHost.SettingsFramework.DialogBoxStates = DialogBoxStates
+            App.Common.AppHost.SettingsFramework.Window_Layouts = Window_Layouts
+            App.Common.AppHost.SettingsFramework.Grid_Layouts = Grid_Layouts
+            App.Common.AppHost.SettingsFramework.Registration_Settings = Registration
 
             ' Saving here is why Cancel cannot undo a reset: Reload would bring back these saved
             ' defaults.
-            App.Common.AppHost2.SettingsFramework.Save()
+            App.Common.AppHost.SettingsFramework.Save()
             PropertyGrid1.Refresh()
         End If
     End Sub
@@ -92,7 +92,7 @@ Class frmUserPreferences
         MsgBox(Localisation.Translator.Translate("Suppressed messages and dialogue boxes have been restored."), MsgBoxStyle.Information, My.Application.Info.Title)
         ' This change is not saved here. It only persists if OK saves it, and Cancel's Reload
         ' undoes it.
-        App.Common.AppHost2.SettingsFramework.DialogBoxStates = CStr(App.Common.AppHost2.SettingsFramework.Properties("DialogBoxStates").DefaultValue)
+        App.Common.AppHost.SettingsFramework.DialogBoxStates = CStr(App.Common.AppHost.SettingsFramework.Properties("DialogBoxStates").DefaultValue)
     End Sub
 
     Private Sub OpenConfigFolderLink_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles OpenConfigFolderLink.LinkClicked

@@ -294,8 +294,8 @@ Namespace FrameworkGui.Reports
 
             Dim rootDirectory As String
 
-            If AppHost2.SettingsFramework.ReportsLocationsMode = App_Options.EnumReportsLocationModes.UseSpecifiedFolder Then
-                rootDirectory = AppHost2.SettingsFramework.ReportsFolder
+            If AppHost.SettingsFramework.ReportsLocationsMode = App_Options.EnumReportsLocationModes.UseSpecifiedFolder Then
+                rootDirectory = AppHost.SettingsFramework.ReportsFolder
                 If Not My.Computer.FileSystem.DirectoryExists(rootDirectory) Then
                     rootDirectory = My.Computer.FileSystem.SpecialDirectories.Temp
                 End If
@@ -312,7 +312,7 @@ Namespace FrameworkGui.Reports
                 My.Computer.FileSystem.DeleteFile(tempFilename)
             Catch
                 'if not, put it in the temp directory
-                MsgBox(String.Format(Translator.Translate("Unable to create report in folder {0} - using temporary folder instead."), rootDirectory), MsgBoxStyle.Exclamation, AppHost2.ElvitroApplication.ApplicationDisplayName)
+                MsgBox(String.Format(Translator.Translate("Unable to create report in folder {0} - using temporary folder instead."), rootDirectory), MsgBoxStyle.Exclamation, AppHost.ElvitroApplication.ApplicationDisplayName)
                 rootDirectory = My.Computer.FileSystem.SpecialDirectories.Temp
             End Try
 
@@ -334,11 +334,11 @@ Namespace FrameworkGui.Reports
 
                 If IsPathShortEnough(strFileName) Then
 
-                    MsgBox(String.Format(Translator.Translate("Unable to create report in folder '{0}' because the path length is longer than the Windows limit of around 248 characters - using a temporary folder instead."), originalDirectory), MsgBoxStyle.Exclamation, AppHost2.ElvitroApplication.ApplicationDisplayName)
+                    MsgBox(String.Format(Translator.Translate("Unable to create report in folder '{0}' because the path length is longer than the Windows limit of around 248 characters - using a temporary folder instead."), originalDirectory), MsgBoxStyle.Exclamation, AppHost.ElvitroApplication.ApplicationDisplayName)
 
                 Else
 
-                    MsgBox(String.Format(Translator.Translate("Unable to create report because the file's path length is longer than the Windows limit of around 248 characters.  Please re-save the file with a shorter name, save to a different location, or change the location for generated reports."), rootDirectory), MsgBoxStyle.Critical, AppHost2.ElvitroApplication.ApplicationDisplayName)
+                    MsgBox(String.Format(Translator.Translate("Unable to create report because the file's path length is longer than the Windows limit of around 248 characters.  Please re-save the file with a shorter name, save to a different location, or change the location for generated reports."), rootDirectory), MsgBoxStyle.Critical, AppHost.ElvitroApplication.ApplicationDisplayName)
                     Return False
 
                 End If

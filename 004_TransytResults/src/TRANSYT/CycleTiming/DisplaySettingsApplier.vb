@@ -21,7 +21,7 @@ Friend Class DisplaySettingsApplier
 
         'Push all the settings into the global properties - there are performance optimisations that cannot be 
         ' done withint the GUI that have been applied to the settings form.
-        AppHost2.SettingsFramework.PushSettingsIntoGlobalsWhereRequired()
+        AppHost.SettingsFramework.PushSettingsIntoGlobalsWhereRequired()
 
         ' Apply settings
         If AppState.KeyTextColor IsNot Nothing Then

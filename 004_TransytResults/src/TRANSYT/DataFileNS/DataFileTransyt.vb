@@ -108,7 +108,7 @@ Partial Public Class DataFileTransyt
     ''' </summary>
     Public Overrides Function AllowsHardRefresh(suppressMessages As Boolean) As Boolean
         If Validator.AllIssues.Where(Function(ByVal x As Framework.FileValidation.FileValidatorIssue)
-                                         Return x.SeverityValue = ValidationResults.ViewMode.Error2 AndAlso Not App.Common.AppHost2.ElvitroApplication.RegressionTestHarness.CheckIssue(x)
+                                         Return x.SeverityValue = ValidationResults.ViewMode.Error2 AndAlso Not App.Common.AppHost.ElvitroApplication.RegressionTestHarness.CheckIssue(x)
                                      End Function).Count > 0 Then
             Return False
         End If
@@ -140,7 +140,7 @@ Partial Public Class DataFileTransyt
     Protected Overrides Sub LoadFromXml(ByVal xmlDocument As System.Xml.XmlDocument)
         ' The whole schema tree ("*") is the root for the new data object, both here and in
         ' CreateNewData.
-        _transytData = New TRANSYTDataModel.TRANSYTData.TRANSYTDATA(App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*"))
+        _transytData = New TRANSYTDataModel.TRANSYTData.TRANSYTDATA(App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*"))
         ' Loading is not an edit: the items read after the result sets mark none of them changed.
         UpdatesEnabled = False
         Call Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.LoadFromXmlNode(xmlDocument.DocumentElement, _transytData)
@@ -148,7 +148,7 @@ Partial Public Class DataFileTransyt
     End Sub
 
     Protected Overrides Sub CreateNewData()
-        _transytData = New TRANSYTDataModel.TRANSYTData.TRANSYTDATA(App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*"))
+        _transytData = New TRANSYTDataModel.TRANSYTData.TRANSYTDATA(App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*"))
     End Sub
 
     Protected Overrides Sub LoadFromDataModel(ByVal data As BendContracts.INetworkFile)
@@ -313,9 +313,9 @@ Partial Public Class DataFileTransyt
     ''' Copies the user's settings for new files into this file's audit and display options.
     ''' </summary>
     Public Overrides Sub OnCreated()
-        TransytData.Network.AuditTrail.ShowCommentScreenOnSave.Value = App.Common.AppHost2.SettingsFramework.PromptAuditTrailStatusForNewFile
-        TransytData.Network.AuditTrail.LogEvents.Value = App.Common.AppHost2.SettingsFramework.UseEventLogForNewFile
-        TransytData.Options.Sorting.UseColourForDataSets.Value = App.Common.AppHost2.SettingsFramework.UseColourForDataSets
+        TransytData.Network.AuditTrail.ShowCommentScreenOnSave.Value = App.Common.AppHost.SettingsFramework.PromptAuditTrailStatusForNewFile
+        TransytData.Network.AuditTrail.LogEvents.Value = App.Common.AppHost.SettingsFramework.UseEventLogForNewFile
+        TransytData.Options.Sorting.UseColourForDataSets.Value = App.Common.AppHost.SettingsFramework.UseColourForDataSets
 
         For Each arm As TRANSYTDataModel.TRANSYTData.Arm In TransytData.Network.Arms.Arms
             For Each ts As TRANSYTDataModel.TRANSYTData.TrafficStream In arm.TrafficStreams.TrafficStreams
@@ -614,15 +614,15 @@ Partial Public Class DataFileTransyt
     Public Overrides Function GetNamedSetting(ByVal itemType As String) As SchemaModel.SchemaElement
         Select Case itemType
             Case "Phase"
-                Return App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase")
+                Return App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase")
             Case "GreenPeriod"
-                Return App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase/GreenPeriods/GreenPeriod")
+                Return App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase/GreenPeriods/GreenPeriod")
             Case "Stage"
-                Return App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Stages/Stage")
+                Return App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Stages/Stage")
             Case "Delay"
-                Return App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Delays/Delay")
+                Return App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Delays/Delay")
             Case "LibraryStage"
-                Return App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageLibrary/LibraryStage")
+                Return App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageLibrary/LibraryStage")
             Case Else
                 Return Nothing
         End Select
@@ -649,7 +649,7 @@ Partial Public Class DataFileTransyt
         Dim controllerstream = GetSelectedControllerStream()
         Dim Data_ = App.FileLoading.FileIo.StringToBytes("" _
             & "OSCADY/TRANSYT SIGNALS DATA" & vbNewLine _
-            & App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName & vbNewLine _
+            & App.Common.AppHost.ElvitroApplication.ApplicationDisplayName & vbNewLine _
             & AnalysisSetManager.GetAnalysisSetKey & vbNewLine _
             & Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(controllerstream))
         ' The custom format name must match the name checked and read in OnClosing.

@@ -197,7 +197,7 @@ Namespace Transyt.Defaults
             ' This is a separate If rather than an ElseIf. Only the fuel branch can reach it
             ' without returning or throwing.
             If prop.Lookup = "*/FileDescription/DrivingSide" Then
-                Select Case AppHost2.SettingsFramework.DefaultDrivingSide
+                Select Case AppHost.SettingsFramework.DefaultDrivingSide
                     Case EnumDefaultDrivingSide.DriveOnRight : Return "Right"
                     Case EnumDefaultDrivingSide.DriveOnLeft : Return "Left"
                     ' A new driving-side enumeration value throws here until it is given a Case.

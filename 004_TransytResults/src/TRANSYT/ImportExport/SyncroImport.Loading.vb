@@ -28,7 +28,7 @@ Namespace TRANSYT.ImportExport
             Dim transytFile As New DataFileTransyt(False)
             transytFile.FileName.FileName = filePath
             transytFile.Data.AttFileOrigin.Value = "Import from Synchro"
-            Dim newFileName As String = String.Format(Translator.Translate("Import of {0}{1}"), transytFile.FileName.FileNameNoExtensionOrPath, AppHost2.ElvitroApplication.FileExtension)
+            Dim newFileName As String = String.Format(Translator.Translate("Import of {0}{1}"), transytFile.FileName.FileNameNoExtensionOrPath, AppHost.ElvitroApplication.FileExtension)
             transytFile.FileName.FileName = AppState.FileManager.GetAFileName(IO.Path.Combine(transytFile.FileName.Path, newFileName))
             transytFile.SetDirty()
 

@@ -41,7 +41,7 @@ Namespace TRANSYT.ImportExport
             ' When the loader reports changes, the result gets a new unique name in the same
             ' folder instead of the source file's name.
             If tableLoader.HasChanges() Then
-                Dim newFileName As String = String.Format(Translator.Translate("Import of {0}{1}"), newFile.FileName.FileNameNoExtensionOrPath, AppHost2.ElvitroApplication.FileExtension)
+                Dim newFileName As String = String.Format(Translator.Translate("Import of {0}{1}"), newFile.FileName.FileNameNoExtensionOrPath, AppHost.ElvitroApplication.FileExtension)
                 ' get a unique file name
                 newFileName = AppState.FileManager.GetAFileName(System.IO.Path.Combine(newFile.FileName.Path, newFileName))
 

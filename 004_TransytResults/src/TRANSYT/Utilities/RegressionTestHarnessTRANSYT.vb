@@ -105,7 +105,7 @@ Namespace TRANSYT.Utilities
             ' The message is added only when no Error-severity issue is left after the host
             ' harness's CheckIssue filter and AllowsHardRefresh(True) holds; otherwise the list
             ' stays empty.
-            If dataFile.Validator.Errors.Where(Function(m) m.SeverityValue = ValidationResults.ViewMode.Error2 AndAlso Not App.Common.AppHost2.ElvitroApplication.RegressionTestHarness.CheckIssue(m)).Count = 0 AndAlso CType(dataFile, TRANSYT.DataFileNS.DataFileTransyt).AllowsHardRefresh(True) Then
+            If dataFile.Validator.Errors.Where(Function(m) m.SeverityValue = ValidationResults.ViewMode.Error2 AndAlso Not App.Common.AppHost.ElvitroApplication.RegressionTestHarness.CheckIssue(m)).Count = 0 AndAlso CType(dataFile, TRANSYT.DataFileNS.DataFileTransyt).AllowsHardRefresh(True) Then
                 'No Framework errors, but there are TRANSYT Evaluation errors
                 messageList.Add("Evaluation Errors are Present, Unable to Run File")
 

@@ -154,7 +154,7 @@ Partial Public Class frmNetcon
         Dim seg As IModelObject = segObject.Arm.XDataNodeItem
         ' The arm is selected first so the edit form opens on the current selection.
         dataFile.SelectedItems.SetActiveDataNode(Me, seg)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, seg, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost.SettingsFramework.DefaultEditor, seg, Nothing)
 
     End Sub
 

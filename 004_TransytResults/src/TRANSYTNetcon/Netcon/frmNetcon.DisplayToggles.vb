@@ -580,7 +580,7 @@ Partial Public Class frmNetcon
 
     Private Sub OnSettingsEditRequested(ByVal sender As Object, ByVal e As EventArgs) Handles mnuPriorityProperties.Click
         ' Needs a selected item, because FirstElement.DataNode is read without a check.
-        UtilityRegistry.UtilFormDisplayer.OpenItem(Me.DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(Me.DataFileTransyt, AppHost.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     Protected Overrides Sub RefreshMetaStringsOnLoad(ByVal fullRefresh As Boolean, ByVal sender As Object)

@@ -87,29 +87,29 @@ Partial Public Class frmNetcon
         ' sub-object is selected before its editor opens.
         Dim xLinkModelling As LinkModelling = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink.Modelling
         DataFile.SelectedItems.SetActiveDataNode(Me, xLinkModelling)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLinkModelling, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost.SettingsFramework.DefaultEditor, xLinkModelling, Nothing)
     End Sub
     Private Sub mnuLinkFlows_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuLinkFlows.Click
         Dim xLinkFlows As LinkFlowSet = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink.Flows
         DataFile.SelectedItems.SetActiveDataNode(Me, xLinkFlows)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLinkFlows, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost.SettingsFramework.DefaultEditor, xLinkFlows, Nothing)
     End Sub
 
     Private Sub mnuEntrySource_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEntrySource.Click
         Dim xLinkSources As LinkSources = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink.Sources
         DataFile.SelectedItems.SetActiveDataNode(Me, xLinkSources)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLinkSources, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost.SettingsFramework.DefaultEditor, xLinkSources, Nothing)
     End Sub
     Private Sub mnuGiveWayData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuGiveWayData.Click
         Dim xGiveWayData As LinkGiveWayData = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink.GiveWayData
         DataFile.SelectedItems.SetActiveDataNode(Me, xGiveWayData)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xGiveWayData, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost.SettingsFramework.DefaultEditor, xGiveWayData, Nothing)
     End Sub
 
     Private Sub mnuLink_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuLink.Click
         Dim xLink As Link = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink
         DataFile.SelectedItems.SetActiveDataNode(Me, xLink)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLink, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost.SettingsFramework.DefaultEditor, xLink, Nothing)
     End Sub
 
     Private Sub mnuCopyPedCrossing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCopyPedCrossing.Click
@@ -161,7 +161,7 @@ Partial Public Class frmNetcon
     Private Sub mnuPedCrossingProperties_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingProperties.Click
         ' This acts on the current selection, not on the context menu Tag, so it shows whatever
         ' was selected when the menu opened.
-        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     Private Sub mnuDeletePedCrossingBendHandle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDeletePedCrossingBendHandle.Click
@@ -228,7 +228,7 @@ Partial Public Class frmNetcon
     End Sub
 
     Private Sub mnuPedCrossingSideProperties_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingSideProperties.Click
-        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     Private Sub mnuDeletePedCrossingConnector_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDeletePedCrossingConnector.Click
@@ -448,7 +448,7 @@ Partial Public Class frmNetcon
     End Sub
     Private Sub mnuLinkProperties_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuLinkProperties.Click
         ' This acts on the current selection, not on the context menu Tag.
-        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub mnuDeleteBend_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuDeleteBend.Click
         Dim xBend As IModelObject = CType(ctxLinkNode.Tag, DiagramRendering.NetconBend).Bend.XDataNodeItem
@@ -478,7 +478,7 @@ Partial Public Class frmNetcon
 
     Private Sub mnuNodeProperties_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuNodeProperties.Click
         ' This acts on the current selection, not on the context menu Tag.
-        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     Private Sub mnuStageSequenceDiagram_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuStageSequenceDiagram.Click

@@ -96,7 +96,7 @@ Partial Public Class frmNetcon
 
         ' Uses the first selected item rather than the menu's tag, so at least one item must be
         ' selected.
-        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
     End Sub
 
@@ -282,7 +282,7 @@ Partial Public Class frmNetcon
         dataFile.SelectedItems.SetActiveDataNode(Me, lDatanodeItem)
 
         UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt,
-                                                     AppHost2.SettingsFramework.DefaultEditor,
+                                                     AppHost.SettingsFramework.DefaultEditor,
                                                      lDatanodeItem,
                                                      Nothing)
 

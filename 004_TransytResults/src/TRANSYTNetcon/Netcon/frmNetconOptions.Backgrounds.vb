@@ -161,12 +161,12 @@ Partial Public Class frmNetconOptions
     Private Sub OnSelect3DModelFolder(sender As Object, e As EventArgs) Handles cmdSet3DModelsFolder.Click
         Dim folderDialog As FolderBrowserDialog = New System.Windows.Forms.FolderBrowserDialog
         folderDialog.ShowNewFolderButton = True
-        folderDialog.SelectedPath = AppHost2.SettingsFramework.FolderFor3DModels
+        folderDialog.SelectedPath = AppHost.SettingsFramework.FolderFor3DModels
         folderDialog.Description = Localisation.Translator.Translate("Select the folder where 3D models are stored.")
         Dim result As DialogResult = folderDialog.ShowDialog
         ' Any result other than Cancel stores the chosen path, including an unchanged one.
         If Not result = System.Windows.Forms.DialogResult.Cancel Then
-            AppHost2.SettingsFramework.FolderFor3DModels = (folderDialog.SelectedPath)
+            AppHost.SettingsFramework.FolderFor3DModels = (folderDialog.SelectedPath)
             dataFile.RaiseRefresh(False, Me)
 
         End If
@@ -196,7 +196,7 @@ Partial Public Class frmNetconOptions
     ''' Lists the diagram's 3D models and shows the folder they are read from.
     ''' </summary>
     Private Sub FillModelList()
-        txt3DModelsFolder.Text = AppHost2.SettingsFramework.FolderFor3DModels
+        txt3DModelsFolder.Text = AppHost.SettingsFramework.FolderFor3DModels
         listModels.Items.Clear()
         For Each model As IModel In DataFileTransyt.TransytData.Netcon.Models.Models
             listModels.Items.Add(New AppearanceState(model))
@@ -304,7 +304,7 @@ Partial Public Class frmNetconOptions
     Private Sub OnAddModel(sender As Object, e As EventArgs) Handles cmdAddModel.Click
         Using openDialog As New OpenFileDialog()
             openDialog.Filter = Localisation.Translator.Translate("3D models") & "|*.dae|" & Localisation.Translator.Translate("All files") & "|*.*"
-            openDialog.InitialDirectory = AppHost2.SettingsFramework.FolderFor3DModels
+            openDialog.InitialDirectory = AppHost.SettingsFramework.FolderFor3DModels
             If openDialog.ShowDialog(Me) <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
             Dim models As TransytResults.ModelList = DataFileTransyt.TransytData.Netcon.Models

@@ -330,19 +330,19 @@ Partial Public Class frmNetconOptions
       ' The "{0}" format passes the chosen value through with no added text.
       Dim fmt As String = "{0}"
       ' All eight schema lookups run on every call, whichever branch is finally used.
-      Dim SrcPathLink As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Results")
-      Dim ElemPathLink As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link")
+      Dim SrcPathLink As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Results")
+      Dim ElemPathLink As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link")
 
-      Dim SrcPathArm As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Results")
-      Dim ElemPathArm As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream")
+      Dim SrcPathArm As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Results")
+      Dim ElemPathArm As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream")
 
       ' For sources, the value path and the element path are the same node, unlike links and arms,
       ' where values sit under Results.
-      Dim SrcPathSource As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Sources/Source")
-      Dim ElemPathSource As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Sources/Source")
+      Dim SrcPathSource As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Sources/Source")
+      Dim ElemPathSource As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Sources/Source")
 
-      Dim SrcPathStreamSource As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Sources/Source")
-      Dim ElemPathStreamSource As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Sources/Source")
+      Dim SrcPathStreamSource As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Sources/Source")
+      Dim ElemPathStreamSource As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Sources/Source")
 
       Select Case ActType
         Case DisplayMode.Off

@@ -318,7 +318,7 @@ Partial Friend Class frmBatchRunner
     Private Sub SelectFiles(ByVal sender As Object, ByVal e As EventArgs) Handles btnSelectfiles.Click
 
         Using fileDialog As New OpenFileDialog
-            fileDialog.Filter = AppHost2.ElvitroApplication.FileNameExtensionOpen
+            fileDialog.Filter = AppHost.ElvitroApplication.FileNameExtensionOpen
             fileDialog.Multiselect = True
 
             If fileDialog.ShowDialog = DialogResult.OK Then

@@ -391,7 +391,7 @@ Partial Friend Class frmExcelRefs
     Private Sub btnRead_Click(sender As System.Object, e As System.EventArgs) Handles btnRead.Click
 
         ' Demo mode stops here, before any data is changed.
-        If (AppHost2.ElvitroApplication.Demo) Then
+        If (AppHost.ElvitroApplication.Demo) Then
             DemoMode.ShowDemoMessage()
             Exit Sub
         End If

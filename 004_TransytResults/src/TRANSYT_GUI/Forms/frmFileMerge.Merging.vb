@@ -107,7 +107,7 @@ Partial Public Class frmFileMerge
 
             ' The student edition skips this check, so only the full edition refuses student
             ' files.
-            If Not App.Common.AppHost2.ElvitroApplication.Student Then
+            If Not App.Common.AppHost.ElvitroApplication.Student Then
                 If Me._transytDataFile.TransytData.Mode.StudentVersion.Value Then
                     MsgBox(String.Format(Localisation.Translator.Translate("Unable to load Student Edition files in this version of {0}"), My.Application.Info.Title), MsgBoxStyle.Critical, String.Format(Localisation.Translator.Translate("{0} File Load"), My.Application.Info.Title))
                     Me.Close()

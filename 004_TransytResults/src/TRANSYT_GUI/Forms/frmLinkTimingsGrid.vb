@@ -24,7 +24,7 @@ Partial Public Class frmLinkTimingsGrid
         dgvTimings.Bind(dataFile, New FilteredGridItems(dataFile))
         dgvTimings.CurrentItemSet.Filter = FilterDefinition.ManualSelection
         dgvTimings.DefaultGridString = Translator.Translate("No Controller Stream selected.")
-        Dim layout As New FieldLayout(dataFile, AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase/GreenPeriods/GreenPeriod"))
+        Dim layout As New FieldLayout(dataFile, AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase/GreenPeriods/GreenPeriod"))
         layout.LoadDefaultFields()
         dgvTimings.SetDatagridFields(layout)
         dgvTimings.DisplayBreadcrumbDepth = 1

@@ -42,7 +42,7 @@ Partial Public Class frmTRANSYT
 
     Private Sub CreateCustomerCopy(sender As Object, e As System.EventArgs) Handles mnuCreateCustomerCopy.Click
         ' Demo mode shows its message instead of creating a copy.
-        If Global.App.Common.AppHost2.ElvitroApplication.Demo Then
+        If Global.App.Common.AppHost.ElvitroApplication.Demo Then
             Global.App.Base.DemoMode.ShowDemoMessage()
         Else
             ' The clone takes all the stripping below, so the open file keeps its event logs and
@@ -66,7 +66,7 @@ Partial Public Class frmTRANSYT
 
                     If fileName IsNot Nothing Then
                         Dim dialog = New SaveFileDialog()
-                        dialog.Filter = Global.App.Common.AppHost2.ElvitroApplication.FileNameExtensionSave
+                        dialog.Filter = Global.App.Common.AppHost.ElvitroApplication.FileNameExtensionSave
                         dialog.AddExtension = True
                         ' The suggested name is the open file's name with a translated suffix,
                         ' e.g. "Junction" becomes "Junction_Customer_Copy". The folder is the open
@@ -516,7 +516,7 @@ Partial Public Class frmTRANSYT
     End Sub
 
     Private Sub OpenBatchRunner(sender As System.Object, e As System.EventArgs) Handles mnuBatchRun.Click
-        If Global.App.Common.AppHost2.ElvitroApplication.Demo Then
+        If Global.App.Common.AppHost.ElvitroApplication.Demo Then
             Global.App.Base.DemoMode.ShowDemoMessage()
         Else
             Dim batchRunner As New TRANSYT_GUI.Forms.frmBatchRunner

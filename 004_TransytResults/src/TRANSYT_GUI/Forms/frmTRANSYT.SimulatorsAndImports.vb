@@ -39,7 +39,7 @@ Partial Public Class frmTRANSYT
     ''' creation succeeded. The status bar is reset to ready whether the import worked or failed.
     ''' </summary>
     Public Sub ImportVissimFile()
-        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
+        If AppHost.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
             If DataFileUtilities.UtilDataFile.CanOpenMoreFiles(False) Then
                 Try
                     Dim newTransytFile As DataFile = VissimImporter.CreateDataFileFromVissim()
@@ -62,7 +62,7 @@ Partial Public Class frmTRANSYT
     ''' throws. Failures are reported and the status bar is reset either way.
     ''' </summary>
     Public Sub ReconnectVissim()
-        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM 2") Then
+        If AppHost.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM 2") Then
             If CurrentFileManager.CurrentFile Is Nothing Then
                 Return
             End If
@@ -77,19 +77,19 @@ Partial Public Class frmTRANSYT
     End Sub
 
     Private Sub OnVissimSettingsClick(sender As Object, e As EventArgs) Handles mnuVissimDialog.Click
-        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
+        If AppHost.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
             frmTemplateMDIChild.OpenOrActivate(CurrentFileManager.CurrentFile, GetType(VissimSettings))
         End If
     End Sub
 
     Private Sub OnVissimUserGuideClick(sender As Object, e As EventArgs) Handles mnuVissimHelp.Click
-        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
+        If AppHost.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
             HelpLauncher.OpenHelpFile("TRANSYT-VISSIM User Guide.pdf", Localisation.Translator.Translate("help file"), "", 0)
         End If
     End Sub
 
     Private Sub OnVissimOnlineHelpClick(sender As Object, e As EventArgs) Handles mnuVissimOnlineHelp.Click
-        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
+        If AppHost.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
             Try
                 System.Diagnostics.Process.Start("http://www.software-vendor.example/TRANSYT/TRANSYT-VISSIM/More")
             Catch ex As Exception
@@ -125,7 +125,7 @@ Partial Public Class frmTRANSYT
 
     Private Sub OnAimsunImportClick(sender As Object, e As EventArgs) Handles mnuAimsunImport.Click
         ' The status bar is reset whether the import succeeded or not.
-        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") AndAlso DataFileUtilities.UtilDataFile.CanOpenMoreFiles(False) Then
+        If AppHost.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") AndAlso DataFileUtilities.UtilDataFile.CanOpenMoreFiles(False) Then
             ImportAimsunFile()
             AppState.StatusManager.ResetStatus()
         End If
@@ -135,7 +135,7 @@ Partial Public Class frmTRANSYT
     ''' Reconnection does nothing without an open file, and failures are reported, not thrown.
     ''' </summary>
     Private Sub OnAimsunReconnectClick(sender As Object, e As EventArgs) Handles mnuAimsunReconnect.Click
-        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") Then
+        If AppHost.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") Then
             If CurrentFileManager.CurrentFile Is Nothing Then
                 Return
             End If
@@ -150,19 +150,19 @@ Partial Public Class frmTRANSYT
     End Sub
 
     Private Sub OnAimsunSettingsClick(sender As Object, e As EventArgs) Handles mnuAimsunDialog.Click
-        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") Then
+        If AppHost.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") Then
             frmTemplateMDIChild.OpenOrActivate(CurrentFileManager.CurrentFile, GetType(AIMSUN_settings))
         End If
     End Sub
 
     Private Sub OnAimsunUserGuideClick(sender As Object, e As EventArgs) Handles mnuAimsunHelp.Click
-        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") = True Then
+        If AppHost.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") = True Then
             HelpLauncher.OpenHelpFile("TRANSYT-Aimsun User Guide.pdf", Localisation.Translator.Translate("help file"), "", 0)
         End If
     End Sub
 
     Private Sub OnAimsunOnlineHelpClick(sender As Object, e As EventArgs) Handles mnuAimsunOnlineHelp.Click
-        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") = True Then
+        If AppHost.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") = True Then
             Try
                 System.Diagnostics.Process.Start("http://www.software-vendor.example/TRANSYT/TRANSYT-Aimsun/More")
             Catch ex As Exception
@@ -229,7 +229,7 @@ Partial Public Class frmTRANSYT
     ''' Merging is not available in demo mode.
     ''' </summary>
     Private Sub OnMergeFileClick(sender As Object, e As EventArgs) Handles mnuMergeNetwork.Click
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
         End If
@@ -491,7 +491,7 @@ Partial Public Class frmTRANSYT
     Private Sub UpdateFilesInFolder(folderPath As String)
         Dim filePaths = System.IO.Directory.GetFiles(folderPath)
         For Each fileName In filePaths
-            If fileName.ToLower.EndsWith(AppHost2.ElvitroApplication.FileExtension.ToLower) Then
+            If fileName.ToLower.EndsWith(AppHost.ElvitroApplication.FileExtension.ToLower) Then
                 Console.WriteLine("Updating: " & fileName)
                 AppState.StatusManager.ShowStatus(String.Format(Localisation.Translator.Translate("Updating File {0}..."), fileName), True)
                 Dim loadedFile As DataFile = DataFileUtilities.UtilDataFile.LoadFile(fileName, True)
@@ -592,7 +592,7 @@ Partial Public Class frmTRANSYT
     Private Sub OnRunAllSetsClick(sender As Object, e As EventArgs) Handles cmdRunAllSetsFullTRANSYT.Click
         Dim file As DataFile = CurrentFileManager.CurrentFile()
         If file IsNot Nothing Then
-            If AppHost2.ElvitroApplication.Demo Then
+            If AppHost.ElvitroApplication.Demo Then
                 DemoMode.ShowDemoMessage()
                 Return
             End If
@@ -609,7 +609,7 @@ Partial Public Class frmTRANSYT
     ''' Optimisation runs are not available in demo mode.
     ''' </summary>
     Private Sub OnRunOptimisationClick(sender As Object, e As EventArgs) Handles cmdRunModelFullTRANSYT.ButtonClick
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
         End If
@@ -641,7 +641,7 @@ Partial Public Class frmTRANSYT
     ''' first refresh.
     ''' </summary>
     Protected Overrides Sub OnShown()
-        If Not AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") Then
+        If Not AppHost.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") Then
             For Each openFile As DataFile In CurrentFileManager.CurrentOpenFiles
                 If TypeOf openFile Is DataFileTransyt Then
                     Dim transytFile = CType(openFile, DataFileTransyt)

@@ -39,7 +39,7 @@ Partial Public Class frmTRANSYT
     End Sub
 
     Protected Overrides Function GetAppTitle() As String
-        Return String.Format("TRANSYT {0}", AppHost2.ElvitroApplication.Version.ToString)
+        Return String.Format("TRANSYT {0}", AppHost.ElvitroApplication.Version.ToString)
     End Function
 
     ''' <summary>
@@ -49,7 +49,7 @@ Partial Public Class frmTRANSYT
 
         'Show editor
         UtilityRegistry.UtilFormDisplayer.OpenItem(CurrentFile,
-                                             AppHost2.SettingsFramework.DefaultEditor,
+                                             AppHost.SettingsFramework.DefaultEditor,
                                              DirectCast(CurrentFile, DataFileTransyt).TransytData.Network.NetworkOptions.NetworkTimings,
                                              Nothing)
     End Sub
@@ -263,7 +263,7 @@ Partial Public Class frmTRANSYT
 
 
         ' Demo mode returns before the form opens, so no usage is tracked.
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             Call DemoMode.ShowDemoMessage()
             Exit Sub
         End If
@@ -287,7 +287,7 @@ Partial Public Class frmTRANSYT
 
     Private Sub OnCyopMenuClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCyop.Click
         ' Demo mode returns before the form opens, so no usage is tracked.
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             Call DemoMode.ShowDemoMessage()
             Exit Sub
         End If

@@ -134,7 +134,7 @@ Namespace TRANSYT_GUI.Reports
 			Dim dataFile As DataFileTransyt = CType(runSetItem.MasterFile.DataFile, DataFileTransyt)
 			Dim output = dataFile.TransytData.Options.Reporting.ReportSections.ReportOutput
 			Dim network As Network = dataFile.TransytData.Network
-			Dim comparer = AppHost2.ElvitroApplication.ComparerUniversal
+			Dim comparer = AppHost.ElvitroApplication.ComparerUniversal
 
 			Dim linkGroups As New List(Of Tuple(Of Boolean, String, Func(Of LinkResults, IModelObject)))
 			linkGroups.Add(Tuple.Create(Of Boolean, String, Func(Of LinkResults, IModelObject))(output.LTSResultSummary.Value, Translate("Summary"), Function(r) r.VehicleSummary))

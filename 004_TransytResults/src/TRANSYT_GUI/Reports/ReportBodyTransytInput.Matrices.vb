@@ -40,7 +40,7 @@ Namespace TRANSYT_GUI.Reports
 		Private Shared Sub WriteLocations(context As ReportContext, runSetItem As ReportRunSetItem, locations As List(Of IModelObject))
 			If locations.Count = 0 Then Return
 			Dim columns As New List(Of GridColumn) From {New GridColumn("ID", Translate("Location"), True, Nothing, "")}
-			GridWriter.WriteGrid(context, runSetItem, Translate("Locations"), locations, AppHost2.ElvitroApplication.ComparerUniversal, columns, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+			GridWriter.WriteGrid(context, runSetItem, Translate("Locations"), locations, AppHost.ElvitroApplication.ComparerUniversal, columns, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 		End Sub
 
 		''' <summary>

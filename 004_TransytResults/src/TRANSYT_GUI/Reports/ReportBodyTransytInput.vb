@@ -40,7 +40,7 @@ Namespace TRANSYT_GUI.Reports
 				SectionWriter.WriteSectionHeader(context, Translate("Network Options"))
 				GridWriter.WriteItems(context, runSetItem, New IModelObject() {transytDataFile.TransytData.Network.NetworkOptions.NetworkTimings, transytDataFile.TransytData.Network.NetworkOptions.SignalsOptions, transytDataFile.TransytData.Network.NetworkOptions.SignalsOptions.Advanced, transytDataFile.TransytData.Network.NetworkOptions.TrafficOptions, transytDataFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced, transytDataFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.NormalParameters})
 
-				GridWriter.WriteGrid(context, runSetItem, Translate("Normal Traffic Types"), transytDataFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.NormalParameters.TrafficTypes, AppHost2.ElvitroApplication.ComparerUniversal, Nothing, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+				GridWriter.WriteGrid(context, runSetItem, Translate("Normal Traffic Types"), transytDataFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.NormalParameters.TrafficTypes, AppHost.ElvitroApplication.ComparerUniversal, Nothing, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 
 				GridWriter.WriteItems(context, runSetItem, New IModelObject() {transytDataFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters, transytDataFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters, transytDataFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.PedestrianParameters, transytDataFile.TransytData.Network.NetworkOptions.OptimisationOptions, transytDataFile.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced, transytDataFile.TransytData.Network.NetworkOptions.Economics})
 
@@ -55,7 +55,7 @@ Namespace TRANSYT_GUI.Reports
 				gridCols.Clear()
 				gridCols.Add(col1)
 				context._pageBreaks.BeginSection()
-				GridWriter.WriteGrid(context, runSetItem, Translate("Traffic Nodes"), transytDataFile.TransytData.Network.TrafficNodes.TrafficNodes, AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+				GridWriter.WriteGrid(context, runSetItem, Translate("Traffic Nodes"), transytDataFile.TransytData.Network.TrafficNodes.TrafficNodes, AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 			End If
 
 
@@ -234,7 +234,7 @@ Namespace TRANSYT_GUI.Reports
 				'
 				' Shared Comparers
 				'
-				Dim comparer As OutlineGroupComparer = AppHost2.ElvitroApplication.ComparerUniversal
+				Dim comparer As OutlineGroupComparer = AppHost.ElvitroApplication.ComparerUniversal
 
 				' Links: column headers
 				gridCols.Clear()
@@ -355,14 +355,14 @@ Namespace TRANSYT_GUI.Reports
 				gridCols.Clear()
 				gridCols.Add(col1)
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.LTSBasicData.Value) Then
-					GridWriter.WriteGrid(context, runSetItem, Translate("Arms"), transytDataFile.TransytData.Network.Arms.Arms, AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Arms"), transytDataFile.TransytData.Network.Arms.Arms, AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 				End If
 				gridCols.Clear()
 				gridCols.Add(col1)
 				gridCols.Add(col2)
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.LTSBasicData.Value) Then
 
-					GridWriter.WriteGrid(context, runSetItem, Translate("Traffic Streams"), GetTrafficStreams(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Traffic Streams"), GetTrafficStreams(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 				End If
 
 				gridCols.Clear()
@@ -371,14 +371,14 @@ Namespace TRANSYT_GUI.Reports
 				gridCols.Add(col3)
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.LTSBasicData.Value) Then
 
-					GridWriter.WriteGrid(context, runSetItem, Translate("Lanes"), GetTrafficStreamLanes(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Lanes"), GetTrafficStreamLanes(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 				End If
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.LTSModellingData.Value) Then
 					gridCols.Clear()
 					gridCols.Add(col1)
 					gridCols.Add(col2)
-					GridWriter.WriteGrid(context, runSetItem, Translate("Modelling"), GetTrafficStreamModellings(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
-					GridWriter.WriteGrid(context, runSetItem, Translate("Modelling - Advanced"), GetTrafficStreamModellingsAdvanced(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Modelling"), GetTrafficStreamModellings(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Modelling - Advanced"), GetTrafficStreamModellingsAdvanced(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 
 					' Bus and tram grids are written only when at least one traffic stream permits
 					' that type. If GetTrafficStreams returns Nothing, or an empty collection,
@@ -395,31 +395,31 @@ Namespace TRANSYT_GUI.Reports
 					' example, gives "Bus - Modelling".
 					Dim busName = transytDataFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
 					Dim tramName = transytDataFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
-					GridWriter.WriteGrid(context, runSetItem, Translate("Normal traffic - Modelling"), SelectNormals(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
-					GridWriter.WriteGrid(context, runSetItem, Translate("Normal traffic - Modelling per Path"), SelectNormalPerPath(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
-					GridWriter.WriteGrid(context, runSetItem, Translate("Normal traffic - Advanced"), SelectNormalAdvanced(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Normal traffic - Modelling"), SelectNormals(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Normal traffic - Modelling per Path"), SelectNormalPerPath(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Normal traffic - Advanced"), SelectNormalAdvanced(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 					If (isbusPermitted) Then
-						GridWriter.WriteGrid(context, runSetItem, String.Format(Translate("{0} - Modelling"), busName), SelectBuses(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+						GridWriter.WriteGrid(context, runSetItem, String.Format(Translate("{0} - Modelling"), busName), SelectBuses(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 					End If
 					If (isbusPermitted) Then
-						GridWriter.WriteGrid(context, runSetItem, String.Format(Translate("{0} - Modelling per Path"), busName), SelectBusesPerPath(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+						GridWriter.WriteGrid(context, runSetItem, String.Format(Translate("{0} - Modelling per Path"), busName), SelectBusesPerPath(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 					End If
 
 					If (isbusPermitted) Then
-						GridWriter.WriteGrid(context, runSetItem, String.Format(Translate("{0} - Advanced"), busName), GetBusesAdvanced(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+						GridWriter.WriteGrid(context, runSetItem, String.Format(Translate("{0} - Advanced"), busName), GetBusesAdvanced(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 					End If
 
 
 					If (isTramPermitted) Then
-						GridWriter.WriteGrid(context, runSetItem, String.Format(Translate("{0} - Modelling"), tramName), GetTrams(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+						GridWriter.WriteGrid(context, runSetItem, String.Format(Translate("{0} - Modelling"), tramName), GetTrams(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 					End If
 
 					If (isTramPermitted) Then
-						GridWriter.WriteGrid(context, runSetItem, String.Format(Translate("{0} - Modelling per Path"), tramName), SelectTramsPerPath(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+						GridWriter.WriteGrid(context, runSetItem, String.Format(Translate("{0} - Modelling per Path"), tramName), SelectTramsPerPath(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 					End If
 
 					If (isTramPermitted) Then
-						GridWriter.WriteGrid(context, runSetItem, String.Format(Translate("{0} - Advanced"), tramName), GetTramsAdvanced(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+						GridWriter.WriteGrid(context, runSetItem, String.Format(Translate("{0} - Advanced"), tramName), GetTramsAdvanced(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 					End If
 
 				End If
@@ -436,13 +436,13 @@ Namespace TRANSYT_GUI.Reports
 						If context._timeSegments.TimeSegments.Count > 1 Then
 							SectionWriter.WriteTitle(context, String.Format(Translate("Time segment: {0}"), transytDataFile.TimeSegmentManager.FormatTimeSegment(timeSegmentIndex, False)))
 						End If
-						GridWriter.WriteGrid(context, runSetItem, "", GetTrafficStreamSummaries(transytDataFile.TransytData.Network, timeSegmentIndex), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+						GridWriter.WriteGrid(context, runSetItem, "", GetTrafficStreamSummaries(transytDataFile.TransytData.Network, timeSegmentIndex), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 
 					Next
 				End If
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.LTSBasicData.Value) Then
 
-					GridWriter.WriteGrid(context, runSetItem, Translate("Signals"), GetTrafficStreamSignals(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Signals"), GetTrafficStreamSignals(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 
 				End If
 				gridCols.Clear()
@@ -452,12 +452,12 @@ Namespace TRANSYT_GUI.Reports
 
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.LTSSourceData.Value) Then
 
-					GridWriter.WriteGrid(context, runSetItem, Translate("Entry Sources"), GetTrafficStreamSourceEntries(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Entry Sources"), GetTrafficStreamSourceEntries(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 
 				End If
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.LTSSourceData.Value) Then
 
-					GridWriter.WriteGrid(context, runSetItem, Translate("Sources"), GetTrafficStreamSources2(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Sources"), GetTrafficStreamSources2(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 				End If
 
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.LTSGivewayData.Value) Then
@@ -465,31 +465,31 @@ Namespace TRANSYT_GUI.Reports
 					gridCols.Add(col1)
 					gridCols.Add(col2)
 
-					GridWriter.WriteGrid(context, runSetItem, Translate("Give Way Data"), GetTrafficStreamGiveWayData(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Give Way Data"), GetTrafficStreamGiveWayData(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 
 					' This grid is keyed by traffic stream only. It gets its own list so that
 					' gridCols keeps Arm and Traffic Stream for the movement grids that follow.
-					GridWriter.WriteGrid(context, runSetItem, Translate("Give Way Data - All Movements - Conflicts"), SelectAllMovementsConflicts(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, New List(Of GridColumn)(New GridColumn() {col2}), Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Give Way Data - All Movements - Conflicts"), SelectAllMovementsConflicts(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, New List(Of GridColumn)(New GridColumn() {col2}), Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 					gridCols.Clear()
 					gridCols.Add(col1)
 					gridCols.Add(col2)
 					gridCols.Add(movecol1)
 
-					GridWriter.WriteGrid(context, runSetItem, Translate("Give Way Data - Movements"), SelectMovements(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Give Way Data - Movements"), SelectMovements(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 					gridCols.Clear()
 					gridCols.Add(col1)
 					gridCols.Add(col2)
 					gridCols.Add(movecol1)
 					gridCols.Add(movecol2)
 
-					GridWriter.WriteGrid(context, runSetItem, Translate("Give Way Data - Movements - Conflicts"), SelectMovementConflicts(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Give Way Data - Movements - Conflicts"), SelectMovementConflicts(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 				End If
 				gridCols.Clear()
 				gridCols.Add(col1)
 				gridCols.Add(col2)
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.QuickFlares.Value) Then
 
-					GridWriter.WriteGrid(context, runSetItem, Translate("Quick Flares"), GetTrafficStreamFlares(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Quick Flares"), GetTrafficStreamFlares(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 				End If
 			End If
 		End Sub
@@ -508,27 +508,27 @@ Namespace TRANSYT_GUI.Reports
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.LTSBasicData.Value) Then
 					gridCols.Clear()
 					gridCols.Add(col2)
-					GridWriter.WriteGrid(context, runSetItem, Translate("Pedestrian Crossings"), transytDataFile.TransytData.Network.PedestrianCrossings.PedestrianCrossings, AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Pedestrian Crossings"), transytDataFile.TransytData.Network.PedestrianCrossings.PedestrianCrossings, AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 					gridCols.Clear()
 					gridCols.Add(col2)
-					GridWriter.WriteGrid(context, runSetItem, Translate("Pedestrian Crossings - Signals"), GetPedestrianCrossingSignals(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Pedestrian Crossings - Signals"), GetPedestrianCrossingSignals(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 					gridCols.Clear()
 					gridCols.Add(col2)
 					gridCols.Add(col3)
-					GridWriter.WriteGrid(context, runSetItem, Translate("Pedestrian Crossings - Sides"), GetPedestrianCrossingSides(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Pedestrian Crossings - Sides"), GetPedestrianCrossingSides(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 					' This index column is headed Conflicts, unlike the unlabelled index column
 					' col1.
 					Dim col4 As New GridColumn("attribute::Index", Translate("Conflicts"), True, Nothing, "")
 					gridCols.Clear()
 					gridCols.Add(col2)
 					gridCols.Add(col4)
-					GridWriter.WriteGrid(context, runSetItem, Translate("Pedestrian Crossings - Conflicts"), SelectPedestrianConflicts(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Pedestrian Crossings - Conflicts"), SelectPedestrianConflicts(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 				End If
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.LTSModellingData.Value) Then
 					gridCols.Clear()
 					gridCols.Add(col2)
 					gridCols.Add(col3)
-					GridWriter.WriteGrid(context, runSetItem, Translate("Pedestrian Crossings - Modelling"), GetSideModellings(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Pedestrian Crossings - Modelling"), GetSideModellings(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 				End If
 				'
 				' pedestrian crossing connectors
@@ -537,7 +537,7 @@ Namespace TRANSYT_GUI.Reports
 					SectionWriter.WriteSectionHeader(context, Translate("Pedestrian Crossing Connectors"))
 					gridCols.Clear()
 					gridCols.Add(col1)
-					GridWriter.WriteGrid(context, runSetItem, Translate("Pedestrian Crossing Connectors"), transytDataFile.TransytData.Network.PedestrianCrossingConnectors.PedestrianCrossingConnectors, AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Pedestrian Crossing Connectors"), transytDataFile.TransytData.Network.PedestrianCrossingConnectors.PedestrianCrossingConnectors, AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 				End If
 
 			End If
@@ -559,11 +559,11 @@ Namespace TRANSYT_GUI.Reports
 				SectionWriter.WriteSectionHeader(context, Translate("Roundabouts"))
 				gridCols.Clear()
 				gridCols.Add(col1)
-				GridWriter.WriteGrid(context, runSetItem, Translate("Roundabouts"), transytDataFile.TransytData.Network.Priority.Roundabouts.Roundabouts, AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+				GridWriter.WriteGrid(context, runSetItem, Translate("Roundabouts"), transytDataFile.TransytData.Network.Priority.Roundabouts.Roundabouts, AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 				gridCols.Clear()
 				gridCols.Add(col1)
 				gridCols.Add(col2)
-				GridWriter.WriteGrid(context, runSetItem, Translate("Entries"), GetRoundaboutEntries(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+				GridWriter.WriteGrid(context, runSetItem, Translate("Entries"), GetRoundaboutEntries(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 			End If
 			'
 			' t-junctions
@@ -573,11 +573,11 @@ Namespace TRANSYT_GUI.Reports
 				gridCols.Clear()
 				' All four T-junction grids share the T-junction ID key column.
 				gridCols.Add(col3)
-				GridWriter.WriteGrid(context, runSetItem, Translate("T-Junctions"), transytDataFile.TransytData.Network.Priority.TJunctions.TJunctions, AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+				GridWriter.WriteGrid(context, runSetItem, Translate("T-Junctions"), transytDataFile.TransytData.Network.Priority.TJunctions.TJunctions, AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 
-				GridWriter.WriteGrid(context, runSetItem, Translate("T-Junction Majors"), GetTJunctionMajorRoads(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
-				GridWriter.WriteGrid(context, runSetItem, Translate("T-Junction Minors"), GetTJunctionMinorRoads(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
-				GridWriter.WriteGrid(context, runSetItem, Translate("T-Junction Slope Intercept"), GetTJunctionSlopeAndIntercepts(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+				GridWriter.WriteGrid(context, runSetItem, Translate("T-Junction Majors"), GetTJunctionMajorRoads(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+				GridWriter.WriteGrid(context, runSetItem, Translate("T-Junction Minors"), GetTJunctionMinorRoads(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+				GridWriter.WriteGrid(context, runSetItem, Translate("T-Junction Slope Intercept"), GetTJunctionSlopeAndIntercepts(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 			End If
 			'
 			' crossroads
@@ -588,12 +588,12 @@ Namespace TRANSYT_GUI.Reports
 				Dim col10 = New GridColumn("ancestor-or-self::CrossRoad/ID", Translate("Crossroad"), True, Nothing, "")
 				gridCols.Clear()
 				gridCols.Add(col10)
-				GridWriter.WriteGrid(context, runSetItem, Translate("Crossroads"), transytDataFile.TransytData.Network.Priority.CrossRoads.CrossRoads, AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
-				GridWriter.WriteGrid(context, runSetItem, Translate("Crossroad Major Roads (A)"), GetCrossRoadMajorRoadsA(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
-				GridWriter.WriteGrid(context, runSetItem, Translate("Crossroad Major Roads (C)"), GetCrossRoadMajorRoadsC(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
-				GridWriter.WriteGrid(context, runSetItem, Translate("Crossroad Minor Roads (B)"), GetCrossRoadMinorRoadsB(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
-				GridWriter.WriteGrid(context, runSetItem, Translate("Crossroad Minor Roads (D)"), GetCrossRoadMinorRoadsD(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
-				GridWriter.WriteGrid(context, runSetItem, Translate("Crossroad Slope Intercept"), GetCrossRoadSlopeAndIntercepts(transytDataFile.TransytData.Network), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+				GridWriter.WriteGrid(context, runSetItem, Translate("Crossroads"), transytDataFile.TransytData.Network.Priority.CrossRoads.CrossRoads, AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+				GridWriter.WriteGrid(context, runSetItem, Translate("Crossroad Major Roads (A)"), GetCrossRoadMajorRoadsA(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+				GridWriter.WriteGrid(context, runSetItem, Translate("Crossroad Major Roads (C)"), GetCrossRoadMajorRoadsC(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+				GridWriter.WriteGrid(context, runSetItem, Translate("Crossroad Minor Roads (B)"), GetCrossRoadMinorRoadsB(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+				GridWriter.WriteGrid(context, runSetItem, Translate("Crossroad Minor Roads (D)"), GetCrossRoadMinorRoadsD(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+				GridWriter.WriteGrid(context, runSetItem, Translate("Crossroad Slope Intercept"), GetCrossRoadSlopeAndIntercepts(transytDataFile.TransytData.Network), AppHost.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 			End If
 		End Sub
 

@@ -91,7 +91,7 @@ Namespace TRANSYT_GUI.Reports
 				Dim trafficStreamSignals As New List(Of IModelObject)(From arm In dataFile.TransytData.Network.Arms.Arms From trafficStream In arm.TrafficStreams.TrafficStreams Where streamIds.Contains(trafficStream.Signals.ControllerStream.Value) Select CType(trafficStream.Signals, IModelObject))
 				If trafficStreamSignals.Count > 0 Then
 					Dim columns As New List(Of GridColumn) From {New GridColumn("ancestor-or-self::Arm/ID", Translate("Arm"), True, Nothing, ""), New GridColumn("ancestor-or-self::TrafficStream/ID", Translate("Traffic Stream"), True, Nothing, "")}
-					GridWriter.WriteGrid(context, runSetItem, Translate("Traffic Stream Green Times"), trafficStreamSignals, AppHost2.ElvitroApplication.ComparerUniversal, columns, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+					GridWriter.WriteGrid(context, runSetItem, Translate("Traffic Stream Green Times"), trafficStreamSignals, AppHost.ElvitroApplication.ComparerUniversal, columns, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 				End If
 			End If
 			If output.ResultantPenalties.Value Then
@@ -119,7 +119,7 @@ Namespace TRANSYT_GUI.Reports
 			If items.Count = 0 Then Return
 			Dim columns As New List(Of GridColumn) From {ControllerStreamColumn}
 			columns.AddRange(keyColumns)
-			GridWriter.WriteGrid(context, runSetItem, title, items, AppHost2.ElvitroApplication.ComparerUniversal, columns, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
+			GridWriter.WriteGrid(context, runSetItem, title, items, AppHost.ElvitroApplication.ComparerUniversal, columns, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 		End Sub
 
 	End Class

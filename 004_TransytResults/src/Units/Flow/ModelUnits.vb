@@ -68,7 +68,7 @@ Friend Class FlowPerHourUnits
         ' Math.Round with a digit count rounds halves to even, so at two places 0.125 gives 0.12.
         ' DecimalPlacesDataFileInternal must lie between 0 and 15, or Math.Round throws
         ' ArgumentOutOfRangeException.
-        Return Math.Round(_trafficResults.ToDisplayValue(uc, dataFile, value), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(_trafficResults.ToDisplayValue(uc, dataFile, value), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     ''' <summary>How to represent the flow in the storage units</summary>
@@ -76,7 +76,7 @@ Friend Class FlowPerHourUnits
     ''' <param name="value">Flow value</param>
     ''' <returns></returns>
     Public Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(_trafficResults.ToBaseValue(uc, dataFile, value), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(_trafficResults.ToBaseValue(uc, dataFile, value), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -118,7 +118,7 @@ Friend Class FlowPerMinuteUnits
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
         ' Scaling comes before the wrapped conversion here and after it in ToBaseValue. For
         ' example, 150 becomes 2.5 before the wrapped conversion, and 2.5 comes back as 150.
-        Return Math.Round(_trafficResults.ToDisplayValue(uc, dataFile, value / 60), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(_trafficResults.ToDisplayValue(uc, dataFile, value / 60), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     ''' <summary>How to represent the flow in the storage units</summary>
@@ -127,7 +127,7 @@ Friend Class FlowPerMinuteUnits
     ''' <returns></returns>
     Public Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
         ' The wrapped result is rounded before the multiplication and again after it.
-        Return Math.Round(_trafficResults.ToBaseValue(uc, dataFile, value) * 60, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(_trafficResults.ToBaseValue(uc, dataFile, value) * 60, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -153,11 +153,11 @@ Friend Class FlowPerSecondUnits
     End Sub
 
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(_trafficResults.ToDisplayValue(uc, dataFile, value / 3600), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(_trafficResults.ToDisplayValue(uc, dataFile, value / 3600), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(_trafficResults.ToBaseValue(uc, dataFile, value) * 3600, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(_trafficResults.ToBaseValue(uc, dataFile, value) * 3600, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -190,14 +190,14 @@ Friend Class FlowPerTimeSegmentUnits
         ' stored 400 is passed on as 100.
         Dim minutesPerTsU As Double = dataFile.TimeSegmentManager.TimeSegmentLength.minute
         ' A zero segment length makes the factor +Infinity, so any finite value is shown as 0.
-        Return Math.Round(_trafficResults.ToDisplayValue(uc, dataFile, value / (60 / minutesPerTsU)), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(_trafficResults.ToDisplayValue(uc, dataFile, value / (60 / minutesPerTsU)), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
         Dim minutesPerTsU As Double = dataFile.TimeSegmentManager.TimeSegmentLength.minute
         ' A zero segment length makes the factor +Infinity, so the stored value is Infinity, or NaN
         ' for 0.
-        Return Math.Round(_trafficResults.ToBaseValue(uc, dataFile, value) * (60 / minutesPerTsU), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(_trafficResults.ToBaseValue(uc, dataFile, value) * (60 / minutesPerTsU), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -251,11 +251,11 @@ Friend Class PcuPerHourUnits
 #Region " CONVERSIONS "
 
     Public Overrides Function ToDisplayValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -280,11 +280,11 @@ Friend Class PcuPerMinuteUnits
 #Region " CONVERSIONS "
 
     Public Overrides Function ToDisplayValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value * 60, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * 60, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value / 60, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / 60, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -307,11 +307,11 @@ Friend Class PcuPerSecondUnits
 #Region " CONVERSIONS "
 
     Public Overrides Function ToDisplayValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value * 3600, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * 3600, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value / 3600, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / 3600, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -336,12 +336,12 @@ Friend Class PcuPerTimeSegmentUnits
 
     Public Overrides Function ToDisplayValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
         Dim minutesPerTsU As Double = dataFile.TimeSegmentManager.TimeSegmentLength.minute
-        Return Math.Round(value * (60 / minutesPerTsU), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * (60 / minutesPerTsU), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
         Dim minutesPerTsU As Double = dataFile.TimeSegmentManager.TimeSegmentLength.minute
-        Return Math.Round(value / (60 / minutesPerTsU), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / (60 / minutesPerTsU), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -393,11 +393,11 @@ Friend Class PedestriansPerHourUnits
 #Region " CONVERSIONS "
 
     Public Overrides Function ToDisplayValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -417,11 +417,11 @@ Friend Class PedestriansPerMinuteUnits
 #Region " CONVERSIONS "
 
     Public Overrides Function ToDisplayValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value * 60, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * 60, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value / 60, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / 60, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -441,11 +441,11 @@ Friend Class PedestriansPerSecondUnits
 #Region " CONVERSIONS "
 
     Public Overrides Function ToDisplayValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value * 3600, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * 3600, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value / 3600, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / 3600, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -466,12 +466,12 @@ Friend Class PedestriansPerTimeSegmentUnits
 
     Public Overrides Function ToDisplayValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
         Dim minutesPerTsU As Double = dataFile.TimeSegmentManager.TimeSegmentLength.minute
-        Return Math.Round(value * (60 / minutesPerTsU), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * (60 / minutesPerTsU), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
         Dim minutesPerTsU As Double = dataFile.TimeSegmentManager.TimeSegmentLength.minute
-        Return Math.Round(value / (60 / minutesPerTsU), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / (60 / minutesPerTsU), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -522,11 +522,11 @@ Friend Class VehiclesPerHourUnits
 #Region " CONVERSIONS "
 
     Public Overrides Function ToDisplayValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -546,11 +546,11 @@ Friend Class VehiclesPerMinuteUnits
 #Region " CONVERSIONS "
 
     Public Overrides Function ToDisplayValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value * 60, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * 60, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value / 60, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / 60, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -570,11 +570,11 @@ Friend Class VehiclesPerSecondUnits
 #Region " CONVERSIONS "
 
     Public Overrides Function ToDisplayValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value * 3600, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * 3600, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(value / 3600, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / 3600, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -594,12 +594,12 @@ Friend Class VehiclesPerTimeSegmentUnits
 
     Public Overrides Function ToDisplayValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
         Dim minutesPerTsU As Double = dataFile.TimeSegmentManager.TimeSegmentLength.minute
-        Return Math.Round(value * (60 / minutesPerTsU), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * (60 / minutesPerTsU), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
         Dim minutesPerTsU As Double = dataFile.TimeSegmentManager.TimeSegmentLength.minute
-        Return Math.Round(value / (60 / minutesPerTsU), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / (60 / minutesPerTsU), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -677,11 +677,11 @@ Friend Class KilogramUnits
     Inherits MassUnitsBase
 
     Public Overrides Function ToInternalValue(ByVal value As Double) As Double
-        Return Math.Round(value, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToDisplayValue(ByVal value As Double) As Double
-        Return Math.Round(value, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Protected Overrides Function UnitLabel() As String
@@ -697,11 +697,11 @@ Friend Class LongTonUnits
     Inherits MassUnitsBase
 
     Public Overrides Function ToInternalValue(ByVal value As Double) As Double
-        Return Math.Round(value * MassUnitsBase.LongTonPerKg, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * MassUnitsBase.LongTonPerKg, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToDisplayValue(ByVal value As Double) As Double
-        Return Math.Round(value / MassUnitsBase.LongTonPerKg, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / MassUnitsBase.LongTonPerKg, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Protected Overrides Function UnitLabel() As String
@@ -716,11 +716,11 @@ Friend Class MetricTonUnits
     Inherits MassUnitsBase
 
     Public Overrides Function ToInternalValue(ByVal value As Double) As Double
-        Return Math.Round(value / 1000, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / 1000, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToDisplayValue(ByVal value As Double) As Double
-        Return Math.Round(value * 1000, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * 1000, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Protected Overrides Function UnitLabel() As String
@@ -735,11 +735,11 @@ Friend Class PoundUnits
     Inherits MassUnitsBase
 
     Public Overrides Function ToInternalValue(ByVal value As Double) As Double
-        Return Math.Round(value * MassUnitsBase.PoundsPerKg, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * MassUnitsBase.PoundsPerKg, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToDisplayValue(ByVal value As Double) As Double
-        Return Math.Round(value / MassUnitsBase.PoundsPerKg, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / MassUnitsBase.PoundsPerKg, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Protected Overrides Function UnitLabel() As String
@@ -754,11 +754,11 @@ Friend Class ShortTonUnits
     Inherits MassUnitsBase
 
     Public Overrides Function ToInternalValue(ByVal value As Double) As Double
-        Return Math.Round(value * MassUnitsBase.ShortTonPerKg, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * MassUnitsBase.ShortTonPerKg, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToDisplayValue(ByVal value As Double) As Double
-        Return Math.Round(value / MassUnitsBase.ShortTonPerKg, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / MassUnitsBase.ShortTonPerKg, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Protected Overrides Function UnitLabel() As String
@@ -809,11 +809,11 @@ Friend Class KnotsUnits
     Inherits SpeedUnitsBase
 
     Public Overrides Function ToDisplayValue(ByVal value As Double) As Double
-        Return Math.Round(value / 0.539956803, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / 0.539956803, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal value As Double) As Double
-        Return Math.Round(value * 0.539956803, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * 0.539956803, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Protected Overrides Function UnitLabel() As String
@@ -828,11 +828,11 @@ Friend Class KilometresPerHourUnits
     Inherits SpeedUnitsBase
 
     Public Overrides Function ToDisplayValue(ByVal value As Double) As Double
-        Return Math.Round(value, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal value As Double) As Double
-        Return Math.Round(value, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Protected Overrides Function UnitLabel() As String
@@ -847,11 +847,11 @@ Friend Class MachUnits
     Inherits SpeedUnitsBase
 
     Public Overrides Function ToDisplayValue(ByVal value As Double) As Double
-        Return Math.Round(value * 1225.1, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * 1225.1, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal value As Double) As Double
-        Return Math.Round(value / 1225.1, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / 1225.1, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Protected Overrides Function UnitLabel() As String
@@ -866,11 +866,11 @@ Friend Class MilesPerHourUnits
     Inherits SpeedUnitsBase
 
     Public Overrides Function ToDisplayValue(ByVal value As Double) As Double
-        Return Math.Round(value / 0.621371192, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / 0.621371192, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal value As Double) As Double
-        Return Math.Round(value * 0.621371192, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * 0.621371192, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Protected Overrides Function UnitLabel() As String
@@ -885,11 +885,11 @@ Friend Class MetresPerSecondUnits
     Inherits SpeedUnitsBase
 
     Public Overrides Function ToDisplayValue(ByVal value As Double) As Double
-        Return Math.Round(value / 0.2777777777777778, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / 0.2777777777777778, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToInternalValue(ByVal value As Double) As Double
-        Return Math.Round(value * 0.2777777777777778, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * 0.2777777777777778, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Protected Overrides Function UnitLabel() As String
@@ -1033,14 +1033,14 @@ Friend Class PcuTrafficResultsUnits
     ''' <returns></returns>
     Public Overrides Function ToInternalValue(ByVal uc As IXmlTextSerializable, ByVal value As Double) As Double
         ' Multiplying by 1 leaves the value as it is, so rounding is the only effect.
-        Return Math.Round(value * 1, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * 1, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     ''' <summary>Conversion to display units (PCU/hr)</summary>
     ''' <param name="value">Flow value to convert</param>
     ''' <returns></returns>
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal value As Double) As Double
-        Return Math.Round(value / 1, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value / 1, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return Localisation.Translator.Translate("PCU")
@@ -1070,7 +1070,7 @@ Friend Class VehicleTrafficResultsUnits
         If Double.IsNaN(value / GetPcuFactor(uc)) Then
             converted = 0
         Else
-            converted = Math.Round(value / GetPcuFactor(uc), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+            converted = Math.Round(value / GetPcuFactor(uc), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
         End If
         Return converted
     End Function
@@ -1081,13 +1081,13 @@ Friend Class VehicleTrafficResultsUnits
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal value As Double) As Double
         ' There is no NaN guard here, so a NaN value stays NaN. For example, 60 vehicles with
         ' factor 2 convert to 120 PCU, and ToInternalValue turns 120 back into 60.
-        Return Math.Round(value * GetPcuFactor(uc), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(value * GetPcuFactor(uc), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Private Function GetPcuFactor(ByVal uc As IXmlTextSerializable) As Double
         ' PcuFactor is called on every conversion and nothing is cached. Its result is the divisor
         ' when storing and the multiplier when displaying.
-        Return App.Common.AppHost2.ElvitroApplication.PcuFactor(uc)
+        Return App.Common.AppHost.ElvitroApplication.PcuFactor(uc)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return Localisation.Translator.Translate("Veh")

@@ -51,10 +51,10 @@ Class PerHourFlowUnit
     ''' precision.
     ''' </summary>
     Public Overrides Function ToDisplayFlow(dataFile As Framework.DataFileNS.DataFile, ByVal perHour As Double) As Double
-        Return Math.Round(perHour, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(perHour, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ToBaseFlow(dataFile As Framework.DataFileNS.DataFile, ByVal perHour As Double) As Double
-        Return Math.Round(perHour, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(perHour, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return String.Format(Localisation.Translator.Translate("{0}/hr"), Me.InputUnits.GetUnitsLabel())
@@ -90,10 +90,10 @@ Class PerMinuteFlowUnit
     ''' 60 is shown. For example, a shown 0.5 is stored as 30 and a stored 30 shows as 0.5.
     ''' </summary>
     Public Overrides Function ToDisplayFlow(dataFile As Framework.DataFileNS.DataFile, ByVal perMin As Double) As Double
-        Return Math.Round(perMin * 60, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(perMin * 60, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ToBaseFlow(dataFile As Framework.DataFileNS.DataFile, ByVal perMin As Double) As Double
-        Return Math.Round(perMin / 60, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(perMin / 60, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return String.Format(Localisation.Translator.Translate("{0}/min"), Me.InputUnits.GetUnitsLabel())
@@ -128,10 +128,10 @@ Class PerSecondFlowUnit
     ''' The factor is 3600, so a shown 0.25 is stored as 900 and a stored 900 shows as 0.25.
     ''' </summary>
     Public Overrides Function ToDisplayFlow(dataFile As Framework.DataFileNS.DataFile, ByVal perSecond As Double) As Double
-        Return Math.Round(perSecond * 3600, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(perSecond * 3600, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ToBaseFlow(dataFile As Framework.DataFileNS.DataFile, ByVal perHour As Double) As Double
-        Return Math.Round(perHour / 3600, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(perHour / 3600, App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return String.Format(Localisation.Translator.Translate("{0}/s"), Me.InputUnits.GetUnitsLabel())
@@ -171,11 +171,11 @@ Class PerTimeSegmentFlowUnit
         ' not the one in force when a value was stored. A zero length makes the Double factor
         ' infinite: the display becomes infinite and ToBaseFlow returns 0 for finite input.
         Dim timeSegLengthMins As Double = dataFile.TimeSegmentManager.TimeSegmentLength.minute
-        Return Math.Round(perSegBins * (60.0 / timeSegLengthMins), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(perSegBins * (60.0 / timeSegLengthMins), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Public Overrides Function ToBaseFlow(dataFile As Framework.DataFileNS.DataFile, ByVal perHour As Double) As Double
         Dim timeSegLengthMins As Double = dataFile.TimeSegmentManager.TimeSegmentLength.minute
-        Return Math.Round(perHour / (60.0 / timeSegLengthMins), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(perHour / (60.0 / timeSegLengthMins), App.Common.AppHost.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return String.Format(Localisation.Translator.Translate("{0}/TS"), Me.InputUnits.GetUnitsLabel())

@@ -413,7 +413,7 @@ Class TransytFlowRecalculator
 
       ' Random flows are filled in after all recalculation, so this pass does not convert or total
       ' them.
-      If AppHost2.ElvitroApplication.Demo Then
+      If AppHost.ElvitroApplication.Demo Then
          RandomFlowGenerator.FillRandomFlows(dataFileTransyt)
       End If
 

@@ -26,7 +26,7 @@ Namespace Framework.DataFileNS.DataSets
         End Function
 
         Protected Overrides Sub ShowActiveSetDeletedMessage()
-            MsgBox(Translator.Translate("You have deleted the currently active Analysis Set. The first remaining Analysis Set will be activated."), vbInformation + vbOKOnly, AppHost2.ElvitroApplication.ApplicationDisplayName)
+            MsgBox(Translator.Translate("You have deleted the currently active Analysis Set. The first remaining Analysis Set will be activated."), vbInformation + vbOKOnly, AppHost.ElvitroApplication.ApplicationDisplayName)
         End Sub
 
         Protected Overrides Function GetDataItems() As IEnumerable(Of ISimpleDataSource)

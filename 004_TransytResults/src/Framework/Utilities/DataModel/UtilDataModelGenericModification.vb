@@ -73,10 +73,10 @@ Public Class UtilDataModelGenericModification
         Dim node As Core.IModelObject
         Try
             node = DirectCast(list.GetType.GetGenericArguments(0).GetConstructor(types).Invoke(parameters), Core.IModelObject)
-            App.Common.AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("Creating Class: {0}", node.Schema.Lookup), True)
+            App.Common.AppHost.ElvitroApplication.Log.WriteEntry(String.Format("Creating Class: {0}", node.Schema.Lookup), True)
             Return node
         Catch ex As Exception
-            App.Common.AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("FAILED Creating Class"), True)
+            App.Common.AppHost.ElvitroApplication.Log.WriteEntry(String.Format("FAILED Creating Class"), True)
             Return Nothing
         End Try
     End Function
@@ -177,7 +177,7 @@ Public Class UtilDataModelGenericModification
     ''' OnNodeRemoved still sees a live node.
     ''' </summary>
     Private Sub RemoveNodeCore(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal node As Core.IModelObject)
-        App.Common.AppHost2.ElvitroApplication.Log.LogDataNodeXPath(String.Format("Removing Element"), App.Common.AppHost2.ElvitroApplication.Schema, node, True)
+        App.Common.AppHost.ElvitroApplication.Log.LogDataNodeXPath(String.Format("Removing Element"), App.Common.AppHost.ElvitroApplication.Schema, node, True)
         Dim parent As Core.IModelObject = node.Parent
         If parent Is Nothing Then
             Throw New Exception("Missing Parent Node")
@@ -212,9 +212,9 @@ Public Class UtilDataModelGenericModification
             If App.Common.AppState.Comparer.SortMode <> Framework.Utilities.Sorting.GenericComparer.SortStrategy.Alphabetic Then
                 Dim sortable As New List(Of Core.IModelObject)
                 Dim unsortable As New List(Of Core.IModelObject)
-                App.Common.AppHost2.ElvitroApplication.ComparerUniversal.SplitByLookupValue(list, sortable, unsortable)
+                App.Common.AppHost.ElvitroApplication.ComparerUniversal.SplitByLookupValue(list, sortable, unsortable)
                 list = sortable
-                list.Sort(App.Common.AppHost2.ElvitroApplication.ComparerUniversal)
+                list.Sort(App.Common.AppHost.ElvitroApplication.ComparerUniversal)
                 list.AddRange(unsortable)
             End If
         Else

@@ -249,11 +249,11 @@ Public Class DataGrid
             End If
             If Not gridWidth = pasteWidth Then
                 If Not PasteData Then
-                    MsgBox(String.Format(Translator.Translate("Column headers do not match, found {0} expected {1}"), pasteWidth, gridWidth), MsgBoxStyle.Exclamation, AppHost2.ElvitroApplication.ApplicationDisplayName)
+                    MsgBox(String.Format(Translator.Translate("Column headers do not match, found {0} expected {1}"), pasteWidth, gridWidth), MsgBoxStyle.Exclamation, AppHost.ElvitroApplication.ApplicationDisplayName)
                     Exit Sub
                 Else
                     If gridWidth < pasteWidth Then
-                        MsgBox(String.Format(Translator.Translate("Insufficient columns to paste data, found {0} expected {1}"), pasteWidth, gridWidth), MsgBoxStyle.Exclamation, AppHost2.ElvitroApplication.ApplicationDisplayName)
+                        MsgBox(String.Format(Translator.Translate("Insufficient columns to paste data, found {0} expected {1}"), pasteWidth, gridWidth), MsgBoxStyle.Exclamation, AppHost.ElvitroApplication.ApplicationDisplayName)
                         Exit Sub
                     End If
 
@@ -277,12 +277,12 @@ Public Class DataGrid
             rows.RemoveAt(rows.Count - 1)
         Loop
         If rows.Count <> pasteLength AndAlso Not PasteData Then
-            MsgBox(String.Format(Translator.Translate("Number of rows does not match, found {0} expected {1}"), rows.Count, pasteLength), MsgBoxStyle.Exclamation, AppHost2.ElvitroApplication.ApplicationDisplayName)
+            MsgBox(String.Format(Translator.Translate("Number of rows does not match, found {0} expected {1}"), rows.Count, pasteLength), MsgBoxStyle.Exclamation, AppHost.ElvitroApplication.ApplicationDisplayName)
             Exit Sub
         End If
         If (rows.Count > pasteLength) Then
             If (PasteData) Then
-                MsgBox(String.Format(Translator.Translate("Insufficient rows to paste data, found {0} expected {1}"), rows.Count, pasteLength), MsgBoxStyle.Exclamation, AppHost2.ElvitroApplication.ApplicationDisplayName)
+                MsgBox(String.Format(Translator.Translate("Insufficient rows to paste data, found {0} expected {1}"), rows.Count, pasteLength), MsgBoxStyle.Exclamation, AppHost.ElvitroApplication.ApplicationDisplayName)
                 Exit Sub
             End If
         End If
@@ -297,7 +297,7 @@ Public Class DataGrid
 
 
                     If Not str1 = str0 Then
-                        MsgBox(String.Format(Translator.Translate("Column Headers do not match, found {0} expected {1}"), str1, str0), MsgBoxStyle.Exclamation, AppHost2.ElvitroApplication.ApplicationDisplayName)
+                        MsgBox(String.Format(Translator.Translate("Column Headers do not match, found {0} expected {1}"), str1, str0), MsgBoxStyle.Exclamation, AppHost.ElvitroApplication.ApplicationDisplayName)
                         Exit Sub
                     End If
                     x += 1
@@ -613,7 +613,7 @@ Public Class DataGrid
         Me._dataFile = Nothing
     End Sub
     Private Sub ctxCopy_click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ctxCopy.Click
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Exit Sub
         End If
@@ -624,7 +624,7 @@ Public Class DataGrid
         System.Windows.Forms.Clipboard.SetText(paste)
     End Sub
     Private Sub ctxPAste_click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ctxPaste.Click
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Exit Sub
         End If
@@ -1352,12 +1352,12 @@ Public Class DataGrid
     ''' otherwise 8. Bold applies to headers only.
     ''' </summary>
     Private Sub FormatDataGrid()
-        Dim fntbld As Boolean = AppHost2.SettingsFramework.WindowFontBold
+        Dim fntbld As Boolean = AppHost.SettingsFramework.WindowFontBold
         Dim oldHeaderFont As Font = Me._gridHeaderFont
         Dim oldCellFont As Font = Me._gridCellFont
         If Me._useDefaultFont Then
             Dim FontSize As Integer = 8
-            If AppHost2.SettingsFramework.WindowFontScheme = 0 Then
+            If AppHost.SettingsFramework.WindowFontScheme = 0 Then
                 FontSize = 7
             End If
             Me._gridHeaderFont = New Font(("Tahoma"), 7, If(fntbld, FontStyle.Bold, FontStyle.Regular))

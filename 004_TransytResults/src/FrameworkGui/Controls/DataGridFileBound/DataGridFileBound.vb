@@ -423,7 +423,7 @@ Partial Public Class DataGridFileBound
             Next
             For Each field As DataGridXmlField In Me._datagridFields.Fields
                 Dim text As String = Me._datagridFields.xschema.Lookup & "/" & field.XPath
-                Dim schema As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(text)
+                Dim schema As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode(text)
                 schemaColumns.Add(New SchemaColumn(
                                   _dataFile,
                                   schema,

@@ -52,7 +52,7 @@ Partial Public Class frmDataGrid
         padlock.State = state
         If lookup = _lookup Then Return
         _lookup = lookup
-        Dim schema As SchemaModel.SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(lookup)
+        Dim schema As SchemaModel.SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode(lookup)
         Me.Text = String.Format(Localisation.Translator.Translate("Data Grid - {0}"), schema.DisplayName)
         Dim layout As New FieldLayout(dataFile, schema)
         layout.LoadDefaultFields()
@@ -67,7 +67,7 @@ Partial Public Class frmDataGrid
     Public Sub ShowGrid(ByVal lookup As String, ByVal layoutName As String)
         padlock.State = PadlockMultiStateControl.LockState.OnType
         _lookup = lookup
-        Dim schema As SchemaModel.SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(lookup)
+        Dim schema As SchemaModel.SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode(lookup)
         Me.Text = String.Format(Localisation.Translator.Translate("Data Grid - {0}"), layoutName)
         Dim layout As New FieldLayout(dataFile, schema)
         Global.App.Managers.AppManagers.GridLayoutManager.ApplyLayout(layout, layoutName)

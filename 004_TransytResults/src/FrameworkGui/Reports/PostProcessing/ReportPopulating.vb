@@ -302,7 +302,7 @@ Public Class ReportPopulating
 
             ' Key columns always keep their value, so rows stay identifiable when only differences
             ' are shown.
-            If Not isKeyColumn And App.Common.AppHost2.SettingsFramework.Compare_show_only_differences And everythingSame Then
+            If Not isKeyColumn And App.Common.AppHost.SettingsFramework.Compare_show_only_differences And everythingSame Then
                 xmlNodeOriginal.InnerXml = "&#160;"
             Else
                 xmlNodeOriginal.InnerXml = valuePerLine

@@ -544,12 +544,12 @@ Public Class ViewGL
 
         ' Dessine les textes de l'app
         ' non / enterprise / démo
-        If AppHost2.ElvitroApplication.Demo Then
+        If AppHost.ElvitroApplication.Demo Then
             ' When both flags are set, both watermarks are drawn. The student one is fainter
             ' (alpha 0.15 against 0.3).
             DrawErrorText(Localisation.Translator.Translate("EVALUATION VERSION"), New Colour(1, 0, 0, 0.3, Colour.ColourSpace.OpenGl))
         End If
-        If AppHost2.ElvitroApplication.Student Then
+        If AppHost.ElvitroApplication.Student Then
             DrawErrorText(Localisation.Translator.Translate("STUDENT EDITION"), New Colour(1, 0, 0, 0.15, Colour.ColourSpace.OpenGl))
         End If
 

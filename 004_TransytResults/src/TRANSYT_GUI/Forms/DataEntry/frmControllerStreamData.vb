@@ -45,7 +45,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim stageSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageLibrary/LibraryStage")
+            Dim stageSchema As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageLibrary/LibraryStage")
             Dim _DataFilterSchema As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, stageSchema)
             _DataFilterSchema.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSchema)
@@ -58,7 +58,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase")
+            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase")
             Dim _DataFilterSet As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, _DataFilterSchema)
             _DataFilterSet.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSet)
@@ -73,7 +73,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Delays/Delay")
+            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Delays/Delay")
             Dim _DataFilterSet As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, _DataFilterSchema)
             _DataFilterSet.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSet)
@@ -86,7 +86,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageSequences/StageSequence")
+            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageSequences/StageSequence")
             Dim _DataFilterSet As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, _DataFilterSchema)
             _DataFilterSet.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSet)
@@ -99,7 +99,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Stages/Stage")
+            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Stages/Stage")
             Dim _DataFilterSet As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, _DataFilterSchema)
             _DataFilterSet.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSet)
@@ -112,7 +112,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase/GreenPeriods/GreenPeriod")
+            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase/GreenPeriods/GreenPeriod")
             Dim _DataFilterSet As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, _DataFilterSchema)
             _DataFilterSet.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSet)
@@ -380,7 +380,7 @@ Partial Friend Class frmControllerStreamData
 
     Private Sub btnAutoGenerateStages_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAutoGenerateStages.Click
         ' In demo mode generation is refused before anything is changed.
-        If App.Common.AppHost2.ElvitroApplication.Demo Then
+        If App.Common.AppHost.ElvitroApplication.Demo Then
             App.Base.DemoMode.ShowDemoMessage()
             Exit Sub
         End If
@@ -407,7 +407,7 @@ Partial Friend Class frmControllerStreamData
     End Sub
 
     Private Sub btnAutoGenerateSequences_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAutoGenerateSequences.Click
-        If App.Common.AppHost2.ElvitroApplication.Demo Then
+        If App.Common.AppHost.ElvitroApplication.Demo Then
             App.Base.DemoMode.ShowDemoMessage()
             Exit Sub
         End If
@@ -487,7 +487,7 @@ Partial Friend Class frmControllerStreamData
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub btnGenerateOSC_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGenerateOSC.Click
-        If App.Common.AppHost2.ElvitroApplication.Demo Then
+        If App.Common.AppHost.ElvitroApplication.Demo Then
             App.Base.DemoMode.ShowDemoMessage()
             Exit Sub
         End If
@@ -518,7 +518,7 @@ Partial Friend Class frmControllerStreamData
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub btnRunOSC_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRunOSC.Click
-        If App.Common.AppHost2.ElvitroApplication.Demo Then
+        If App.Common.AppHost.ElvitroApplication.Demo Then
             App.Base.DemoMode.ShowDemoMessage()
             Exit Sub
         End If
@@ -570,7 +570,7 @@ Partial Friend Class frmControllerStreamData
                 ' The Properties node becomes the selection, and the default editor opens on the
                 ' first selected element.
                 Me.dataFile.SelectedItems.SetActiveDataNode(Me, controllerStream.Properties)
-                App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, App.Common.AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End If
     End Sub
@@ -588,7 +588,7 @@ Partial Friend Class frmControllerStreamData
             If Not controllerStream Is Nothing Then
                 ' Same as the properties link, but selects the Optimisation node.
                 Me.dataFile.SelectedItems.SetActiveDataNode(Me, controllerStream.Optimisation)
-                App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, App.Common.AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End If
     End Sub
@@ -743,7 +743,7 @@ Partial Friend Class frmControllerStreamData
 
     Private Sub RunAllSequences(ByVal runType As Animation.ModelRunner.RunMode)
 
-        If App.Common.AppHost2.ElvitroApplication.Demo Then
+        If App.Common.AppHost.ElvitroApplication.Demo Then
             App.Base.DemoMode.ShowDemoMessage()
             Exit Sub
         End If

@@ -71,12 +71,12 @@ Friend Class frmFuelParameters
         Dim pVehicleClass As SchemaColumn = New SchemaColumn(dataFile, Localisation.Translator.Translate("Vehicle Class"))
         ' The coefficient columns take their schema from the CarDiesel elements. Their _xPath is
         ' appended to each vehicle class name further down, so these columns serve every class.
-        Dim pParamA As SchemaColumn = New SchemaColumn(dataFile, App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/NetworkOptions/FuelConsumption/FuelParameters/CarDiesel/A"), "A")
-        Dim pParamB As SchemaColumn = New SchemaColumn(dataFile, App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/NetworkOptions/FuelConsumption/FuelParameters/CarDiesel/B"), "B")
-        Dim pParamC As SchemaColumn = New SchemaColumn(dataFile, App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/NetworkOptions/FuelConsumption/FuelParameters/CarDiesel/C"), "C")
-        Dim pParamD As SchemaColumn = New SchemaColumn(dataFile, App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/NetworkOptions/FuelConsumption/FuelParameters/CarDiesel/D"), "D")
-        Dim pParam_eCoeffMode As SchemaColumn = New SchemaColumn(dataFile, App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/NetworkOptions/FuelConsumption/FuelParameters/CarDiesel/ECoefficientMode"), "ECoefficientMode")
-        Dim pParamE As SchemaColumn = New SchemaColumn(dataFile, App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/NetworkOptions/FuelConsumption/FuelParameters/CarDiesel/E"), "E")
+        Dim pParamA As SchemaColumn = New SchemaColumn(dataFile, App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/NetworkOptions/FuelConsumption/FuelParameters/CarDiesel/A"), "A")
+        Dim pParamB As SchemaColumn = New SchemaColumn(dataFile, App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/NetworkOptions/FuelConsumption/FuelParameters/CarDiesel/B"), "B")
+        Dim pParamC As SchemaColumn = New SchemaColumn(dataFile, App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/NetworkOptions/FuelConsumption/FuelParameters/CarDiesel/C"), "C")
+        Dim pParamD As SchemaColumn = New SchemaColumn(dataFile, App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/NetworkOptions/FuelConsumption/FuelParameters/CarDiesel/D"), "D")
+        Dim pParam_eCoeffMode As SchemaColumn = New SchemaColumn(dataFile, App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/NetworkOptions/FuelConsumption/FuelParameters/CarDiesel/ECoefficientMode"), "ECoefficientMode")
+        Dim pParamE As SchemaColumn = New SchemaColumn(dataFile, App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/NetworkOptions/FuelConsumption/FuelParameters/CarDiesel/E"), "E")
         ' The order in which columns are added is the order they are displayed.
         Dim pColumnDescriptions As List(Of SchemaColumn) = New List(Of SchemaColumn)
         pColumnDescriptions.Add(pVehicleClass)

@@ -26,7 +26,7 @@ Partial Class frmLinkData
         ' Manual selection means these grids show only the nodes assigned to FilterItemsNodeList
         ' in ShowLinkDetails. Until a link is shown, they hold no rows for any link.
         dgvLanes.CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
-        Dim lanesSchema = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Lanes/Lane")
+        Dim lanesSchema = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Lanes/Lane")
         Dim laneLayout As New DataGridLayouts.FieldLayout(dataFile, lanesSchema)
         laneLayout.LoadDefaultFields()
         dgvLanes.SetDatagridFields(laneLayout)
@@ -34,7 +34,7 @@ Partial Class frmLinkData
 
         dgvFlares.Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
         dgvFlares.CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
-        Dim flaresSchema = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Flares/Flare")
+        Dim flaresSchema = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Flares/Flare")
         Dim flaresLayout As New DataGridLayouts.FieldLayout(dataFile, flaresSchema)
         flaresLayout.LoadDefaultFields()
         dgvFlares.SetDatagridFields(flaresLayout)
@@ -42,7 +42,7 @@ Partial Class frmLinkData
 
         dgvFlow.Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
         dgvFlow.CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
-        Dim flowSchema = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Flows")
+        Dim flowSchema = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Flows")
         Dim flowsLayout As New DataGridLayouts.FieldLayout(dataFile, flowSchema)
         flowsLayout.LoadDefaultFields()
         dgvFlow.SetDatagridFields(flowsLayout)
@@ -50,7 +50,7 @@ Partial Class frmLinkData
 
         dgvFlowUpstreams.Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
         dgvFlowUpstreams.CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
-        Dim sourcesSchema = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Sources/Source")
+        Dim sourcesSchema = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Sources/Source")
         Dim sourcesLayout As New DataGridLayouts.FieldLayout(dataFile, sourcesSchema)
         sourcesLayout.LoadDefaultFields()
         dgvFlowUpstreams.SetDatagridFields(sourcesLayout)
@@ -58,7 +58,7 @@ Partial Class frmLinkData
 
         dgvFlowDefaultUpstream.Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
         dgvFlowDefaultUpstream.CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
-        Dim defaultSourceSchema = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Sources/Entry")
+        Dim defaultSourceSchema = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/Sources/Entry")
         Dim defaultSourceLayout As New DataGridLayouts.FieldLayout(dataFile, defaultSourceSchema)
         defaultSourceLayout.LoadDefaultFields()
         dgvFlowDefaultUpstream.SetDatagridFields(defaultSourceLayout)
@@ -66,7 +66,7 @@ Partial Class frmLinkData
 
         dgvConflicts.Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
         dgvConflicts.CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
-        Dim conflictsSchema = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/GiveWayData/Conflict")
+        Dim conflictsSchema = App.Common.AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Links/Link/GiveWayData/Conflict")
         Dim conflictsLayout As New DataGridLayouts.FieldLayout(dataFile, conflictsSchema)
         conflictsLayout.LoadDefaultFields()
         dgvConflicts.SetDatagridFields(conflictsLayout)

@@ -22,7 +22,7 @@ Partial Class frmLinkData
             ' existing. The message therefore reports the reference from the link's signals, not
             ' the missing object.
             If objLink.ControllerStreamObj Is Nothing Then
-                MsgBox(String.Format(Localisation.Translator.Translate("Controller Stream {0} is missing."), objLink.Signals.ControllerStream.Value), MsgBoxStyle.Exclamation, AppHost2.ElvitroApplication.ApplicationDisplayName)
+                MsgBox(String.Format(Localisation.Translator.Translate("Controller Stream {0} is missing."), objLink.Signals.ControllerStream.Value), MsgBoxStyle.Exclamation, AppHost.ElvitroApplication.ApplicationDisplayName)
             Else
                 ' The stream is added to the file's selection before the controller stream form is
                 ' loaded.
@@ -111,7 +111,7 @@ Partial Class frmLinkData
             ' shows. The result is added to the file selection, and the first selected element is
             ' then opened in the default editor.
             Me.dataFile.SelectedItems.Add(Me, objLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
-            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
         End If
 
     End Sub
@@ -120,7 +120,7 @@ Partial Class frmLinkData
         If Not _selectionHolder Is Nothing AndAlso Not _selectionHolder.DataNode Is Nothing Then
             Dim objLink As Link = _selectionHolder.DataNode
             Me.dataFile.SelectedItems.Add(Me, objLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
-            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
         End If
 
     End Sub
@@ -129,7 +129,7 @@ Partial Class frmLinkData
         If Not _selectionHolder Is Nothing AndAlso Not _selectionHolder.DataNode Is Nothing Then
             Dim objLink As Link = _selectionHolder.DataNode
             Me.dataFile.SelectedItems.Add(Me, objLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
-            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
         End If
 
     End Sub
@@ -138,7 +138,7 @@ Partial Class frmLinkData
         If Not _selectionHolder Is Nothing AndAlso Not _selectionHolder.DataNode Is Nothing Then
             Dim objLink As Link = _selectionHolder.DataNode
             Me.dataFile.SelectedItems.Add(Me, objLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
-            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
         End If
 
     End Sub
@@ -147,7 +147,7 @@ Partial Class frmLinkData
         If Not _selectionHolder Is Nothing AndAlso Not _selectionHolder.DataNode Is Nothing Then
             Dim objLink As Link = _selectionHolder.DataNode
             Me.dataFile.SelectedItems.Add(Me, objLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Flare)
-            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
         End If
 
     End Sub
@@ -156,7 +156,7 @@ Partial Class frmLinkData
         If Not _selectionHolder Is Nothing AndAlso Not _selectionHolder.DataNode Is Nothing Then
             Dim objLink As Link = _selectionHolder.DataNode
             Me.dataFile.SelectedItems.Add(Me, objLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
-            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
         End If
 
     End Sub

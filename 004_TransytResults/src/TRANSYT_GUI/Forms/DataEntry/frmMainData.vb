@@ -41,14 +41,14 @@ Partial Friend Class frmMainData
         ' default fields for the set element.
         dgvAnalysisSets.Bind(dataFile, New FilteredGridItems(dataFile))
         dgvAnalysisSets.CurrentItemSet.Filter = FilterDefinition.ManualSelection
-        Dim pathExp As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/AnalysisSets/AnalysisSet")
+        Dim pathExp As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode("*/AnalysisSets/AnalysisSet")
         Dim filterDataNode As New FieldLayout(dataFile, pathExp)
         filterDataNode.LoadDefaultFields()
         dgvAnalysisSets.SetDatagridFields(filterDataNode)
 
         dgvDemandSets.Bind(dataFile, New FilteredGridItems(dataFile))
         dgvDemandSets.CurrentItemSet.Filter = FilterDefinition.ManualSelection
-        Dim pathExp2 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/DemandSets/DemandSet")
+        Dim pathExp2 As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode("*/DemandSets/DemandSet")
         Dim filterDataNode2 As New FieldLayout(dataFile, pathExp2)
         filterDataNode2.LoadDefaultFields()
         dgvDemandSets.SetDatagridFields(filterDataNode2)
@@ -187,21 +187,21 @@ Partial Friend Class frmMainData
         ' The active node must be set first, because the editor opens on the first selected
         ' element's node.
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnSignalsAdvancedClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkSignalsAdvanced.LinkClicked
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.SignalsOptions.Advanced)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     Private Sub OnTrafficAdvancedClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkTrafficAdvanced.LinkClicked
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     Private Sub OnDispersionClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkDispersion.LinkClicked
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.NormalParameters)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
         ' Also opens the data outline, but only if none is already open for this file, so repeated
         ' clicks do not stack outlines.
@@ -240,27 +240,27 @@ Partial Friend Class frmMainData
     ''' </summary>
     Private Sub OnFlowsAndSignalsClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnStopsAndDelaysClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnQueuesAndBlockingClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnJourneyTimesClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnFlareClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Flare)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnAdvancedResultsClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
-        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     ''' <summary> handle the user request. </summary>

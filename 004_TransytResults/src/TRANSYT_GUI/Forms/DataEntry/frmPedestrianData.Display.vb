@@ -48,7 +48,7 @@ Partial Friend Class frmPedestrianData
 
         ' Connector columns come from the schema of a connector item under TRANSYTNetwork; the
         ' conflicts grid gets no layout in this constructor.
-        Dim crossingItemSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/PedestrianCrossingConnectors/PedestrianCrossingConnector")
+        Dim crossingItemSchema As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/PedestrianCrossingConnectors/PedestrianCrossingConnector")
         Dim vd2 As FieldLayout = New FieldLayout(dataFile, crossingItemSchema)
         ' Defaults are loaded before the layout is handed to the grid, so the grid starts with the
         ' default columns.
@@ -153,7 +153,7 @@ Partial Friend Class frmPedestrianData
             Me.Text = String.Format(Translator.Translate("Crossings - Crossing {0}"), selectedCrossing.Name.Value)
         End If
 
-        Dim conflictSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/PedestrianCrossings/PedestrianCrossing/Conflicts/Conflict")
+        Dim conflictSchema As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/PedestrianCrossings/PedestrianCrossing/Conflicts/Conflict")
         Dim conflictLayout As FieldLayout = New FieldLayout(dataFile, conflictSchema)
         conflictLayout.LoadDefaultFields()
         Me.dgvConflicts.SetDatagridFields(conflictLayout)
@@ -254,7 +254,7 @@ Partial Friend Class frmPedestrianData
 
                 ' The resolved stream object is Nothing here, so the message shows the stream
                 ' number stored on the crossing's signals instead.
-                MsgBox(String.Format(Translator.Translate("Controller Stream {0} is missing."), selectedCrossing.Signals.ControllerStream.Value), MsgBoxStyle.Exclamation, AppHost2.ElvitroApplication.ApplicationDisplayName)
+                MsgBox(String.Format(Translator.Translate("Controller Stream {0} is missing."), selectedCrossing.Signals.ControllerStream.Value), MsgBoxStyle.Exclamation, AppHost.ElvitroApplication.ApplicationDisplayName)
 
             Else
                 ' The stream is made the active node before LoadForm so the controller stream form
@@ -337,7 +337,7 @@ Partial Friend Class frmPedestrianData
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(0).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
                 ' FocusItem reads the node back from SelectedItems.FirstElement, so
                 ' SetActiveDataNode must run first or the editor opens on the old selection.
-                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -357,7 +357,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(1).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
-                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -374,7 +374,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(0).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
-                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -391,7 +391,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(1).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
-                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -409,7 +409,7 @@ Partial Friend Class frmPedestrianData
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(0).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
 
-                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -426,7 +426,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(1).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
-                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -443,7 +443,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(0).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
-                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -460,7 +460,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(1).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
-                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -477,7 +477,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(0).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
-                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -494,7 +494,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(1).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
-                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 

@@ -37,7 +37,7 @@ Namespace TRANSYT_GUI.Forms.DataEntry
             Me.dgvFlowsMain.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvFlowsMain.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
-            Dim fullSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Flows")
+            Dim fullSchema As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Flows")
 
             Dim nlist As FieldLayout = New FieldLayout(Me.dataFile, fullSchema)
             nlist.LoadDefaultFields()
@@ -51,7 +51,7 @@ Namespace TRANSYT_GUI.Forms.DataEntry
             Me.dgvFlowsUpstream.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvFlowsUpstream.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
-            Dim fullSchema2 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Sources/Source")
+            Dim fullSchema2 As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Sources/Source")
 
             Dim nlist2 As FieldLayout = New FieldLayout(Me.dataFile, fullSchema2)
             nlist2.LoadDefaultFields()
@@ -69,7 +69,7 @@ Namespace TRANSYT_GUI.Forms.DataEntry
             Me.dgvFlowsEntry.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
 
-            Dim fullSchema3 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Sources/Entry")
+            Dim fullSchema3 As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Sources/Entry")
 
             Dim nlist3 As FieldLayout = New FieldLayout(Me.dataFile, fullSchema3)
             nlist3.LoadDefaultFields()
@@ -82,7 +82,7 @@ Namespace TRANSYT_GUI.Forms.DataEntry
             Me.dgvLanes.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvLanes.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
-            Dim fullSchema4 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Lanes/Lane")
+            Dim fullSchema4 As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Lanes/Lane")
 
             Dim nlist4 As FieldLayout = New FieldLayout(Me.dataFile, fullSchema4)
             nlist4.LoadDefaultFields()
@@ -95,7 +95,7 @@ Namespace TRANSYT_GUI.Forms.DataEntry
             Me.dgvQuickFlares.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvQuickFlares.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
-            Dim fullSchema5 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Flares/Flare")
+            Dim fullSchema5 As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Flares/Flare")
 
             Dim nlist5 As FieldLayout = New FieldLayout(Me.dataFile, fullSchema5)
             nlist5.LoadDefaultFields()
@@ -108,7 +108,7 @@ Namespace TRANSYT_GUI.Forms.DataEntry
             Me.dgvNormalPerPath.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvNormalPerPath.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
-            Dim fullSchema6 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Normal/PerPath")
+            Dim fullSchema6 As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Normal/PerPath")
 
             Dim nlist6 As FieldLayout = New FieldLayout(Me.dataFile, fullSchema6)
             nlist6.LoadDefaultFields()
@@ -121,7 +121,7 @@ Namespace TRANSYT_GUI.Forms.DataEntry
             Me.dgvBusPerPath.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvBusPerPath.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
-            Dim fullSchema7 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Buses/PerPath")
+            Dim fullSchema7 As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Buses/PerPath")
 
             Dim nlist7 As FieldLayout = New FieldLayout(Me.dataFile, fullSchema7)
             nlist7.LoadDefaultFields()
@@ -135,7 +135,7 @@ Namespace TRANSYT_GUI.Forms.DataEntry
             Me.dgvTramPerPath.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvTramPerPath.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
-            Dim fullSchema8 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Trams/PerPath")
+            Dim fullSchema8 As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Trams/PerPath")
 
             Dim nlist8 As FieldLayout = New FieldLayout(Me.dataFile, fullSchema8)
             nlist8.LoadDefaultFields()
@@ -428,7 +428,7 @@ Namespace TRANSYT_GUI.Forms.DataEntry
                 Me.dgvConflicts.DefaultGridString = Translator.Translate("No downstream movements / connectors exist")
 
             ElseIf TypeOf giveWayItem Is TransytResults.AllMovements Then
-                Dim fullSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/GiveWayData/AllMovements/Conflict")
+                Dim fullSchema As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/GiveWayData/AllMovements/Conflict")
 
                 Dim nlist As FieldLayout = New FieldLayout(Me.dataFile, fullSchema)
                 nlist.LoadDefaultFields()
@@ -452,7 +452,7 @@ Namespace TRANSYT_GUI.Forms.DataEntry
                 Next
 
             ElseIf TypeOf giveWayItem Is TRANSYTDataModel.TRANSYTData.Movement Then
-                Dim fullSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/GiveWayData/Movement/Conflict")
+                Dim fullSchema As SchemaElement = AppHost.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/GiveWayData/Movement/Conflict")
 
                 Dim nlist As FieldLayout = New FieldLayout(Me.dataFile, fullSchema)
                 nlist.LoadDefaultFields()
@@ -544,7 +544,7 @@ Namespace TRANSYT_GUI.Forms.DataEntry
             If stream Is Nothing Then Return
 
             Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
-            UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+            UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
         End Sub
 
 
@@ -587,7 +587,7 @@ Namespace TRANSYT_GUI.Forms.DataEntry
                     ' no match; the message shows the stored id so the missing stream can be
                     ' identified.
                     If stream.ControllerStreamObj Is Nothing Then
-                        MsgBox(String.Format(Translator.Translate("Controller Stream {0} is missing."), stream.Signals.ControllerStream.Value), MsgBoxStyle.Exclamation, AppHost2.ElvitroApplication.ApplicationDisplayName)
+                        MsgBox(String.Format(Translator.Translate("Controller Stream {0} is missing."), stream.Signals.ControllerStream.Value), MsgBoxStyle.Exclamation, AppHost.ElvitroApplication.ApplicationDisplayName)
                     Else
                         ' The controller stream is selected before its form is loaded, so the form
                         ' opens on that stream.
@@ -829,7 +829,7 @@ Namespace TRANSYT_GUI.Forms.DataEntry
                 Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
                 ' ShowEditor opens on the first selected element, so ShowItem must run first to
                 ' make this result section that element.
-                UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End Sub
 
@@ -838,7 +838,7 @@ Namespace TRANSYT_GUI.Forms.DataEntry
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
                 Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
                 ' Same order as above: select the section first, then open the editor on it.
-                UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End Sub
 
@@ -847,7 +847,7 @@ Namespace TRANSYT_GUI.Forms.DataEntry
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
                 Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
                 ' Same order as above: select the section first, then open the editor on it.
-                UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End Sub
 

@@ -15,7 +15,7 @@ Partial Friend Class frmTrafficStreamData
                 dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
                 ' Edit takes the first selected element, not the item just added. This relies on
                 ' AddItem leaving that item first in the selection.
-                App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, App.Common.AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End If
     End Sub
@@ -26,7 +26,7 @@ Partial Friend Class frmTrafficStreamData
             If Not _primaryStreamData.DataNode Is Nothing Then
                 Dim stream As TRANSYTDataModel.TRANSYTData.TrafficStream = CType(_primaryStreamData.DataNode, TRANSYTDataModel.TRANSYTData.TrafficStream)
                 dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Flare)
-                App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, App.Common.AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End If
     End Sub
@@ -36,7 +36,7 @@ Partial Friend Class frmTrafficStreamData
             If Not _primaryStreamData.DataNode Is Nothing Then
                 Dim stream As TRANSYTDataModel.TRANSYTData.TrafficStream = CType(_primaryStreamData.DataNode, TRANSYTDataModel.TRANSYTData.TrafficStream)
                 dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
-                App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, App.Common.AppHost.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End If
     End Sub

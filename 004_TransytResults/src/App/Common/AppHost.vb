@@ -5,7 +5,7 @@ Namespace App.Common
 ''' Both properties are Nothing until first set. Setting either to Nothing throws, so once assigned
 ''' they cannot be cleared.
 ''' </summary>
-Friend Class AppHost2
+Friend Class AppHost
 
     Private Shared _application As AppShell = Nothing
     Public Shared Property ElvitroApplication() As AppShell
