@@ -51,7 +51,7 @@ Public Class FileTextTests
 
     <Fact>
     Public Sub TheSchemaResourceLoadsWithItsSetGroups()
-        Dim schema As New SchemaModel.SchemaLoader("http://www.schemas.example/schemas/TRANSYT13FILE", "xs:schema/xs:element[@name='TRANSYTDATA']", "TRANSYTDATA", TRANSYT.Resources2.TRANSYT_Schema)
+        Dim schema As New SchemaModel.SchemaLoader("http://www.schemas.example/schemas/TRANSYT13FILE", "xs:schema/xs:element[@name='TRANSYTDATA']", "TRANSYTDATA", TRANSYT.Resources.TRANSYT_Schema)
 
         Assert.True(schema.FindSchemaNode("*/AnalysisSets/AnalysisSet").OnAnalysisSetElement)
         Assert.True(schema.FindSchemaNode("*/TRANSYTNetwork/NetworkOptions/NetworkTimings/NetworkCycleTime").InAnalysisSet)

@@ -38,7 +38,7 @@ Friend Class FlythroughCamera
         MyBase.New(netconDataIn)
         netconDataValue = netconDataIn
         panMode = New ButtonMode("CAMERA_PAN", New List(Of String) From {NetconData.OwnerForm.cmdPan.Name}, Level.Segment, Cursors.Hand)
-        zoomMode = New ButtonMode("CAMERA_ZOOM", New List(Of String) From {NetconData.OwnerForm.cmdZoom.Name}, Level.Segment, ButtonMode.CursorFromImage(FrameworkNetcon.Resources2.pic_Zoom))
+        zoomMode = New ButtonMode("CAMERA_ZOOM", New List(Of String) From {NetconData.OwnerForm.cmdZoom.Name}, Level.Segment, ButtonMode.CursorFromImage(FrameworkNetcon.Resources.pic_Zoom))
 
         ' ResetView replaces the base default up vector with +y and looks along -z from height 1
         ' over the origin, a height from which the view can be fitted.

@@ -512,8 +512,8 @@ Namespace App.FileLoading
             ' about that long to be shown.
             StatusSetTimer.Interval = 100
             StatusSetTimer.Start()
-            ReadyButtonImage = App.Resources.ProjectResources2.pic_red_light
-            BusyButtonImage = App.Resources.ProjectResources2.pic_green_light
+            ReadyButtonImage = App.Resources.FrameworkResources.pic_red_light
+            BusyButtonImage = App.Resources.FrameworkResources.pic_green_light
         End Sub
 
         Public Sub Dispose()

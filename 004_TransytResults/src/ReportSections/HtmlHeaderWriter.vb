@@ -51,9 +51,9 @@ Friend Class ReportPageWriter
     Dim styles As String = "?"
     Select Case App.Common.AppHost.SettingsFramework.ReportsFontSize
       Case Framework.Utilities.App_Options.EnumReportFontScheme.Small
-        styles = FrameworkGui.Resources2.report_styles_SMALL
+        styles = FrameworkGui.Resources.report_styles_SMALL
       Case Framework.Utilities.App_Options.EnumReportFontScheme.Medium
-        styles = FrameworkGui.Resources2.report_styles_MEDIUM
+        styles = FrameworkGui.Resources.report_styles_MEDIUM
     End Select
     'Ensure this font name is available on linux
 

@@ -60,65 +60,65 @@ Friend Class ShellHelper
             Case DataItemEditor.InfoIconState.AnalysisInherited
 
                 If bIsSmall Then
-                    Return FrameworkGui.Resources2.analysis_set_grey_small
+                    Return FrameworkGui.Resources.analysis_set_grey_small
                 Else
-                    Return FrameworkGui.Resources2.analysis_set_grey
+                    Return FrameworkGui.Resources.analysis_set_grey
                 End If
 
             Case DataItemEditor.InfoIconState.AnalysisUniform
 
                 If bIsSmall Then
-                    Return FrameworkGui.Resources2.analysis_set_very_grey_small
+                    Return FrameworkGui.Resources.analysis_set_very_grey_small
                 Else
-                    Return FrameworkGui.Resources2.analysis_set_very_grey
+                    Return FrameworkGui.Resources.analysis_set_very_grey
                 End If
 
             Case DataItemEditor.InfoIconState.AnalysisIndependent
 
                 If bIsSmall Then
-                    Return FrameworkGui.Resources2.pic_Analysis_Sets_small
+                    Return FrameworkGui.Resources.pic_Analysis_Sets_small
                 Else
-                    Return FrameworkGui.Resources2.pic_Analysis_Sets
+                    Return FrameworkGui.Resources.pic_Analysis_Sets
                 End If
 
             ' Locked and unlocked independent analysis sets share the same images.
             Case DataItemEditor.InfoIconState.AnalysisLockedIndependent
 
                 If bIsSmall Then
-                    Return FrameworkGui.Resources2.pic_Analysis_Sets_small
+                    Return FrameworkGui.Resources.pic_Analysis_Sets_small
                 Else
-                    Return FrameworkGui.Resources2.pic_Analysis_Sets
+                    Return FrameworkGui.Resources.pic_Analysis_Sets
                 End If
 
             Case DataItemEditor.InfoIconState.DemandInherited
 
                 If bIsSmall Then
-                    Return FrameworkGui.Resources2.demand_set_small_grey
+                    Return FrameworkGui.Resources.demand_set_small_grey
                 Else
-                    Return FrameworkGui.Resources2.demand_set_grey
+                    Return FrameworkGui.Resources.demand_set_grey
                 End If
 
             Case DataItemEditor.InfoIconState.DemandUniform
 
                 If bIsSmall Then
-                    Return FrameworkGui.Resources2.demand_set_small_very_grey
+                    Return FrameworkGui.Resources.demand_set_small_very_grey
                 Else
-                    Return FrameworkGui.Resources2.demand_set_very_grey
+                    Return FrameworkGui.Resources.demand_set_very_grey
                 End If
 
             Case DataItemEditor.InfoIconState.DemandIndependent
 
                 If bIsSmall Then
-                    Return FrameworkGui.Resources2.demand_set_small_green
+                    Return FrameworkGui.Resources.demand_set_small_green
                 Else
-                    Return FrameworkGui.Resources2.pic_Demand_Sets
+                    Return FrameworkGui.Resources.pic_Demand_Sets
                 End If
 
             Case DataItemEditor.InfoIconState.DemandLockedIndependent
 
                 ' Shown only in debug mode, at one size whatever bIsSmall is; otherwise no icon.
                 If AppState.DebugMode Then
-                    Return FrameworkGui.Resources2.demand_set_locked
+                    Return FrameworkGui.Resources.demand_set_locked
                 Else
                     Return Nothing
                 End If
@@ -126,7 +126,7 @@ Friend Class ShellHelper
             Case DataItemEditor.InfoIconState.TimeSegmentAvailable
 
                 ' Same image whatever bIsSmall is.
-                Return FrameworkGui.Resources2.pic_clock
+                Return FrameworkGui.Resources.pic_clock
 
             Case DataItemEditor.InfoIconState.NoIcon
                 Return Nothing

@@ -74,7 +74,7 @@ Class PdfReportExporter
         pdfConverter.PdfFooterOptions.DrawFooterLine = False
 
         pdfConverter.PdfHeaderOptions.HeaderHeight = 40
-        pdfConverter.PdfHeaderOptions.HeaderImage = App.Resources.ProjectResources2.elvitro_rgb
+        pdfConverter.PdfHeaderOptions.HeaderImage = App.Resources.FrameworkResources.elvitro_rgb
         pdfConverter.PdfHeaderOptions.HeaderImageWidth = 80
         pdfConverter.PdfHeaderOptions.HeaderText = Header
         pdfConverter.PdfHeaderOptions.HeaderTextFontName = "Arial"

@@ -205,7 +205,7 @@ Namespace App.Netcon
                 "RECT_ZOOM",
                 New List(Of String)(New String() {NetconData.OwnerForm.cmdZoomRect.Name}),
                 Level.Segment,
-                ButtonMode.CursorFromImage(FrameworkNetcon.Resources2.pic_zoomrect)
+                ButtonMode.CursorFromImage(FrameworkNetcon.Resources.pic_zoomrect)
             )
             netconDataIn.NetconModes.RegisterMode(_mode)
 

@@ -42,7 +42,7 @@ Friend Class ElvitroApplicationInfo
     ''' The schema's root is the TRANSYTDATA element in the data file namespace.
     ''' </summary>
     Protected Overrides Function LoadSchema() As SchemaModel.SchemaLoader
-        Return New SchemaModel.SchemaLoader("http://www.schemas.example/schemas/TRANSYT13FILE", "xs:schema/xs:element[@name='TRANSYTDATA']", "TRANSYTDATA", Global.TRANSYT.Resources2.TRANSYT_Schema)
+        Return New SchemaModel.SchemaLoader("http://www.schemas.example/schemas/TRANSYT13FILE", "xs:schema/xs:element[@name='TRANSYTDATA']", "TRANSYTDATA", Global.TRANSYT.Resources.TRANSYT_Schema)
     End Function
 
     Public Overrides ReadOnly Property FileExtension As String

@@ -180,7 +180,7 @@ Partial Class frmCompareFiles
         '
         Me.Label3.Dock = System.Windows.Forms.DockStyle.Left
         Me.Label3.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Label3.Image = Global.FrameworkGui.Resources2.pic_Demand_Sets
+        Me.Label3.Image = Global.FrameworkGui.Resources.pic_Demand_Sets
         Me.Label3.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.Label3.Location = New System.Drawing.Point(3, 54)
         Me.Label3.Name = "Label3"
@@ -193,7 +193,7 @@ Partial Class frmCompareFiles
         '
         Me.Label2.Dock = System.Windows.Forms.DockStyle.Left
         Me.Label2.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Label2.Image = Global.FrameworkGui.Resources2.pic_Analysis_Sets
+        Me.Label2.Image = Global.FrameworkGui.Resources.pic_Analysis_Sets
         Me.Label2.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.Label2.Location = New System.Drawing.Point(3, 27)
         Me.Label2.Name = "Label2"

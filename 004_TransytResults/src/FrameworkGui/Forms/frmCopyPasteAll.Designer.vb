@@ -131,7 +131,7 @@ Partial Class frmCopyPasteAll
         'btnCancel
         '
         Me.btnCancel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0,Byte))
-        Me.btnCancel.Image = Global.FrameworkGui.Resources2.pic_RedCross
+        Me.btnCancel.Image = Global.FrameworkGui.Resources.pic_RedCross
         Me.btnCancel.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.btnCancel.Location = New System.Drawing.Point(402, 150)
         Me.btnCancel.Name = "btnCancel"
@@ -144,7 +144,7 @@ Partial Class frmCopyPasteAll
         'btnOK
         '
         Me.btnOK.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0,Byte))
-        Me.btnOK.Image = Global.FrameworkGui.Resources2.pic_Goto
+        Me.btnOK.Image = Global.FrameworkGui.Resources.pic_Goto
         Me.btnOK.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.btnOK.Location = New System.Drawing.Point(326, 150)
         Me.btnOK.Name = "btnOK"

@@ -53,8 +53,8 @@ Friend Class frmGraphicsProperties
         oglLogo.AllowContextCreation = True
         oglLogo.ResetPerspective()
 
-        t = oglLogo.TextureManager.LoadTexture("elvitro", FrameworkGui.Resources2.elvitro_rgb)
-        t2 = oglLogo.TextureManager.LoadTexture("elvitro", FrameworkGui.Resources2.elvitro_rgb)
+        t = oglLogo.TextureManager.LoadTexture("elvitro", FrameworkGui.Resources.elvitro_rgb)
+        t2 = oglLogo.TextureManager.LoadTexture("elvitro", FrameworkGui.Resources.elvitro_rgb)
 
         ' This runs after context creation is allowed, because GetDiagnostics reads glGetString,
         ' which answers from the current OpenGL context.

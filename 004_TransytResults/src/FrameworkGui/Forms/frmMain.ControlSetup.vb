@@ -501,7 +501,7 @@ Partial Public Class frmMain
 		'mnuContents
 		'
 		Me.mnuContents.Font = New System.Drawing.Font("Segoe UI", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-		Me.mnuContents.Image = FrameworkGui.Resources2.pic_question_mark_shadow
+		Me.mnuContents.Image = FrameworkGui.Resources.pic_question_mark_shadow
 		Me.mnuContents.Name = "mnuContents"
 		Me.mnuContents.ShortcutKeys = System.Windows.Forms.Keys.F1
 		Me.mnuContents.Size = New System.Drawing.Size(232, 22)
@@ -516,7 +516,7 @@ Partial Public Class frmMain
 		'
 		'mnuGlossary
 		'
-		Me.mnuGlossary.Image = FrameworkGui.Resources2.books
+		Me.mnuGlossary.Image = FrameworkGui.Resources.books
 		Me.mnuGlossary.Name = "mnuGlossary"
 		Me.mnuGlossary.Size = New System.Drawing.Size(232, 22)
 		Me.mnuGlossary.Text = "Glossary"
@@ -971,7 +971,7 @@ Partial Public Class frmMain
 		'cmdXyGraph
 		'
 		Me.cmdXyGraph.Font = New System.Drawing.Font("Tahoma", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-		Me.cmdXyGraph.Image = FrameworkGui.Resources2.pic_xy_graph
+		Me.cmdXyGraph.Image = FrameworkGui.Resources.pic_xy_graph
 		Me.cmdXyGraph.ImageTransparentColor = System.Drawing.Color.Magenta
 		Me.cmdXyGraph.Name = "cmdXyGraph"
 		Me.cmdXyGraph.Size = New System.Drawing.Size(23, 31)
@@ -986,7 +986,7 @@ Partial Public Class frmMain
 		'cmdGlossary
 		'
 		Me.cmdGlossary.Font = New System.Drawing.Font("Tahoma", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-		Me.cmdGlossary.Image = FrameworkGui.Resources2.books
+		Me.cmdGlossary.Image = FrameworkGui.Resources.books
 		Me.cmdGlossary.ImageTransparentColor = System.Drawing.Color.Magenta
 		Me.cmdGlossary.Name = "cmdGlossary"
 		Me.cmdGlossary.Size = New System.Drawing.Size(45, 31)
@@ -997,7 +997,7 @@ Partial Public Class frmMain
 		'cmdHelp
 		'
 		Me.cmdHelp.Font = New System.Drawing.Font("Tahoma", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-		Me.cmdHelp.Image = FrameworkGui.Resources2.pic_question_mark_shadow
+		Me.cmdHelp.Image = FrameworkGui.Resources.pic_question_mark_shadow
 		Me.cmdHelp.ImageTransparentColor = System.Drawing.Color.Magenta
 		Me.cmdHelp.Name = "cmdHelp"
 		Me.cmdHelp.Size = New System.Drawing.Size(28, 31)
@@ -1008,7 +1008,7 @@ Partial Public Class frmMain
 		'cmdAuditTrail
 		'
 		Me.cmdAuditTrail.Font = New System.Drawing.Font("Tahoma", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-		Me.cmdAuditTrail.Image = FrameworkGui.Resources2.EditInfo
+		Me.cmdAuditTrail.Image = FrameworkGui.Resources.EditInfo
 		Me.cmdAuditTrail.ImageTransparentColor = System.Drawing.Color.Magenta
 		Me.cmdAuditTrail.Name = "cmdAuditTrail"
 		Me.cmdAuditTrail.Size = New System.Drawing.Size(52, 31)
@@ -1186,7 +1186,7 @@ Partial Public Class frmMain
 		'
 		Me.cmdAnalysisSet.Dock = System.Windows.Forms.DockStyle.Fill
 		Me.cmdAnalysisSet.Font = New System.Drawing.Font("Tahoma", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-		Me.cmdAnalysisSet.Image = FrameworkGui.Resources2.pic_Analysis_Sets
+		Me.cmdAnalysisSet.Image = FrameworkGui.Resources.pic_Analysis_Sets
 		Me.cmdAnalysisSet.Location = New System.Drawing.Point(1, 1)
 		Me.cmdAnalysisSet.Margin = New System.Windows.Forms.Padding(1)
 		Me.cmdAnalysisSet.Name = "cmdAnalysisSet"
@@ -1259,7 +1259,7 @@ Partial Public Class frmMain
 		'
 		Me.cmdDemandSet.Dock = System.Windows.Forms.DockStyle.Fill
 		Me.cmdDemandSet.Font = New System.Drawing.Font("Tahoma", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-		Me.cmdDemandSet.Image = FrameworkGui.Resources2.pic_Demand_Sets
+		Me.cmdDemandSet.Image = FrameworkGui.Resources.pic_Demand_Sets
 		Me.cmdDemandSet.Location = New System.Drawing.Point(273, 1)
 		Me.cmdDemandSet.Margin = New System.Windows.Forms.Padding(15, 1, 1, 1)
 		Me.cmdDemandSet.Name = "cmdDemandSet"
@@ -1273,7 +1273,7 @@ Partial Public Class frmMain
 		'
 		Me.cmdTimeSegment.Dock = System.Windows.Forms.DockStyle.Fill
 		Me.cmdTimeSegment.Font = New System.Drawing.Font("Tahoma", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-		Me.cmdTimeSegment.Image = FrameworkGui.Resources2.pic_clock
+		Me.cmdTimeSegment.Image = FrameworkGui.Resources.pic_clock
 		Me.cmdTimeSegment.Location = New System.Drawing.Point(590, 1)
 		Me.cmdTimeSegment.Margin = New System.Windows.Forms.Padding(1)
 		Me.cmdTimeSegment.Name = "cmdTimeSegment"

@@ -44,7 +44,7 @@ Partial Class frmRegistrationManager
         '
         Me.btnClose.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnClose.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnClose.Image = Global.FrameworkGui.Resources2.pic_OK
+        Me.btnClose.Image = Global.FrameworkGui.Resources.pic_OK
         Me.btnClose.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.btnClose.Location = New System.Drawing.Point(388, 7)
         Me.btnClose.Margin = New System.Windows.Forms.Padding(3, 16, 3, 3)
@@ -162,7 +162,7 @@ Partial Class frmRegistrationManager
         'Button1
         '
         Me.Button1.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button1.Image = Global.FrameworkGui.Resources2.pic_question_mark_shadow
+        Me.Button1.Image = Global.FrameworkGui.Resources.pic_question_mark_shadow
         Me.Button1.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.Button1.Location = New System.Drawing.Point(484, 7)
         Me.Button1.Name = "Button1"

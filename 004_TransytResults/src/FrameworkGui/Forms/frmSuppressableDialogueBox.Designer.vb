@@ -48,7 +48,7 @@ Partial Class frmSuppressableDialogueBox
 		'picInfo
 		'
 		Me.picInfo.BackColor = System.Drawing.Color.Transparent
-		Me.picInfo.Image = CType(Global.FrameworkGui.Resources2.pic_BigInfo, System.Drawing.Image)
+		Me.picInfo.Image = CType(Global.FrameworkGui.Resources.pic_BigInfo, System.Drawing.Image)
 		Me.picInfo.Location = New System.Drawing.Point(68, 12)
 		Me.picInfo.Margin = New System.Windows.Forms.Padding(12)
 		Me.picInfo.Name = "picInfo"
@@ -61,7 +61,7 @@ Partial Class frmSuppressableDialogueBox
 		'picQuestionmark
 		'
 		Me.picQuestionmark.BackColor = System.Drawing.Color.Transparent
-		Me.picQuestionmark.Image = CType(Global.FrameworkGui.Resources2.pic_BigQuestion, System.Drawing.Image)
+		Me.picQuestionmark.Image = CType(Global.FrameworkGui.Resources.pic_BigQuestion, System.Drawing.Image)
 		Me.picQuestionmark.Location = New System.Drawing.Point(12, 12)
 		Me.picQuestionmark.Margin = New System.Windows.Forms.Padding(12)
 		Me.picQuestionmark.Name = "picQuestionmark"

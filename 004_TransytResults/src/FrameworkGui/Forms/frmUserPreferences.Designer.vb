@@ -71,7 +71,7 @@ Partial Class frmUserPreferences
         Me.cmdCancel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmdCancel.BackColor = System.Drawing.SystemColors.ButtonFace
         Me.cmdCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.cmdCancel.Image = CType(Global.FrameworkGui.Resources2.pic_RedCross, System.Drawing.Image)
+        Me.cmdCancel.Image = CType(Global.FrameworkGui.Resources.pic_RedCross, System.Drawing.Image)
         Me.cmdCancel.Location = New System.Drawing.Point(509, 433)
         Me.cmdCancel.Name = "cmdCancel"
         Me.TableLayoutPanel1.SetRowSpan(Me.cmdCancel, 4)
@@ -120,7 +120,7 @@ Partial Class frmUserPreferences
         'cmdDefaults
         '
         Me.cmdDefaults.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.cmdDefaults.Image = CType(Global.FrameworkGui.Resources2.pic_Reset, System.Drawing.Image)
+        Me.cmdDefaults.Image = CType(Global.FrameworkGui.Resources.pic_Reset, System.Drawing.Image)
         Me.cmdDefaults.Location = New System.Drawing.Point(317, 433)
         Me.cmdDefaults.Name = "cmdDefaults"
         Me.TableLayoutPanel1.SetRowSpan(Me.cmdDefaults, 4)

@@ -46,7 +46,7 @@ Partial Class XMLControl
         Me._icon.BackColor = System.Drawing.Color.Transparent
         Me._icon.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Center
         Me._icon.Cursor = System.Windows.Forms.Cursors.Hand
-        Me._icon.Image = Global.FrameworkGui.Resources2.analysis_set_grey
+        Me._icon.Image = Global.FrameworkGui.Resources.analysis_set_grey
         Me._icon.Location = New System.Drawing.Point(235, 0)
         Me._icon.Name = "_icon"
         Me._icon.Size = New System.Drawing.Size(23, 19)

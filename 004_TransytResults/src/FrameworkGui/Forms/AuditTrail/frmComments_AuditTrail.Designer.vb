@@ -110,7 +110,7 @@ Partial Class frmComments_AuditTrail
         '
         Me.btnSave.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnSave.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
-        Me.btnSave.Image = Global.FrameworkGui.Resources2.pic_OK
+        Me.btnSave.Image = Global.FrameworkGui.Resources.pic_OK
         Me.btnSave.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnSave.Location = New System.Drawing.Point(201, 272)
         Me.btnSave.Name = "btnSave"
@@ -124,7 +124,7 @@ Partial Class frmComments_AuditTrail
         '
         Me.btnCancel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.btnCancel.Image = Global.FrameworkGui.Resources2.pic_RedCross
+        Me.btnCancel.Image = Global.FrameworkGui.Resources.pic_RedCross
         Me.btnCancel.ImageAlign = System.Drawing.ContentAlignment.TopCenter
         Me.btnCancel.Location = New System.Drawing.Point(287, 272)
         Me.btnCancel.Name = "btnCancel"

@@ -1,31 +1,28 @@
 Option Strict On
 Option Explicit On
 
-Imports System
-
-Namespace FrameworkNetcon
+Namespace TRANSYT
     
     '''<summary>
-    '''  Une classe de ressource fortement typée destinée, entre autres, à la consultation des chaînes localisées.
+    '''  A strongly-typed resource class, for looking up localized strings, etc.
     '''</summary>
     <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "15.0.0.0"),  _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(),  _
      Global.Microsoft.VisualBasic.HideModuleNameAttribute()>  _
-    Friend Module Resources2
+    Friend Module Resources
         
         Private resourceMan As Global.System.Resources.ResourceManager
         
         Private resourceCulture As Global.System.Globalization.CultureInfo
         
         '''<summary>
-        '''  Retourne l'instance ResourceManager mise en cache utilisée par cette classe.
+        '''  Returns the cached ResourceManager instance used by this class.
         '''</summary>
         <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
         Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
             Get
                 If Object.ReferenceEquals(resourceMan, Nothing) Then
-                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("FrameworkNetcon.Resources", GetType(Resources2).Assembly)
+                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("TRANSYT.Resources", GetType(Resources).Assembly)
                     resourceMan = temp
                 End If
                 Return resourceMan
@@ -33,8 +30,8 @@ Namespace FrameworkNetcon
         End Property
         
         '''<summary>
-        '''  Remplace la propriété CurrentUICulture du thread actuel pour toutes
-        '''  les recherches de ressources à l'aide de cette classe de ressource fortement typée.
+        '''  Overrides the current thread's CurrentUICulture property for all
+        '''  resource lookups using this strongly typed resource class.
         '''</summary>
         <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
         Friend Property Culture() As Global.System.Globalization.CultureInfo
@@ -47,32 +44,38 @@ Namespace FrameworkNetcon
         End Property
         
         '''<summary>
-        '''  Recherche une ressource localisée de type System.Drawing.Bitmap.
+        '''  Looks up a localized string.
         '''</summary>
-        Friend ReadOnly Property pic_Zoom() As System.Drawing.Bitmap
+        Friend ReadOnly Property Blank_OSCADY_PRO_File_Verion_1_2() As String
             Get
-                Dim obj As Object = ResourceManager.GetObject("pic_Zoom", resourceCulture)
-                Return CType(obj,System.Drawing.Bitmap)
+                Return ResourceManager.GetString("Blank_OSCADY_PRO_File_Verion_1_2", resourceCulture)
             End Get
         End Property
         
         '''<summary>
-        '''  Recherche une ressource localisée de type System.Drawing.Bitmap.
+        '''  Looks up a localized string.
         '''</summary>
-        Friend ReadOnly Property pic_zoomrect() As System.Drawing.Bitmap
+        Friend ReadOnly Property T14_1_2() As String
             Get
-                Dim obj As Object = ResourceManager.GetObject("pic_zoomrect", resourceCulture)
-                Return CType(obj,System.Drawing.Bitmap)
+                Return ResourceManager.GetString("T14_1_2", resourceCulture)
             End Get
         End Property
         
         '''<summary>
-        '''  Recherche une ressource localisée de type System.Drawing.Bitmap.
+        '''  Looks up a localized string.
         '''</summary>
-        Friend ReadOnly Property redcross() As System.Drawing.Bitmap
+        Friend ReadOnly Property TRANSYT_Schema() As String
             Get
-                Dim obj As Object = ResourceManager.GetObject("redcross", resourceCulture)
-                Return CType(obj,System.Drawing.Bitmap)
+                Return ResourceManager.GetString("TRANSYT_Schema", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string.
+        '''</summary>
+        Friend ReadOnly Property TRANSYT_schema_t13() As String
+            Get
+                Return ResourceManager.GetString("TRANSYT_schema_t13", resourceCulture)
             End Get
         End Property
     End Module

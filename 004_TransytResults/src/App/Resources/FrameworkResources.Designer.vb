@@ -11,7 +11,7 @@ Namespace App.Resources
     <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "15.0.0.0"),  _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
      Global.Microsoft.VisualBasic.HideModuleNameAttribute()>  _
-    Friend Module ProjectResources2
+    Friend Module FrameworkResources
         
         Private resourceMan As Global.System.Resources.ResourceManager
         
@@ -24,7 +24,7 @@ Namespace App.Resources
         Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
             Get
                 If Object.ReferenceEquals(resourceMan, Nothing) Then
-                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("Framework.Resources", GetType(ProjectResources2).Assembly)
+                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("Framework.Resources", GetType(FrameworkResources).Assembly)
                     resourceMan = temp
                 End If
                 Return resourceMan

@@ -9,7 +9,7 @@ Namespace TransytFlowAllocation
     <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "15.0.0.0"), _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
      Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
-    Friend Module Resources2
+    Friend Module Resources
 
         Private resourceMan As Global.System.Resources.ResourceManager
 
@@ -28,7 +28,7 @@ Namespace TransytFlowAllocation
                 If Object.ReferenceEquals(resourceMan, Nothing) Then
                     ' The base name must match the embedded resource name in this assembly; a
                     ' mismatch surfaces only at lookup, as MissingManifestResourceException.
-                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("TransytFlowAllocation.Resources", GetType(Resources2).Assembly)
+                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("TransytFlowAllocation.Resources", GetType(Resources).Assembly)
                     resourceMan = temp
                 End If
                 Return resourceMan
