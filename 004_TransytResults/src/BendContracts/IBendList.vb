@@ -9,7 +9,7 @@ Namespace BendContracts
     Public Interface IBendList
         Inherits IModelObject
 
-        ReadOnly Property Bend As ISchemaEnumerable(Of IBend2)
+        ReadOnly Property Bend As ISchemaEnumerable(Of IIndexedBend)
 
     End Interface
 

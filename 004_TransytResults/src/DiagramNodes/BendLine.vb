@@ -7,7 +7,7 @@ Imports Utilities
 
 Namespace DiagramNodes
 ''' <summary>
-''' Holds a line as a chain of Bend2 nodes joined by Segment nodes, linked both ways and built from
+''' Holds a line as a chain of BendLineBend nodes joined by Segment nodes, linked both ways and built from
 ''' the model bend list in list order.
 ''' </summary>
 Public Class BendLine
@@ -16,8 +16,8 @@ Public Class BendLine
     Private _diagramData As DiagramContext
     Private _parent As DiagramNode
     Private _bends As IBendList
-    Protected _startBend As Bend2 = Nothing
-    Protected _endBend As Bend2 = Nothing
+    Protected _startBend As BendLineBend = Nothing
+    Protected _endBend As BendLineBend = Nothing
     Private _snapper As GridSettings
     Private _graphicalLength As Double = 0
     '-- Public Interface - Properties ---------------------------------------------------------
@@ -41,12 +41,12 @@ Public Class BendLine
             Return _bends
         End Get
     End Property
-    Public ReadOnly Property StartBend As Bend2
+    Public ReadOnly Property StartBend As BendLineBend
         Get
             Return _startBend
         End Get
     End Property
-    Public ReadOnly Property EndBend As Bend2
+    Public ReadOnly Property EndBend As BendLineBend
         Get
             Return _endBend
         End Get
@@ -78,12 +78,12 @@ Public Class BendLine
         _snapper = snapper
         '-- Bends
         _startBend = Nothing
-        Dim PreviousBend As Bend2 = Nothing
+        Dim PreviousBend As BendLineBend = Nothing
         Dim firstbend As Boolean = True
         ' Each bend after the first gets a new segment linked in both directions to the previous
         ' bend. For an empty bend list, _startBend and _endBend stay Nothing.
-        For Each Bend As IBend2 In Me.XDataNodeItemBends.Bend
-            Dim b As New Bend2(diagramDataIn, Me, Bend, _snapper)
+        For Each Bend As IIndexedBend In Me.XDataNodeItemBends.Bend
+            Dim b As New BendLineBend(diagramDataIn, Me, Bend, _snapper)
             If firstbend = False Then
                 '-- Segment
                 Dim s As New Segment(diagramDataIn, Me)
@@ -124,10 +124,10 @@ Public Class BendLine
         _snapper = snapperIn
         '-- Bends
         _startBend = Nothing
-        Dim PreviousBend As Bend2 = Nothing
+        Dim PreviousBend As BendLineBend = Nothing
         Dim firstbend As Boolean = True
-        For Each Bend As IBend2 In Me.XDataNodeItemBends.Bend
-            Dim b As New Bend2(diagramDataIn, Me, Bend, _snapper)
+        For Each Bend As IIndexedBend In Me.XDataNodeItemBends.Bend
+            Dim b As New BendLineBend(diagramDataIn, Me, Bend, _snapper)
             If firstbend = False Then
                 '-- Segment
                 Dim s As New Segment(diagramDataIn, Me)
@@ -156,7 +156,7 @@ Public Class BendLine
     End Sub
     '-- Public Interface - Methods ------------------------------------------------------------
     Private Sub UpdateGraphicalLength()
-        Dim ch As Bend2 = Me.StartBend
+        Dim ch As BendLineBend = Me.StartBend
         Dim length As Double = 0
         While ch IsNot Nothing
             If ch.EndSegment IsNot Nothing Then
@@ -182,7 +182,7 @@ Public Class BendLine
         ' returns the earlier segment. When no segment matches, for example on a one-bend line,
         ' the result is Nothing.
         Dim positionxml As Double = position * GraphicalLength
-        Dim ch As Bend2 = Me.StartBend
+        Dim ch As BendLineBend = Me.StartBend
         While ch IsNot Nothing
             If ch.EndSegment IsNot Nothing Then
                 Dim start As Double = ch.PositionAlongLine
@@ -265,7 +265,7 @@ Public Class BendLine
     ''' Raises rebuild on every bend first, then on every segment, both in chain order.
     ''' </summary>
     Protected Overrides Sub OnRecalculated()
-        Dim child As Bend2 = Me._startBend
+        Dim child As BendLineBend = Me._startBend
         While child IsNot Nothing
             child.RaiseRebuildEvent()
             If child.EndSegment IsNot Nothing Then
@@ -293,7 +293,7 @@ Public Class BendLine
         If _useStraightLineSegments = True Then
             'Find all the bendpoints along the line and create a list of vertexes
             Dim LineVerticies As New List(Of Vector3D)
-            For Each bend As Bend2 In Me.Bends
+            For Each bend As BendLineBend In Me.Bends
                 LineVerticies.Add(bend.Position.Value)
             Next
             Me._LineVerticies = CatmullRomSpline.CatmullRomCurve(LineVerticies)
@@ -302,7 +302,7 @@ Public Class BendLine
     End Sub
 
     Public Sub RefreshBendPositions()
-        Dim thing As Bend2 = StartBend
+        Dim thing As BendLineBend = StartBend
         While thing IsNot Nothing
             If thing.EndSegment IsNot Nothing Then
                 thing.RefreshPosition()
@@ -320,7 +320,7 @@ Public Class BendLine
     ''' </summary>
     Public Sub RemoveInnerBends()
 
-        For Each bend As Bend2 In Me.Bends
+        For Each bend As BendLineBend In Me.Bends
             If bend.Equals(StartBend) = False And bend.Equals(EndBend) = False Then
                 ' Now remove all innards
                 DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me.DiagramData.DataFile, bend.XDataNodeItem, True)
@@ -343,7 +343,7 @@ Public Class BendLine
     Public Sub InsertBendInSegment(ByVal segment As Segment)
 
         Dim verts As New List(Of Vector3D)
-        For Each bend As IBend2 In Me.XDataNodeItemBends.Bend
+        For Each bend As IIndexedBend In Me.XDataNodeItemBends.Bend
             verts.Add(bend.Position.Value)
 
             If bend.Index.Value = segment.StartBend.XDataNodeItemBend.Index.Value Then
@@ -351,12 +351,12 @@ Public Class BendLine
             End If
         Next
 
-        Dim n As IBend2 = DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(Me.DiagramData.DataFile, Me.XDataNodeItemBends, segment.StartBend.XDataNodeItem.Schema, True, False)
+        Dim n As IIndexedBend = DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(Me.DiagramData.DataFile, Me.XDataNodeItemBends, segment.StartBend.XDataNodeItem.Schema, True, False)
         Dim c As Integer = 0
 
         ' verts is read by index, so the bend list must hold exactly verts.Count entries after the
         ' call above.
-        For Each bend As IBend2 In Me.XDataNodeItemBends.Bend
+        For Each bend As IIndexedBend In Me.XDataNodeItemBends.Bend
             bend.Position.Value = verts(c)
             c += 1
         Next
@@ -366,10 +366,10 @@ Public Class BendLine
     ''' <summary>
     ''' Rebuilt from the chain on every read, so only bends linked from StartBend appear.
     ''' </summary>
-    Public ReadOnly Property Bends As List(Of Bend2)
+    Public ReadOnly Property Bends As List(Of BendLineBend)
         Get
-            Dim result As New List(Of Bend2)
-            Dim ch As Bend2 = Me._startBend
+            Dim result As New List(Of BendLineBend)
+            Dim ch As BendLineBend = Me._startBend
             While ch IsNot Nothing
                 result.Add(ch)
                 If ch.EndSegment IsNot Nothing Then
@@ -387,7 +387,7 @@ Public Class BendLine
     Public ReadOnly Property Segments As List(Of Segment)
         Get
             Dim result As New List(Of Segment)
-            For Each bend As Bend2 In Me.Bends
+            For Each bend As BendLineBend In Me.Bends
                 If bend.StartSegment IsNot Nothing Then
                     result.Add(bend.StartSegment)
                 End If

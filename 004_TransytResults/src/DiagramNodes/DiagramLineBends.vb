@@ -8,12 +8,12 @@ Namespace DiagramNodes
 ''' One node of a BendLine chain: wraps a model bend, its position, its two neighbouring segments
 ''' and its distance from the line start.
 ''' </summary>
-Public Class Bend2
+Public Class BendLineBend
     Inherits DiagramNode
     '-- Private Members ---------------------------------------------------------------------
     Private _diagramData As DiagramContext
     Private _parentLine As BendLine
-    Private _bend As IBend2
+    Private _bend As IIndexedBend
     Private _position As PositionVector
     Private _positionAlongLine As Double = 0
     Private _startSegment As Segment = Nothing
@@ -39,7 +39,7 @@ Public Class Bend2
             Return _bend
         End Get
     End Property
-    Public ReadOnly Property XDataNodeItemBend As IBend2
+    Public ReadOnly Property XDataNodeItemBend As IIndexedBend
         Get
             Return _bend
         End Get
@@ -79,7 +79,7 @@ Public Class Bend2
                   ( _
                     ByVal diagramDataIn As DiagramContext _
                   , ByVal parentIn As BendLine _
-                  , ByVal xbendIn As IBend2 _
+                  , ByVal xbendIn As IIndexedBend _
                   , ByVal snapper As GridSettings _
                   )
         ' The model bend's position is wrapped together with the grid settings.
@@ -99,7 +99,7 @@ Public Class Bend2
                     ByVal diagramDataIn As DiagramContext _
                   , ByVal parentIn As BendLine _
                   , ByVal xVector As PositionVector _
-                  , ByVal xbendIn As IBend2 _
+                  , ByVal xbendIn As IIndexedBend _
                   , ByVal snapper As GridSettings _
                   )
         MyBase.New()
@@ -143,8 +143,8 @@ Public Class Segment
     '-- Private Members ---------------------------------------------------------------------
     Private _diagramData As DiagramContext
     Private _parentLine As BendLine
-    Private _startBend As Bend2
-    Private _endBend As Bend2
+    Private _startBend As BendLineBend
+    Private _endBend As BendLineBend
     Private _vertexStart As Vector3D
     Private _vertexEnd As Vector3D
     Private _vectorDirection As Vector3D
@@ -171,21 +171,21 @@ Public Class Segment
             Throw New NotSupportedException
         End Get
     End Property
-    Public ReadOnly Property StartBend() As Bend2
+    Public ReadOnly Property StartBend() As BendLineBend
         Get
             Return _startBend
         End Get
     End Property
-    Public ReadOnly Property EndBend() As Bend2
+    Public ReadOnly Property EndBend() As BendLineBend
         Get
             Return _endBend
         End Get
     End Property
 
-    Public Sub SetStartBend(bend As Bend2)
+    Public Sub SetStartBend(bend As BendLineBend)
         _startBend = bend
     End Sub
-    Public Sub SetEndBend(bend As Bend2)
+    Public Sub SetEndBend(bend As BendLineBend)
         _endBend = bend
     End Sub
 

@@ -6,7 +6,7 @@ Imports Positioning
 
 Namespace DiagramNodes
 ''' <summary>
-''' Follows BendLine, using Bend3 and Segment2; each bend's position comes from the matching bend of
+''' Follows BendLine, using OffsetLineBend and OffsetLineSegment; each bend's position comes from the matching bend of
 ''' a base BendLine.
 ''' </summary>
 Public Class OffsetLine
@@ -15,8 +15,8 @@ Public Class OffsetLine
     Private _diagramData As DiagramContext
     Private _parent As DiagramNode
     Private _bends As IBendList
-    Private _startBend As Bend3 = Nothing
-    Private _endBend As Bend3 = Nothing
+    Private _startBend As OffsetLineBend = Nothing
+    Private _endBend As OffsetLineBend = Nothing
     Private _graphicalLength As Double = 0
     Private _offset As Double
     ''' <summary>
@@ -52,12 +52,12 @@ Public Class OffsetLine
             Return _bends
         End Get
     End Property
-    Public ReadOnly Property StartBend() As Bend3
+    Public ReadOnly Property StartBend() As OffsetLineBend
         Get
             Return _startBend
         End Get
     End Property
-    Public ReadOnly Property EndBend() As Bend3
+    Public ReadOnly Property EndBend() As OffsetLineBend
         Get
             Return _endBend
         End Get
@@ -80,21 +80,21 @@ Public Class OffsetLine
         _bends = xbendsIn
         ' Maps each model bend to its position on the base line. Dictionary.Add throws if the same
         ' model bend appears twice.
-        Dim positions As New Dictionary(Of IBend2, PositionVector)
-        For Each bend As Bend2 In baseDiagramLine.Bends
+        Dim positions As New Dictionary(Of IIndexedBend, PositionVector)
+        For Each bend As BendLineBend In baseDiagramLine.Bends
             positions.Add(bend.XDataNodeItemBend, bend.Position)
         Next
 
         '-- Bends
         _startBend = Nothing
-        Dim PreviousBend As Bend3 = Nothing
+        Dim PreviousBend As OffsetLineBend = Nothing
         Dim firstbend As Boolean = True
-        For Each Bend As IBend2 In Me.XDataNodeItemBends.Bend
-            Dim b As New Bend3(diagramDataIn, Me, Bend, positions, snapperIn)
+        For Each Bend As IIndexedBend In Me.XDataNodeItemBends.Bend
+            Dim b As New OffsetLineBend(diagramDataIn, Me, Bend, positions, snapperIn)
 
             If firstbend = False Then
                 '-- Segment
-                Dim s As New Segment2(diagramDataIn, Me)
+                Dim s As New OffsetLineSegment(diagramDataIn, Me)
                 PreviousBend.SetEndSegment(s)
                 b.SetStartSegment(s)
                 s.SetEndBend(b)
@@ -120,12 +120,12 @@ Public Class OffsetLine
     End Sub
     '-- Private - Methods ---------------------------------------------------------------------
     Private Sub UpdateGraphicalLength()
-        Dim ch As Bend3 = Me.StartBend
+        Dim ch As OffsetLineBend = Me.StartBend
         Dim length As Double = 0
         While ch IsNot Nothing
             If ch.EndSegment IsNot Nothing Then
                 ch.PositionAlongLine = length
-                ' Bend3.Position is used directly as a vector, not through .Value.
+                ' OffsetLineBend.Position is used directly as a vector, not through .Value.
                 length += (ch.EndSegment.EndBend.Position - ch.Position).Length()
                 ch = ch.EndSegment.EndBend
             Else
@@ -141,9 +141,9 @@ Public Class OffsetLine
 
         _graphicalLength = length
     End Sub
-    Public Function GetSegmentAt(ByVal position As Double) As Segment2
+    Public Function GetSegmentAt(ByVal position As Double) As OffsetLineSegment
         Dim positionxml As Double = position * GraphicalLength
-        Dim ch As Bend3 = Me.StartBend
+        Dim ch As OffsetLineBend = Me.StartBend
         While ch IsNot Nothing
             If ch.EndSegment IsNot Nothing Then
                 Dim start As Double = ch.PositionAlongLine
@@ -169,7 +169,7 @@ Public Class OffsetLine
             Dim per As Vector3D = dir.Cross(New Vector3D(0, 0, 1))
             Return New LineFrame(pos, dir, per)
         Else
-            ' Passes the whole-line fraction to Segment2.GetPointAt.
+            ' Passes the whole-line fraction to OffsetLineSegment.GetPointAt.
             Return Me.GetSegmentAt(position).GetPointAt(position, PositionMode.ExtendBoth)
         End If
     End Function
@@ -202,9 +202,9 @@ Public Class OffsetLine
             Return PolylineGeometry.GetSubPolyline(LineVertexes, fromPos, toPos)
         End If
 
-        Dim fromSegment As Segment2 = GetSegmentAt(fromPos)
-        Dim toSegment As Segment2 = GetSegmentAt(toPos)
-        Dim seg As Segment2 = fromSegment
+        Dim fromSegment As OffsetLineSegment = GetSegmentAt(fromPos)
+        Dim toSegment As OffsetLineSegment = GetSegmentAt(toPos)
+        Dim seg As OffsetLineSegment = fromSegment
         Dim segfram As LineFrame = seg.GetPointAt(fromPos, PositionMode.ExtendBoth)
         Dim v As New List(Of Vector3D)
         v.Add(segfram.Position)
@@ -224,7 +224,7 @@ Public Class OffsetLine
     ''' updates every bend position in chain order.
     ''' </summary>
     Protected Overrides Sub OnRecalculated()
-        Dim child As Bend3 = Me._startBend
+        Dim child As OffsetLineBend = Me._startBend
         While child IsNot Nothing
             child.RaiseRebuildEvent()
             If child.EndSegment IsNot Nothing Then
@@ -250,7 +250,7 @@ Public Class OffsetLine
         If _useStraightLineSegments = True Then
             'Find all the bendpoints along the line and create a list of vertexes
             Dim LineVerticies As New List(Of Vector3D)
-            For Each bend As Bend3 In Me.Bends
+            For Each bend As OffsetLineBend In Me.Bends
                 LineVerticies.Add(bend.Position)
             Next
             Me._LineVerticies = CatmullRomSpline.CatmullRomCurve(LineVerticies)
@@ -260,7 +260,7 @@ Public Class OffsetLine
     ''' Calls SavePosition on every bend in chain order, including the last one.
     ''' </summary>
     Public Sub RefreshBends()
-        Dim thing As Bend3 = StartBend
+        Dim thing As OffsetLineBend = StartBend
         While thing IsNot Nothing
             If thing.EndSegment IsNot Nothing Then
                 thing.SavePosition()
@@ -271,10 +271,10 @@ Public Class OffsetLine
             End If
         End While
     End Sub
-    Public ReadOnly Property Bends() As List(Of Bend3)
+    Public ReadOnly Property Bends() As List(Of OffsetLineBend)
         Get
-            Dim result As New List(Of Bend3)
-            Dim ch As Bend3 = Me._startBend
+            Dim result As New List(Of OffsetLineBend)
+            Dim ch As OffsetLineBend = Me._startBend
             While ch IsNot Nothing
                 result.Add(ch)
                 If ch.EndSegment IsNot Nothing Then
@@ -286,10 +286,10 @@ Public Class OffsetLine
             Return result
         End Get
     End Property
-    Public ReadOnly Property Segments() As List(Of Segment2)
+    Public ReadOnly Property Segments() As List(Of OffsetLineSegment)
         Get
-            Dim result As New List(Of Segment2)
-            For Each bend As Bend3 In Me.Bends
+            Dim result As New List(Of OffsetLineSegment)
+            For Each bend As OffsetLineBend In Me.Bends
                 If bend.StartSegment IsNot Nothing Then
                     result.Add(bend.StartSegment)
                 End If

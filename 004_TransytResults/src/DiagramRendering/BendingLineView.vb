@@ -11,8 +11,8 @@ Public Class BendingLineView
     Private _netconData As NetconDataBase = Nothing
 
     ' Create the bends at the start and end of the bendling line
-    Private _startBend As NetconBend2 = Nothing
-    Private _endBend As NetconBend2 = Nothing
+    Private _startBend As OffsetLineBendView = Nothing
+    Private _endBend As OffsetLineBendView = Nothing
 
     ''' <summary>
     ''' Builds the view chain by walking the source line from its start bend through each end
@@ -25,7 +25,7 @@ Public Class BendingLineView
         _netconData = netconDataIn
 
         ' if we have a start bend create it here.
-        Dim lineBend As Bend3 = bendinglineIn.StartBend
+        Dim lineBend As OffsetLineBend = bendinglineIn.StartBend
         Dim last As NetconSegment = Nothing
         Dim [next] As NetconSegment = Nothing
 
@@ -39,7 +39,7 @@ Public Class BendingLineView
                 [next] = Nothing
             End If
 
-            Dim generictiveBend As New NetconBend2(netconDataIn, Me, lineBend)
+            Dim generictiveBend As New OffsetLineBendView(netconDataIn, Me, lineBend)
             ' On the first pass last is Nothing, so the first bend has no incoming segment.
             generictiveBend.SetSegments(last, [next])
 
@@ -182,13 +182,13 @@ Public Class BendingLineView
         End Get
     End Property
 
-    Public ReadOnly Property StartBend() As NetconBend2
+    Public ReadOnly Property StartBend() As OffsetLineBendView
         Get
             Return _startBend
         End Get
     End Property
 
-    Public ReadOnly Property EndBend() As NetconBend2
+    Public ReadOnly Property EndBend() As OffsetLineBendView
         Get
             Return _endBend
         End Get
@@ -198,10 +198,10 @@ Public Class BendingLineView
     ''' Builds a new list on each call, ordered from the start bend to the end bend, so changes to
     ''' it leave the chain as it is.
     ''' </summary>
-    Public ReadOnly Property Bends() As List(Of NetconBend2)
+    Public ReadOnly Property Bends() As List(Of OffsetLineBendView)
         Get
-            Dim list As New List(Of NetconBend2)()
-            Dim bend As NetconBend2 = StartBend
+            Dim list As New List(Of OffsetLineBendView)()
+            Dim bend As OffsetLineBendView = StartBend
             Do While (bend IsNot Nothing)
 
                 list.Add(bend)
@@ -216,82 +216,82 @@ Public Class BendingLineView
     End Property
 
 
-    Public Delegate Sub BendRender2DHandler(ByVal bend As NetconBend2)
+    Public Delegate Sub BendRender2DHandler(ByVal bend As OffsetLineBendView)
 
     Public Event BendRender2D As BendRender2DHandler
 
 
-    Public Delegate Sub BendRender3DHandler(ByVal bend As NetconBend2)
+    Public Delegate Sub BendRender3DHandler(ByVal bend As OffsetLineBendView)
 
     Public Event BendRender3D As BendRender3DHandler
 
 
-    Public Delegate Sub BendRenderOverlay2DHandler(ByVal bend As NetconBend2)
+    Public Delegate Sub BendRenderOverlay2DHandler(ByVal bend As OffsetLineBendView)
 
     Public Event BendRenderOverlay2D As BendRenderOverlay2DHandler
 
 
-    Public Delegate Sub BendRenderOverlay3DHandler(ByVal bend As NetconBend2)
+    Public Delegate Sub BendRenderOverlay3DHandler(ByVal bend As OffsetLineBendView)
 
     Public Event BendRenderOverlay3D As BendRenderOverlay3DHandler
 
 
-    Public Delegate Sub BendOnMouseUpInternalHandler(ByVal bend As NetconBend2, ByVal oldMouseData As PickInput, ByVal mouseData As PickInput)
+    Public Delegate Sub BendOnMouseUpInternalHandler(ByVal bend As OffsetLineBendView, ByVal oldMouseData As PickInput, ByVal mouseData As PickInput)
 
     Public Event BendOnMouseUpInternal As BendOnMouseUpInternalHandler
 
 
-    Public Delegate Sub BendOnMouseDragStartHandler(ByVal bend As NetconBend2, ByVal mouseData As PickInput)
+    Public Delegate Sub BendOnMouseDragStartHandler(ByVal bend As OffsetLineBendView, ByVal mouseData As PickInput)
 
     Public Event BendOnMouseDragStart As BendOnMouseDragStartHandler
 
 
-    Public Delegate Sub BendOnMouseDragEndHandler(ByVal bend As NetconBend2, ByVal mouseData As PickInput)
+    Public Delegate Sub BendOnMouseDragEndHandler(ByVal bend As OffsetLineBendView, ByVal mouseData As PickInput)
 
     Public Event BendOnMouseDragEnd As BendOnMouseDragEndHandler
 
 
-    Public Delegate Sub BendRecalculateCollisionModelHandler(ByVal bend As NetconBend2, ByVal collisionCircle As BoundingCircle)
+    Public Delegate Sub BendRecalculateCollisionModelHandler(ByVal bend As OffsetLineBendView, ByVal collisionCircle As BoundingCircle)
 
     Public Event BendRecalculateCollisionModel As BendRecalculateCollisionModelHandler
 
 
-    Public Delegate Sub BendGetItemsMovingHandler(ByVal bend As NetconBend2, ByVal oldMouseData As PickInput, ByVal mouseData As PickInput, ByVal movementItems As List(Of MoveRequest))
+    Public Delegate Sub BendGetItemsMovingHandler(ByVal bend As OffsetLineBendView, ByVal oldMouseData As PickInput, ByVal mouseData As PickInput, ByVal movementItems As List(Of MoveRequest))
 
     Public Event BendGetItemsMoving As BendGetItemsMovingHandler
 
-    Public Sub RaiseBendRender2D(ByVal bend As NetconBend2)
+    Public Sub RaiseBendRender2D(ByVal bend As OffsetLineBendView)
         RaiseEvent BendRender2D(bend)
     End Sub
 
-    Public Sub RaiseBendOnMouseUpInternal(ByVal bend As NetconBend2, ByVal oldMouseData As PickInput, ByVal mouseData As PickInput)
+    Public Sub RaiseBendOnMouseUpInternal(ByVal bend As OffsetLineBendView, ByVal oldMouseData As PickInput, ByVal mouseData As PickInput)
         RaiseEvent BendOnMouseUpInternal(bend, oldMouseData, mouseData)
     End Sub
 
-    Public Sub RaiseBendOnMouseDragStart(ByVal bend As NetconBend2, ByVal mouseData As PickInput)
+    Public Sub RaiseBendOnMouseDragStart(ByVal bend As OffsetLineBendView, ByVal mouseData As PickInput)
         RaiseEvent BendOnMouseDragStart(bend, mouseData)
     End Sub
 
-    Public Sub RaiseBendOnMouseDragEnd(ByVal bend As NetconBend2, ByVal mouseData As PickInput)
+    Public Sub RaiseBendOnMouseDragEnd(ByVal bend As OffsetLineBendView, ByVal mouseData As PickInput)
         RaiseEvent BendOnMouseDragEnd(bend, mouseData)
     End Sub
 
-    Public Sub RaiseBendRecalculateCollisionModel(ByVal bend As NetconBend2, ByVal collisionCircle As BoundingCircle)
+    Public Sub RaiseBendRecalculateCollisionModel(ByVal bend As OffsetLineBendView, ByVal collisionCircle As BoundingCircle)
         RaiseEvent BendRecalculateCollisionModel(bend, collisionCircle)
     End Sub
 
-    Public Sub RaiseBendRenderOverlay2D(ByVal bend As NetconBend2)
+    Public Sub RaiseBendRenderOverlay2D(ByVal bend As OffsetLineBendView)
         RaiseEvent BendRenderOverlay2D(bend)
     End Sub
 
-    Public Sub RaiseBendRenderOverlay3D(ByVal bend As NetconBend2)
+    Public Sub RaiseBendRenderOverlay3D(ByVal bend As OffsetLineBendView)
         RaiseEvent BendRenderOverlay3D(bend)
     End Sub
 
     ''' <summary>
     ''' Collect the movement items for the given bend from the event handlers.
     ''' </summary>
-    Public Function GetBendItemsMoving(ByVal bend As NetconBend2, ByVal oldMouseData As PickInput, ByVal mouseData As PickInput) As List(Of MoveRequest)
+    Public Function GetBendItemsMoving(ByVal bend As OffsetLineBendView, ByVal oldMouseData As PickInput, ByVal mouseData As PickInput) As List(Of MoveRequest)
         ' get the movement items on the bend.
         Dim movementItems As New List(Of MoveRequest)()
         ' Handlers add their requests to the shared list. With no handlers, or none that add
@@ -391,7 +391,7 @@ Public Class BendingLineView
         ' of 200 gives 50, which is then checked against the bend positions along the line.
         Dim length As Double = position * Me.Line.GraphicalLength
 
-        Dim currentBend As NetconBend2 = Me.StartBend
+        Dim currentBend As OffsetLineBendView = Me.StartBend
         Do While currentBend IsNot Nothing
             If currentBend.EndSegment IsNot Nothing Then
                 Dim startPosition As Double = currentBend.Bend.PositionAlongLine

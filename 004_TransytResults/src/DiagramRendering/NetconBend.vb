@@ -39,7 +39,7 @@ Namespace DiagramRendering
             End Get
         End Property
 
-        Public ReadOnly Property Bend As Bend2
+        Public ReadOnly Property Bend As BendLineBend
             Get
                 Return Me._diagramObject
             End Get
@@ -62,7 +62,7 @@ Namespace DiagramRendering
             Me._endSegment = endSegmentIn
         End Sub
 
-        Public Sub New(ByVal netconDataIn As NetconDataBase, ByVal parentIn As BendingLine, bendIn As Bend2)
+        Public Sub New(ByVal netconDataIn As NetconDataBase, ByVal parentIn As BendingLine, bendIn As BendLineBend)
             MyBase.New(netconDataIn, bendIn)
             Me._parentLine = parentIn
             Me._netconData = netconDataIn

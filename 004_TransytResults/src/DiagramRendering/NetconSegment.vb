@@ -3,7 +3,7 @@ Option Explicit On
 Imports Framework.GenericClasses.Geometry
 Namespace DiagramRendering
 ''' <summary>
-''' View of one Segment2 inside a BendingLineView. It passes callbacks to the parent line as raised
+''' View of one OffsetLineSegment inside a BendingLineView. It passes callbacks to the parent line as raised
 ''' events, and it keeps the text angle and flip used to draw labels along it.
 ''' </summary>
 Public Class NetconSegment
@@ -27,38 +27,38 @@ Public Class NetconSegment
         End Get
     End Property
     Private _netconData As NetconDataBase
-    Public ReadOnly Property LineSegment() As DiagramNodes.Segment2
+    Public ReadOnly Property LineSegment() As DiagramNodes.OffsetLineSegment
         Get
-            Return CType(Me._diagramObject, DiagramNodes.Segment2)
+            Return CType(Me._diagramObject, DiagramNodes.OffsetLineSegment)
         End Get
     End Property
     'variables *** collision object
     Private _collisionQuad As ArrowStyling.BoundingQuad
     'variables **** others 2
-    Public ReadOnly Property StartBend() As NetconBend2
+    Public ReadOnly Property StartBend() As OffsetLineBendView
         Get
             Return Me._startBend
         End Get
     End Property
-    Private _startBend As NetconBend2
-    Public ReadOnly Property EndBend() As NetconBend2
+    Private _startBend As OffsetLineBendView
+    Public ReadOnly Property EndBend() As OffsetLineBendView
         Get
             Return Me._endBend
         End Get
     End Property
-    Private _endBend As NetconBend2
+    Private _endBend As OffsetLineBendView
     'variables **** display lists
     Public TextAngle As Double
     Public TextFlip As Integer
     'methods **** collision object
-    Public Sub SetStartBend(ByVal bend As NetconBend2)
+    Public Sub SetStartBend(ByVal bend As OffsetLineBendView)
         Me._startBend = bend
     End Sub
-    Public Sub SetEndBend(ByVal bend As NetconBend2)
+    Public Sub SetEndBend(ByVal bend As OffsetLineBendView)
         Me._endBend = bend
     End Sub
     'methods **** constructors
-    Public Sub New(ByVal netconDataIn As NetconDataBase, ByVal parentIn As BendingLineView, ByVal segmentIn As DiagramNodes.Segment2)
+    Public Sub New(ByVal netconDataIn As NetconDataBase, ByVal parentIn As BendingLineView, ByVal segmentIn As DiagramNodes.OffsetLineSegment)
         MyBase.New(netconDataIn, segmentIn)
 
         Me._parentLine = parentIn

@@ -1241,7 +1241,7 @@ Namespace FlowOverlay
         ''' The default bends are cleared so the new item has exactly one bend per picked point,
         ''' indexed 0..n-1 in click order. Example: three clicks give bends 0, 1 and 2.
         ''' </summary>
-        Private Sub SetBendsFromSegmentPoints(Of TBend As BendContracts.IBend2)(ByVal bendsNode As Core.IModelObject, ByVal bends As Core.ISortableList(Of TBend))
+        Private Sub SetBendsFromSegmentPoints(Of TBend As BendContracts.IIndexedBend)(ByVal bendsNode As Core.IModelObject, ByVal bends As Core.ISortableList(Of TBend))
             bends.Clear()
 
             Dim i = 0

@@ -12,17 +12,17 @@ Friend Class GeometryRenderer
         Return App.Geometry.PathBuilder.ComputeCornerPoint(segment.StartBend.Position.Value, segment.EndBend.Position.Value, nextSegment.EndBend.Position.Value, parameter)
     End Function
     ''' <summary>
-    ''' Does the same as the corner helper above, using the drawn, offset positions of Segment2
+    ''' Does the same as the corner helper above, using the drawn, offset positions of OffsetLineSegment
     ''' bends.
     ''' </summary>
-    Public Shared Function InterpolatePosition(segment As DiagramNodes.Segment2, nextSegment As DiagramNodes.Segment2, parameter As Double) As Framework.GenericClasses.Geometry.Vector3D
+    Public Shared Function InterpolatePosition(segment As DiagramNodes.OffsetLineSegment, nextSegment As DiagramNodes.OffsetLineSegment, parameter As Double) As Framework.GenericClasses.Geometry.Vector3D
         Return App.Geometry.PathBuilder.ComputeCornerPoint(segment.StartBend.Position, segment.EndBend.Position, nextSegment.EndBend.Position, parameter)
     End Function
     ''' <summary>
     ''' Uses internal positions, so the result does not depend on offsets already applied.
-    ''' Bend3.UpdatePosition passes the line offset as the parameter.
+    ''' OffsetLineBend.UpdatePosition passes the line offset as the parameter.
     ''' </summary>
-    Public Shared Function InterpolateInternalPosition(segment As DiagramNodes.Segment2, nextSegment As DiagramNodes.Segment2, parameter As Double) As Framework.GenericClasses.Geometry.Vector3D
+    Public Shared Function InterpolateInternalPosition(segment As DiagramNodes.OffsetLineSegment, nextSegment As DiagramNodes.OffsetLineSegment, parameter As Double) As Framework.GenericClasses.Geometry.Vector3D
         Return App.Geometry.PathBuilder.ComputeCornerPoint(segment.StartBend.PositionInternal.Value, segment.EndBend.PositionInternal.Value, nextSegment.EndBend.PositionInternal.Value, parameter)
     End Function
     Public Shared Sub DrawTriangle(v1 As Framework.GenericClasses.Geometry.Vector3D, v2 As Framework.GenericClasses.Geometry.Vector3D, v3 As Framework.GenericClasses.Geometry.Vector3D)

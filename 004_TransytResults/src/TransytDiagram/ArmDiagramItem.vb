@@ -196,7 +196,7 @@ Public Class ArmDiagramItem
 
         Dim num1 As Double = Me.GetCachedDistance(Me.XDataNodeItem, fractionalPostion)
 
-        Dim bend_c As Bend2 = Me._line.StartBend
+        Dim bend_c As BendLineBend = Me._line.StartBend
 
         Dim totLength As Double = 0
 

@@ -78,7 +78,7 @@ Friend Class GeometryScaler
         End If
 
         For Each cur_link As DiagramLink In diagramData.WorldTransyt.Links
-            Dim bend As Bend2 = cur_link.line.StartBend
+            Dim bend As BendLineBend = cur_link.line.StartBend
             ' Follows StartBend, then each segment's EndBend, and stops when a bend has no
             ' outgoing segment. Each bend reached this way is scaled once.
             While bend IsNot Nothing
@@ -104,7 +104,7 @@ Friend Class GeometryScaler
         Next
 
         For Each _arm As ArmDiagramItem In diagramData.WorldTransyt.Arms
-            Dim bend As Bend2 = _arm.Line.StartBend
+            Dim bend As BendLineBend = _arm.Line.StartBend
             While bend IsNot Nothing
                 bend.Position.RawValue = bend.Position.Value * scaleFactor
                 If bend.EndSegment IsNot Nothing Then
@@ -129,7 +129,7 @@ Friend Class GeometryScaler
         Next
 
         For Each _pedcrossing As PedestrianCrossingView In diagramData.WorldTransyt.pedestrians.PedestrianCrossings
-            Dim bend As Bend2 = _pedcrossing.Line.StartBend
+            Dim bend As BendLineBend = _pedcrossing.Line.StartBend
             While bend IsNot Nothing
                 bend.Position.RawValue = bend.Position.Value * scaleFactor
                 If bend.EndSegment IsNot Nothing Then

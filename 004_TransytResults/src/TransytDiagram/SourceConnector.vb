@@ -122,13 +122,13 @@ Public MustInherit Class SourceConnector
         ' Stays True only if every bend of both lines sits exactly at (0, 0, 0). A single non-zero
         ' coordinate anywhere clears it. With no bends at all it stays True.
         bDefaultConnectorRepresentation = True
-        For Each diagramNodeLineBendOld As DiagramNodes.Bend2 In _line.Bends
+        For Each diagramNodeLineBendOld As DiagramNodes.BendLineBend In _line.Bends
             If Not (diagramNodeLineBendOld.Position.RawValue.x = 0 And diagramNodeLineBendOld.Position.RawValue.y = 0 And diagramNodeLineBendOld.Position.RawValue.z = 0) Then
                 bDefaultConnectorRepresentation = False
             End If
         Next
 
-        For Each diagramNodeLineBendOld As DiagramNodes.Bend2 In _secondaryLine.Bends
+        For Each diagramNodeLineBendOld As DiagramNodes.BendLineBend In _secondaryLine.Bends
             If Not (diagramNodeLineBendOld.Position.RawValue.x = 0 And diagramNodeLineBendOld.Position.RawValue.y = 0 And diagramNodeLineBendOld.Position.RawValue.z = 0) Then
                 bDefaultConnectorRepresentation = False
             End If
@@ -187,7 +187,7 @@ Public MustInherit Class SourceConnector
         _secondaryLine.Recalculate()
 
         ' Main line
-        Dim startBend1 As DiagramNodes.Bend2 = Me.Line.StartBend
+        Dim startBend1 As DiagramNodes.BendLineBend = Me.Line.StartBend
         While startBend1 IsNot Nothing
 
             startBend1.RaiseRebuildEvent()
@@ -423,7 +423,7 @@ Public MustInherit Class SourceConnector
         Me.SecondaryLine.StartBend.Position.RawValue = bezierNew.UpstreamPoint
         If iBendCount > 2 Then
             Dim i As Integer = 0
-            For Each diagramNodeLine As DiagramNodes.Bend2 In Me.Line.Bends
+            For Each diagramNodeLine As DiagramNodes.BendLineBend In Me.Line.Bends
                 Dim vectorOnBezier As Framework.GenericClasses.Geometry.Vector3D = bezierNew.PointAt(CType(i, Double) / (iBendCount - 1))
                 diagramNodeLine.Position.RawValue = vectorOnBezier
 
@@ -472,7 +472,7 @@ Public MustInherit Class SourceConnector
         Me.SecondaryLine.EndBend.Position.RawValue = bezierNew.DownstreamPoint
         Me.SecondaryLine.StartBend.Position.RawValue = bezierNew.UpstreamPoint
         If (Not Me._isInitialLayout) AndAlso (iBendTotal > 2) Then
-            For Each bend As DiagramNodes.Bend2 In Me.Line.Bends
+            For Each bend As DiagramNodes.BendLineBend In Me.Line.Bends
 
                 Dim vectorOnOldBezier As Framework.GenericClasses.Geometry.Vector3D = bezierOld.PointAt(CType(iBendCount, Double) / (iBendTotal - 1))
                 Dim vectorOnNewBezier As Framework.GenericClasses.Geometry.Vector3D = bezierNew.PointAt(CType(iBendCount, Double) / (iBendTotal - 1))

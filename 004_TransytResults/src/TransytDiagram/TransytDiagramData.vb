@@ -124,7 +124,7 @@ Namespace TransytDiagram
             _worldTransyt = Nothing
         End Sub
 
-        Public Sub ApplyModification(ByVal bend As DiagramNodes.Bend2)
+        Public Sub ApplyModification(ByVal bend As DiagramNodes.BendLineBend)
             ' Goes through DataFile, so the change is applied to the same data file this context
             ' was built from.
             Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNode(DataFile, bend.XDataNodeItem, True)

@@ -199,7 +199,7 @@ Public Class ArmNetconBends
     End Property
 
     ' Child Collection(s). 
-    Private ReadOnly Property IBendList_Bend() As ISchemaEnumerable(Of IBend2) Implements IBendList.Bend
+    Private ReadOnly Property IBendList_Bend() As ISchemaEnumerable(Of IIndexedBend) Implements IBendList.Bend
         Get
             Return _Bends
         End Get

@@ -24,7 +24,7 @@ Public Class BendCollection
   End Property
   Private parentField As PathSegmentSourceNetcon
   Private WithEvents _Bends As Core.DataCollection(Of PathSegmentSourceNetconBend)
-  Private ReadOnly Property IBendList_Bend As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+  Private ReadOnly Property IBendList_Bend As Core.ISchemaEnumerable(Of BendContracts.IIndexedBend) Implements BendContracts.IBendList.Bend
     Get
       Return _Bends
     End Get
@@ -159,7 +159,7 @@ End Class
 ''' its collection.
 ''' </summary>
 Public Class PathSegmentSourceNetconBend
-  Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IBend2, TRANSYTDataModel.TRANSYTData.IBend
+  Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IIndexedBend, TRANSYTDataModel.TRANSYTData.IBend
 
   Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
   Public ReadOnly Property Parent As BendCollection
@@ -199,7 +199,7 @@ Public Class PathSegmentSourceNetconBend
     End Get
   End Property
   Private WithEvents _Position As Framework.DataModel.Types.MetaVector
-  <Core.CollectionItem(True, False)> Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
+  <Core.CollectionItem(True, False)> Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements BendContracts.IIndexedBend.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
     Get
       Return _Position
     End Get

@@ -35,7 +35,7 @@ Public Class BendContainer
             Return _Schema
         End Get
     End Property
-    Private ReadOnly Property Bend() As ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+    Private ReadOnly Property Bend() As ISchemaEnumerable(Of BendContracts.IIndexedBend) Implements BendContracts.IBendList.Bend
         Get
             Return _Bends
         End Get

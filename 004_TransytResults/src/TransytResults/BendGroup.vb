@@ -84,7 +84,7 @@ Namespace TransytResults
 #End Region 'Immediate Children
 #Region "Collections"
 
-    Private ReadOnly Property IBendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+    Private ReadOnly Property IBendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IIndexedBend) Implements BendContracts.IBendList.Bend
       Get
         Return _Bends
       End Get
@@ -198,7 +198,7 @@ Namespace TransytResults
   ''' One bend point: an Index attribute and a Position vector, both forwarding their changes
   ''' through DataChanged.
   ''' </summary>
-  Public Class FeederPathSegmentSourceNetconBend : Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IBend2, TRANSYTDataModel.TRANSYTData.IBend
+  Public Class FeederPathSegmentSourceNetconBend : Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IIndexedBend, TRANSYTDataModel.TRANSYTData.IBend
 #Region "Occurences"
     Private ReadOnly _Schema As SchemaModel.SchemaElement
 #End Region 'Occurences
@@ -277,7 +277,7 @@ Namespace TransytResults
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
+    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IIndexedBend.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
       Get
         Return _Position
       End Get

@@ -13,7 +13,7 @@ Public Class BendItem
 	Implements Core.IModelObject
     Implements Framework.DataModel.IHasIndex
     Implements Core.IMembershipItem
-	Implements BendContracts.IBend2
+	Implements BendContracts.IIndexedBend
     Implements TRANSYTDataModel.TRANSYTData.IBend
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -59,7 +59,7 @@ Public Class BendItem
     End Property
 	
 	Private WithEvents _Position As Framework.DataModel.Types.MetaVector
-	<Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
+	<Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IIndexedBend.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
 		Get
 			Return _Position
 		End Get

@@ -27,7 +27,7 @@ Public Class CrossingNetconBends
             Return _Bends
         End Get
     End Property
-    Private ReadOnly Property IBendList_Bend As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+    Private ReadOnly Property IBendList_Bend As Core.ISchemaEnumerable(Of BendContracts.IIndexedBend) Implements BendContracts.IBendList.Bend
         Get
             Return _Bends
         End Get

@@ -369,7 +369,7 @@ Namespace TransytResults
         ''' Both interfaces hand out the same list instance as Bends, so a change made through one
         ''' is seen through the others.
         ''' </summary>
-        Private ReadOnly Property IBendList_Bend() As ISchemaEnumerable(Of IBend2) Implements IBendList.Bend
+        Private ReadOnly Property IBendList_Bend() As ISchemaEnumerable(Of IIndexedBend) Implements IBendList.Bend
             Get
                 Return _Bends
             End Get
@@ -548,7 +548,7 @@ Namespace TransytResults
         Implements IModelObject
         Implements Framework.DataModel.IHasIndex
         Implements IMembershipItem
-        Implements IBend2
+        Implements IIndexedBend
         Implements TRANSYTDataModel.TRANSYTData.IBend
 
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
@@ -600,7 +600,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property Position() As MetaVector Implements IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
+        <CollectionItem(True, False)> Public ReadOnly Property Position() As MetaVector Implements IIndexedBend.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
             Get
                 Return _Position
             End Get

@@ -40,7 +40,7 @@ Public Class EntryLinkNetconBends
     ''' Both interface views and Bends return the same collection object, so a change made through
     ''' one is seen by all.
     ''' </summary>
-    Private ReadOnly Property IBendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+    Private ReadOnly Property IBendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IIndexedBend) Implements BendContracts.IBendList.Bend
         Get
             Return _Bends
         End Get

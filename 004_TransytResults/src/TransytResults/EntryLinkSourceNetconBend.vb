@@ -9,7 +9,7 @@ Namespace TransytResults
 ''' as this bend's DataChanged.
 ''' </summary>
 Public Class EntryLinkSourceNetconBend
-    Implements IDisposable, IModelObject, Framework.DataModel.IHasIndex, IMembershipItem, BendContracts.IBend2, TRANSYTDataModel.TRANSYTData.IBend
+    Implements IDisposable, IModelObject, Framework.DataModel.IHasIndex, IMembershipItem, BendContracts.IIndexedBend, TRANSYTDataModel.TRANSYTData.IBend
 
     Private _ParentIn As BendContainer
     Private ReadOnly _Schema As SchemaModel.SchemaElement
@@ -50,7 +50,7 @@ Public Class EntryLinkSourceNetconBend
         End Get
     End Property
     <CollectionItem(True, False)>
-    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
+    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IIndexedBend.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
         Get
             Return _Position
         End Get

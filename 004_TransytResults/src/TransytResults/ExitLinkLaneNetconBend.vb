@@ -18,7 +18,7 @@ Public Class ExitLinkLaneNetconBend
     Implements IModelObject
     Implements Framework.DataModel.IHasIndex
     Implements IMembershipItem
-    Implements IBend2
+    Implements IIndexedBend
     Implements IBend
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
@@ -66,7 +66,7 @@ Public Class ExitLinkLaneNetconBend
 
     Private WithEvents _Position As Framework.DataModel.Types.MetaVector
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements IBend2.Position, IBend.Position
+    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements IIndexedBend.Position, IBend.Position
         Get
             Return _Position
         End Get

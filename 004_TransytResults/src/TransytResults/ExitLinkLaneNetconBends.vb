@@ -42,7 +42,7 @@ Public Class ExitLinkLaneNetconBends
     End Property
 
     Private WithEvents _Bends As DataCollection(Of ExitLinkLaneNetconBend)
-    Private ReadOnly Property IBendList_Bend() As ISchemaEnumerable(Of IBend2) Implements IBendList.Bend
+    Private ReadOnly Property IBendList_Bend() As ISchemaEnumerable(Of IIndexedBend) Implements IBendList.Bend
         Get
             Return _Bends
         End Get

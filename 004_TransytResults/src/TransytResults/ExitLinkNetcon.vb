@@ -274,7 +274,7 @@ End Get
 End Property
 Private WithEvents _Bends As Core.DataCollection(Of ExitLinkNetconBend)
 
-Private ReadOnly Property IBendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+Private ReadOnly Property IBendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IIndexedBend) Implements BendContracts.IBendList.Bend
 Get
 Return _Bends
 End Get
@@ -404,7 +404,7 @@ End Class
 ''' value set until loaded or copied.
 ''' </summary>
 Public Class ExitLinkNetconBend
-Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IBend2, TRANSYTDataModel.TRANSYTData.IBend
+Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IIndexedBend, TRANSYTDataModel.TRANSYTData.IBend
 Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 Private m_Parent As ExitLinkNetconBends
 Public ReadOnly Property Parent() As ExitLinkNetconBends
@@ -441,7 +441,7 @@ End Get
 End Property
 
 Private WithEvents _Position As Framework.DataModel.Types.MetaVector
-<Core.CollectionItem(True, False)> Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
+<Core.CollectionItem(True, False)> Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IIndexedBend.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
 Get
 Return _Position
 End Get

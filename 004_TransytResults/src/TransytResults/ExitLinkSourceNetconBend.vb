@@ -16,7 +16,7 @@ Public Class ExitLinkSourceNetconBend
     Implements IModelObject
     Implements Framework.DataModel.IHasIndex
     Implements IMembershipItem
-    Implements IBend2
+    Implements IIndexedBend
     Implements TRANSYTDataModel.TRANSYTData.IBend
 
 #Region "Parent linkages"
@@ -70,7 +70,7 @@ Public Class ExitLinkSourceNetconBend
     Private WithEvents _AttIndex As ResultIntField
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
+    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements IIndexedBend.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
         Get
             Return _Position
         End Get

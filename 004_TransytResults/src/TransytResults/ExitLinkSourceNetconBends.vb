@@ -53,7 +53,7 @@ Public Class ExitLinkSourceNetconBends
     ''' Both interface views and Bends return the same list, so an item added through one is seen
     ''' through the others.
     ''' </summary>
-    Private ReadOnly Property __Bend As ISchemaEnumerable(Of IBend2) _
+    Private ReadOnly Property __Bend As ISchemaEnumerable(Of IIndexedBend) _
       Implements IBendList.Bend
         Get
             Return _Bends

@@ -14,7 +14,7 @@ Public Class FeederPathSegmentLaneNetconBend
     Implements Core.IModelObject
     Implements Framework.DataModel.IHasIndex
     Implements Core.IMembershipItem
-    Implements BendContracts.IBend2
+    Implements BendContracts.IIndexedBend
     Implements TRANSYTDataModel.TRANSYTData.IBend
 
 
@@ -105,7 +105,7 @@ Public Class FeederPathSegmentLaneNetconBend
     Private WithEvents _Position As Framework.DataModel.Types.MetaVector
 
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
+    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IIndexedBend.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
         Get
             Return _Position
         End Get

@@ -334,7 +334,7 @@ Public Class FeederPathSegmentNetconBends
     ''' Both interface properties return the one collection, so a change made through either is seen
     ''' by the other.
     ''' </summary>
-    Private ReadOnly Property IBendList_Bend() As ISchemaEnumerable(Of IBend2) Implements IBendList.Bend
+    Private ReadOnly Property IBendList_Bend() As ISchemaEnumerable(Of IIndexedBend) Implements IBendList.Bend
         Get
             Return _Bends
         End Get
@@ -486,7 +486,7 @@ Public Class FeederPathSegmentNetconBends
 
 End Class
 Public Class FeederPathSegmentNetconBend
-    Implements IDisposable, IModelObject, Framework.DataModel.IHasIndex, IMembershipItem, IBend2, TRANSYTDataModel.TRANSYTData.IBend
+    Implements IDisposable, IModelObject, Framework.DataModel.IHasIndex, IMembershipItem, IIndexedBend, TRANSYTDataModel.TRANSYTData.IBend
 #Region "Auto-Generated Code-------------------------------- DO NOT MODIFY by hand"
 
 #Region "Events-------------------------------------------------"
@@ -544,7 +544,7 @@ Public Class FeederPathSegmentNetconBend
 #Region "Position"
     Private WithEvents _Position As MetaVector
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Position() As MetaVector Implements IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
+    Public ReadOnly Property Position() As MetaVector Implements IIndexedBend.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
         Get
             Return _Position
         End Get

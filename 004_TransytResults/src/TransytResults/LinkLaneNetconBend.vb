@@ -7,7 +7,7 @@ Namespace TransytResults
 ''' </summary>
 ''' <remarks></remarks>
 Public Class LinkLaneNetconBend
-    Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IBend2, TRANSYTDataModel.TRANSYTData.IBend
+    Implements IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IIndexedBend, TRANSYTDataModel.TRANSYTData.IBend
 
     ''' <summary>
     ''' One bend point of a connector. It has an integer Index, stored as an XML attribute, and a
@@ -52,7 +52,7 @@ Public Class LinkLaneNetconBend
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
+    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IIndexedBend.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
         Get
             Return _Position
         End Get

@@ -38,7 +38,7 @@ Public Class LinkLaneNetconBends
         End Get
     End Property
 
-    Private ReadOnly Property BendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+    Private ReadOnly Property BendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IIndexedBend) Implements BendContracts.IBendList.Bend
         Get
             Return _Bends
         End Get

@@ -37,7 +37,7 @@ Public Class LinkNetconBends
         End Get
     End Property
 
-    Private ReadOnly Property IBendList_Bend As ISchemaEnumerable(Of IBend2) Implements IBendList.Bend
+    Private ReadOnly Property IBendList_Bend As ISchemaEnumerable(Of IIndexedBend) Implements IBendList.Bend
         Get
             Return _Bends
         End Get

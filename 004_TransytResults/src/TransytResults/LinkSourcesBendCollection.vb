@@ -40,7 +40,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Returns the live list, so changes made through this interface show up in Bends as well.
         ''' </summary>
-        Private ReadOnly Property IBendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+        Private ReadOnly Property IBendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IIndexedBend) Implements BendContracts.IBendList.Bend
             Get
                 Return _Bends
             End Get

@@ -69,7 +69,7 @@ Public Class BendList
 
     Private WithEvents _Bends As Core.DataCollection(Of FeederPathSegmentLaneNetconBend)
 
-    Private ReadOnly Property IBendListBend() As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+    Private ReadOnly Property IBendListBend() As Core.ISchemaEnumerable(Of BendContracts.IIndexedBend) Implements BendContracts.IBendList.Bend
         Get
             Return _Bends
         End Get

@@ -11,7 +11,7 @@ Namespace TransytResults
 ''' One bend point: an index and a position.
 ''' </summary>
 Public Class NetconBend
-  Implements IBend, IHasIndex, BendContracts.IBend2, Core.IMembershipItem, Core.IModelObject, IDisposable
+  Implements IBend, IHasIndex, BendContracts.IIndexedBend, Core.IMembershipItem, Core.IModelObject, IDisposable
 
 #Region " Events "
   Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -57,7 +57,7 @@ Public Class NetconBend
 
   Private WithEvents _Position As Framework.DataModel.Types.MetaVector
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, IBend.Position
+  Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IIndexedBend.Position, IBend.Position
     Get
       Return _Position
     End Get

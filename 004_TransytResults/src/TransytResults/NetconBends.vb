@@ -35,7 +35,7 @@ Public Class NetconBends
     End Get
   End Property
   Private WithEvents _Bends As Core.DataCollection(Of NetconBend)
-  Private Readonly Property Bend As ISchemaEnumerable(Of IBend2) Implements IBendList.Bend
+  Private Readonly Property Bend As ISchemaEnumerable(Of IIndexedBend) Implements IBendList.Bend
     Get
       Return _Bends
     End Get

@@ -27,7 +27,7 @@ Public Class NetconBendsScale
             Return _Bends
         End Get
     End Property
-    Private ReadOnly Property BendInterface As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+    Private ReadOnly Property BendInterface As Core.ISchemaEnumerable(Of BendContracts.IIndexedBend) Implements BendContracts.IBendList.Bend
         Get
             Return _Bends
         End Get

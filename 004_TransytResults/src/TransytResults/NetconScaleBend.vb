@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' One point of the scale bar line.
 ''' </summary>
 Public Class NetconScaleBend
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, BendContracts.IBend2
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, BendContracts.IIndexedBend
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As NetconBendsScale
@@ -24,7 +24,7 @@ Public Class NetconScaleBend
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position
+    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements BendContracts.IIndexedBend.Position
 
     Public Sub New(ByVal parentIn As NetconBendsScale)
         Me.New(parentIn, True)

@@ -363,7 +363,7 @@ Public Class PathSegmentNetconBends
 
   Private WithEvents _Bends As Core.DataCollection(Of PathSegmentNetconBend)
 
-  Private ReadOnly Property BendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+  Private ReadOnly Property BendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IIndexedBend) Implements BendContracts.IBendList.Bend
     Get
       Return Me._Bends
     End Get
@@ -519,7 +519,7 @@ Public Class PathSegmentNetconBend
   Implements Core.IModelObject
   Implements Framework.DataModel.IHasIndex
   Implements Core.IMembershipItem
-  Implements BendContracts.IBend2
+  Implements BendContracts.IIndexedBend
   Implements TRANSYTDataModel.TRANSYTData.IBend
 
   Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -572,7 +572,7 @@ Public Class PathSegmentNetconBend
   ''' position of the bend
   ''' </summary>
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
+  Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IIndexedBend.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
     Get
       Return Me._Position
     End Get

@@ -320,7 +320,7 @@ Namespace TransytResults
     Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 
     Private WithEvents _Bends As Core.DataCollection(Of CrossingConnectorNetconBend)
-    Private ReadOnly Property IBendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+    Private ReadOnly Property IBendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IIndexedBend) Implements BendContracts.IBendList.Bend
       Get
         Return _Bends
       End Get
@@ -460,7 +460,7 @@ Namespace TransytResults
   ''' A single bend point: an Index, written as an XML attribute, and a Position vector.
   ''' </summary>
   Public Class CrossingConnectorNetconBend
-    Implements System.IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IBend2,
+    Implements System.IDisposable, Core.IModelObject, Framework.DataModel.IHasIndex, Core.IMembershipItem, BendContracts.IIndexedBend,
     TRANSYTDataModel.TRANSYTData.IBend
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -501,7 +501,7 @@ Namespace TransytResults
 
     Private WithEvents _Position As Framework.DataModel.Types.MetaVector
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
+    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IIndexedBend.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
       Get
         Return _Position
       End Get

@@ -126,7 +126,7 @@ Namespace Utilities
 
         Public Sub ApplyBendOffsets(ByVal arrow As IBendList, ByVal straightenEnds As Boolean, Optional ByVal offset As Vector3D = Nothing)
 
-            Dim stuff As IBend2
+            Dim stuff As IIndexedBend
             Dim positions As List(Of MetaVector) = New List(Of MetaVector)
             ' MetaVector is a reference type here, so the list holds the arrow's own bend
             ' positions and the offsets below change the arrow in place.

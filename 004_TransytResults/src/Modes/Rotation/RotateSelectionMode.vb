@@ -245,8 +245,8 @@ Public Class RotateSelectionMode
             End If
         End If
 
-        If TypeOf element Is NetconBend2 Then
-            Dim bend2View = DirectCast(element, NetconBend2)
+        If TypeOf element Is OffsetLineBendView Then
+            Dim bend2View = DirectCast(element, OffsetLineBendView)
             Return {bend2View.Bend.PositionInternal}
         End If
 
@@ -326,8 +326,8 @@ Public Class RotateSelectionMode
             Return {segmentView.ParentLine.Line.Parent}
         End If
 
-        If TypeOf element Is NetconBend2 Then
-            Dim bend2View = DirectCast(element, NetconBend2)
+        If TypeOf element Is OffsetLineBendView Then
+            Dim bend2View = DirectCast(element, OffsetLineBendView)
             Return {bend2View.ParentLine.Line.Parent}
         End If
 

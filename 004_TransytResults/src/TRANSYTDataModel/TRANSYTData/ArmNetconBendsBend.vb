@@ -15,7 +15,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' whose schema has a "Bend" child.
 ''' </summary>
 Public Class ArmNetconBendsBend
-    Implements IDisposable, IModelObject, Framework.DataModel.IHasIndex, IMembershipItem, IBend2, IBend
+    Implements IDisposable, IModelObject, Framework.DataModel.IHasIndex, IMembershipItem, IIndexedBend, IBend
 
 
 #Region "Constructor(s)"
@@ -239,7 +239,7 @@ Public Class ArmNetconBendsBend
     End Property
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Position() As MetaVector Implements IBend2.Position, IBend.Position
+    Public ReadOnly Property Position() As MetaVector Implements IIndexedBend.Position, IBend.Position
         Get
             Return _Position
         End Get

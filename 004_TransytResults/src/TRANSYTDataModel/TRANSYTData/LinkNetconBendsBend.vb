@@ -14,7 +14,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' One bend point, holding an index attribute and a position vector.
 ''' </summary>
 Public Class LinkNetconBendsBend
-    Implements IDisposable, IModelObject, IHasIndex, IMembershipItem, IBend2, IBend
+    Implements IDisposable, IModelObject, IHasIndex, IMembershipItem, IIndexedBend, IBend
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
@@ -60,7 +60,7 @@ Public Class LinkNetconBendsBend
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Position As MetaVector Implements IBend2.Position, IBend.Position
+    Public ReadOnly Property Position As MetaVector Implements IIndexedBend.Position, IBend.Position
         Get
             Return _Position
         End Get

@@ -12,7 +12,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Implements Core.IModelObject
         Implements Framework.DataModel.IHasIndex
         Implements Core.IMembershipItem
-        Implements BendContracts.IBend2
+        Implements BendContracts.IIndexedBend
         Implements TRANSYTDataModel.TRANSYTData.IBend
 
         Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -60,7 +60,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _Position As Framework.DataModel.Types.MetaVector
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
+        Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IIndexedBend.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
             Get
                 Return _Position
             End Get

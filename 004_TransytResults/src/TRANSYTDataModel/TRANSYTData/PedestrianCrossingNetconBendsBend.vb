@@ -3,7 +3,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' One bend point of a pedestrian crossing's drawing.
 ''' </summary>
 Public Class PedestrianCrossingNetconBendsBend
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex, BendContracts.IBend2, IBend
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex, BendContracts.IIndexedBend, IBend
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TransytResults.CrossingNetconBends
@@ -25,7 +25,7 @@ Public Class PedestrianCrossingNetconBendsBend
     Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, IBend.Position
+    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements BendContracts.IIndexedBend.Position, IBend.Position
 
     Public Sub New(ByVal parentIn As TransytResults.CrossingNetconBends)
         Me.New(parentIn, True)

@@ -3,7 +3,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' One bend point of a traffic stream source drawing.
 ''' </summary>
 Public Class TrafficStreamSourcesSourceNetconBendsBend
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex, BendContracts.IBend2, IBend
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex, BendContracts.IIndexedBend, IBend
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TransytResults.SourceNetconBends
@@ -24,7 +24,7 @@ Public Class TrafficStreamSourcesSourceNetconBendsBend
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, IBend.Position
+    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements BendContracts.IIndexedBend.Position, IBend.Position
 
     Public Sub New(ByVal parentIn As TransytResults.SourceNetconBends)
         Me.New(parentIn, True)

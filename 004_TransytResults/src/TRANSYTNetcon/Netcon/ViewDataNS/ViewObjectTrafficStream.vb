@@ -759,16 +759,16 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
 #Region " Line events"
 
-        Private Sub Line_BendRecalculateCollisionModel(sender As DiagramRendering.NetconBend2, p1 As BoundingCircle) Handles _line.BendRecalculateCollisionModel
+        Private Sub Line_BendRecalculateCollisionModel(sender As DiagramRendering.OffsetLineBendView, p1 As BoundingCircle) Handles _line.BendRecalculateCollisionModel
             p1.sphereCenter = sender.Bend.Position
             ' The bend's collision circle has zero radius at the bend position.
             p1.Radius = 0.0
         End Sub
 
-        Private Sub Line_BendRender2D(sender As DiagramRendering.NetconBend2) Handles _line.BendRender2D
+        Private Sub Line_BendRender2D(sender As DiagramRendering.OffsetLineBendView) Handles _line.BendRender2D
         End Sub
 
-        Private Sub Line_BendRenderOverlay2D(sender As DiagramRendering.NetconBend2) Handles _line.BendRenderOverlay2D
+        Private Sub Line_BendRenderOverlay2D(sender As DiagramRendering.OffsetLineBendView) Handles _line.BendRenderOverlay2D
         End Sub
 
         Private Sub Line_SegmentRecalculateCollisionModel(sender As NetconSegment, p1 As BoundingQuad) Handles _line.SegmentRecalculateCollisionModel

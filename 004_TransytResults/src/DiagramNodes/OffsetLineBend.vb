@@ -3,16 +3,16 @@ Namespace DiagramNodes
 ''' A bend of an offset line. Its drawn Position is the stored internal position moved sideways by
 ''' the line's offset, and it is worked out from the neighbouring segments.
 ''' </summary>
-Public Class Bend3
+Public Class OffsetLineBend
     Inherits DiagramNode
     Private _diagramData As DiagramContext
     Private _parentLine As OffsetLine
-    Private _bendItem As BendContracts.IBend2
+    Private _bendItem As BendContracts.IIndexedBend
     Private _positionInternal As Positioning.PositionVector
     Private _position As New Framework.GenericClasses.Geometry.Vector3D(0, 0, 0)
     Private _positionAlongLine As Double = 0
-    Private _startSegment As Segment2 = Nothing
-    Private _endSegment As Segment2 = Nothing
+    Private _startSegment As OffsetLineSegment = Nothing
+    Private _endSegment As OffsetLineSegment = Nothing
 
     Public Overrides ReadOnly Property DiagramData As DiagramContext
         Get
@@ -38,7 +38,7 @@ Public Class Bend3
         End Get
     End Property
 
-    Public ReadOnly Property XDataNodeItemBend As BendContracts.IBend2
+    Public ReadOnly Property XDataNodeItemBend As BendContracts.IIndexedBend
         Get
             Return _bendItem
         End Get
@@ -65,27 +65,27 @@ Public Class Bend3
         End Set
     End Property
 
-    Public ReadOnly Property StartSegment As Segment2
+    Public ReadOnly Property StartSegment As OffsetLineSegment
         Get
             Return _startSegment
         End Get
     End Property
 
-    Public Sub SetStartSegment(segment As Segment2)
+    Public Sub SetStartSegment(segment As OffsetLineSegment)
         _startSegment = segment
     End Sub
 
-    Public ReadOnly Property EndSegment As Segment2
+    Public ReadOnly Property EndSegment As OffsetLineSegment
         Get
             Return _endSegment
         End Get
     End Property
 
-    Public Sub SetEndSegment(segment As Segment2)
+    Public Sub SetEndSegment(segment As OffsetLineSegment)
         _endSegment = segment
     End Sub
 
-    Public Sub New(diagramDataIn As DiagramContext, parentIn As OffsetLine, xbendIn As BendContracts.IBend2, bendVectorXmls As System.Collections.Generic.Dictionary(Of BendContracts.IBend2, Positioning.PositionVector), snapper As GridSettings)
+    Public Sub New(diagramDataIn As DiagramContext, parentIn As OffsetLine, xbendIn As BendContracts.IIndexedBend, bendVectorXmls As System.Collections.Generic.Dictionary(Of BendContracts.IIndexedBend, Positioning.PositionVector), snapper As GridSettings)
         MyBase.New()
         _diagramData = diagramDataIn
         _parentLine = parentIn
@@ -96,7 +96,7 @@ Public Class Bend3
     End Sub
 
     ''' <summary>
-    ''' Disposing a bend disposes both neighbouring segments, and Segment2.OnDisposing disposes
+    ''' Disposing a bend disposes both neighbouring segments, and OffsetLineSegment.OnDisposing disposes
     ''' their bends in turn, so disposal travels along the line.
     ''' </summary>
     Protected Overrides Sub OnDisposing()

@@ -6,12 +6,12 @@ Namespace DiagramNodes
 ''' A straight piece of an offset line between two bends. It caches a unit direction and a
 ''' perpendicular that are taken from the bends' internal positions, before any offset.
 ''' </summary>
-Public Class Segment2
+Public Class OffsetLineSegment
     Inherits DiagramNode
     Private _diagramData As DiagramContext
     Private _parentLine As OffsetLine
-    Private _startBend As Bend3
-    Private _endBend As Bend3
+    Private _startBend As OffsetLineBend
+    Private _endBend As OffsetLineBend
     Private _direction As Framework.GenericClasses.Geometry.Vector3D
     Private _perpendicular As Framework.GenericClasses.Geometry.Vector3D
 
@@ -39,23 +39,23 @@ Public Class Segment2
         End Get
     End Property
 
-    Public ReadOnly Property StartBend As Bend3
+    Public ReadOnly Property StartBend As OffsetLineBend
         Get
             Return _startBend
         End Get
     End Property
 
-    Public Sub SetStartBend(bend As Bend3)
+    Public Sub SetStartBend(bend As OffsetLineBend)
         _startBend = bend
     End Sub
 
-    Public ReadOnly Property EndBend As Bend3
+    Public ReadOnly Property EndBend As OffsetLineBend
         Get
             Return _endBend
         End Get
     End Property
 
-    Public Sub SetEndBend(bend As Bend3)
+    Public Sub SetEndBend(bend As OffsetLineBend)
         _endBend = bend
     End Sub
 

@@ -2,10 +2,10 @@ Option Strict On
 Option Explicit On
 Namespace DiagramRendering
 ''' <summary>
-''' View of one Bend3 inside a BendingLineView. Render, collision and mouse callbacks are passed to
+''' View of one OffsetLineBend inside a BendingLineView. Render, collision and mouse callbacks are passed to
 ''' the parent line as raised events, so the line's owner does the work.
 ''' </summary>
-Public Class NetconBend2
+Public Class OffsetLineBendView
     Inherits DiagramElement
     'variables **** parents
     Private _parentLine As BendingLineView
@@ -26,9 +26,9 @@ Public Class NetconBend2
         End Get
     End Property
     Private _netconData As NetconDataBase
-    Public ReadOnly Property Bend() As DiagramNodes.Bend3
+    Public ReadOnly Property Bend() As DiagramNodes.OffsetLineBend
         Get
-            Return CType(Me._diagramObject, DiagramNodes.Bend3)
+            Return CType(Me._diagramObject, DiagramNodes.OffsetLineBend)
         End Get
     End Property
     'variables **** others 2
@@ -57,7 +57,7 @@ Public Class NetconBend2
         Me._endSegment = endSegment
     End Sub
     'methods **** constructors
-    Public Sub New(ByVal netconDataIn As NetconDataBase, ByVal parentIn As BendingLineView, ByVal bendIn As DiagramNodes.Bend3)
+    Public Sub New(ByVal netconDataIn As NetconDataBase, ByVal parentIn As BendingLineView, ByVal bendIn As DiagramNodes.OffsetLineBend)
         MyBase.New(netconDataIn, bendIn)
 
         Me._parentLine = parentIn

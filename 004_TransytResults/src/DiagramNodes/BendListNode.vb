@@ -7,7 +7,7 @@ Namespace DiagramNodes
     ''' Diagram node for a bend list. One field backs both the general XDataNodeItem and the typed
     ''' XDataNodeItemBends view, so the two always return the same object.
     ''' </summary>
-    Public Class DiagramNode2
+    Public Class BendListNode
         Inherits DiagramNode
 
         Private _diagramData As DiagramContext

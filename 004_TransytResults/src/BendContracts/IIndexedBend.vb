@@ -7,7 +7,7 @@ Namespace BendContracts
     ''' <summary>
     ''' Indexed point, separate from the IBend type used by IBendCollection.
     ''' </summary>
-    Public Interface IBend2
+    Public Interface IIndexedBend
         Inherits IModelObject
         Inherits Framework.DataModel.IHasIndex
 
