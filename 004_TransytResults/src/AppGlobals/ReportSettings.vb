@@ -18,7 +18,7 @@ Namespace AppGlobals
         Public ShowPedestrians As Boolean = False
         Public ShowSignals As Boolean = False
         Public ShowArrows As Boolean = False
-        Public Sort As SortOrder2 = SortOrder2.Ascending
+        Public Sort As SortingOrder = SortingOrder.Ascending
 
         ''' <summary>
         ''' Each member's number is set explicitly, so reordering members does not renumber them.
@@ -30,7 +30,7 @@ Namespace AppGlobals
             Fade = 3
         End Enum
 
-        Public Enum SortOrder2
+        Public Enum SortingOrder
             Ascending = 0
             Descending = 1
             ByName = 2

@@ -6,7 +6,7 @@ Namespace DataEditorFields
 
         Public VisibleInReport As Boolean = True
 
-        Public DefaultStyle As Sign2 = Sign2.UseSetting
+        Public DefaultStyle As ReportVisibility = ReportVisibility.UseSetting
 
         Public Heading As String = ""
 
@@ -24,16 +24,16 @@ Namespace DataEditorFields
 
         ''' <summary>
         ''' AlwaysVisible and NeverVisible override the VisibleInReport field, and only UseSetting
-        ''' defers to it. Any other Sign2 value returns False.
+        ''' defers to it. Any other ReportVisibility value returns False.
         ''' </summary>
         Public ReadOnly Property VisibleInReportBool As Boolean
             Get
                 Select Case DefaultStyle
-                    Case Sign2.AlwaysVisible
+                    Case ReportVisibility.AlwaysVisible
                         Return True
-                    Case Sign2.NeverVisible
+                    Case ReportVisibility.NeverVisible
                         Return False
-                    Case Sign2.UseSetting
+                    Case ReportVisibility.UseSetting
                         Return VisibleInReport
                 End Select
             End Get

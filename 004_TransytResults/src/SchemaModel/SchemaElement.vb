@@ -748,40 +748,40 @@ Public Class SchemaElement
     ''' Maps the report kind to the editor control. Every numeric, date, time and text kind edits as
     ''' Text. An unlisted kind throws in debug mode and returns Unknown otherwise.
     ''' </summary>
-    Public Function GetDataEntryKind() As SortOrder2
+    Public Function GetDataEntryKind() As DataEntryKind
         Select Case Me.GetInternalType
             Case ReportKind.Unknown
-                Return SortOrder2.Unknown
+                Return DataEntryKind.Unknown
             Case ReportKind.Csv
-                Return SortOrder2.Text
+                Return DataEntryKind.Text
             Case ReportKind.DateValue
-                Return SortOrder2.Text
+                Return DataEntryKind.Text
             Case ReportKind.DecimalNumber
-                Return SortOrder2.Text
+                Return DataEntryKind.Text
             Case ReportKind.Combo
-                Return SortOrder2.Combo
+                Return DataEntryKind.Combo
             Case ReportKind.Hyperlink
-                Return SortOrder2.Hyperlink
+                Return DataEntryKind.Hyperlink
             Case ReportKind.IntegerNumber
-                Return SortOrder2.Text
+                Return DataEntryKind.Text
             Case ReportKind.NullableInteger
-                Return SortOrder2.Text
+                Return DataEntryKind.Text
             Case ReportKind.Text
-                Return SortOrder2.Text
+                Return DataEntryKind.Text
             Case ReportKind.Colour
-                Return SortOrder2.Colour
+                Return DataEntryKind.Colour
             Case ReportKind.TimeRelative
-                Return SortOrder2.Text
+                Return DataEntryKind.Text
             Case ReportKind.Time
-                Return SortOrder2.Text
+                Return DataEntryKind.Text
             Case ReportKind.TrueFalse
-                Return SortOrder2.CheckBox
+                Return DataEntryKind.CheckBox
 
             Case Else
                 If AppState.DebugMode Then
                     Throw New Exception("Unknown Data Entry Type!")
                 End If
-                Return SortOrder2.Unknown
+                Return DataEntryKind.Unknown
         End Select
     End Function
 

@@ -5,9 +5,9 @@ Namespace TddPlotting
         Right
     End Enum
 
-    Friend Enum Orientation2
+    Friend Enum TddTrafficMode
         ''' <summary>
-        ''' None is 0, so an unset Orientation2 has no direction.
+        ''' None is 0, so an unset TddTrafficMode has no direction.
         ''' </summary>
         None
         Up
@@ -16,7 +16,7 @@ Namespace TddPlotting
         Right
     End Enum
 
-    Friend Enum Anchor2
+    Friend Enum TddOrientation
         TopLeft
         TopRight
         BottomLeft

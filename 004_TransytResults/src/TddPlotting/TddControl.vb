@@ -22,7 +22,7 @@ Friend Class TddControl
     Public Property LockedTimeSegmentNumber As Integer
     Public Property LockTimeSegment As Boolean
     Public Property numberOfCyclesToDisplay As Integer = 1
-    Public Property Orientation As Anchor2 = Anchor2.TopLeft
+    Public Property Orientation As TddOrientation = TddOrientation.TopLeft
     Public Property ShowDispersion As Boolean
     Public Property ShowFlowThreshold As Boolean
     Public Property UseEffectiveGreens As Boolean
@@ -124,11 +124,11 @@ Friend Class TddControl
     Public Overrides Sub BuildDisplayImage(ByVal drawnImage As Image)
         Dim turned As New Bitmap(drawnImage)
         Select Case Orientation
-            Case Anchor2.TopRight
+            Case TddOrientation.TopRight
                 turned.RotateFlip(RotateFlipType.Rotate90FlipNone)
-            Case Anchor2.BottomLeft
+            Case TddOrientation.BottomLeft
                 turned.RotateFlip(RotateFlipType.Rotate180FlipNone)
-            Case Anchor2.BottomRight
+            Case TddOrientation.BottomRight
                 turned.RotateFlip(RotateFlipType.Rotate270FlipNone)
         End Select
         _displayedImage = turned

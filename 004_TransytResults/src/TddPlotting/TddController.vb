@@ -17,7 +17,7 @@ Friend Class TddController
     ''' trams and Right pedestrians. Links whose traffic type is set by their sources are always
     ''' kept.
     ''' </summary>
-    Public Property TrafficMode As Orientation2 = Orientation2.None
+    Public Property TrafficMode As TddTrafficMode = TddTrafficMode.None
 
     ''' <summary>Raised when the items are replaced, so the diagram shows the new selection.</summary>
     Public Event ItemsChanged()
@@ -112,13 +112,13 @@ Friend Class TddController
     Private Function MatchesTrafficMode(ByVal link As Link) As Boolean
         Dim wanted As TransytResults.LinkTrafficTypeSetting.TrafficType
         Select Case TrafficMode
-            Case Orientation2.Up
+            Case TddTrafficMode.Up
                 wanted = TransytResults.LinkTrafficTypeSetting.TrafficType.Normal
-            Case Orientation2.Down
+            Case TddTrafficMode.Down
                 wanted = TransytResults.LinkTrafficTypeSetting.TrafficType.Bus
-            Case Orientation2.Left
+            Case TddTrafficMode.Left
                 wanted = TransytResults.LinkTrafficTypeSetting.TrafficType.Tram
-            Case Orientation2.Right
+            Case TddTrafficMode.Right
                 wanted = TransytResults.LinkTrafficTypeSetting.TrafficType.Pedestrian
             Case Else
                 Return True

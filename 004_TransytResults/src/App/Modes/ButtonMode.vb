@@ -6,7 +6,7 @@ Namespace App.Modes
 ''' ModeButtons for them.
 ''' </summary>
 Public Class ButtonMode : Implements IDisposable
-    Public Category As Category2 = Category2.General
+    Public Category As ModeCategory = ModeCategory.General
     Public ReadOnly Property EnumName As String
         Get
             Return _enumName

@@ -19,7 +19,7 @@ Namespace App.Modes
     ''' <summary>
     ''' Segment modes sharing a category other than General act as one radio group.
     ''' </summary>
-    Public Enum Category2
+    Public Enum ModeCategory
         General
         Arrows
     End Enum

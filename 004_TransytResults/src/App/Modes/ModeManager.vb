@@ -227,7 +227,7 @@ Public Class ModeManager
    Private Sub ButtonClick(ByVal sender As ModeButton, ByVal mode As ButtonMode)
       If mode.ButtonType = Level.Point2 Then sender.StartDrag(mode, DragDropEffects.Move)
       If mode.ButtonType = Level.Segment Then
-         If mode.Category = Category2.General Then
+         If mode.Category = ModeCategory.General Then
             CurrentMode = mode
          Else
             For Each buttonBase As ButtonMode In modeDictionary.Values

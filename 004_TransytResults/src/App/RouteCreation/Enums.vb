@@ -1,6 +1,6 @@
 Namespace App.RouteCreation
 
-    Public Enum Region2
+    Public Enum RenamingItemType
         ''' <summary>
         ''' Kinds of network object the automatic namer renames, and the parent kinds it names them
         ''' by. UNSPECIFIED (0) means no naming method is chosen.
@@ -15,7 +15,7 @@ Namespace App.RouteCreation
         PedestrianCrossing
     End Enum
 
-    Public Enum Mode2
+    Public Enum RenamingScope
         Automatic
         Manual
     End Enum

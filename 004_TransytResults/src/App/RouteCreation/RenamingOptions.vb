@@ -5,10 +5,10 @@ Namespace App.RouteCreation
 		Property IncludeLinkIds As Boolean
 		Property IncludeArmIds As Boolean
 		Property IncludePedestrianCrossings As Boolean
-		Property Scope As Mode2
+		Property Scope As RenamingScope
 		Property UseRoundaboutMode As Boolean
 		Property SelectionRenamingPrefix As String
-		Property ParentForNaming As Region2
+		Property ParentForNaming As RenamingItemType
 		Property UseCompassNamingMode As Boolean
 		Property AddMovementsToTrafficStreams As Boolean
 
@@ -47,7 +47,7 @@ Namespace App.RouteCreation
 					Return Localisation.Translator.Translate("No object type selected")
 				End If
 
-				If Me.ParentForNaming = Region2.UNSPECIFIED Then
+				If Me.ParentForNaming = RenamingItemType.UNSPECIFIED Then
 					Return Localisation.Translator.Translate("No naming method selected")
 				End If
 

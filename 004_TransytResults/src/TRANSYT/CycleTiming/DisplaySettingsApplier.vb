@@ -50,9 +50,9 @@ Friend Class DisplaySettingsApplier
         '(canadian french, german ,english etc.)
         Select Case strSortDirection
             Case SortingDirectionSetting.SortingDirection.Descending
-                AppState.Comparer.SortDirection = GenericComparer.SortOrder2.Descending
+                AppState.Comparer.SortDirection = GenericComparer.SortingOrder.Descending
             Case SortingDirectionSetting.SortingDirection.Ascending
-                AppState.Comparer.SortDirection = GenericComparer.SortOrder2.Ascending
+                AppState.Comparer.SortDirection = GenericComparer.SortingOrder.Ascending
             Case Else
                 Throw New NotImplementedException("Unknown Sorting Type")
         End Select

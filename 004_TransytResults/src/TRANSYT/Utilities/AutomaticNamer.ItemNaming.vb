@@ -133,7 +133,7 @@ Partial Public Class AutomaticNamer
     ''' road user class item itself) are numbered 1, 2, ... within their arm, in list order, with
     ''' their movements (L, T, R) added when AddMovementsToTrafficStreams is set.
     ''' </summary>
-    Private Function NameTrafficStreams(ByVal list_Streams As List(Of RenamingItem), ByVal list_Parents As List(Of RenamingItem), ByVal parentType As Region2) As List(Of RenamingItem)
+    Private Function NameTrafficStreams(ByVal list_Streams As List(Of RenamingItem), ByVal list_Parents As List(Of RenamingItem), ByVal parentType As RenamingItemType) As List(Of RenamingItem)
         Dim allRenamingItems As New List(Of RenamingItem)
         Dim unusedStreams As New HashSet(Of RenamingItem)(list_Streams)
         Dim countersByArm As New Dictionary(Of Arm, Integer)
@@ -146,13 +146,13 @@ Partial Public Class AutomaticNamer
 
                 Dim belongs As Boolean = False
                 Select Case parentType
-                    Case Region2.Node
+                    Case RenamingItemType.Node
                         belongs = streamArm.TrafficNode.Value = parentItem.ExistingName
-                    Case Region2.Controller
+                    Case RenamingItemType.Controller
                         belongs = stream.ControllerStreamObj IsNot Nothing AndAlso stream.ControllerStreamObj.UniqueID.Value = parentItem.ExistingName
-                    Case Region2.Link
+                    Case RenamingItemType.Link
                         belongs = stream.Sources.Sources.Any(Function(source) source.SourceType.Value = TransytResults.SourceTypeNode.SourceKind.Link AndAlso source.SourceLink.Value = parentItem.ExistingName)
-                    Case Region2.RoadUserClass
+                    Case RenamingItemType.RoadUserClass
                         belongs = parentItem.Item Is streamItem.Item
                 End Select
                 If Not belongs Then Continue For

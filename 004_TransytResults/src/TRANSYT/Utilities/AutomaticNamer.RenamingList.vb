@@ -17,27 +17,27 @@ Partial Public Class AutomaticNamer
     ''' </summary>
     Public Function CreateRenamingList() As SortableBindingList(Of RenamingItem)
         Dim network As TRANSYTDataModel.TRANSYTData.Network = transytFile.TransytData.Network
-        Dim selectedOnly As Boolean = options.Scope = Mode2.Manual
+        Dim selectedOnly As Boolean = options.Scope = RenamingScope.Manual
         Dim selected As New HashSet(Of Core.IModelObject)(transytFile.SelectedItems.ActiveDataItems.Select(Function(element) element.DataNode))
-        Dim itemsByRegion As New Dictionary(Of Region2, List(Of RenamingItem))
+        Dim itemsByRegion As New Dictionary(Of RenamingItemType, List(Of RenamingItem))
 
-        itemsByRegion.Add(Region2.Node, network.TrafficNodes.TrafficNodes.Select(Function(node) New RenamingItem(node, node.Netcon, selectedOnly, selected, Region2.Node, node.UniqueID.Value)).ToList())
-        itemsByRegion.Add(Region2.Controller, network.ControllerStreams.ControllerStreams.Select(Function(controller) New RenamingItem(controller, controller.Netcon, selectedOnly, selected, Region2.Controller, controller.UniqueID.Value)).ToList())
+        itemsByRegion.Add(RenamingItemType.Node, network.TrafficNodes.TrafficNodes.Select(Function(node) New RenamingItem(node, node.Netcon, selectedOnly, selected, RenamingItemType.Node, node.UniqueID.Value)).ToList())
+        itemsByRegion.Add(RenamingItemType.Controller, network.ControllerStreams.ControllerStreams.Select(Function(controller) New RenamingItem(controller, controller.Netcon, selectedOnly, selected, RenamingItemType.Controller, controller.UniqueID.Value)).ToList())
         If options.IncludeArmIds Then
-            itemsByRegion.Add(Region2.Arm, network.Arms.Arms.Select(Function(arm) New RenamingItem(arm, DirectCast(arm.Netcon, IMovementSettings).Bends.Bend, selectedOnly, selected, Region2.Arm, CType(arm, Core.IUniquelyIdentified).UniqueID.Value)).ToList())
+            itemsByRegion.Add(RenamingItemType.Arm, network.Arms.Arms.Select(Function(arm) New RenamingItem(arm, DirectCast(arm.Netcon, IMovementSettings).Bends.Bend, selectedOnly, selected, RenamingItemType.Arm, CType(arm, Core.IUniquelyIdentified).UniqueID.Value)).ToList())
             Dim streams As New List(Of RenamingItem)
             For Each arm As Arm In network.Arms.Arms
                 For Each stream As TrafficStream In arm.TrafficStreams.TrafficStreams
-                    streams.Add(New RenamingItem(stream, DirectCast(arm.Netcon, IMovementSettings).Bends.Bend, selectedOnly, selected, Region2.TrafficStream, CType(stream, Core.IUniquelyIdentified).UniqueID.Value))
+                    streams.Add(New RenamingItem(stream, DirectCast(arm.Netcon, IMovementSettings).Bends.Bend, selectedOnly, selected, RenamingItemType.TrafficStream, CType(stream, Core.IUniquelyIdentified).UniqueID.Value))
                 Next
             Next
-            itemsByRegion.Add(Region2.TrafficStream, streams)
+            itemsByRegion.Add(RenamingItemType.TrafficStream, streams)
         End If
         If options.IncludeLinkIds Then
-            itemsByRegion.Add(Region2.Link, network.Links.Links.Select(Function(link) New RenamingItem(link, DirectCast(link.Netcon, IMovementSettings).Bends.Bend, selectedOnly, selected, Region2.Link, link.UniqueID.Value)).ToList())
+            itemsByRegion.Add(RenamingItemType.Link, network.Links.Links.Select(Function(link) New RenamingItem(link, DirectCast(link.Netcon, IMovementSettings).Bends.Bend, selectedOnly, selected, RenamingItemType.Link, link.UniqueID.Value)).ToList())
         End If
-        If options.ParentForNaming = Region2.RoadUserClass AndAlso itemsByRegion.ContainsKey(Region2.TrafficStream) Then
-            itemsByRegion.Add(Region2.RoadUserClass, itemsByRegion(Region2.TrafficStream))
+        If options.ParentForNaming = RenamingItemType.RoadUserClass AndAlso itemsByRegion.ContainsKey(RenamingItemType.TrafficStream) Then
+            itemsByRegion.Add(RenamingItemType.RoadUserClass, itemsByRegion(RenamingItemType.TrafficStream))
         End If
 
         Return BuildRenamingList(itemsByRegion)

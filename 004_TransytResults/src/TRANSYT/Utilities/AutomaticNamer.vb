@@ -209,53 +209,53 @@ Partial Public Class AutomaticNamer
         End If
     End Sub
 
-    Private Function BuildRenamingList(ByVal itemsByRegion As Dictionary(Of Region2, List(Of RenamingItem))) As SortableBindingList(Of RenamingItem)
+    Private Function BuildRenamingList(ByVal itemsByRegion As Dictionary(Of RenamingItemType, List(Of RenamingItem))) As SortableBindingList(Of RenamingItem)
 
         Dim AllItems As New List(Of RenamingItem)
 
-        If itemsByRegion.ContainsKey(Region2.Node) And options.IncludeNodes Then ' Nodes
-            AllItems.AddRange(NameNodes(itemsByRegion(Region2.Node)))
+        If itemsByRegion.ContainsKey(RenamingItemType.Node) And options.IncludeNodes Then ' Nodes
+            AllItems.AddRange(NameNodes(itemsByRegion(RenamingItemType.Node)))
         End If
 
-        If itemsByRegion.ContainsKey(Region2.Controller) And options.IncludeControllers Then ' Controllers
+        If itemsByRegion.ContainsKey(RenamingItemType.Controller) And options.IncludeControllers Then ' Controllers
             ' Naming controllers also reads the Node entry directly, so that key must exist or the
             ' indexer throws.
-            AllItems.AddRange(NameControllers(itemsByRegion(Region2.Controller), itemsByRegion(Region2.Node)))
+            AllItems.AddRange(NameControllers(itemsByRegion(RenamingItemType.Controller), itemsByRegion(RenamingItemType.Node)))
         End If
 
-        If itemsByRegion.ContainsKey(Region2.Arm) Then ' Arms
+        If itemsByRegion.ContainsKey(RenamingItemType.Arm) Then ' Arms
             ' Only Controller or Node parents name arms; any other ParentForNaming leaves arms out
             ' of the list.
-            If options.ParentForNaming = Region2.Controller Then
-                AllItems.AddRange(NameArms(itemsByRegion(Region2.Arm), itemsByRegion(Region2.Controller)))
-            ElseIf options.ParentForNaming = Region2.Node Then
-                AllItems.AddRange(NameArms(itemsByRegion(Region2.Arm), itemsByRegion(Region2.Node)))
+            If options.ParentForNaming = RenamingItemType.Controller Then
+                AllItems.AddRange(NameArms(itemsByRegion(RenamingItemType.Arm), itemsByRegion(RenamingItemType.Controller)))
+            ElseIf options.ParentForNaming = RenamingItemType.Node Then
+                AllItems.AddRange(NameArms(itemsByRegion(RenamingItemType.Arm), itemsByRegion(RenamingItemType.Node)))
             End If
         End If
 
-        If itemsByRegion.ContainsKey(Region2.Link) Then ' Links
-            If options.ParentForNaming = Region2.Controller Then
-                AllItems.AddRange(NameLinks(itemsByRegion(Region2.Link), itemsByRegion(Region2.Controller)))
-            ElseIf options.ParentForNaming = Region2.Node Then
-                AllItems.AddRange(NameLinks(itemsByRegion(Region2.Link), itemsByRegion(Region2.Node)))
+        If itemsByRegion.ContainsKey(RenamingItemType.Link) Then ' Links
+            If options.ParentForNaming = RenamingItemType.Controller Then
+                AllItems.AddRange(NameLinks(itemsByRegion(RenamingItemType.Link), itemsByRegion(RenamingItemType.Controller)))
+            ElseIf options.ParentForNaming = RenamingItemType.Node Then
+                AllItems.AddRange(NameLinks(itemsByRegion(RenamingItemType.Link), itemsByRegion(RenamingItemType.Node)))
             End If
         End If
 
-        If itemsByRegion.ContainsKey(Region2.TrafficStream) Then ' Traffic Streams
-            If options.ParentForNaming = Region2.Controller Then
-                AllItems.AddRange(NameTrafficStreams(itemsByRegion(Region2.TrafficStream), itemsByRegion(Region2.Controller), Region2.Controller))
-            ElseIf options.ParentForNaming = Region2.Node Then
-                AllItems.AddRange(NameTrafficStreams(itemsByRegion(Region2.TrafficStream), itemsByRegion(Region2.Node), Region2.Node))
-            ElseIf options.ParentForNaming = Region2.RoadUserClass Then
-                AllItems.AddRange(NameTrafficStreams(itemsByRegion(Region2.TrafficStream), itemsByRegion(Region2.RoadUserClass), Region2.RoadUserClass))
-            ElseIf options.ParentForNaming = Region2.Link Then
-                AllItems.AddRange(NameTrafficStreams(itemsByRegion(Region2.TrafficStream), itemsByRegion(Region2.Link), Region2.Link))
+        If itemsByRegion.ContainsKey(RenamingItemType.TrafficStream) Then ' Traffic Streams
+            If options.ParentForNaming = RenamingItemType.Controller Then
+                AllItems.AddRange(NameTrafficStreams(itemsByRegion(RenamingItemType.TrafficStream), itemsByRegion(RenamingItemType.Controller), RenamingItemType.Controller))
+            ElseIf options.ParentForNaming = RenamingItemType.Node Then
+                AllItems.AddRange(NameTrafficStreams(itemsByRegion(RenamingItemType.TrafficStream), itemsByRegion(RenamingItemType.Node), RenamingItemType.Node))
+            ElseIf options.ParentForNaming = RenamingItemType.RoadUserClass Then
+                AllItems.AddRange(NameTrafficStreams(itemsByRegion(RenamingItemType.TrafficStream), itemsByRegion(RenamingItemType.RoadUserClass), RenamingItemType.RoadUserClass))
+            ElseIf options.ParentForNaming = RenamingItemType.Link Then
+                AllItems.AddRange(NameTrafficStreams(itemsByRegion(RenamingItemType.TrafficStream), itemsByRegion(RenamingItemType.Link), RenamingItemType.Link))
             End If
         End If
 
         ' Road user classes are always named by movement, whatever the include options say.
-        If itemsByRegion.ContainsKey(Region2.RoadUserClass) Then ' Road User Classes
-            AllItems.AddRange(NameByMovements(itemsByRegion(Region2.RoadUserClass)))
+        If itemsByRegion.ContainsKey(RenamingItemType.RoadUserClass) Then ' Road User Classes
+            AllItems.AddRange(NameByMovements(itemsByRegion(RenamingItemType.RoadUserClass)))
         End If
 
         Return New SortableBindingList(Of RenamingItem)(AllItems)
@@ -378,7 +378,7 @@ Partial Public Class AutomaticNamer
                 ' A stream with no sources but an entry is paired with its origin-destination exit
                 ' instead.
                 If Not stream.Sources.Entry Is Nothing Then
-                    Dim exitItem As RenamingItem = Me.FindExitItem(stream.DisplayID.ToString, unusedItems, Region2.Arm)
+                    Dim exitItem As RenamingItem = Me.FindExitItem(stream.DisplayID.ToString, unusedItems, RenamingItemType.Arm)
                     If Not exitItem Is Nothing Then
                         currentItem.AssociatedExit = exitItem
                         unusedItems.Remove(exitItem)
@@ -415,7 +415,7 @@ Partial Public Class AutomaticNamer
             ' A link with no sources but an entry is paired with its origin-destination exit,
             ' which is later named with the "x" suffix.
             If Not currentLink.Sources.Entry Is Nothing Then
-                Dim exitItem As RenamingItem = Me.FindExitItem(currentLink.UniqueID.Value, unusedItems, Region2.Link)
+                Dim exitItem As RenamingItem = Me.FindExitItem(currentLink.UniqueID.Value, unusedItems, RenamingItemType.Link)
                 If Not exitItem Is Nothing Then
                     currentItem.AssociatedExit = exitItem
                     unusedItems.Remove(exitItem)
@@ -434,14 +434,14 @@ Partial Public Class AutomaticNamer
         Return Nothing
     End Function
 
-    Private Function FindExitItem(ByVal entryId As String, ByVal items As HashSet(Of RenamingItem), ByVal region As Region2) As RenamingItem
+    Private Function FindExitItem(ByVal entryId As String, ByVal items As HashSet(Of RenamingItem), ByVal region As RenamingItemType) As RenamingItem
         For Each ODmatrixToExamine As ODMatrix In Me.transytFile.TransytData.Network.ODMatrices.ODMatrixs
             For Each od As ODMatrixLocationsLocation In ODmatrixToExamine.Locations.Locations
                 ' The first location listing this entry with a non-empty first exit decides the
                 ' result; only that first exit is tried, and a Nothing from the lookup still ends
                 ' the search.
                 If od.Entries.ValueCsv.Contains(entryId) AndAlso Not String.IsNullOrEmpty(od.Exits.ValueCsv.FirstOrDefault) Then
-                    If region = Region2.Arm Then
+                    If region = RenamingItemType.Arm Then
                         Return Me.FindUnnodedTrafficStreamItem(od.Exits.ValueCsv.FirstOrDefault, items)
                     Else
                         Return Me.FindUnnodedLinkItem(od.Exits.ValueCsv.FirstOrDefault, items)

@@ -9,7 +9,7 @@ Namespace TRANSYT.Utilities
 
 		Private IsInitialised As Boolean = False
 
-		Public Sub New(xItemIn As Core.IModelObject, bendsIn As IEnumerable(Of TRANSYTDataModel.TRANSYTData.IBend), selectedItemsOnlyIn As Boolean, selectedItemsHashsetIn As HashSet(Of Core.IModelObject), itemTypeIn As Region2, idIn As String)
+		Public Sub New(xItemIn As Core.IModelObject, bendsIn As IEnumerable(Of TRANSYTDataModel.TRANSYTData.IBend), selectedItemsOnlyIn As Boolean, selectedItemsHashsetIn As HashSet(Of Core.IModelObject), itemTypeIn As RenamingItemType, idIn As String)
 			Item = xItemIn
 			ProcessSelectedItems(selectedItemsOnlyIn, selectedItemsHashsetIn)
 			' When selection filtering is off, this stays False and every item counts as included,
@@ -21,7 +21,7 @@ Namespace TRANSYT.Utilities
 			Me.ExistingName = idIn
 		End Sub
 
-		Public Sub New(xItemIn As Core.IModelObject, positionIn As TransytResults.IPosition, selectedItemsOnlyIn As Boolean, selectedItemsHashsetIn As HashSet(Of Core.IModelObject), itemTypeIn As Region2, idIn As String)
+		Public Sub New(xItemIn As Core.IModelObject, positionIn As TransytResults.IPosition, selectedItemsOnlyIn As Boolean, selectedItemsHashsetIn As HashSet(Of Core.IModelObject), itemTypeIn As RenamingItemType, idIn As String)
 			Item = xItemIn
 			ProcessSelectedItems(selectedItemsOnlyIn, selectedItemsHashsetIn)
 			Me.IsInitialised = selectedItemsOnlyIn
@@ -60,7 +60,7 @@ Namespace TRANSYT.Utilities
 
 		Property Item As Core.IModelObject
 		Property ItemDescription As String
-		Property ItemType As Region2
+		Property ItemType As RenamingItemType
 		Property ExistingName As String
 		Property ProposedName As String
 		Property IsCirculating As Boolean
@@ -106,30 +106,30 @@ Namespace TRANSYT.Utilities
 		''' An item with no controller stream, or any other pairing of types, gives False.
 		''' </summary>
 		Public Function IsMatchingItem(exitForMatching As RenamingItem) As Boolean
-			If exitForMatching.ItemType = Region2.Node Then
-				If Me.ItemType = Region2.Arm Then
+			If exitForMatching.ItemType = RenamingItemType.Node Then
+				If Me.ItemType = RenamingItemType.Arm Then
 					' ItemType must agree with the runtime type of Item, or DirectCast throws
 					' InvalidCastException.
 					If DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Arm).TrafficNode.Value <> exitForMatching.ExistingName Then Return False
 					Return True
-				ElseIf Me.ItemType = Region2.PedestrianCrossing Then
+				ElseIf Me.ItemType = RenamingItemType.PedestrianCrossing Then
 					If DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.PedestrianCrossing).TrafficNode.Value <> exitForMatching.ExistingName Then Return False
 					Return True
-				ElseIf Me.ItemType = Region2.Link Then
+				ElseIf Me.ItemType = RenamingItemType.Link Then
 					If DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Link).TrafficNode.Value <> exitForMatching.ExistingName Then Return False
 					Return True
 				End If
-			ElseIf exitForMatching.ItemType = Region2.Controller Then
-				If Me.ItemType = Region2.Arm Then
+			ElseIf exitForMatching.ItemType = RenamingItemType.Controller Then
+				If Me.ItemType = RenamingItemType.Arm Then
 					Dim baseItem As TRANSYTDataModel.TRANSYTData.Arm = DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Arm)
 					' Arms are matched on their first traffic stream only.
 					If baseItem.TrafficStreams.TrafficStreams.FirstOrDefault.ControllerStreamObj Is Nothing OrElse baseItem.TrafficStreams.TrafficStreams.FirstOrDefault.ControllerStreamObj.UniqueID.Value <> exitForMatching.ExistingName Then Return False
 					Return True
-				ElseIf Me.ItemType = Region2.PedestrianCrossing Then
+				ElseIf Me.ItemType = RenamingItemType.PedestrianCrossing Then
 					Dim baseItem As TRANSYTDataModel.TRANSYTData.PedestrianCrossing = DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.PedestrianCrossing)
 					If baseItem.ControllerStreamObj Is Nothing OrElse baseItem.ControllerStreamObj.UniqueID.Value <> exitForMatching.ExistingName Then Return False
 					Return True
-				ElseIf Me.ItemType = Region2.Link Then
+				ElseIf Me.ItemType = RenamingItemType.Link Then
 					Dim baseItem As TRANSYTDataModel.TRANSYTData.Link = DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Link)
 					If baseItem.ControllerStreamObj IsNot Nothing AndAlso baseItem.ControllerStreamObj.UniqueID.Value = exitForMatching.ExistingName Then Return True
 				End If
@@ -141,25 +141,25 @@ Namespace TRANSYT.Utilities
 		''' Returns the same value that IsMatchingItem compares for that type. It returns an empty
 		''' string when there is no controller stream or the type pairing is not handled.
 		''' </summary>
-		Public Function GetIdentifierFor(typeToGet As Region2) As String
-			If typeToGet = Region2.Node Then
-				If Me.ItemType = Region2.Arm Then
+		Public Function GetIdentifierFor(typeToGet As RenamingItemType) As String
+			If typeToGet = RenamingItemType.Node Then
+				If Me.ItemType = RenamingItemType.Arm Then
 					Return DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Arm).TrafficNode.Value
-				ElseIf Me.ItemType = Region2.PedestrianCrossing Then
+				ElseIf Me.ItemType = RenamingItemType.PedestrianCrossing Then
 					Return DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.PedestrianCrossing).TrafficNode.Value
-				ElseIf Me.ItemType = Region2.Link Then
+				ElseIf Me.ItemType = RenamingItemType.Link Then
 					Return DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Link).TrafficNode.Value
 				End If
-			ElseIf typeToGet = Region2.Controller Then
-				If Me.ItemType = Region2.Arm Then
+			ElseIf typeToGet = RenamingItemType.Controller Then
+				If Me.ItemType = RenamingItemType.Arm Then
 					Dim baseItem As TRANSYTDataModel.TRANSYTData.Arm = DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Arm)
 					If baseItem.TrafficStreams.TrafficStreams.FirstOrDefault.ControllerStreamObj Is Nothing Then Return String.Empty
 					Return baseItem.TrafficStreams.TrafficStreams.FirstOrDefault.ControllerStreamObj.UniqueID.Value
-				ElseIf Me.ItemType = Region2.PedestrianCrossing Then
+				ElseIf Me.ItemType = RenamingItemType.PedestrianCrossing Then
 					Dim baseItem As TRANSYTDataModel.TRANSYTData.PedestrianCrossing = DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.PedestrianCrossing)
 					If baseItem.ControllerStreamObj Is Nothing Then Return String.Empty
 					Return baseItem.ControllerStreamObj.UniqueID.Value
-				ElseIf Me.ItemType = Region2.Link Then
+				ElseIf Me.ItemType = RenamingItemType.Link Then
 					Dim baseItem As TRANSYTDataModel.TRANSYTData.Link = DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Link)
 					If baseItem.ControllerStreamObj IsNot Nothing Then Return baseItem.ControllerStreamObj.UniqueID.Value
 				End If

@@ -324,17 +324,17 @@ Partial Public Class frmNetcon
         NetconData.NetconModes.RegisterMode(effectiveGreenMode)
 
         Dim noArrowsMode As New ButtonMode("NO_ARROWS", New List(Of String)(New String() {cmdNoArrows.Name}), Level.Segment)
-        noArrowsMode.Category = Category2.Arrows
+        noArrowsMode.Category = ModeCategory.Arrows
         noArrowsMode.ModeActivatedCallback = AddressOf SelectNoArrows
         NetconData.NetconModes.RegisterMode(noArrowsMode)
 
         Dim downstreamsMode As New ButtonMode("HIGHLIGHT_DOWNSTREAMS", New List(Of String)(New String() {cmdDownstreams.Name}), Level.Segment, Cursors.Arrow)
-        downstreamsMode.Category = Category2.Arrows
+        downstreamsMode.Category = ModeCategory.Arrows
         downstreamsMode.ModeActivatedCallback = AddressOf SelectHighlightDownstreams
         NetconData.NetconModes.RegisterMode(downstreamsMode)
 
         Dim upstreamsMode As New ButtonMode("HIGHLIGHT_UPSTREAMS", New List(Of String)(New String() {cmdUpstreams.Name}), Level.Segment, Cursors.Arrow)
-        upstreamsMode.Category = Category2.Arrows
+        upstreamsMode.Category = ModeCategory.Arrows
         upstreamsMode.ModeActivatedCallback = AddressOf SelectHighlightUpstreams
         NetconData.NetconModes.RegisterMode(upstreamsMode)
 

@@ -25,7 +25,7 @@ Friend Class frmAutomaticNamingTool
     ''' <summary>
     ''' The parents items can be named after, in the order the list shows them.
     ''' </summary>
-    Private ReadOnly parentKinds As Region2() = {Region2.Node, Region2.Controller, Region2.Link, Region2.RoadUserClass}
+    Private ReadOnly parentKinds As RenamingItemType() = {RenamingItemType.Node, RenamingItemType.Controller, RenamingItemType.Link, RenamingItemType.RoadUserClass}
 
     Public Sub New(ByVal dataFileIn As Framework.DataFileNS.DataFile)
         MyBase.New(dataFileIn)
@@ -56,7 +56,7 @@ Friend Class frmAutomaticNamingTool
         options.IncludeControllers = chkControllers.Checked
         options.IncludeArmIds = chkArms.Checked
         options.IncludeLinkIds = chkLinks.Checked
-        options.Scope = If(optSelected.Checked, Mode2.Manual, Mode2.Automatic)
+        options.Scope = If(optSelected.Checked, RenamingScope.Manual, RenamingScope.Automatic)
         options.ParentForNaming = parentKinds(cboParent.SelectedIndex)
         options.SelectionRenamingPrefix = txtPrefix.Text
         options.UseRoundaboutMode = chkRoundabout.Checked

@@ -95,7 +95,7 @@ Friend Class frmReportConfigurator
     ''' These values are not the state image indices. Checked is 2 here but image 1, and partially
     ''' checked is 1 here but image 2.
     ''' </summary>
-    Private Enum CheckState2 As Integer
+    Private Enum NodeCheckState As Integer
         Unchecked = 0
         PartiallyChecked = 1
         Checked = 2
@@ -463,7 +463,7 @@ Friend Class frmReportConfigurator
     ''' with 3 children of which 2 are checked, count=2, which is not 3, so the result is
     ''' PartiallyChecked and image 2. A parent with no children counts as Checked.
     ''' </summary>
-    Private Function UpdateNodeStates(ByVal layoutName As String, ByVal parentNode As TreeNode) As CheckState2
+    Private Function UpdateNodeStates(ByVal layoutName As String, ByVal parentNode As TreeNode) As NodeCheckState
         Dim count As Integer = 0, count2 As Integer = 0
         For Each childNode As TreeNode In parentNode.Nodes
             ' An exception for one child is swallowed so its siblings are still processed. That
@@ -483,14 +483,14 @@ Friend Class frmReportConfigurator
                     End If
                 Else
                     Select Case UpdateNodeStates(layoutName, childNode)
-                        Case CheckState2.Unchecked
+                        Case NodeCheckState.Unchecked
                             childNode.StateImageIndex = 0
 
-                        Case CheckState2.PartiallyChecked
+                        Case NodeCheckState.PartiallyChecked
                             childNode.StateImageIndex = 2
                             count2 += 1
 
-                        Case CheckState2.Checked
+                        Case NodeCheckState.Checked
                             childNode.StateImageIndex = 1
                             count += 1
 
@@ -503,13 +503,13 @@ Friend Class frmReportConfigurator
 
         If count = parentNode.Nodes.Count Then
             parentNode.StateImageIndex = 1
-            Return CheckState2.Checked
+            Return NodeCheckState.Checked
         ElseIf (count2 > 0 Or count > 0) Then
             parentNode.StateImageIndex = 2
-            Return CheckState2.PartiallyChecked
+            Return NodeCheckState.PartiallyChecked
         Else
             parentNode.StateImageIndex = 0
-            Return CheckState2.Unchecked
+            Return NodeCheckState.Unchecked
         End If
     End Function
     Private Sub ApplyLayoutToStyles(ByVal layout As String, ByVal node As XmlNode)

@@ -249,10 +249,10 @@ Friend Class frmSimulation
         Me.optColourByLocationDest.Checked = data.Animation = AppGlobals.ReportSettings.AnimationStyle.Pulse
         Me.optColorDelay.Checked = data.Animation = AppGlobals.ReportSettings.AnimationStyle.Fade
 
-        Me.optFilterNone.Checked = data.Sort = AppGlobals.ReportSettings.SortOrder2.Ascending
-        Me.optFilterPath.Checked = data.Sort = AppGlobals.ReportSettings.SortOrder2.Descending
-        Me.optFilterFromLocation.Checked = data.Sort = AppGlobals.ReportSettings.SortOrder2.ByName
-        Me.optFilterToLocation.Checked = data.Sort = AppGlobals.ReportSettings.SortOrder2.ByValue
+        Me.optFilterNone.Checked = data.Sort = AppGlobals.ReportSettings.SortingOrder.Ascending
+        Me.optFilterPath.Checked = data.Sort = AppGlobals.ReportSettings.SortingOrder.Descending
+        Me.optFilterFromLocation.Checked = data.Sort = AppGlobals.ReportSettings.SortingOrder.ByName
+        Me.optFilterToLocation.Checked = data.Sort = AppGlobals.ReportSettings.SortingOrder.ByValue
         Me.chkFilterEvery10th.Checked = data.ShowArrows
 
         Me.chkDrawOthers.Checked = data.ShowFlows
@@ -300,10 +300,10 @@ Friend Class frmSimulation
             If Me.optColourByLocationDest.Checked Then data.Animation = AppGlobals.ReportSettings.AnimationStyle.Pulse
             If Me.optColorDelay.Checked Then data.Animation = AppGlobals.ReportSettings.AnimationStyle.Fade
 
-            If Me.optFilterNone.Checked Then data.Sort = AppGlobals.ReportSettings.SortOrder2.Ascending
-            If Me.optFilterPath.Checked Then data.Sort = AppGlobals.ReportSettings.SortOrder2.Descending
-            If Me.optFilterFromLocation.Checked Then data.Sort = AppGlobals.ReportSettings.SortOrder2.ByName
-            If Me.optFilterToLocation.Checked Then data.Sort = AppGlobals.ReportSettings.SortOrder2.ByValue
+            If Me.optFilterNone.Checked Then data.Sort = AppGlobals.ReportSettings.SortingOrder.Ascending
+            If Me.optFilterPath.Checked Then data.Sort = AppGlobals.ReportSettings.SortingOrder.Descending
+            If Me.optFilterFromLocation.Checked Then data.Sort = AppGlobals.ReportSettings.SortingOrder.ByName
+            If Me.optFilterToLocation.Checked Then data.Sort = AppGlobals.ReportSettings.SortingOrder.ByValue
             data.ShowArrows = Me.chkFilterEvery10th.Checked
 
             data.ShowFlows = Me.chkDrawOthers.Checked

@@ -12,7 +12,7 @@ Namespace Framework.Utilities.Sorting
         ''' </summary>
         Public Sub New()
             ' By default the comparer sorts ascending and naturally, and keeps prefixes.
-            m_SortDirection = SortOrder2.Ascending
+            m_SortDirection = SortingOrder.Ascending
             m_SortMode = SortStrategy.Natural
             m_IgnorePrefix = False
         End Sub
@@ -26,7 +26,7 @@ Namespace Framework.Utilities.Sorting
             Numeric
         End Enum
 
-        Enum SortOrder2
+        Enum SortingOrder
             Ascending
             Descending
         End Enum
@@ -48,15 +48,15 @@ Namespace Framework.Utilities.Sorting
         ''' <summary>
         ''' Gets/Sets the sort direction.
         ''' </summary>
-        Public Property SortDirection() As SortOrder2
+        Public Property SortDirection() As SortingOrder
             Get
                 Return m_SortDirection
             End Get
-            Set(ByVal value As SortOrder2)
+            Set(ByVal value As SortingOrder)
                 m_SortDirection = value
             End Set
         End Property
-        Private m_SortDirection As SortOrder2
+        Private m_SortDirection As SortingOrder
 
         Public Property IgnorePrefix As Boolean
             Get
@@ -75,7 +75,7 @@ Namespace Framework.Utilities.Sorting
         ''' </summary>
         Public Function Compare(x As String, y As String) As Integer Implements System.Collections.Generic.IComparer(Of String).Compare
             ' Descending negates the whole result, so equal values still return 0.
-            If Me.SortDirection = SortOrder2.Ascending Then
+            If Me.SortDirection = SortingOrder.Ascending Then
                 Return doSort(x, y)
             Else
                 Return -doSort(x, y)

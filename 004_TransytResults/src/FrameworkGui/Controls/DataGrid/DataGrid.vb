@@ -90,7 +90,7 @@ Public Class DataGrid
     Public Property IncludeTotalsInCopyPaste As Boolean = True
     Private Timer_Inactive As Boolean = False
     Private PrevSortedColUniqueID As String = ""
-    Private CurrentSortOrder As GenericComparer.SortOrder2
+    Private CurrentSortOrder As GenericComparer.SortingOrder
     ''' <summary>
     ''' Set by read-only mode. It blocks Ctrl+V and stops timer rebuilds.
     ''' </summary>
@@ -1148,18 +1148,18 @@ Public Class DataGrid
 
                 column.HeaderCell.SortGlyphDirection = SortOrder.None
             Next
-            Me.CurrentSortOrder = GenericComparer.SortOrder2.Ascending
+            Me.CurrentSortOrder = GenericComparer.SortingOrder.Ascending
         End If
         Me.PrevSortedColUniqueID = thisSortedDataGridColumn
-        If Me.CurrentSortOrder = GenericComparer.SortOrder2.Ascending Then
-            Me.CurrentSortOrder = GenericComparer.SortOrder2.Descending
-        ElseIf Me.CurrentSortOrder = GenericComparer.SortOrder2.Descending Then
-            Me.CurrentSortOrder = GenericComparer.SortOrder2.Ascending
+        If Me.CurrentSortOrder = GenericComparer.SortingOrder.Ascending Then
+            Me.CurrentSortOrder = GenericComparer.SortingOrder.Descending
+        ElseIf Me.CurrentSortOrder = GenericComparer.SortingOrder.Descending Then
+            Me.CurrentSortOrder = GenericComparer.SortingOrder.Ascending
         End If
-        If Me.CurrentSortOrder = GenericComparer.SortOrder2.Ascending Then
+        If Me.CurrentSortOrder = GenericComparer.SortingOrder.Ascending Then
             selecteddgColumn.HeaderCell.SortGlyphDirection = SortOrder.Ascending
         End If
-        If Me.CurrentSortOrder = GenericComparer.SortOrder2.Descending Then
+        If Me.CurrentSortOrder = GenericComparer.SortingOrder.Descending Then
             selecteddgColumn.HeaderCell.SortGlyphDirection = SortOrder.Descending
         End If
 
@@ -1183,8 +1183,8 @@ Public Class DataGrid
             Next
             Exit For
         Next
-        Dim origbefore As GenericComparer.SortOrder2 = AppState.Comparer.SortDirection
-        AppState.Comparer.SortDirection = GenericComparer.SortOrder2.Ascending
+        Dim origbefore As GenericComparer.SortingOrder = AppState.Comparer.SortDirection
+        AppState.Comparer.SortDirection = GenericComparer.SortingOrder.Ascending
 
         Me._datagridview.Sort(New RowComparer(Nothing, rowlist))
         AppState.Comparer.SortDirection = origbefore
@@ -1211,7 +1211,7 @@ Public Class DataGrid
                     c.HeaderCell.SortGlyphDirection = SortOrder.None
                 End If
                 If dlc.UniqueID = Me.PrevSortedColUniqueID Then
-                    Dim origbefore As GenericComparer.SortOrder2 = AppState.Comparer.SortDirection
+                    Dim origbefore As GenericComparer.SortingOrder = AppState.Comparer.SortDirection
                     AppState.Comparer.SortDirection = CurrentSortOrder
                     Me._datagridview.Sort(New RowComparer(c, Nothing))
                     AppState.Comparer.SortDirection = origbefore

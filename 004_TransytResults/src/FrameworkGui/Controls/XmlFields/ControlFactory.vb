@@ -23,22 +23,22 @@ Friend Class ControlFactory
         ' None returns Nothing before Name and Validator are set. Any type not listed here throws.
         Select Case v.DataItem.Schema.GetDataEntryKind()
 
-            Case SortOrder2.Text
+            Case DataEntryKind.Text
                 CreateControl = getTextBox(existingControls)
 
-            Case SortOrder2.Combo
+            Case DataEntryKind.Combo
                 CreateControl = getDropDown(existingControls)
 
-            Case SortOrder2.Checkbox
+            Case DataEntryKind.Checkbox
                 CreateControl = getCheckbox(existingControls)
 
-            Case SortOrder2.Hyperlink
+            Case DataEntryKind.Hyperlink
                 CreateControl = getHyperlink(existingControls)
 
-            Case SortOrder2.RadioButton
+            Case DataEntryKind.RadioButton
                 CreateControl = getRadioButton(existingControls)
 
-            Case SortOrder2.None, SortOrder2.Colour
+            Case DataEntryKind.None, DataEntryKind.Colour
                 ' The data editor has no colour field, so a colour item gets no control.
                 Return Nothing
 

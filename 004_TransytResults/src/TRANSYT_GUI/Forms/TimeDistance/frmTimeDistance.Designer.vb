@@ -538,7 +538,7 @@ Partial Class frmTimeDistance
         Me.ctlGraph.Offset = 0
         Me.ctlGraph.OffsetXAxisLabel = 0.0R
         Me.ctlGraph.OffsetYAxisLabel = 0.0R
-        Me.ctlGraph.Orientation = TddPlotting.Anchor2.TopLeft
+        Me.ctlGraph.Orientation = TddPlotting.TddOrientation.TopLeft
         Me.ctlGraph.PreDefinedHorizontalScale = Nothing
         Me.ctlGraph.PreDefinedVerticalScale = Nothing
         Me.ctlGraph.ShowDispersion = False

@@ -40,10 +40,10 @@ Public Class frmTimeDistance
     ''' </summary>
     Private Class TrafficModeItem
 
-        Public ReadOnly TrafficMode As TddPlotting.Orientation2
+        Public ReadOnly TrafficMode As TddPlotting.TddTrafficMode
         Public ReadOnly Display As String
 
-        Public Sub New(ByVal grapeTypeIn As TddPlotting.Orientation2, ByVal displayIn As String)
+        Public Sub New(ByVal grapeTypeIn As TddPlotting.TddTrafficMode, ByVal displayIn As String)
 
             TrafficMode = grapeTypeIn
             Display = displayIn
@@ -100,10 +100,10 @@ Public Class frmTimeDistance
     ''' </summary>
     Private Class OrientationItem
 
-        Public ReadOnly Orientation As TddPlotting.Anchor2
+        Public ReadOnly Orientation As TddPlotting.TddOrientation
         Public ReadOnly Display As String
 
-        Public Sub New(ByVal orientationIn As TddPlotting.Anchor2, ByVal displayIn As String)
+        Public Sub New(ByVal orientationIn As TddPlotting.TddOrientation, ByVal displayIn As String)
 
             Orientation = orientationIn
             Display = displayIn
@@ -382,7 +382,7 @@ Public Class frmTimeDistance
 
         ' Any orientation but TopLeft ("Normal (interactive)") disables vertical offset and scale,
         ' overriding the enabling at the top of this method.
-        If Not currentOrientation = TddPlotting.Anchor2.TopLeft Then
+        If Not currentOrientation = TddPlotting.TddOrientation.TopLeft Then
 
             trkVerticalOffset.Enabled = False
             trkVerticalScale.Enabled = False
@@ -780,7 +780,7 @@ Public Class frmTimeDistance
             ctlGraph.Orientation = CType(cboOrientation.SelectedValue, OrientationItem).Orientation
 
 
-            If Not ctlGraph.Orientation = TddPlotting.Anchor2.TopLeft Then
+            If Not ctlGraph.Orientation = TddPlotting.TddOrientation.TopLeft Then
 
                 ' Rotated views start with offsets and scale at 0.
                 ctlGraph.HorizontalOffset = 0
@@ -834,12 +834,12 @@ Public Class frmTimeDistance
         cboPlotMode.DataSource = plotModes
 
         trafficModes = New List(Of frmTimeDistance.TrafficModeItem)
-        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.Orientation2.None, Localisation.Translator.Translate("All")))
+        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.TddTrafficMode.None, Localisation.Translator.Translate("All")))
 
-        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.Orientation2.Down, Localisation.Translator.Translate("Buses")))
-        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.Orientation2.Up, Localisation.Translator.Translate("Normal")))
-        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.Orientation2.Right, Localisation.Translator.Translate("Pedestrian")))
-        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.Orientation2.Left, Localisation.Translator.Translate("Trams")))
+        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.TddTrafficMode.Down, Localisation.Translator.Translate("Buses")))
+        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.TddTrafficMode.Up, Localisation.Translator.Translate("Normal")))
+        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.TddTrafficMode.Right, Localisation.Translator.Translate("Pedestrian")))
+        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.TddTrafficMode.Left, Localisation.Translator.Translate("Trams")))
         cboTrafficMode.DataSource = trafficModes
 
         greenStyles = New List(Of GraphSignalComboItem)
@@ -848,10 +848,10 @@ Public Class frmTimeDistance
         cmbGreenStyle.DataSource = greenStyles
 
         orientations = New List(Of frmTimeDistance.OrientationItem)
-        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.Anchor2.TopLeft, Localisation.Translator.Translate("Normal (interactive)")))
-        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.Anchor2.TopRight, Localisation.Translator.Translate("Rotate 90 degrees")))
-        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.Anchor2.BottomLeft, Localisation.Translator.Translate("Rotate 180 degrees")))
-        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.Anchor2.BottomRight, Localisation.Translator.Translate("Rotate 270 degrees")))
+        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.TddOrientation.TopLeft, Localisation.Translator.Translate("Normal (interactive)")))
+        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.TddOrientation.TopRight, Localisation.Translator.Translate("Rotate 90 degrees")))
+        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.TddOrientation.BottomLeft, Localisation.Translator.Translate("Rotate 180 degrees")))
+        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.TddOrientation.BottomRight, Localisation.Translator.Translate("Rotate 270 degrees")))
 
         cboOrientation.DataSource = orientations
 
@@ -865,7 +865,7 @@ Public Class frmTimeDistance
     ''' <summary>
     ''' Starts at TopLeft to match the designer Orientation and cboOrientation index 0.
     ''' </summary>
-    Private currentOrientation As TddPlotting.Anchor2 = TddPlotting.Anchor2.TopLeft
+    Private currentOrientation As TddPlotting.TddOrientation = TddPlotting.TddOrientation.TopLeft
 
 End Class
 End Namespace

@@ -3,7 +3,7 @@ Namespace SchemaModel
     ''' <summary>
     ''' Values are implicit from 0, so reordering members changes any stored numeric value.
     ''' </summary>
-    Public Enum SortOrder2
+    Public Enum DataEntryKind
         dataSimple
         paramIni
         all

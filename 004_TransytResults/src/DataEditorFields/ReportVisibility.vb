@@ -1,5 +1,5 @@
 Namespace DataEditorFields
-    Friend Enum Sign2
+    Friend Enum ReportVisibility
         AlwaysVisible
         NeverVisible
         UseSetting
