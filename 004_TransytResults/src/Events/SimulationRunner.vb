@@ -15,16 +15,16 @@ Namespace Events
 ''' </summary>
 Class SimulationRunner
     Public Class RunResult
-        Public Property RunState As RunState2
+        Public Property RunState As RunStatus
         Public Property Message As String
 
-        Public Sub New(runStateIn As RunState2, Optional messageIn As String = "")
+        Public Sub New(runStateIn As RunStatus, Optional messageIn As String = "")
             RunState = runStateIn
             Message = messageIn
         End Sub
     End Class
 
-    Public Enum RunState2
+    Public Enum RunStatus
         Completed
         Cancelled
         Failed
@@ -195,7 +195,7 @@ Class SimulationRunner
                             Case StateF.timePeriodEnds
                                 FinishTimePeriod(simulationRun, roadNetwork.TrafficStreams, ve)
                                 ' This is the only path that returns Completed.
-                                Return New RunResult(RunState2.Completed)
+                                Return New RunResult(RunStatus.Completed)
                             Case StateF.animationResults
                                 ' Example: a 900 s segment with a 60 s interval gives 15 slots per
                                 ' segment. An event at 1,830.000001 s has timeIndex 30 and slot 0.
@@ -274,11 +274,11 @@ Class SimulationRunner
         Catch ex As SimulationException
             ' Occupancy is still updated at the failing step before Failed is returned.
             FinishTimePeriod(simulationRun, roadNetwork.TrafficStreams, ve)
-            Return New RunResult(RunState2.Failed, ex.Message)
+            Return New RunResult(RunStatus.Failed, ex.Message)
         End Try
 
         ' Reached only when cancellation breaks the loop.
-        Return New RunResult(RunState2.Cancelled)
+        Return New RunResult(RunStatus.Cancelled)
     End Function
 
     Private Shared Sub FinishTimePeriod(simulationRun As SimulationContext, trafficStreams As List(Of TrafficStream), t As SimulationStep)

@@ -20,7 +20,7 @@ Friend Class StoplineTimestepWithQueue
                    justPiIn As Boolean)
         ' The base constructor checks the four flows before the occupancy and queue checks below
         ' run, so a bad flow is reported first.
-        MyBase.New(signalActualIn, signalEffectiveIn, OpposingFlowCapacity.Colour2.Red, resultGoFlowWithoutBlockingIn, resultGoFlowWithBlockingIn, resultEntryFlowIn, resultOutFlowIn, justPiIn)
+        MyBase.New(signalActualIn, signalEffectiveIn, OpposingFlowCapacity.PeriodColour.Red, resultGoFlowWithoutBlockingIn, resultGoFlowWithBlockingIn, resultEntryFlowIn, resultOutFlowIn, justPiIn)
 
         Me.ResultOccupancy = resultOccupancyIn
         Me.QueueBack = queueBackIn

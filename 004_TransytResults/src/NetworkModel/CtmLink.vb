@@ -398,7 +398,7 @@ Namespace NetworkModel
             End Get
         End Property
 
-        Public Sub New(networkIn As SignalizedNetwork, flowSudoProportionIn As Double, cruiseTimeIn As Duration, cruiseSpeedIn As Speed, stationaryTimeIn As Duration, freeRunningSpeedIn As Speed, pdmDispersalCoefficientIn As Double, pdmTravelTimeCoefficientIn As Double, BusParamsIn As DispersionParameters, TramParamsIn As DispersionParameters, trafficTypeIn As FlowType2, upstreamLinkIn As Approach, downstreamLinkIn As Approach)
+        Public Sub New(networkIn As SignalizedNetwork, flowSudoProportionIn As Double, cruiseTimeIn As Duration, cruiseSpeedIn As Speed, stationaryTimeIn As Duration, freeRunningSpeedIn As Speed, pdmDispersalCoefficientIn As Double, pdmTravelTimeCoefficientIn As Double, BusParamsIn As DispersionParameters, TramParamsIn As DispersionParameters, trafficTypeIn As TrafficKind, upstreamLinkIn As Approach, downstreamLinkIn As Approach)
             _network = networkIn
             _upstreamLink = upstreamLinkIn
             _downstreamLink = downstreamLinkIn
@@ -511,7 +511,7 @@ Namespace NetworkModel
         ''' </summary>
         Public Function ComputeDispersionStart(factor As Double) As Duration
             Select Case _trafficType
-                Case FlowType2.Bus
+                Case TrafficKind.Bus
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _busParams.Acceleration)
                     Dim start = Duration.Add(Duration.Multiply(Duration.Multiply(_stationaryTime, factor), _busParams.TravelTimeCoefficient1), Duration.Multiply(Duration.Multiply(stoppedTime, factor), _busParams.TravelTimeCoefficient2))
                     If _network.UseChileanPdm Then
@@ -521,7 +521,7 @@ Namespace NetworkModel
                         End If
                     End If
                     Return start
-                Case FlowType2.Tram
+                Case TrafficKind.Tram
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _tramParams.Acceleration)
                     Dim start = Duration.Add(Duration.Multiply(Duration.Multiply(_stationaryTime, factor), _tramParams.TravelTimeCoefficient1), Duration.Multiply(Duration.Multiply(stoppedTime, factor), _tramParams.TravelTimeCoefficient2))
                     If _network.UseChileanPdm Then
@@ -531,7 +531,7 @@ Namespace NetworkModel
                         End If
                     End If
                     Return start
-                Case FlowType2.Normal
+                Case TrafficKind.Normal
                     Dim start = Duration.Multiply(Duration.Multiply(_cruiseTime, _pdmTravelTimeCoefficient), factor)
                     If _network.UseChileanPdm Then
                         Dim limit As New Duration(_cruiseTime.second + 1.0 - _network.TimestepLength.second, Kind.Seconds)
@@ -540,7 +540,7 @@ Namespace NetworkModel
                         End If
                     End If
                     Return start
-                Case FlowType2.Pedestrian
+                Case TrafficKind.Pedestrian
                     Dim start = Duration.Multiply(Duration.Multiply(_cruiseTime, _pdmTravelTimeCoefficient), factor)
                     If _network.UseChileanPdm Then
                         Dim limit As New Duration(_cruiseTime.second + 1.0 - _network.TimestepLength.second, Kind.Seconds)
@@ -562,7 +562,7 @@ Namespace NetworkModel
         ''' </summary>
         Public Function ComputeDispersionFactor(factor As Double) As Double
             Select Case _trafficType
-                Case FlowType2.Bus
+                Case TrafficKind.Bus
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _busParams.Acceleration)
                     Dim dispersion As Double = _stationaryTime.hour * _network.StepsPerHour * factor * _busParams.DispersionCoefficient1 + stoppedTime.hour * _network.StepsPerHour * factor * _busParams.DispersionCoefficient2
                     If _network.UseChileanPdm Then
@@ -572,7 +572,7 @@ Namespace NetworkModel
                         End If
                     End If
                     Return 1.0 / (1.0 + dispersion)
-                Case FlowType2.Tram
+                Case TrafficKind.Tram
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _tramParams.Acceleration)
                     Dim dispersion As Double = _stationaryTime.hour * _network.StepsPerHour * factor * _tramParams.DispersionCoefficient1 + stoppedTime.hour * _network.StepsPerHour * factor * _tramParams.DispersionCoefficient2
                     If _network.UseChileanPdm Then
@@ -582,7 +582,7 @@ Namespace NetworkModel
                         End If
                     End If
                     Return 1.0 / (1.0 + dispersion)
-                Case FlowType2.Normal, FlowType2.Pedestrian
+                Case TrafficKind.Normal, TrafficKind.Pedestrian
                     Dim start As Duration = ComputeDispersionStart(factor)
                     ' Example: a 10 s start at 7200 steps/h is 20 steps. With a coefficient of
                     ' 0.35 this gives 1/(1 + 7) = 0.125.
@@ -594,15 +594,15 @@ Namespace NetworkModel
 
         Private Function ComputeCruiseTime() As Duration
             Select Case _trafficType
-                Case FlowType2.Bus
+                Case TrafficKind.Bus
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _busParams.Acceleration)
                     Dim cruiseTime = Duration.Add(_stationaryTime, stoppedTime)
                     Return cruiseTime
-                Case FlowType2.Tram
+                Case TrafficKind.Tram
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _tramParams.Acceleration)
                     Dim cruiseTime = Duration.Add(_stationaryTime, stoppedTime)
                     Return cruiseTime
-                Case FlowType2.Normal, FlowType2.Pedestrian
+                Case TrafficKind.Normal, TrafficKind.Pedestrian
                     Return _cruiseTime
                 Case Else
                     Throw New NotImplementedException("Unknown Source Type")
@@ -611,11 +611,11 @@ Namespace NetworkModel
 
         Private Function ComputeEffectiveSpeed() As Speed
             Select Case _trafficType
-                Case FlowType2.Bus
+                Case TrafficKind.Bus
                     Return ComputeAccelerationSpeed(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _busParams.Acceleration)
-                Case FlowType2.Tram
+                Case TrafficKind.Tram
                     Return ComputeAccelerationSpeed(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _tramParams.Acceleration)
-                Case FlowType2.Normal, FlowType2.Pedestrian
+                Case TrafficKind.Normal, TrafficKind.Pedestrian
                     Return _cruiseSpeed
                 Case Else
                     Throw New NotImplementedException("Unknown Source Type")
@@ -688,7 +688,7 @@ Namespace NetworkModel
         Public ReadOnly _effectiveSpeed As Speed
         Public ReadOnly _cruiseTime As Duration
         Public ReadOnly _cruiseSpeed As Speed
-        Public ReadOnly _trafficType As FlowType2 = FlowType2.Normal
+        Public ReadOnly _trafficType As TrafficKind = TrafficKind.Normal
         Public ReadOnly _pdmDispersalCoefficient As Double = -1.0
         Public ReadOnly _pdmTravelTimeCoefficient As Double = -1.0
         Public ReadOnly _dispersionFactor As Double = -1.0

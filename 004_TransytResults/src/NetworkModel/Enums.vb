@@ -43,7 +43,7 @@ Namespace NetworkModel
         Offside
     End Enum
 
-    Public Enum FlowType2
+    Public Enum TrafficKind
         Normal
         Bus
         Tram

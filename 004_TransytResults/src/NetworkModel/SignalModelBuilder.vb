@@ -185,7 +185,7 @@ Partial Friend Class SignalModelBuilder
         Dim name_tram_parameters As DispersionParameters = Nothing
 
         ' Only need cruise time to be set here, joining signals can now differ
-        Dim fixed_source_type As FlowType2 = FlowType2.Normal
+        Dim fixed_source_type As TrafficKind = TrafficKind.Normal
 
 
         ' Fill in default values for source parameters
@@ -194,12 +194,12 @@ Partial Friend Class SignalModelBuilder
             ' Normal and pedestrian sources both use the normal coefficients and differ only in
             ' flow type.
             Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Normal
-                fixed_source_type = FlowType2.Normal
+                fixed_source_type = TrafficKind.Normal
                 near_lane_normal_dispersal = [interface].NormalDispersalCoefficient.Value / 100.0
                 far_lane_travel_time_coefficient = [interface].NormalTravelTimeCoefficient.Value / 100.0
 
             Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
-                fixed_source_type = FlowType2.Bus
+                fixed_source_type = TrafficKind.Bus
                 busdispersal1 = [interface].BusDispersionCoefficient1.Value / 100.0
                 busdispersal2 = [interface].BusDispersionCoefficient2.Value / 100.0
                 bustt1 = [interface].BusTravelTimeCoefficient1.Value / 100.0
@@ -208,7 +208,7 @@ Partial Friend Class SignalModelBuilder
                 name_bus_parameters = New DispersionParameters(busdispersal1, busdispersal2, busacceleration, bustt1, bustt2)
 
             Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Trams
-                fixed_source_type = FlowType2.Tram
+                fixed_source_type = TrafficKind.Tram
                 tramdispersal1 = [interface].TramDispersionCoefficient1.Value / 100.0
                 tramdispersal2 = [interface].TramDispersionCoefficient2.Value / 100.0
                 tramtt1 = [interface].TramTravelTimeCoefficient1.Value / 100.0
@@ -217,7 +217,7 @@ Partial Friend Class SignalModelBuilder
                 name_tram_parameters = New DispersionParameters(tramdispersal1, tramdispersal2, tramacceleration, tramtt1, tramtt2)
 
             Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Pedestrian
-                fixed_source_type = FlowType2.Pedestrian
+                fixed_source_type = TrafficKind.Pedestrian
                 near_lane_normal_dispersal = [interface].NormalDispersalCoefficient.Value / 100.0
                 far_lane_travel_time_coefficient = [interface].NormalTravelTimeCoefficient.Value / 100.0
 
@@ -278,7 +278,7 @@ Partial Friend Class SignalModelBuilder
         Dim name_tram_parameters As DispersionParameters = Nothing
 
         ' Only need cruise time to be set here, joining signals can now differ
-        Dim fixed_source_type As FlowType2 = FlowType2.Normal
+        Dim fixed_source_type As TrafficKind = TrafficKind.Normal
 
 
         ' Fill in default values for source parameters
@@ -287,10 +287,10 @@ Partial Friend Class SignalModelBuilder
             ' Normal and pedestrian entry sources differ only in flow type, since both keep the
             ' normal coefficients read above.
             Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Normal
-                fixed_source_type = FlowType2.Normal
+                fixed_source_type = TrafficKind.Normal
 
             Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
-                fixed_source_type = FlowType2.Bus
+                fixed_source_type = TrafficKind.Bus
                 tramdispersal1 = [interface].BusDispersionCoefficient1.Value / 100.0
                 tramdispersal2 = [interface].BusDispersionCoefficient2.Value / 100.0
                 bustt1 = [interface].BusTravelTimeCoefficient1.Value / 100.0
@@ -300,7 +300,7 @@ Partial Friend Class SignalModelBuilder
 
 
             Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Trams
-                fixed_source_type = FlowType2.Tram
+                fixed_source_type = TrafficKind.Tram
                 tramdispersal1 = [interface].TramDispersionCoefficient1.Value / 100.0
                 tramdispersal2 = [interface].TramDispersionCoefficient2.Value / 100.0
                 bustt1 = [interface].TramTravelTimeCoefficient1.Value / 100.0
@@ -309,7 +309,7 @@ Partial Friend Class SignalModelBuilder
                 name_tram_parameters = New DispersionParameters(tramdispersal1, tramdispersal2, busacceleration, bustt1, bustt2)
 
             Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Pedestrian
-                fixed_source_type = FlowType2.Pedestrian
+                fixed_source_type = TrafficKind.Pedestrian
 
 
             Case Else

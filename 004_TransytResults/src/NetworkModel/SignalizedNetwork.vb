@@ -568,10 +568,10 @@ Partial Public Class SignalizedNetwork
         If Giveway1._trafficType <> Giveway2._trafficType Then Return False
 
         Select Case Giveway1._trafficType
-            Case FlowType2.Normal, FlowType2.Pedestrian
+            Case TrafficKind.Normal, TrafficKind.Pedestrian
                 If (Giveway1._cruiseTime = Giveway2._cruiseTime) = False Then Return False
                 If (Giveway1._cruiseSpeed = Giveway2._cruiseSpeed) = False Then Return False
-            Case FlowType2.Bus, FlowType2.Tram
+            Case TrafficKind.Bus, TrafficKind.Tram
                 If (Giveway1._stationaryTime = Giveway2._stationaryTime) = False Then Return False
             Case Else
                 Throw New System.NotImplementedException("Unknown Traffic Type")

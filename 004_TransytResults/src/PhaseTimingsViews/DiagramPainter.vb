@@ -1113,11 +1113,11 @@ Friend Class DiagramPainter
             Next
 
             If Not ShowEffectiveGreen Then Continue For
-            Dim effectiveState As Tier2 = period.GetEffectiveGreenState
+            Dim effectiveState As EffectiveGreenState = period.GetEffectiveGreenState
             Dim effectiveStart As Integer = period.StartTimeEffective
             Dim effectiveEnd As Integer = period.EndTimeEffective
             Select Case effectiveState
-                Case Tier2.Exists
+                Case EffectiveGreenState.Exists
                     ' The effective green band sits above the centre line, from half to one sixth
                     ' of the half-row. That is the strip GetRowTop leaves free when
                     ' ShowEffectiveGreen is set.
@@ -1127,7 +1127,7 @@ Friend Class DiagramPainter
                         list.Add(New PickRegion(region2, period, "Eff"))
                     Next
 
-                Case Tier2.FullCycle
+                Case EffectiveGreenState.FullCycle
                     Dim num2 As Double = Bounds.Height / CDbl(VisiblePhaseCount) / 2.0R
                     ' Covers 0 to Cycletime. Both ends map to the same X, so the zero width goes
                     ' through the wrap path and fills the whole row.

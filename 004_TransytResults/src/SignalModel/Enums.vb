@@ -8,7 +8,7 @@ Namespace SignalModel
         Gaining
     End Enum
 
-    Public Enum Tier2
+    Public Enum EffectiveGreenState
         Exists
         Zero
         FullCycle

@@ -135,21 +135,21 @@ Namespace SignalModel
             End Get
         End Property
         ''' <summary>
-        ''' Returns <see cref="Tier2.Exists"/> if this green period has some effective green time but less than the cycle time.
+        ''' Returns <see cref="EffectiveGreenState.Exists"/> if this green period has some effective green time but less than the cycle time.
         ''' </summary>
         ''' <remarks></remarks>
-        Public ReadOnly Property GetEffectiveGreenState() As Tier2
+        Public ReadOnly Property GetEffectiveGreenState() As EffectiveGreenState
             Get
                 ' Effective length is EndDisplacement + Length - StartDisplacement. For example,
                 ' Length 20, start displacement 2 and end displacement 3 give 21, which is Exists
                 ' on a 60s cycle. Length 2, start 5 and end 1 gives 5 >= 3, which is Zero.
                 Dim theGreenLength As Integer = Length
                 If StartDisplacement >= EndDisplacement + theGreenLength Then
-                    Return Tier2.Zero
+                    Return EffectiveGreenState.Zero
                 ElseIf EndDisplacement + theGreenLength - StartDisplacement >= _signals.Cycletime Then
-                    Return Tier2.FullCycle
+                    Return EffectiveGreenState.FullCycle
                 Else
-                    Return Tier2.Exists
+                    Return EffectiveGreenState.Exists
                 End If
             End Get
         End Property

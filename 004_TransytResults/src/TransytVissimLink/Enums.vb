@@ -8,7 +8,7 @@ Namespace TransytVissimLink
         Visible
     End Enum
 
-    Public Enum Alignment2
+    Public Enum SignalAspect
         Red
         Amber
         Green

@@ -8,7 +8,7 @@ Namespace TransytVissimLink
     Friend Class InterstageTransition
         Implements IComparable(Of InterstageTransition)
 
-        Public Sub New(ByVal beginIn As Integer, ByVal sequenceIn As SignalProgram, ByVal fromStateIn As Alignment2, ByVal toStateIn As Alignment2)
+        Public Sub New(ByVal beginIn As Integer, ByVal sequenceIn As SignalProgram, ByVal fromStateIn As SignalAspect, ByVal toStateIn As SignalAspect)
             Begin = beginIn
             Sequence = sequenceIn
             FromState = fromStateIn
@@ -17,8 +17,8 @@ Namespace TransytVissimLink
 
         Public ReadOnly Property Begin As Integer
         Public ReadOnly Property Sequence As SignalProgram
-        Public ReadOnly Property FromState As Alignment2
-        Public ReadOnly Property ToState As Alignment2
+        Public ReadOnly Property FromState As SignalAspect
+        Public ReadOnly Property ToState As SignalAspect
 
         Public Function CompareTo(ByVal other As InterstageTransition) As Integer Implements IComparable(Of InterstageTransition).CompareTo
             Return Begin.CompareTo(other.Begin)

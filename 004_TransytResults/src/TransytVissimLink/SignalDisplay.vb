@@ -16,15 +16,15 @@ Namespace TransytVissimLink
 
         Public ReadOnly Property Id As Integer
 
-        Public ReadOnly Property StateTransyt As Alignment2
+        Public ReadOnly Property StateTransyt As SignalAspect
             Get
                 Select Case _state.ToUpperInvariant().Replace("_", "").Replace("/", "").Replace(" ", "")
                     Case "RED", "REDAMBER"
-                        Return Alignment2.Red
+                        Return SignalAspect.Red
                     Case "GREEN", "FLASHINGGREEN"
-                        Return Alignment2.Green
+                        Return SignalAspect.Green
                     Case Else
-                        Return Alignment2.Amber
+                        Return SignalAspect.Amber
                 End Select
             End Get
         End Property

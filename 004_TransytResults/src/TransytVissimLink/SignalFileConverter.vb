@@ -280,22 +280,22 @@ Friend Class SignalFileConverter
             Dim toStageSgAct As Xml.XmlNode = stgsXNode.SelectSingleNode(String.Format("stage[@id='{0}']/activations/activation[@sg_id='{1}']", toStage, sigGroupId))
 
             Dim sigGrpInterstageProgXNode As Xml.XmlNode = intstageProgXm.SelectSingleNode(String.Format("sgs/sg[@sg_id='{0}']", sigGroupId))
-            Dim interstageCondition_FromStageAct As Alignment2 = Alignment2.Red
+            Dim interstageCondition_FromStageAct As SignalAspect = SignalAspect.Red
             Select Case fromStageSgAct.Attributes("activation").InnerText
                 Case "ON"
-                    interstageCondition_FromStageAct = Alignment2.Green
+                    interstageCondition_FromStageAct = SignalAspect.Green
                 Case "OFF"
-                    interstageCondition_FromStageAct = Alignment2.Red
+                    interstageCondition_FromStageAct = SignalAspect.Red
                 Case Else
                     Throw New Exception("Unknown Activation State")
             End Select
 
-            Dim interstageCondition_ToStageAct As Alignment2 = Alignment2.Red
+            Dim interstageCondition_ToStageAct As SignalAspect = SignalAspect.Red
             Select Case toStageSgAct.Attributes("activation").InnerText
                 Case "ON"
-                    interstageCondition_ToStageAct = Alignment2.Green
+                    interstageCondition_ToStageAct = SignalAspect.Green
                 Case "OFF"
-                    interstageCondition_ToStageAct = Alignment2.Red
+                    interstageCondition_ToStageAct = SignalAspect.Red
                 Case Else
                     Throw New Exception("Unknown Activation State")
             End Select
@@ -404,10 +404,10 @@ Friend Class SignalFileConverter
         Dim GreenPresent As Boolean = False
 
         For Each sstimeinfo In SignalSequence.SignalTimingInfo
-            If sstimeinfo.SignalDisplay.StateTransyt = Alignment2.Red Then
+            If sstimeinfo.SignalDisplay.StateTransyt = SignalAspect.Red Then
                 RedPresent = True
             End If
-            If sstimeinfo.SignalDisplay.StateTransyt = Alignment2.Green Then
+            If sstimeinfo.SignalDisplay.StateTransyt = SignalAspect.Green Then
                 GreenPresent = True
             End If
         Next
@@ -427,7 +427,7 @@ Friend Class SignalFileConverter
         Dim CurrentState As SignalTimingPoint = SignalSequence.SignalTimingInfoFirst
 
         Dim FirstGreenStart As SignalTimingPoint = Nothing
-        While (CurrentState.SignalDisplay.StateTransyt <> Alignment2.Green)
+        While (CurrentState.SignalDisplay.StateTransyt <> SignalAspect.Green)
             CurrentState = SignalSequence.GetNext(CurrentState)
         End While
 
@@ -452,8 +452,8 @@ Friend Class SignalFileConverter
 
                 ' Amber durations between the green start and the red command are counted so the
                 ' effective green end can sit before the red command.
-                While Not CurrentState.SignalDisplay.StateTransyt = Alignment2.Red
-                    If CurrentState.SignalDisplay.StateTransyt = Alignment2.Amber Then
+                While Not CurrentState.SignalDisplay.StateTransyt = SignalAspect.Red
+                    If CurrentState.SignalDisplay.StateTransyt = SignalAspect.Amber Then
                         CurrentGreenDuration += CurrentState.Duration
                     End If
                     CurrentState = SignalSequence.GetNext(CurrentState)
@@ -478,7 +478,7 @@ Friend Class SignalFileConverter
                 Throw New Exception(String.Format("Missing Green Time in Vissim for Green Start on Signal Controller {0}, Signal Group {1}.  If this persists, delete the TRANSYT signal program from the Vissim file and then try again.", signalControllerId, signalGroupId))
             End If
 
-            While (CurrentState.SignalDisplay.StateTransyt <> Alignment2.Green)
+            While (CurrentState.SignalDisplay.StateTransyt <> SignalAspect.Green)
                 CurrentState = SignalSequence.GetNext(CurrentState)
             End While
         End While
@@ -602,14 +602,14 @@ Friend Class SignalFileConverter
         ' Each green period claims the next green point and the red point after it, walking
         ' forward from where the previous period stopped.
         For Each greenPeriod As GreenPeriod2 In sigGrup.GreenPeriods
-            While sqCurrentState.SignalDisplay.StateTransyt <> Alignment2.Green
+            While sqCurrentState.SignalDisplay.StateTransyt <> SignalAspect.Green
                 sqCurrentState = signalGroupSequence.GetNext(sqCurrentState)
             End While
             sqCurrentState.SetTime(greenPeriod.GreenStartMs)
 
             Dim RedIntergreenTime As Integer = 0
-            While Not sqCurrentState.SignalDisplay.StateTransyt = Alignment2.Red
-                If sqCurrentState.SignalDisplay.StateTransyt = Alignment2.Amber Then
+            While Not sqCurrentState.SignalDisplay.StateTransyt = SignalAspect.Red
+                If sqCurrentState.SignalDisplay.StateTransyt = SignalAspect.Amber Then
                     RedIntergreenTime += sqCurrentState.Duration
                 End If
                 sqCurrentState = signalGroupSequence.GetNext(sqCurrentState)

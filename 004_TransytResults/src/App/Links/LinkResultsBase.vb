@@ -119,13 +119,13 @@ Namespace App.Links
             If _inputData.Stopline.WalkOnRedData IsNot Nothing Then
                 For index As Integer = 0 To count - 1
                     Select Case _stoplineResults.Timesteps(index).PedPhase
-                        Case OpposingFlowCapacity.Colour2.Green
+                        Case OpposingFlowCapacity.PeriodColour.Green
                             green += _departures(index)
-                        Case OpposingFlowCapacity.Colour2.Amber
+                        Case OpposingFlowCapacity.PeriodColour.Amber
                             afterGreen += _departures(index)
-                        Case OpposingFlowCapacity.Colour2.Red
+                        Case OpposingFlowCapacity.PeriodColour.Red
                             beforeGreen += _departures(index)
-                        Case OpposingFlowCapacity.Colour2.Blue
+                        Case OpposingFlowCapacity.PeriodColour.Blue
                             gapAccepting += _departures(index)
                     End Select
                 Next

@@ -15,7 +15,7 @@ Friend Class StoplineTimestep
 Public ReadOnly Occupancy As New Occupancy
 Public ReadOnly InFlow As New UnitFlowPCU
 
-Public Sub New(ByVal signalActualIn As [Boolean], ByVal signalEffectiveIn As [Boolean], ByVal resultPedPhaseIn As Colour2, ByVal resultGoFlowWithoutBlockingIn As UnitFlowPCU, ByVal resultGoFlowWithBlockingIn As UnitFlowPCU, ByVal resultOccupancyIn As Occupancy, ByVal resultEntryFlowIn As UnitFlowPCU, ByVal resultInFlowIn As UnitFlowPCU, ByVal resultOutFlowIn As UnitFlowPCU, ByVal justPiIn As [Boolean])
+Public Sub New(ByVal signalActualIn As [Boolean], ByVal signalEffectiveIn As [Boolean], ByVal resultPedPhaseIn As PeriodColour, ByVal resultGoFlowWithoutBlockingIn As UnitFlowPCU, ByVal resultGoFlowWithBlockingIn As UnitFlowPCU, ByVal resultOccupancyIn As Occupancy, ByVal resultEntryFlowIn As UnitFlowPCU, ByVal resultInFlowIn As UnitFlowPCU, ByVal resultOutFlowIn As UnitFlowPCU, ByVal justPiIn As [Boolean])
 MyBase.New(signalActualIn, signalEffectiveIn, resultPedPhaseIn, resultGoFlowWithoutBlockingIn, resultGoFlowWithBlockingIn, resultEntryFlowIn, resultOutFlowIn, justPiIn)
     Me.Occupancy = resultOccupancyIn
     Me.InFlow = resultInFlowIn

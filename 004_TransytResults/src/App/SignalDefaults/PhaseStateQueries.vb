@@ -66,10 +66,10 @@ Friend Class PhaseStateQueries
         Dim phaseData As PlanPhase = model.Phases(phase)
 
         For Each gp As PhaseGreenPeriod In phaseData.GreenPeriods
-            Dim greenState As Tier2 = gp.GetEffectiveGreenState
-            If (greenState = Tier2.FullCycle) Then
+            Dim greenState As EffectiveGreenState = gp.GetEffectiveGreenState
+            If (greenState = EffectiveGreenState.FullCycle) Then
                 Return Status.Green
-            ElseIf (greenState = Tier2.Zero) Then
+            ElseIf (greenState = EffectiveGreenState.Zero) Then
                 Return Status.Red
             End If
             Exit For

@@ -8,8 +8,8 @@ Namespace Capacity.Weaving
 ''' movement throws KeyNotFoundException.
 ''' </summary>
 Friend Class WeavingCoefficients
-    Private _coefficients As Dictionary(Of SelectionMode2, WeavingCoefficient)
-    Default Public ReadOnly Property opposition(movement As SelectionMode2) As WeavingCoefficient
+    Private _coefficients As Dictionary(Of WeavingMovement, WeavingCoefficient)
+    Default Public ReadOnly Property opposition(movement As WeavingMovement) As WeavingCoefficient
         Get
             Return _coefficients(movement)
         End Get
@@ -54,26 +54,26 @@ Friend Class WeavingCoefficients
 
 
         ' Uses Add, so a duplicate key throws ArgumentException instead of overwriting.
-        _coefficients = New Dictionary(Of SelectionMode2, WeavingCoefficient)
+        _coefficients = New Dictionary(Of WeavingMovement, WeavingCoefficient)
         'BC
-        Dim slopesBC As Dictionary(Of SelectionMode2, Double) = New Dictionary(Of SelectionMode2, Double)
-        slopesBC.Add(SelectionMode2.SingleItem, bcToAB)
-        slopesBC.Add(SelectionMode2.None, bcToBA)
-        _coefficients.Add(SelectionMode2.Extended, New WeavingCoefficient(New UnitFlowPCU(bcIntercept, Kind.Hours), slopesBC))
+        Dim slopesBC As Dictionary(Of WeavingMovement, Double) = New Dictionary(Of WeavingMovement, Double)
+        slopesBC.Add(WeavingMovement.SingleItem, bcToAB)
+        slopesBC.Add(WeavingMovement.None, bcToBA)
+        _coefficients.Add(WeavingMovement.Extended, New WeavingCoefficient(New UnitFlowPCU(bcIntercept, Kind.Hours), slopesBC))
 
         'BA
-        Dim slopesBA As Dictionary(Of SelectionMode2, Double) = New Dictionary(Of SelectionMode2, Double)
-        slopesBA.Add(SelectionMode2.SingleItem, baToBC)
-        slopesBA.Add(SelectionMode2.None, baToCB)
-        slopesBA.Add(SelectionMode2.Nodes, baToDA)
-        slopesBA.Add(SelectionMode2.All, baToAC)
-        _coefficients.Add(SelectionMode2.MultipleItems, New WeavingCoefficient(New UnitFlowPCU(baIntercept, Kind.Hours), slopesBA))
+        Dim slopesBA As Dictionary(Of WeavingMovement, Double) = New Dictionary(Of WeavingMovement, Double)
+        slopesBA.Add(WeavingMovement.SingleItem, baToBC)
+        slopesBA.Add(WeavingMovement.None, baToCB)
+        slopesBA.Add(WeavingMovement.Nodes, baToDA)
+        slopesBA.Add(WeavingMovement.All, baToAC)
+        _coefficients.Add(WeavingMovement.MultipleItems, New WeavingCoefficient(New UnitFlowPCU(baIntercept, Kind.Hours), slopesBA))
 
         'CB
-        Dim slopesCB As Dictionary(Of SelectionMode2, Double) = New Dictionary(Of SelectionMode2, Double)
-        slopesCB.Add(SelectionMode2.None, cbToBC)
-        slopesCB.Add(SelectionMode2.SingleItem, cbToBCAlt)
-        _coefficients.Add(SelectionMode2.All, New WeavingCoefficient(New UnitFlowPCU(cbIntercept, Kind.Hours), slopesCB))
+        Dim slopesCB As Dictionary(Of WeavingMovement, Double) = New Dictionary(Of WeavingMovement, Double)
+        slopesCB.Add(WeavingMovement.None, cbToBC)
+        slopesCB.Add(WeavingMovement.SingleItem, cbToBCAlt)
+        _coefficients.Add(WeavingMovement.All, New WeavingCoefficient(New UnitFlowPCU(cbIntercept, Kind.Hours), slopesCB))
     End Sub
     ''' <summary>
     ''' Splits the width across sides: BC slopes use the left width, BA slopes the right, and CB
@@ -115,27 +115,27 @@ Friend Class WeavingCoefficients
         Dim cbToBCAlt As Double = cbToBC
 
 
-        _coefficients = New Dictionary(Of SelectionMode2, WeavingCoefficient)
+        _coefficients = New Dictionary(Of WeavingMovement, WeavingCoefficient)
         'BC
-        Dim slopesBC As Dictionary(Of SelectionMode2, Double) = New Dictionary(Of SelectionMode2, Double)
-        slopesBC.Add(SelectionMode2.SingleItem, bcToAB)
-        slopesBC.Add(SelectionMode2.None, bcToBA)
+        Dim slopesBC As Dictionary(Of WeavingMovement, Double) = New Dictionary(Of WeavingMovement, Double)
+        slopesBC.Add(WeavingMovement.SingleItem, bcToAB)
+        slopesBC.Add(WeavingMovement.None, bcToBA)
 
-        _coefficients.Add(SelectionMode2.Extended, New WeavingCoefficient(New UnitFlowPCU(bcIntercept, Kind.Hours), slopesBC))
+        _coefficients.Add(WeavingMovement.Extended, New WeavingCoefficient(New UnitFlowPCU(bcIntercept, Kind.Hours), slopesBC))
 
         'BA
-        Dim slopesBA As Dictionary(Of SelectionMode2, Double) = New Dictionary(Of SelectionMode2, Double)
-        slopesBA.Add(SelectionMode2.SingleItem, baToBC)
-        slopesBA.Add(SelectionMode2.None, baToCB)
-        slopesBA.Add(SelectionMode2.Nodes, baToDA)
-        slopesBA.Add(SelectionMode2.All, baToAC)
-        _coefficients.Add(SelectionMode2.MultipleItems, New WeavingCoefficient(New UnitFlowPCU(baIntercept, Kind.Hours), slopesBA))
+        Dim slopesBA As Dictionary(Of WeavingMovement, Double) = New Dictionary(Of WeavingMovement, Double)
+        slopesBA.Add(WeavingMovement.SingleItem, baToBC)
+        slopesBA.Add(WeavingMovement.None, baToCB)
+        slopesBA.Add(WeavingMovement.Nodes, baToDA)
+        slopesBA.Add(WeavingMovement.All, baToAC)
+        _coefficients.Add(WeavingMovement.MultipleItems, New WeavingCoefficient(New UnitFlowPCU(baIntercept, Kind.Hours), slopesBA))
 
         'CB
-        Dim slopesCB As Dictionary(Of SelectionMode2, Double) = New Dictionary(Of SelectionMode2, Double)
-        slopesCB.Add(SelectionMode2.None, cbToBC)
-        slopesCB.Add(SelectionMode2.SingleItem, cbToBCAlt)
-        _coefficients.Add(SelectionMode2.All, New WeavingCoefficient(New UnitFlowPCU(cbIntercept, Kind.Hours), slopesCB))
+        Dim slopesCB As Dictionary(Of WeavingMovement, Double) = New Dictionary(Of WeavingMovement, Double)
+        slopesCB.Add(WeavingMovement.None, cbToBC)
+        slopesCB.Add(WeavingMovement.SingleItem, cbToBCAlt)
+        _coefficients.Add(WeavingMovement.All, New WeavingCoefficient(New UnitFlowPCU(cbIntercept, Kind.Hours), slopesCB))
     End Sub
 
 End Class
@@ -146,19 +146,19 @@ Namespace Capacity.Weaving
 ''' </summary>
 Friend Class WeavingCoefficient
     Private _intercept As UnitFlowPCU
-    Private _slopes As Dictionary(Of SelectionMode2, Double)
+    Private _slopes As Dictionary(Of WeavingMovement, Double)
     Public ReadOnly Property intercept() As UnitFlowPCU
         Get
             Return _intercept
         End Get
     End Property
-    Default Public ReadOnly Property slopes(movement As SelectionMode2) As Double
+    Default Public ReadOnly Property slopes(movement As WeavingMovement) As Double
         Get
             Return _slopes(movement)
         End Get
     End Property
     Public Sub New(interceptIn As UnitFlowPCU,
-                   slopesIn As Dictionary(Of SelectionMode2, Double))
+                   slopesIn As Dictionary(Of WeavingMovement, Double))
         _intercept = interceptIn
         _slopes = slopesIn
     End Sub

@@ -10,7 +10,7 @@ Namespace Cpdm.Cycles
         Public PotentialFlow As Double = 0
 
         ' Extra calculation parameters 
-        Public Period As OpposingFlowCapacity.Colour2 = OpposingFlowCapacity.Colour2.Black
+        Public Period As OpposingFlowCapacity.PeriodColour = OpposingFlowCapacity.PeriodColour.Black
 
         Public Sub New(inputDataIn As NetworkModel.ResettableFlowState)
             MyBase.New(inputDataIn)

@@ -28,17 +28,17 @@ Namespace Model.PedestrianCrossing
             'Potential outflows
             Dim potentialOutFlowPcu As FrameworkModelUnits.Flow.UnitFlowPCU = OpposingFlowCapacity.SaturationFlowCalculator.ComputeSaturationFlow(delaysPedestrians.Queue, walkOnRedData._crossingWidth.metre)
 
-            Dim pedIntergreenPeriod As OpposingFlowCapacity.Colour2 = PedestrianOpposingTraffics.GetPeriod(timestep)
+            Dim pedIntergreenPeriod As OpposingFlowCapacity.PeriodColour = PedestrianOpposingTraffics.GetPeriod(timestep)
             ' The period is recorded on the timestep results so later code can see which branch
             ' was taken.
             pedestrianStopline.Timesteps2(timestep).Period = pedIntergreenPeriod
 
             Select Case pedIntergreenPeriod
-                Case OpposingFlowCapacity.Colour2.Green     'If there is a demand Then the demand is always filtered, but in this instance, the demand is nothing
+                Case OpposingFlowCapacity.PeriodColour.Green     'If there is a demand Then the demand is always filtered, but in this instance, the demand is nothing
                     Return potentialOutFlowPcu
-                Case OpposingFlowCapacity.Colour2.Red  'I have realised that Intergreen does not increase the pedestrian demand. The PedestrianFilteredOutFlow follows the Opposing traffic flow, but this can never follw the pedestrian demand
+                Case OpposingFlowCapacity.PeriodColour.Red  'I have realised that Intergreen does not increase the pedestrian demand. The PedestrianFilteredOutFlow follows the Opposing traffic flow, but this can never follw the pedestrian demand
                     Return potentialOutFlowPcu
-                Case OpposingFlowCapacity.Colour2.Amber, OpposingFlowCapacity.Colour2.Blue
+                Case OpposingFlowCapacity.PeriodColour.Amber, OpposingFlowCapacity.PeriodColour.Blue
                     Return CrossingFlowCalculator.ComputeIntergreenFlow(pedestrianStopline, timestep, delaysPedestrians, potentialOutFlowPcu, pedIntergreenPeriod)
             End Select
 
@@ -51,7 +51,7 @@ Namespace Model.PedestrianCrossing
         ''' share is weighted by the crossing probability, and the sums drive the queued and free
         ''' parts of the departures.
         ''' </summary>
-        Private Shared Function ComputeIntergreenFlow(pedestrianStopline As Model.Pedestrians.PedestrianStopline, timestep As Integer, queueDelay As Model.Pedestrians.PedestrianStopline.QueueDelayResult, potentialOutFlow As FrameworkModelUnits.Flow.UnitFlowPCU, period As OpposingFlowCapacity.Colour2) As FrameworkModelUnits.Flow.UnitFlowPCU
+        Private Shared Function ComputeIntergreenFlow(pedestrianStopline As Model.Pedestrians.PedestrianStopline, timestep As Integer, queueDelay As Model.Pedestrians.PedestrianStopline.QueueDelayResult, potentialOutFlow As FrameworkModelUnits.Flow.UnitFlowPCU, period As OpposingFlowCapacity.PeriodColour) As FrameworkModelUnits.Flow.UnitFlowPCU
             'I have found that the average arrivals will be higher than average departures.
             'We cannot predict the average periods, when we cannot predict the average arrivals made during an intergreen Period.
 
@@ -119,9 +119,9 @@ Namespace Model.PedestrianCrossing
                     Dim crossingProbability As Double = 0
                     ' Empty and MixedTraffic currently use the same call. Any other period leaves
                     ' the crossing probability at zero.
-                    If period = OpposingFlowCapacity.Colour2.Blue Then
+                    If period = OpposingFlowCapacity.PeriodColour.Blue Then
                         crossingProbability = OpposingFlowCapacity.LogisticModel.ComputeLogitProbability(stopPedestrianSafetyMargin, walkOnRedData._crossingWidth, CT_Condition, walkOnRedData._laneCount, linkTimestep24hr, walkOnRedData._trafficDirection, walkOnRedData._impairedShare, opposingTrafficSafetyMargin, walkOnRedData._lookDirection, walkOnRedData._crossingStyle, walkOnRedData._adultShare, walkOnRedData._over60Share)
-                    ElseIf period = OpposingFlowCapacity.Colour2.Amber Then
+                    ElseIf period = OpposingFlowCapacity.PeriodColour.Amber Then
                         crossingProbability = OpposingFlowCapacity.LogisticModel.ComputeLogitProbability(stopPedestrianSafetyMargin, walkOnRedData._crossingWidth, CT_Condition, walkOnRedData._laneCount, linkTimestep24hr, walkOnRedData._trafficDirection, walkOnRedData._impairedShare, opposingTrafficSafetyMargin, walkOnRedData._lookDirection, walkOnRedData._crossingStyle, walkOnRedData._adultShare, walkOnRedData._over60Share)
                     Else
                         'Do nothing
@@ -228,7 +228,7 @@ Namespace Model.PedestrianCrossing
         Private _stopline As Model.Pedestrians.PedestrianStopline
 
         Private _approaches() As ApproachFlow
-        Private _periods() As OpposingFlowCapacity.Colour2
+        Private _periods() As OpposingFlowCapacity.PeriodColour
         Private _averageTime As Duration    'The Pedestrian Opposing Traffic Intergreen Start Buffer Time
 
         Public Sub New(pedestrianStoplineIn As Model.Pedestrians.PedestrianStopline)
@@ -270,7 +270,7 @@ Namespace Model.PedestrianCrossing
             Return Me._approaches(timestep)
         End Function
 
-        Public Function GetPeriod(timestep As Integer) As OpposingFlowCapacity.Colour2
+        Public Function GetPeriod(timestep As Integer) As OpposingFlowCapacity.PeriodColour
             Return Me._periods(timestep)
         End Function
 
@@ -425,19 +425,19 @@ Namespace Model.PedestrianCrossing
         ''' Forward is checked before backward, so a step that is clear both ways is classed as
         ''' Pedestrians.
         ''' </summary>
-        Private Shared Function ClassifyPeriod(pedestrianStopline As Model.Pedestrians.PedestrianStopline, timestep As Integer) As OpposingFlowCapacity.Colour2
-            Dim result As OpposingFlowCapacity.Colour2
+        Private Shared Function ClassifyPeriod(pedestrianStopline As Model.Pedestrians.PedestrianStopline, timestep As Integer) As OpposingFlowCapacity.PeriodColour
+            Dim result As OpposingFlowCapacity.PeriodColour
 
             If pedestrianStopline.Timesteps(timestep).Input._isEnabled Then
-                result = OpposingFlowCapacity.Colour2.Green
+                result = OpposingFlowCapacity.PeriodColour.Green
             Else
                 If OpposingTrafficCache.ReachesGreenForward(pedestrianStopline, timestep) Then
-                    result = OpposingFlowCapacity.Colour2.Red
+                    result = OpposingFlowCapacity.PeriodColour.Red
                 Else
                     If OpposingTrafficCache.ReachesGreenBackward(pedestrianStopline, timestep) Then
-                        result = OpposingFlowCapacity.Colour2.Amber
+                        result = OpposingFlowCapacity.PeriodColour.Amber
                     Else
-                        result = OpposingFlowCapacity.Colour2.Blue
+                        result = OpposingFlowCapacity.PeriodColour.Blue
                     End If
                 End If
             End If

@@ -9,7 +9,7 @@ Public Class StoplineTimestepBase
 
     Public ReadOnly SignalActual As Boolean
 
-    Public ReadOnly PedPhase As OpposingFlowCapacity.Colour2
+    Public ReadOnly PedPhase As OpposingFlowCapacity.PeriodColour
 
     Public ReadOnly OutFlow As FrameworkModelUnits.Flow.UnitFlowPCU
 
@@ -21,7 +21,7 @@ Public Class StoplineTimestepBase
 
     Public Sub New(signalActualIn As Boolean,
                    signalEffectiveIn As Boolean,
-                   resultPedPhaseIn As OpposingFlowCapacity.Colour2,
+                   resultPedPhaseIn As OpposingFlowCapacity.PeriodColour,
                    resultGoFlowWithoutBlockingIn As FrameworkModelUnits.Flow.UnitFlowPCU,
                    resultGoFlowWithBlockingIn As FrameworkModelUnits.Flow.UnitFlowPCU,
                    resultEntryFlowIn As FrameworkModelUnits.Flow.UnitFlowPCU,

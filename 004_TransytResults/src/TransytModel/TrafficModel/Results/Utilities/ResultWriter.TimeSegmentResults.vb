@@ -42,9 +42,9 @@ Partial Public Class ResultWriter
 
                 Dim capacityResults As IStoplineDetailedResults = network.Stoplines(stopline).results
                 WriteTrafficStreamResults(index, stream, stopline, capacityResults, laneUsageResults)
-                WriteEmptyStreamResults(index, stream, stopline, capacityResults, laneUsageResults, FlowType2.Normal)
-                WriteEmptyStreamResults(index, stream, stopline, capacityResults, laneUsageResults, FlowType2.Bus)
-                WriteEmptyStreamResults(index, stream, stopline, capacityResults, laneUsageResults, FlowType2.Tram)
+                WriteEmptyStreamResults(index, stream, stopline, capacityResults, laneUsageResults, TrafficKind.Normal)
+                WriteEmptyStreamResults(index, stream, stopline, capacityResults, laneUsageResults, TrafficKind.Bus)
+                WriteEmptyStreamResults(index, stream, stopline, capacityResults, laneUsageResults, TrafficKind.Tram)
             Next
         Next
 

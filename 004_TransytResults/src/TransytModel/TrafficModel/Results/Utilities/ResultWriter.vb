@@ -456,7 +456,7 @@ Partial Public Class ResultWriter
     ''' Writes the per-type result (bus, tram or normal) for a stream, using only the lane usages
     ''' whose traffic type matches.
     ''' </summary>
-    Public Shared Sub WriteEmptyStreamResults(timeSegmentIndex As Integer, trafficStream As TrafficStream, link As CtmLink, capacityResults As IStoplineDetailedResults, laneUsageResults As List(Of IStoplineResults), trafficType As FlowType2)
+    Public Shared Sub WriteEmptyStreamResults(timeSegmentIndex As Integer, trafficStream As TrafficStream, link As CtmLink, capacityResults As IStoplineDetailedResults, laneUsageResults As List(Of IStoplineResults), trafficType As TrafficKind)
         Dim resultsForTrafficType As New List(Of IStoplineResults)
         For Each lu As IStoplineResults In laneUsageResults
             ' A lane usage's traffic type comes from its first upstream source, or from its
@@ -476,11 +476,11 @@ Partial Public Class ResultWriter
         ' Only Bus, Tram and Normal have a result slot. Any other type throws before any field is
         ' written.
         Select Case trafficType
-            Case FlowType2.Bus
+            Case TrafficKind.Bus
                 vehicleResults = trafficStream.GetBusResultAt(timeSegmentIndex)
-            Case FlowType2.Tram
+            Case TrafficKind.Tram
                 vehicleResults = trafficStream.GetTramResultAt(timeSegmentIndex)
-            Case FlowType2.Normal
+            Case TrafficKind.Normal
                 vehicleResults = trafficStream.GetNormalResultAt(timeSegmentIndex)
             Case Else
                 Throw New Exception("Unsupported Traffic Type")

@@ -1,5 +1,5 @@
 Namespace OpposingFlowCapacity
-    Public Enum Colour2
+    Public Enum PeriodColour
         ''' <summary>
         ''' Black is 0, so it is the default for an unset colour.
         ''' </summary>

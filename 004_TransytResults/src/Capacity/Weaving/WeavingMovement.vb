@@ -1,6 +1,6 @@
 Namespace Capacity.Weaving
 
-    Friend Enum SelectionMode2
+    Friend Enum WeavingMovement
         ''' <summary>
         ''' None is 0, so an unset selection mode reads as None.
         ''' </summary>
