@@ -42,11 +42,11 @@ Public Class FileTextTests
 
     <Fact>
     Public Sub OnlyFilesOfOtherVersionsAreUpgraded()
-        Assert.Equal(UpgradeMessages2.MessageLevel.None, UpgradeMessages2.CompareVersions("16.1.2.3", "16.1.2.3"))
-        Assert.Equal(UpgradeMessages2.MessageLevel.Change, UpgradeMessages2.CompareVersions("16.0.9.1", "16.1.2.3"))
-        Assert.Equal(UpgradeMessages2.MessageLevel.Warning, UpgradeMessages2.CompareVersions("15.5.1.0", "16.1.2.3"))
-        Assert.Equal(UpgradeMessages2.MessageLevel.Information, UpgradeMessages2.CompareVersions("17.0.0.0", "16.1.2.3"))
-        Assert.Equal(UpgradeMessages2.MessageLevel.Warning, UpgradeMessages2.CompareVersions("", "16.1.2.3"))
+        Assert.Equal(XmlUpgrader.MessageLevel.None, XmlUpgrader.CompareVersions("16.1.2.3", "16.1.2.3"))
+        Assert.Equal(XmlUpgrader.MessageLevel.Change, XmlUpgrader.CompareVersions("16.0.9.1", "16.1.2.3"))
+        Assert.Equal(XmlUpgrader.MessageLevel.Warning, XmlUpgrader.CompareVersions("15.5.1.0", "16.1.2.3"))
+        Assert.Equal(XmlUpgrader.MessageLevel.Information, XmlUpgrader.CompareVersions("17.0.0.0", "16.1.2.3"))
+        Assert.Equal(XmlUpgrader.MessageLevel.Warning, XmlUpgrader.CompareVersions("", "16.1.2.3"))
     End Sub
 
     <Fact>

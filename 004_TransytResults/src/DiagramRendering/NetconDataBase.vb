@@ -29,7 +29,7 @@ Public MustInherit Class NetconDataBase
     Private _camera3D As PerspectiveCamera
     Private _camera As CameraControllerBase
     Private _hoverModeTT As TooltipTool
-    Private _selectionMode As SelectionMode2
+    Private _selectionMode As DiagramSelectionMode
     Private _backdropSelectionMode As BackdropSelectionMode
     Private _rectSelectionTool As RectSelectionTool
     Private _rectZoomTool As RectZoomTool
@@ -62,7 +62,7 @@ Public MustInherit Class NetconDataBase
         _backdropSelectionMode = New BackdropSelectionMode(Me)
         _rectSelectionTool = New RectSelectionTool(Me)
         _rectZoomTool = New RectZoomTool(Me)
-        _selectionMode = New SelectionMode2(Me)
+        _selectionMode = New DiagramSelectionMode(Me)
 
         _templates = CreateTemplates()
 
@@ -134,7 +134,7 @@ Public MustInherit Class NetconDataBase
         End Get
     End Property
 
-    Public ReadOnly Property SelectionMode As SelectionMode2
+    Public ReadOnly Property SelectionMode As DiagramSelectionMode
         Get
             Return _selectionMode
         End Get

@@ -82,7 +82,7 @@ Partial Friend Class ctrGraphSpecialised
     ''' series throws instead of drawing an empty graph.
     ''' </summary>
     Public Sub PlotSeries(ByVal titleText As String, ByVal xAxisLabel As String, ByVal yAxisLabel As String, ByVal series As Graphing.GraphSeries, ByVal startTime As Integer, ByVal endTime As Integer, ByVal infoBoxIn As Graphing.InfoBox, ByVal timeStepLength As Double)
-        Dim collection As New Graphing.GraphListCollection2
+        Dim collection As New Graphing.XYGraphSeriesList
         If series Is Nothing Then
             Throw New ArgumentException("The graph list cannot be nothing")
         End If
@@ -92,7 +92,7 @@ Partial Friend Class ctrGraphSpecialised
     End Sub
 
     Private _infoBox As Graphing.InfoBox
-    Public Sub RenderToImage(ByVal titleText As String, ByVal xAxisLabel As String, ByVal yAxisLabel As String, ByVal graphLists As Graphing.GraphListCollection2, ByVal startTime As Integer, ByVal endTime As Integer, ByVal infoBoxIn As Graphing.InfoBox, ByVal timeStepLength As Double)
+    Public Sub RenderToImage(ByVal titleText As String, ByVal xAxisLabel As String, ByVal yAxisLabel As String, ByVal graphLists As Graphing.XYGraphSeriesList, ByVal startTime As Integer, ByVal endTime As Integer, ByVal infoBoxIn As Graphing.InfoBox, ByVal timeStepLength As Double)
         _drawnImage = New Bitmap(picGraph.Width, picGraph.Height, Imaging.PixelFormat.Format32bppPArgb)
         Dim gfx As Graphics = Graphics.FromImage(_drawnImage)
         ' _clientRect is reset to the full picture box before each draw because DrawGraph shrinks
@@ -107,7 +107,7 @@ Partial Friend Class ctrGraphSpecialised
         picGraph.Image = _displayedImage
     End Sub
 
-    Public Sub DrawGraph(ByVal titleText As String, ByVal xAxisLabel As String, ByVal yAxisLabel As String, ByVal graphLists As Graphing.GraphListCollection2, ByVal startTime As Integer, ByVal endTime As Integer, ByVal infoBoxIn As Graphing.InfoBox, ByVal gfx As Graphics, ByVal timeStepLength As Double)
+    Public Sub DrawGraph(ByVal titleText As String, ByVal xAxisLabel As String, ByVal yAxisLabel As String, ByVal graphLists As Graphing.XYGraphSeriesList, ByVal startTime As Integer, ByVal endTime As Integer, ByVal infoBoxIn As Graphing.InfoBox, ByVal gfx As Graphics, ByVal timeStepLength As Double)
         Me.Enabled = True
         ' An empty or missing collection leaves every stored title, time and info box value from
         ' the previous draw untouched.

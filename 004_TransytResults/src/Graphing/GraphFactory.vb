@@ -41,7 +41,7 @@ Module GraphFactory
             XYGraph.Width = SizeIn.Width
             Dim newGraphInfo As GraphBase
             newGraphInfo = GraphFactory.SetupGraph(DataFileIn, XYGraph, XParameterIn, YParameterListIn)
-            Dim graphListIn As GraphListCollection2
+            Dim graphListIn As XYGraphSeriesList
             ' The series collection must exist before RunGraph, which fills it point by point.
             graphListIn = GraphFactory.CreateSeriesCollection(graphTypeIn, YParameterListIn)
             GraphFactory.RunGraph(swTransytIn, DataFileIn, newGraphInfo, XParameterIn, YParameterListIn, graphListIn)
@@ -59,7 +59,7 @@ Module GraphFactory
                                  ByVal newGraphInfoIn As GraphBase,
                                  ByVal XParameterIn As OptimiserAnalysis.XParameter,
                                  ByVal YParameterListIn As List(Of OptimiserAnalysis.ResultTarget),
-                                 ByVal graphListInIN As GraphListCollection2)
+                                 ByVal graphListInIN As XYGraphSeriesList)
 
         Dim SetupInfo As New GraphRunContext(DataFileIn,
                                       XParameterIn,
@@ -76,8 +76,8 @@ Module GraphFactory
     ''' One scatter series per Y parameter, in list order. GenerateGraphPoints pairs series and
     ''' parameters by index, so this order must match YParameterList.
     ''' </summary>
-    Private Function CreateSeriesCollection(ByVal graphType As Choice, ByVal yParameterList As List(Of OptimiserAnalysis.ResultTarget)) As GraphListCollection2
-        Dim graphListCollectionOut As New GraphListCollection2
+    Private Function CreateSeriesCollection(ByVal graphType As Choice, ByVal yParameterList As List(Of OptimiserAnalysis.ResultTarget)) As XYGraphSeriesList
+        Dim graphListCollectionOut As New XYGraphSeriesList
         For Each objParameter As OptimiserAnalysis.ResultTarget In yParameterList
             ' Refresh comes first so SimpleName and Colour are current when read.
             objParameter.Refresh()
@@ -325,7 +325,7 @@ Module GraphFactory
         Private m_datafile As Framework.DataFileNS.DataFile
         Private m_XParameter As OptimiserAnalysis.XParameter
         Private m_YParameterList As List(Of OptimiserAnalysis.ResultTarget)
-        Private m_graphListCollection As GraphListCollection2
+        Private m_graphListCollection As XYGraphSeriesList
 
         ReadOnly Property DataFile As Framework.DataFileNS.DataFile
             Get
@@ -345,7 +345,7 @@ Module GraphFactory
             End Get
         End Property
 
-        ReadOnly Property GraphListCollection As GraphListCollection2
+        ReadOnly Property GraphListCollection As XYGraphSeriesList
             Get
                 Return Me.m_graphListCollection
             End Get
@@ -354,7 +354,7 @@ Module GraphFactory
         Sub New(ByVal datafileIn As Framework.DataFileNS.DataFile,
                 ByVal XParameterIn As OptimiserAnalysis.XParameter,
                 ByVal YParameterListIn As List(Of OptimiserAnalysis.ResultTarget),
-                ByVal graphListCollectionIn As GraphListCollection2)
+                ByVal graphListCollectionIn As XYGraphSeriesList)
             Me.m_datafile = datafileIn
             Me.m_XParameter = XParameterIn
             Me.m_YParameterList = YParameterListIn

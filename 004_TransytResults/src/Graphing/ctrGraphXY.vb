@@ -6,7 +6,7 @@ Namespace Graphing
 Friend Class ctrGraphXY
     Inherits ctrGraphBase
 
-    Public Sub RenderGraph(ByVal graphTitle As String, ByVal xAxisTitle As String, ByVal yAxisTitle As String, ByVal seriesList As GraphListCollection2)
+    Public Sub RenderGraph(ByVal graphTitle As String, ByVal xAxisTitle As String, ByVal yAxisTitle As String, ByVal seriesList As XYGraphSeriesList)
         ' A Bitmap cannot have a zero dimension, so a collapsed control is skipped.
         If picGraph.Width = 0 Or picGraph.Height = 0 Then Exit Sub
         _drawnImage = New Bitmap(picGraph.Width, picGraph.Height)

@@ -2,7 +2,7 @@ Imports Localisation
 
 Namespace PadlockControls
 Public Class PadlockControl
-    Inherits Control2
+    Inherits PadlockControlBase
 
     'A two-state padlock for a data screen.  Locked, the screen keeps showing its current item
     'when the selection moves elsewhere; unlocked, it follows the selection.

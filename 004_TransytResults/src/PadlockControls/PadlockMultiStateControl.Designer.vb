@@ -1,7 +1,7 @@
 Namespace PadlockControls
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class PadlockMultiStateControl
-    Inherits Control2
+    Inherits PadlockControlBase
 
     'UserControl overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

@@ -2,7 +2,7 @@ Imports Localisation
 
 Namespace PadlockControls
 Public Class PadlockMultiStateControl
-    Inherits Control2
+    Inherits PadlockControlBase
 
     'THIS will let me put a padlock on a grid.  When the Grid has an ItemLink on it, the padlock locks it to the
     'Current Item (unless the user clicks).  When it has a set of rows, it locks it to the set of rows.

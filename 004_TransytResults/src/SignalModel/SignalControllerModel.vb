@@ -1139,7 +1139,7 @@ Namespace SignalModel
         Private Sub DeriveClearance(ByVal fromPhase As PlanPhase, ByVal toPhase As PlanPhase, ByVal intergreen As Integer, ByVal clearanceTime As Integer)
             ' Clearance is the source here, so the intergreen loaded for this pair is overwritten.
             ' It is set to -1 when the clearance is unset.
-            If App.SignalDefaults.SignalDefaults2._debugEnabled Then
+            If App.SignalDefaults.SignalDefaultSettings._debugEnabled Then
                 If clearanceTime >= 0 Then
                     Dim num As Integer = -1
 

@@ -16,8 +16,8 @@ Friend Class PlotBuilder
     Private _tddController As TddController = Nothing
     Private _greenPeriods As GreenPeriodProvider = Nothing
     Private _dataFile As TRANSYT.DataFileNS.DataFileTransyt = Nothing
-    Private Function BuildCellPlot(linkGroups As List(Of LinkGroup), applyThreshold As Boolean) As GraphListCollection2
-        Dim plotList As GraphListCollection2
+    Private Function BuildCellPlot(linkGroups As List(Of LinkGroup), applyThreshold As Boolean) As XYGraphSeriesList
+        Dim plotList As XYGraphSeriesList
         ' Uses the locked time segment when the control locks one, else the current one. If that
         ' segment has no results, the method returns Nothing.
         Dim num_link_utilisation_per_timeseg As Integer = _dataFile.TimeSegmentManager.CurrentTimeSegment
@@ -32,7 +32,7 @@ Friend Class PlotBuilder
         End If
         ' cycle flow unit
         Dim cycle_flow_unit As UnitFlowPCU
-        plotList = New GraphListCollection2
+        plotList = New XYGraphSeriesList
         ' Seeded with a small non-zero flow. The first pass folds every cell flow of every group
         ' into it, and the second pass divides by its hourly value to scale flows to 0 to 255.
         cycle_flow_unit = New UnitFlowPCU(0.00001, Cpdm.Units.Kind.Hours)
@@ -301,9 +301,9 @@ Friend Class PlotBuilder
     End Function
 
 
-    Public Function BuildDispersionPlot(linkGroups As List(Of LinkGroup), usePhaseIntervals As Boolean, projectPhaseWindows As Boolean, includeInterGreen As Boolean) As GraphListCollection2
+    Public Function BuildDispersionPlot(linkGroups As List(Of LinkGroup), usePhaseIntervals As Boolean, projectPhaseWindows As Boolean, includeInterGreen As Boolean) As XYGraphSeriesList
         Dim time As Double = 0
-        Dim timeDetails As New GraphListCollection2
+        Dim timeDetails As New XYGraphSeriesList
         Dim firstItem As ControlItem = Nothing
         Dim secondItem As ControlItem = Nothing
         Dim _dispersionTimesList As New List(Of TimeWindow)
@@ -500,26 +500,26 @@ Friend Class PlotBuilder
     'Creates Visualisation Links for Start of Red and Start of Green
     'Creates Visualisation Links for start and end of red if ShowDispersion is true
     ''</Summary>
-    Public Function BuildPlot(linkGroups As List(Of LinkGroup), plotWeight As Weight, includeInterGreen As Boolean) As GraphListCollection2
+    Public Function BuildPlot(linkGroups As List(Of LinkGroup), plotWeight As Weight, includeInterGreen As Boolean) As XYGraphSeriesList
         ' Lightest carries bands with their shift, Light projects the upstream phase windows, and
         ' Normal uses each upstream item's phase intervals. Heavy and Heaviest draw the cell
         ' plot without and with the flow threshold. Any other value returns Nothing.
         Dim plotType As Weight = plotWeight
         Select Case plotType
             Case Weight.Lightest
-                Dim timeDetails As GraphListCollection2 = BuildDispersionPlot(linkGroups, False, False, includeInterGreen)
+                Dim timeDetails As XYGraphSeriesList = BuildDispersionPlot(linkGroups, False, False, includeInterGreen)
                 Return timeDetails
             Case Weight.Light
-                Dim timeDetails As GraphListCollection2 = BuildDispersionPlot(linkGroups, False, True, includeInterGreen)
+                Dim timeDetails As XYGraphSeriesList = BuildDispersionPlot(linkGroups, False, True, includeInterGreen)
                 Return timeDetails
             Case Weight.Normal
-                Dim timeDetails As GraphListCollection2 = BuildDispersionPlot(linkGroups, True, False, includeInterGreen)
+                Dim timeDetails As XYGraphSeriesList = BuildDispersionPlot(linkGroups, True, False, includeInterGreen)
                 Return timeDetails
             Case Weight.Heavy
-                Dim timeDetails As GraphListCollection2 = BuildCellPlot(linkGroups, False)
+                Dim timeDetails As XYGraphSeriesList = BuildCellPlot(linkGroups, False)
                 Return timeDetails
             Case Weight.Heaviest
-                Dim timeDetails As GraphListCollection2 = BuildCellPlot(linkGroups, True)
+                Dim timeDetails As XYGraphSeriesList = BuildCellPlot(linkGroups, True)
                 Return timeDetails
         End Select
 

@@ -27,7 +27,7 @@ Friend Class RangeChecker
         App.Common.AppState.StatusManager.ResetStatus()
 
         ' Display the alerts
-        App.Serialization.UpgradeMessages2.ShowChanges(currentFile.Data.AttVersionLastSavedFrom.Value, Not bFix, oAlert)
+        App.Serialization.XmlUpgrader.ShowChanges(currentFile.Data.AttVersionLastSavedFrom.Value, Not bFix, oAlert)
 
     End Sub
 

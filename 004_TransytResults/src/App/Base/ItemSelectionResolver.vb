@@ -17,11 +17,11 @@ Friend Class ItemSelectionResolver
 	''' This path goes through ResolveSelectionCore. ResolveSelectionWithLock is separate and is not
 	''' called from here.
 	''' </summary>
-	Public Function ResolveSelection(ByVal dataFile As DataFile, ByVal activeElement As ActiveElement, ByVal lockControl As Control2, ByVal itemKinds As List(Of DataItemKind)) As ActiveElement
+	Public Function ResolveSelection(ByVal dataFile As DataFile, ByVal activeElement As ActiveElement, ByVal lockControl As PadlockControlBase, ByVal itemKinds As List(Of DataItemKind)) As ActiveElement
 		Return ResolveSelectionCore(dataFile, activeElement, lockControl, itemKinds)
 	End Function
 
-	Public Function ResolveSelectionWithLock(ByVal dataFile As DataFile, ByVal activeElement As ActiveElement, ByVal lockControl As Control2, ByVal itemKinds As List(Of DataItemKind)) As ActiveElement
+	Public Function ResolveSelectionWithLock(ByVal dataFile As DataFile, ByVal activeElement As ActiveElement, ByVal lockControl As PadlockControlBase, ByVal itemKinds As List(Of DataItemKind)) As ActiveElement
 		Dim padlockControl As PadlockControl = Nothing
 		Dim padlockMultiStateControl As PadlockMultiStateControl = Nothing
 		If TypeOf lockControl Is PadlockControl Then
@@ -103,7 +103,7 @@ Friend Class ItemSelectionResolver
 		Return activeElement
 	End Function
 
-	Public Function ResolveSelectionCore(ByVal dataFile As DataFile, ByVal activeElement As ActiveElement, ByVal lockControl As Control2, ByVal itemKinds As List(Of DataItemKind)) As ActiveElement
+	Public Function ResolveSelectionCore(ByVal dataFile As DataFile, ByVal activeElement As ActiveElement, ByVal lockControl As PadlockControlBase, ByVal itemKinds As List(Of DataItemKind)) As ActiveElement
 		' A Nothing data file always gives Nothing, whatever the lock state.
 		If dataFile Is Nothing Then
 			Return Nothing

@@ -23,8 +23,8 @@ Namespace App.Graphs
         ''' Profile B is filled only by the change graph. cellPosition is used only for the cell
         ''' graph.
         ''' </summary>
-        Public Shared Function BuildFlowGraph(ByVal dataFileTransyt As DataFileTransyt, ByVal network As SignalizedNetwork, ByVal graphType As frmGraphFlow.FlowGraphType, ByVal enumFlowGraphUnits As App_Options_TRANSYT.EnumFlowGraphUnits, ByVal stepOffset As Integer, ByVal run As Integer, ByVal iObject As Object, ByVal cellPosition As Double) As GraphListCollection2
-            Dim returnValue As New GraphListCollection2
+        Public Shared Function BuildFlowGraph(ByVal dataFileTransyt As DataFileTransyt, ByVal network As SignalizedNetwork, ByVal graphType As frmGraphFlow.FlowGraphType, ByVal enumFlowGraphUnits As App_Options_TRANSYT.EnumFlowGraphUnits, ByVal stepOffset As Integer, ByVal run As Integer, ByVal iObject As Object, ByVal cellPosition As Double) As XYGraphSeriesList
+            Dim returnValue As New XYGraphSeriesList
 
             Dim intsteps As Integer = network.TimeSteps
             Dim profileA As New ScatterSeries(Choice.InOutProfile, "Profile A")

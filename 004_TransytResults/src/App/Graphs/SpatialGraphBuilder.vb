@@ -26,9 +26,9 @@ Namespace App.Graphs
         ''' <param name="EnumValueType">Value to display</param>
         ''' <param name="SpatialGraphUnits">Units of the distance axis</param>
         ''' <param name="TimestepStart"></param>
-        Public Shared Function BuildSpatialGraph(dataFile As DataFileTransyt, TransytNetworkIn As SignalizedNetwork, EnumValueType As frmGraphSpatial.SpatialGraphValue, SpatialGraphUnits As EnumSpatialGraphUnits, TimestepStart As Integer, linkID As Integer, sltin As Object) As GraphListCollection2
+        Public Shared Function BuildSpatialGraph(dataFile As DataFileTransyt, TransytNetworkIn As SignalizedNetwork, EnumValueType As frmGraphSpatial.SpatialGraphValue, SpatialGraphUnits As EnumSpatialGraphUnits, TimestepStart As Integer, linkID As Integer, sltin As Object) As XYGraphSeriesList
             'Create graph
-            Dim SpatialData_data = New GraphListCollection2()
+            Dim SpatialData_data = New XYGraphSeriesList()
             ' Every cell at every time step becomes one short vertical segment of this series,
             ' coloured by that cell's value.
             Dim Spatial_Line As New ScatterSeries(Choice.Line, "")

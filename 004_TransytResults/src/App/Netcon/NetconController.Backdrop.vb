@@ -439,7 +439,7 @@ Namespace App.Netcon
         End Function
     End Class
 
-    Public Class SelectionMode2
+    Public Class DiagramSelectionMode
         Inherits InteractionBase
 
         Private _netconData As NetconDataBase = Nothing

@@ -19,10 +19,10 @@ Namespace App.RouteCreation
             attVersionSavedFrom = dataFile.Data.AttVersionLastSavedFrom.Value
 
             ' Needs to be upgraded.
-            Select Case App.Serialization.UpgradeMessages2.CompareVersions(attVersionSavedFrom, "15.5.1.0")
+            Select Case App.Serialization.XmlUpgrader.CompareVersions(attVersionSavedFrom, "15.5.1.0")
                 ' Only the Change and Warning results trigger the upgrade. Any other result
                 ' leaves the file as saved.
-                Case App.Serialization.UpgradeMessages2.MessageLevel.Change, App.Serialization.UpgradeMessages2.MessageLevel.Warning
+                Case App.Serialization.XmlUpgrader.MessageLevel.Change, App.Serialization.XmlUpgrader.MessageLevel.Warning
                     '16.4.3.1 - Align bus and tram accel defaults, if equal previous default change to new default
                     Dim transytFile As Global.TRANSYT.DataFileNS.DataFileTransyt = CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt)
                     ' Only the network-wide bus and tram parameters are changed. Per-stream and
@@ -31,8 +31,8 @@ Namespace App.RouteCreation
                     SetAccelForOneTo16415(transytFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters)
             End Select
 
-            Select Case App.Serialization.UpgradeMessages2.CompareVersions(attVersionSavedFrom, "15.5.2.0")
-                Case App.Serialization.UpgradeMessages2.MessageLevel.Change, App.Serialization.UpgradeMessages2.MessageLevel.Warning
+            Select Case App.Serialization.XmlUpgrader.CompareVersions(attVersionSavedFrom, "15.5.2.0")
+                Case App.Serialization.XmlUpgrader.MessageLevel.Change, App.Serialization.XmlUpgrader.MessageLevel.Warning
                     '16.5.1.2 - Turn off UseChileanPDM for all older files
                     Dim transytFile As Global.TRANSYT.DataFileNS.DataFileTransyt = CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt)
                     ' The option is forced off whatever value was saved.

@@ -12,7 +12,7 @@ Namespace App.Serialization
 
         Private _utilXml As SchemaNodeHelper = New SchemaNodeHelper
         Private _utilXmlValidation As XmlDocumentNormalizer = New XmlDocumentNormalizer
-        Private _utilXmlFixer As UpgradeMessages2 = New UpgradeMessages2
+        Private _utilXmlFixer As XmlUpgrader = New XmlUpgrader
         Private _utilXmlFixerPrompt As MessageHandlerBase = New MessageHandlerBase
 
         ''' <summary>Paths and default values of schema items.</summary>
@@ -38,11 +38,11 @@ Namespace App.Serialization
         End Property
 
         ''' <summary>Upgrades documents saved by other versions before they are loaded.</summary>
-        Public Property UtilXmlFixer As UpgradeMessages2
+        Public Property UtilXmlFixer As XmlUpgrader
             Get
                 Return _utilXmlFixer
             End Get
-            Set(ByVal value As UpgradeMessages2)
+            Set(ByVal value As XmlUpgrader)
                 If value Is Nothing Then Throw New Exception("Item Cannot be Null!")
                 _utilXmlFixer = value
             End Set

@@ -265,7 +265,7 @@ Namespace App.SignalStages
       Dim conmat(,) As Boolean
       Dim cycle(,) As Integer
       Dim Phases = PhsIDs.Count
-      Dim highestseq As Integer = App.SignalDefaults.SignalDefaults2._defaultStageMinimum 'TRANSYT Stream (=30)
+      Dim highestseq As Integer = App.SignalDefaults.SignalDefaultSettings._defaultStageMinimum 'TRANSYT Stream (=30)
 
       ' Only cells with col <= row are set below, and each checks both directions; the upper
       ' triangle stays False.

@@ -104,11 +104,11 @@ Namespace App.TrafficStreamValidation
                 ' Value and ClearanceTime swap editability on the debug flag, so exactly one of
                 ' them is editable at a time. Both are forced visible.
                 If item.Equals(intergreenElement.Value) Then
-                    displayState.IsEditable = Not App.SignalDefaults.SignalDefaults2._debugEnabled
+                    displayState.IsEditable = Not App.SignalDefaults.SignalDefaultSettings._debugEnabled
                     displayState.IsVisible = True
                 End If
                 If item.Equals(intergreenElement.ClearanceTime) Then
-                    displayState.IsEditable = App.SignalDefaults.SignalDefaults2._debugEnabled
+                    displayState.IsEditable = App.SignalDefaults.SignalDefaultSettings._debugEnabled
                     displayState.IsVisible = True
                 End If
             End If

@@ -190,7 +190,7 @@ Namespace App.Views
             Return _pedestrians.PedestrianPriorityCrossingFromID(idIn)
         End Function
 
-        Public Function PedestrianAt(ByVal stageNo As Integer) As PedestrianCrossingConnector2
+        Public Function PedestrianAt(ByVal stageNo As Integer) As PedestrianCrossingConnectorView
             Return _pedestrians.PedestrianCrossingFromStageNo(stageNo)
         End Function
 

@@ -12,7 +12,7 @@ Public Class PedestrianCollection
     Private _parentWorld As NetworkViewModel
     Private _netconDataTransyt As TransytNetconView
     Private _crossings As New Dictionary(Of String, PedestrianCrossingView)
-    Private _connectors As New List(Of PedestrianCrossingConnector2)
+    Private _connectors As New List(Of PedestrianCrossingConnectorView)
 
     Public Overrides ReadOnly Property Parent As DiagramElement
         Get
@@ -44,7 +44,7 @@ Public Class PedestrianCollection
         End Get
     End Property
 
-    Public ReadOnly Property PedestrianConnectors As ICollection(Of PedestrianCrossingConnector2)
+    Public ReadOnly Property PedestrianConnectors As ICollection(Of PedestrianCrossingConnectorView)
         Get
             Return _connectors
         End Get
@@ -58,7 +58,7 @@ Public Class PedestrianCollection
             _crossings.Add(crossing.ID, New PedestrianCrossingView(netconDataIn, Me, crossing))
         Next
         For Each connector As PedestrianConnector In pedestriansIn.CrossingConnectors
-            _connectors.Add(New PedestrianCrossingConnector2(netconDataIn, Me, connector))
+            _connectors.Add(New PedestrianCrossingConnectorView(netconDataIn, Me, connector))
         Next
     End Sub
 
@@ -67,7 +67,7 @@ Public Class PedestrianCollection
             crossing.Dispose()
         Next
         _crossings.Clear()
-        For Each connector As PedestrianCrossingConnector2 In _connectors
+        For Each connector As PedestrianCrossingConnectorView In _connectors
             connector.Dispose()
         Next
         _connectors.Clear()
@@ -83,7 +83,7 @@ Public Class PedestrianCollection
         For Each crossing As PedestrianCrossingView In _crossings.Values
             crossing.ResolveReferences(1)
         Next
-        For Each connector As PedestrianCrossingConnector2 In _connectors
+        For Each connector As PedestrianCrossingConnectorView In _connectors
             connector.SetCrossings(FindView(connector.Connection.CrossingA), FindView(connector.Connection.CrossingB))
         Next
     End Sub
@@ -106,8 +106,8 @@ Public Class PedestrianCollection
     ''' <summary>
     ''' The connector with the given index, or Nothing.
     ''' </summary>
-    Public Function PedestrianCrossingFromStageNo(ByVal connectorIndex As Integer) As PedestrianCrossingConnector2
-        For Each connector As PedestrianCrossingConnector2 In _connectors
+    Public Function PedestrianCrossingFromStageNo(ByVal connectorIndex As Integer) As PedestrianCrossingConnectorView
+        For Each connector As PedestrianCrossingConnectorView In _connectors
             If connector.Connection.Index = connectorIndex Then
                 Return connector
             End If
@@ -122,7 +122,7 @@ Public Class PedestrianCollection
         For Each crossing As PedestrianCrossingView In _crossings.Values
             crossing.Render()
         Next
-        For Each connector As PedestrianCrossingConnector2 In _connectors
+        For Each connector As PedestrianCrossingConnectorView In _connectors
             connector.Render()
         Next
     End Sub
@@ -131,7 +131,7 @@ Public Class PedestrianCollection
         For Each crossing As PedestrianCrossingView In _crossings.Values
             crossing.ReconstructGraphics()
         Next
-        For Each connector As PedestrianCrossingConnector2 In _connectors
+        For Each connector As PedestrianCrossingConnectorView In _connectors
             connector.ReconstructGraphics()
         Next
     End Sub

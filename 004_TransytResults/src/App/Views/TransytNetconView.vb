@@ -533,7 +533,7 @@ Public Class TransytNetconView
 
                         ' A connector is added if it joins the previous item and this crossing in
                         ' either orientation. Connectors with either end missing are skipped.
-                        For Each pedconnector As PedestrianCrossingConnector2 In Me.ViewWorldTransyt.Pedestrians.PedestrianConnectors
+                        For Each pedconnector As PedestrianCrossingConnectorView In Me.ViewWorldTransyt.Pedestrians.PedestrianConnectors
                             If (pedconnector.CrossingA Is Nothing = False And pedconnector.CrossingB Is Nothing = False) Then
                                 If pedconnector.CrossingA.Equals(viewPedcrossing) = True And pedconnector.CrossingB.Equals(previousObject) = True Then
                                     If result.Contains(pedconnector) = False Then result.Add(pedconnector)
@@ -658,7 +658,7 @@ Public Class TransytNetconView
             Return Item.DiagramObject.XDataNodeItem
         ElseIf TypeOf (Item) Is PedestrianCrossingView Then
             Return Item.DiagramObject.XDataNodeItem
-        ElseIf TypeOf (Item) Is PedestrianCrossingConnector2 Then
+        ElseIf TypeOf (Item) Is PedestrianCrossingConnectorView Then
             Return Item.DiagramObject.XDataNodeItem
         ElseIf TypeOf (Item) Is TimingWheelView Then
             Return DirectCast(Item, TimingWheelView).timingwheel.xControllerstream

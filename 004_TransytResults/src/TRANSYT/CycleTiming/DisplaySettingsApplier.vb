@@ -118,7 +118,7 @@ Friend Class DisplaySettingsApplier
     ''' afterwards.
     ''' </summary>
     Public Shared Sub ApplyClearanceAndAmberTimes(ByVal dataFile As DataFileTransyt)
-        SignalDefaults2._debugEnabled = dataFile.TransytData.Mode.UseClearanceAndAmberTimes.Value
+        SignalDefaultSettings._debugEnabled = dataFile.TransytData.Mode.UseClearanceAndAmberTimes.Value
     End Sub
 
 #End Region

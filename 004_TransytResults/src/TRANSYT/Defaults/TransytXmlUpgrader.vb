@@ -3,7 +3,7 @@ Imports App.Serialization
 
 Namespace Transyt.Defaults
 Friend Class TransytXmlUpgrader
-    Inherits UpgradeMessages2
+    Inherits XmlUpgrader
 
     Protected Overrides Sub UpgradeXml(node As XmlNode)
         Dim version As String

@@ -234,7 +234,7 @@ Partial Public Class frmNetcon
     Private Sub mnuDeletePedCrossingConnector_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDeletePedCrossingConnector.Click
         ' The connector is looked up from the Tag, and its connected-crossing data node is
         ' removed. The refresh is raised with the same flag as the split's final refresh.
-        Dim linkToDelete As TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector = PedestrianCrossingConnector2.FindConnector(ctxPedCrossingConnector.Tag).Connection.XDataNodeItemConnectedCrossing
+        Dim linkToDelete As TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector = PedestrianCrossingConnectorView.FindConnector(ctxPedCrossingConnector.Tag).Connection.XDataNodeItemConnectedCrossing
         DataModelUtilities.UtilDataModelModification.RemoveNode(DataFile, linkToDelete, False)
         DataFile.RaiseRefresh(True, Me)
     End Sub

@@ -82,7 +82,7 @@ Public Class NormalHighlighter
             collection.Add(current5)
         Next
 
-        For Each current6 As PedestrianCrossingConnector2 In isolatedView.Pedestrians.PedestrianConnectors
+        For Each current6 As PedestrianCrossingConnectorView In isolatedView.Pedestrians.PedestrianConnectors
             If Not list2.Contains(current6) Then collection.Add(current6)
         Next
 

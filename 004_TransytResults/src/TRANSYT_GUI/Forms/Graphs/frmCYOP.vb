@@ -153,7 +153,7 @@ Friend Class frmCYOP
                 series.MinPracticalGraphPoint = point
             End If
         Next
-        Dim graphs As New Graphing.GraphListCollection2
+        Dim graphs As New Graphing.XYGraphSeriesList
         graphs.Add(series)
         ctlGraph.RenderGraph(Localisation.Translator.Translate("Performance index against cycle time"), Localisation.Translator.Translate("Cycle time (s)"), Localisation.Translator.Translate("Performance Index"), graphs)
     End Sub

@@ -74,7 +74,7 @@ Friend Class frmGraphFlow
         End Get
     End Property
 
-    Protected Overrides Function BuildGraph(ByVal network As SignalizedNetwork, ByVal graphObject As Object) As Graphing.GraphListCollection2
+    Protected Overrides Function BuildGraph(ByVal network As SignalizedNetwork, ByVal graphObject As Object) As Graphing.XYGraphSeriesList
         Return App.Graphs.FlowGraphBuilder.BuildFlowGraph(TransytFile, network, _graphType, App.Startup.AppState.settings.FlowGraphUnits, 0, TimeSegment, graphObject, 0.5)
     End Function
 

@@ -77,7 +77,7 @@ Friend Class frmGraphPIOffset
         For Each pair As KeyValuePair(Of Integer, Double) In values
             series.Add(New Vector3D(pair.Key, pair.Value), CStr(pair.Key), pair.Value.ToString("0.00"))
         Next
-        Dim graphs As New Graphing.GraphListCollection2
+        Dim graphs As New Graphing.XYGraphSeriesList
         graphs.Add(series)
         ctlGraph.RenderGraph(String.Format(Localisation.Translator.Translate("PI against offset of controller stream {0}"), streamId), Localisation.Translator.Translate("Offset (s)"), Localisation.Translator.Translate("Performance Index"), graphs)
     End Sub

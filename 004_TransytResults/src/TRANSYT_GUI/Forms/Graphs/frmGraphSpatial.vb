@@ -67,7 +67,7 @@ Friend Class frmGraphSpatial
         End Get
     End Property
 
-    Protected Overrides Function BuildGraph(ByVal network As SignalizedNetwork, ByVal graphObject As Object) As Graphing.GraphListCollection2
+    Protected Overrides Function BuildGraph(ByVal network As SignalizedNetwork, ByVal graphObject As Object) As Graphing.XYGraphSeriesList
         Return App.Graphs.SpatialGraphBuilder.BuildSpatialGraph(TransytFile, network, _graphType, App.Startup.AppState.settings.SpatialGraphUnits, 0, TimeSegment, graphObject)
     End Function
 

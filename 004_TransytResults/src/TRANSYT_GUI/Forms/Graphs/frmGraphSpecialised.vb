@@ -52,7 +52,7 @@ Friend MustInherit Class frmGraphSpecialised
     ''' <summary>
     ''' The series for graphObject, an Approach for a link or a CtmLink for a traffic stream.
     ''' </summary>
-    Protected MustOverride Function BuildGraph(ByVal network As SignalizedNetwork, ByVal graphObject As Object) As Graphing.GraphListCollection2
+    Protected MustOverride Function BuildGraph(ByVal network As SignalizedNetwork, ByVal graphObject As Object) As Graphing.XYGraphSeriesList
     Protected MustOverride ReadOnly Property GraphName As String
     Protected MustOverride ReadOnly Property YAxisLabel As String
 

@@ -1,5 +1,5 @@
 Namespace Graphing
-Public Class GraphListCollection2
+Public Class XYGraphSeriesList
     Inherits GraphListBase
 
     Public _defaultX As Double

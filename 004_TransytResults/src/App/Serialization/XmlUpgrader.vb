@@ -7,7 +7,7 @@ Namespace App.Serialization
     ''' the version-specific fixes of a subclass first, then the schema's missing items and
     ''' out-of-range values. The changes made are shown through XmlHelpers.UtilXmlFixerPrompt.
     ''' </summary>
-    Friend Class UpgradeMessages2
+    Friend Class XmlUpgrader
 
         ''' <summary>
         ''' How a saved version stands against another, and how strongly a change is reported.
@@ -84,7 +84,7 @@ Namespace App.Serialization
     ''' </summary>
     Friend Class MessageHandlerBase
 
-        Public Overridable Sub ShowMessage(ByVal level As UpgradeMessages2.MessageLevel, ByVal source As String, ByVal message As String, ByVal changeLog As XmlDocumentNormalizer.ChangeLog)
+        Public Overridable Sub ShowMessage(ByVal level As XmlUpgrader.MessageLevel, ByVal source As String, ByVal message As String, ByVal changeLog As XmlDocumentNormalizer.ChangeLog)
         End Sub
 
     End Class

@@ -18,7 +18,7 @@ Imports TransytDiagram
 Imports DiagramNodes
 
 Namespace App.Views
-Public Class PedestrianCrossingConnector2
+Public Class PedestrianCrossingConnectorView
     Inherits ViewObjectBase
 
     Private _parentPedestrians As PedestrianCollection
@@ -443,8 +443,8 @@ Public Class PedestrianCrossingConnector2
     ''' Accepts the connector itself, or one of its segments or bends. It returns Nothing for any
     ''' other object, for Nothing, and for lines whose parent is not a connector.
     ''' </summary>
-    Public Shared Function FindConnector(diagramObject As Object) As PedestrianCrossingConnector2
-        If TypeOf diagramObject Is PedestrianCrossingConnector2 Then Return CType(diagramObject, PedestrianCrossingConnector2)
+    Public Shared Function FindConnector(diagramObject As Object) As PedestrianCrossingConnectorView
+        If TypeOf diagramObject Is PedestrianCrossingConnectorView Then Return CType(diagramObject, PedestrianCrossingConnectorView)
 
         Dim oParentLine As BendingLine = Nothing
 
@@ -458,7 +458,7 @@ Public Class PedestrianCrossingConnector2
 
         If oParentLine Is Nothing Then Return Nothing
 
-        If TypeOf oParentLine.Parent Is PedestrianCrossingConnector2 Then Return oParentLine.Parent
+        If TypeOf oParentLine.Parent Is PedestrianCrossingConnectorView Then Return oParentLine.Parent
 
         Return Nothing
     End Function

@@ -1,5 +1,5 @@
 Namespace App.SignalDefaults
-  Friend Class SignalDefaults2
+  Friend Class SignalDefaultSettings
 
     Public Shared _debugEnabled As Boolean = False
     ''' <summary>
