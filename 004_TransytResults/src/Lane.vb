@@ -864,9 +864,9 @@ Public Class Lane
     ''' A pause reaches a downstream lane only after this stream's travel time to it. It is sent
     ''' only for paths that lane's stream carries and only when that travel time is positive.
     ''' </summary>
-    Private Sub OnUpstreamFlowPaused(ByVal context As SimulationContext, ByVal timeStep As SimulationStep, ByVal pausedPaths As ICollection(Of Path2)) Handles _departingVehsWindowForControllingFlow.UpstreamFlowPaused
+    Private Sub OnUpstreamFlowPaused(ByVal context As SimulationContext, ByVal timeStep As SimulationStep, ByVal pausedPaths As ICollection(Of OdMatrixPath)) Handles _departingVehsWindowForControllingFlow.UpstreamFlowPaused
         For Each downstreamLane As Lane In _downstreamLanes
-            For Each pausedPath As Path2 In pausedPaths
+            For Each pausedPath As OdMatrixPath In pausedPaths
                 If downstreamLane.ParentStream.Paths.Contains(pausedPath) AndAlso downstreamLane.ParentStream(ParentStream.Name) > 0.0# Then
                     context.Results.AddEvent(New WindowPauseEvent(Duration.Add(timeStep.Time, New Duration(downstreamLane.ParentStream(ParentStream.Name), Kind.Seconds)), StateB.pause, pausedPath, downstreamLane))
                 End If
@@ -877,9 +877,9 @@ Public Class Lane
     ''' <summary>
     ''' A resume is applied at once, with no travel-time delay.
     ''' </summary>
-    Private Sub OnUpstreamFlowUnpaused(ByVal context As SimulationContext, ByVal timeStep As SimulationStep, ByVal resumedPaths As ICollection(Of Path2)) Handles _departingVehsWindowForControllingFlow.UpstreamFlowUnpaused
+    Private Sub OnUpstreamFlowUnpaused(ByVal context As SimulationContext, ByVal timeStep As SimulationStep, ByVal resumedPaths As ICollection(Of OdMatrixPath)) Handles _departingVehsWindowForControllingFlow.UpstreamFlowUnpaused
         For Each downstreamLane As Lane In _downstreamLanes
-            For Each resumedPath As Path2 In resumedPaths
+            For Each resumedPath As OdMatrixPath In resumedPaths
                 If downstreamLane.ParentStream.Paths.Contains(resumedPath) Then
                     downstreamLane.DepartingVehsWindowForControllingFlow.RemovePath(timeStep, resumedPath)
                 End If

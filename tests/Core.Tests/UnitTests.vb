@@ -68,7 +68,7 @@ Public Class UnitTests
     <Fact>
     Public Sub FlowRateConvertsBetweenPcuAndVehiclesByItsFactor()
         Dim fromPcu As New FlowRate(New UnitFlowPCU(900, Kind.Hours), 1.5)
-        Dim fromVehicles As New FlowRate(New FlowRate2(600, Kind.Hours), 1.5)
+        Dim fromVehicles As New FlowRate(New VehicleFlowRate(600, Kind.Hours), 1.5)
 
         Assert.Equal(600, fromPcu.veh.hour, Tolerance)
         Assert.Equal(900, fromVehicles.pcu.hour, Tolerance)
@@ -76,8 +76,8 @@ Public Class UnitTests
 
     <Fact>
     Public Sub FlowRateSumsAndDifferencesKeepBothCountsAndTheirFactor()
-        Dim heavy As New FlowRate(New FlowRate2(600, Kind.Hours), 1.5)
-        Dim cars As New FlowRate(New FlowRate2(600, Kind.Hours), 1.0)
+        Dim heavy As New FlowRate(New VehicleFlowRate(600, Kind.Hours), 1.5)
+        Dim cars As New FlowRate(New VehicleFlowRate(600, Kind.Hours), 1.0)
 
         Dim sum As FlowRate = heavy + cars
         Assert.Equal(1500, sum.pcu.hour, Tolerance)

@@ -67,7 +67,7 @@ Public Class LaneSimulationTests
 
     <Fact>
     Public Sub NetworkWithoutStreamsIsRefusedWithTheSimulationsMessage()
-        Dim network As New Network(New List(Of TrafficStream), New List(Of Location2), New List(Of SignalsController), New List(Of Crossing))
+        Dim network As New Network(New List(Of TrafficStream), New List(Of OdMatrixLocation), New List(Of SignalsController), New List(Of Crossing))
         Dim options As New SimulationOptions(New Duration(1, Kind.Seconds), 42, SimulationOptions.StopCriteriaType.Queue, 1, New Duration(60, Kind.Seconds), 5,
                                              New Duration(900, Kind.Seconds), 1, False, False, 60, False, False, New List(Of String))
         Dim refused = Assert.ThrowsAny(Of Exception)(Function() New LaneSimulation.Context.SimulationRunner(options, network).Run(New Worker()))

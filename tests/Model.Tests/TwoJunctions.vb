@@ -59,7 +59,7 @@ Friend Module TwoJunctions
     ''' </summary>
     Public Sub SetDemand(file As DataFileTransyt, flow As Double, saturationFlow As Double)
         Dim pcu As New FrameworkModelUnits.Flow.UnitFlowPCU(flow, Cpdm.Units.Kind.Hours)
-        Dim vehicles As New Cpdm.Units.FlowRate2(flow, Cpdm.Units.Kind.Hours)
+        Dim vehicles As New Cpdm.Units.VehicleFlowRate(flow, Cpdm.Units.Kind.Hours)
         For Each matrix In file.TransytData.Network.ODMatrices.ODMatrixs
             For Each path In matrix.Paths.Paths
                 Dim results = path.FlowsAndResultss(1)
@@ -81,7 +81,7 @@ Friend Module TwoJunctions
     End Sub
 
     ''' <summary>A stream's or a source's flows of one time segment (their classes share no type).</summary>
-    Private Sub SetFlow(flows As Object, pcu As FrameworkModelUnits.Flow.UnitFlowPCU, vehicles As Cpdm.Units.FlowRate2)
+    Private Sub SetFlow(flows As Object, pcu As FrameworkModelUnits.Flow.UnitFlowPCU, vehicles As Cpdm.Units.VehicleFlowRate)
         flows.TotalFlowPCU.Value = pcu
         flows.NormalFlowPCU.Value = pcu
         flows.TotalFlowVeh.Value = vehicles

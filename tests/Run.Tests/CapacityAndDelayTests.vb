@@ -37,13 +37,13 @@ Namespace Run.Tests
         <Fact>
         Public Sub RandomPlusOversaturatedDelayGrowsWithFlowAndFallsWithCapacity()
             Dim period As New Duration(1.0, Kind.Hours)
-            Dim lowFlow As Double = DelayCalculator2.ComputeRandomDelay(1.0, New Cpdm.Units.FlowRate2(900.0, Kind.Hours), New Cpdm.Units.FlowRate2(600.0, Kind.Hours), period, Fraction.Zero).hour.hour
-            Dim highFlow As Double = DelayCalculator2.ComputeRandomDelay(1.0, New Cpdm.Units.FlowRate2(900.0, Kind.Hours), New Cpdm.Units.FlowRate2(850.0, Kind.Hours), period, Fraction.Zero).hour.hour
-            Dim moreCapacity As Double = DelayCalculator2.ComputeRandomDelay(1.0, New Cpdm.Units.FlowRate2(1200.0, Kind.Hours), New Cpdm.Units.FlowRate2(850.0, Kind.Hours), period, Fraction.Zero).hour.hour
+            Dim lowFlow As Double = QueueDelayFormulas.ComputeRandomDelay(1.0, New Cpdm.Units.VehicleFlowRate(900.0, Kind.Hours), New Cpdm.Units.VehicleFlowRate(600.0, Kind.Hours), period, Fraction.Zero).hour.hour
+            Dim highFlow As Double = QueueDelayFormulas.ComputeRandomDelay(1.0, New Cpdm.Units.VehicleFlowRate(900.0, Kind.Hours), New Cpdm.Units.VehicleFlowRate(850.0, Kind.Hours), period, Fraction.Zero).hour.hour
+            Dim moreCapacity As Double = QueueDelayFormulas.ComputeRandomDelay(1.0, New Cpdm.Units.VehicleFlowRate(1200.0, Kind.Hours), New Cpdm.Units.VehicleFlowRate(850.0, Kind.Hours), period, Fraction.Zero).hour.hour
             Assert.True(highFlow > lowFlow)
             Assert.True(moreCapacity < highFlow)
-            Dim classicLow As Double = DelayCalculator2.ComputeRandomPlusOversat(DelayCalculator2.DelayDistribution.Stochastic, period, New Cpdm.Units.FlowRate2(600.0, Kind.Hours), New Cpdm.Units.FlowRate2(900.0, Kind.Hours))
-            Dim classicHigh As Double = DelayCalculator2.ComputeRandomPlusOversat(DelayCalculator2.DelayDistribution.Stochastic, period, New Cpdm.Units.FlowRate2(850.0, Kind.Hours), New Cpdm.Units.FlowRate2(900.0, Kind.Hours))
+            Dim classicLow As Double = QueueDelayFormulas.ComputeRandomPlusOversat(QueueDelayFormulas.DelayDistribution.Stochastic, period, New Cpdm.Units.VehicleFlowRate(600.0, Kind.Hours), New Cpdm.Units.VehicleFlowRate(900.0, Kind.Hours))
+            Dim classicHigh As Double = QueueDelayFormulas.ComputeRandomPlusOversat(QueueDelayFormulas.DelayDistribution.Stochastic, period, New Cpdm.Units.VehicleFlowRate(850.0, Kind.Hours), New Cpdm.Units.VehicleFlowRate(900.0, Kind.Hours))
             Assert.True(classicHigh > classicLow)
         End Sub
 
@@ -51,8 +51,8 @@ Namespace Run.Tests
         Public Sub AQueueDrainingThroughAShortPeriodAveragesItsStartAndEndQueues()
             ' Below capacity, an initial queue of 20 falls at one rate through the whole 36 s period.
             Dim period As New Duration(0.01, Kind.Hours)
-            Dim mean As Double = DelayCalculator2.ComputeRandomDelay(1.0, New Cpdm.Units.FlowRate2(900.0, Kind.Hours), New Cpdm.Units.FlowRate2(450.0, Kind.Hours), period, New Fraction(20.0)).hour.hour
-            Dim final As Double = DelayCalculator2.ComputeRandomQueue(1.0, New Cpdm.Units.FlowRate2(900.0, Kind.Hours), New Cpdm.Units.FlowRate2(450.0, Kind.Hours), period, New Fraction(20.0)).value
+            Dim mean As Double = QueueDelayFormulas.ComputeRandomDelay(1.0, New Cpdm.Units.VehicleFlowRate(900.0, Kind.Hours), New Cpdm.Units.VehicleFlowRate(450.0, Kind.Hours), period, New Fraction(20.0)).hour.hour
+            Dim final As Double = QueueDelayFormulas.ComputeRandomQueue(1.0, New Cpdm.Units.VehicleFlowRate(900.0, Kind.Hours), New Cpdm.Units.VehicleFlowRate(450.0, Kind.Hours), period, New Fraction(20.0)).value
             Assert.True(final < 20.0)
             Assert.Equal((20.0 + final) / 2, mean, 6)
         End Sub

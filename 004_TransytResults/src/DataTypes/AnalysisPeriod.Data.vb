@@ -63,11 +63,11 @@ Public Class PcuFlowItem
 	''' <param name="dataFile"></param>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public Function GetVehFlow(ByVal dataFile As Framework.DataFileNS.DataFile) As Cpdm.Units.FlowRate2
+	Public Function GetVehFlow(ByVal dataFile As Framework.DataFileNS.DataFile) As Cpdm.Units.VehicleFlowRate
 		If (dataFile.UnitManager.TrafficInput.FlowType <> TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles) Then
 			Throw New Exception("This value is not in Veh so this function should NOT be called.")
 		End If
-		Return New Cpdm.Units.FlowRate2(MyBase.Value, Kind.Hours)
+		Return New Cpdm.Units.VehicleFlowRate(MyBase.Value, Kind.Hours)
 	End Function
 #End Region
 
@@ -92,7 +92,7 @@ Public Class PcuFlowItem
 	''' <param name="dataFile"></param>
 	''' <param name="flowVeh"></param>
 	''' <remarks></remarks>
-	Public Sub SetVehFlow(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal flowVeh As Cpdm.Units.FlowRate2)
+	Public Sub SetVehFlow(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal flowVeh As Cpdm.Units.VehicleFlowRate)
 		If (dataFile.UnitManager.TrafficInput.FlowType <> TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles) Then
 			Throw New Exception("This value is not in Veh so this function should NOT be called.")
 		End If

@@ -10,11 +10,11 @@ Public Class FlowNode
     ''' The base double always holds the hourly rate. The setter takes value.hour and the getter
     ''' rebuilds it with Kind.Hours.
     ''' </summary>
-    Public Shadows Property Value() As Cpdm.Units.FlowRate2
+    Public Shadows Property Value() As Cpdm.Units.VehicleFlowRate
         Get
-            Return New Cpdm.Units.FlowRate2(MyBase.Value, Kind.Hours)
+            Return New Cpdm.Units.VehicleFlowRate(MyBase.Value, Kind.Hours)
         End Get
-        Set(value As Cpdm.Units.FlowRate2)
+        Set(value As Cpdm.Units.VehicleFlowRate)
             MyBase.Value = value.hour
         End Set
     End Property

@@ -13,7 +13,7 @@ Namespace DelayCalculation
         Public Shared Function GetConflictingStreams(ByVal stream As TrafficStream, Optional ByVal excludeSelf As Boolean = False) As List(Of TrafficStream)
             Dim conflicting As New HashSet(Of TrafficStream)()
             Dim maxStreamsAhead As Integer = 2
-            For Each streamPath As Path2 In stream.Paths
+            For Each streamPath As OdMatrixPath In stream.Paths
                 Dim position As Integer = streamPath.IndexOfStream(stream)
                 If position < streamPath.Streams.Count - 1 Then
                     For index As Integer = position + 1 To streamPath.Streams.Count - 1

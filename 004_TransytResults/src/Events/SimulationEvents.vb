@@ -26,9 +26,9 @@ End Class
 Class LocationEvent
     Inherits SimulationEvent
     Public ReadOnly _type As StateA
-    Public ReadOnly _location As Location2
+    Public ReadOnly _location As OdMatrixLocation
 
-    Public Sub New(timeIn As Duration, typeIn As StateA, locationIn As Location2)
+    Public Sub New(timeIn As Duration, typeIn As StateA, locationIn As OdMatrixLocation)
         MyBase.New(timeIn)
         _type = typeIn
         _location = locationIn
@@ -60,14 +60,14 @@ Class LoggingEvent
 End Class
 Class WindowPauseEvent
     Inherits SimulationEvent
-    Public Sub New(timeIn As Duration, typeIn As StateB, pathIn As Path2, laneIn As Layout.Lane)
+    Public Sub New(timeIn As Duration, typeIn As StateB, pathIn As OdMatrixPath, laneIn As Layout.Lane)
         MyBase.New(timeIn)
         _type = typeIn
         _path = pathIn
         _lane = laneIn
     End Sub
     Public ReadOnly _type As StateB
-    Public ReadOnly _path As Path2
+    Public ReadOnly _path As OdMatrixPath
     Public ReadOnly _lane As Layout.Lane
 
     Public Overrides Function ToString() As String

@@ -327,7 +327,7 @@ Class SimulationRunner
 
     Private Shared Sub ScheduleInitialEvents(simulationRun As SimulationContext, roadNetwork As Network, VehicleGeneratingWindowInterval As Duration)
 
-        For Each loc As Location2 In roadNetwork.Locations
+        For Each loc As OdMatrixLocation In roadNetwork.Locations
             If loc.GenerateTraffic Then
                 simulationRun.Results.AddEvent(New LocationEvent(Duration.Zero, StateA.start, loc))
             End If

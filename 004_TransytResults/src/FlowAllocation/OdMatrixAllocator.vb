@@ -172,38 +172,38 @@ Partial Friend Class OdMatrixAllocator 'ODMATRIX ALLOCATIONS
                 ' earliest profile. Traffic streams and their sources below also zero the normal,
                 ' bus and tram fields.
                 pathLink.Flows.getFlowsObj(earliestLinkProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                pathLink.Flows.getFlowsObj(earliestLinkProfileIndex).TotalFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+                pathLink.Flows.getFlowsObj(earliestLinkProfileIndex).TotalFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
 
             ElseIf TypeOf (pathSource) Is TRANSYTDataModel.TRANSYTData.TrafficStream Then
                 Dim pathTs As TRANSYTDataModel.TRANSYTData.TrafficStream = DirectCast(pathSource, TRANSYTDataModel.TRANSYTData.TrafficStream)
 
                 pathTs.GetFlowAt(earliestLinkProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                pathTs.GetFlowAt(earliestLinkProfileIndex).TotalFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+                pathTs.GetFlowAt(earliestLinkProfileIndex).TotalFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
                 pathTs.GetFlowAt(earliestLinkProfileIndex).NormalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                pathTs.GetFlowAt(earliestLinkProfileIndex).NormalFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+                pathTs.GetFlowAt(earliestLinkProfileIndex).NormalFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
                 pathTs.GetFlowAt(earliestLinkProfileIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                pathTs.GetFlowAt(earliestLinkProfileIndex).BusFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+                pathTs.GetFlowAt(earliestLinkProfileIndex).BusFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
                 pathTs.GetFlowAt(earliestLinkProfileIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                pathTs.GetFlowAt(earliestLinkProfileIndex).TramFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+                pathTs.GetFlowAt(earliestLinkProfileIndex).TramFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
 
             ElseIf TypeOf (pathSource) Is TRANSYTDataModel.TRANSYTData.LinkSourcesSource Then
                 Dim pathConEnt As TRANSYTDataModel.TRANSYTData.LinkSourcesSource = DirectCast(pathSource, TRANSYTDataModel.TRANSYTData.LinkSourcesSource)
 
                 pathConEnt(earliestLinkProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                pathConEnt(earliestLinkProfileIndex).TotalFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+                pathConEnt(earliestLinkProfileIndex).TotalFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
 
             ElseIf TypeOf (pathSource) Is TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource Then
                 Dim tsSource As TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource = _
                     DirectCast(pathSource, TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)
 
                 tsSource.GetFlowAt(earliestLinkProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                tsSource.GetFlowAt(earliestLinkProfileIndex).TotalFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+                tsSource.GetFlowAt(earliestLinkProfileIndex).TotalFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
                 tsSource.GetFlowAt(earliestLinkProfileIndex).NormalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                tsSource.GetFlowAt(earliestLinkProfileIndex).NormalFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+                tsSource.GetFlowAt(earliestLinkProfileIndex).NormalFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
                 tsSource.GetFlowAt(earliestLinkProfileIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                tsSource.GetFlowAt(earliestLinkProfileIndex).BusFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+                tsSource.GetFlowAt(earliestLinkProfileIndex).BusFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
                 tsSource.GetFlowAt(earliestLinkProfileIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                tsSource.GetFlowAt(earliestLinkProfileIndex).TramFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+                tsSource.GetFlowAt(earliestLinkProfileIndex).TramFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
 
             Else
                 ' An entity type without a branch above throws here rather than keeping stale
@@ -234,19 +234,19 @@ Partial Friend Class OdMatrixAllocator 'ODMATRIX ALLOCATIONS
 
                 entryLink.GetFlow(earliestProfileIndex).TotalFlow.Value = Cpdm.Units.FlowValue.Zero
                 entryLink.GetFlow(earliestProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                entryLink.GetFlow(earliestProfileIndex).TotalFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+                entryLink.GetFlow(earliestProfileIndex).TotalFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
                 For Each source In entryLink.Sources.Sources
                     source(earliestProfileIndex).TotalFlow.Value = Cpdm.Units.FlowValue.Zero
                     source(earliestProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                    source(earliestProfileIndex).TotalFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+                    source(earliestProfileIndex).TotalFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
                 Next
                 exitLink.GetFlow(earliestProfileIndex).TotalFlow.Value = Cpdm.Units.FlowValue.Zero
                 exitLink.GetFlow(earliestProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                exitLink.GetFlow(earliestProfileIndex).TotalFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+                exitLink.GetFlow(earliestProfileIndex).TotalFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
                 For Each source In exitLink.Sources.Sources
                     source(earliestProfileIndex).TotalFlow.Value = Cpdm.Units.FlowValue.Zero
                     source(earliestProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                    source(earliestProfileIndex).TotalFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+                    source(earliestProfileIndex).TotalFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
                 Next
             Next
         Next

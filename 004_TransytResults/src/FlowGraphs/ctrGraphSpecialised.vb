@@ -347,7 +347,7 @@ Partial Friend Class ctrGraphSpecialised
                 If stoplineFlows.ContainsKey(source._upstreamLink.Stopline) = False Then
                     ' Each stopline's entry is seeded once, so the addition below accumulates
                     ' across every source sharing that stopline.
-                    stoplineFlows.Add(source._upstreamLink.Stopline, New FlowEntry With {.Flow = New Cpdm.Units.FlowRate(Cpdm.Units.FlowRate2.Zero, 1)})
+                    stoplineFlows.Add(source._upstreamLink.Stopline, New FlowEntry With {.Flow = New Cpdm.Units.FlowRate(Cpdm.Units.VehicleFlowRate.Zero, 1)})
                 End If
                 stoplineFlows(source._upstreamLink.Stopline).Flow += New Cpdm.Units.FlowRate(source.AverageFlow, 1)
                 ' The cruise time is overwritten for each source, so a merged row shows the cruise

@@ -1027,7 +1027,7 @@ Public Class GivewayCtmLink
     ''' </summary>
     Protected Overrides Function ComputeLinkFlow(ByVal giveWay As StoplineBase) As FrameworkModelUnits.Flow.UnitFlowPCU
         Dim blnOppingFlowRemaining = False
-        For Each intSourcePhaseConflict As Conflict2 In giveWay.GivewayData.Conflicts
+        For Each intSourcePhaseConflict As GivewayConflict In giveWay.GivewayData.Conflicts
 
 
             Dim opposingStopline As Cpdm.Stoplines.Approach = intSourcePhaseConflict.GivewayLink.StoplineVbmixed
@@ -1121,7 +1121,7 @@ Public Class GivewayCtmLink
         Dim unOpposedByFastest As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
         Dim blocked As Boolean
 
-        For Each oppCon As Conflict2 In giveWay.GivewayData.Conflicts
+        For Each oppCon As GivewayConflict In giveWay.GivewayData.Conflicts
 
             Dim OppingLaneCapa As FrameworkModelUnits.Flow.UnitFlowPCU = Me.ComputeConflictFlow(oppCon)
 
@@ -1200,7 +1200,7 @@ Public Class GivewayCtmLink
     ''' mean of Offsets.Slope over this give-way's conflicts with that approach: flows of 300 and
     ''' 100 per hour with 0.6 and 0.2 give (180 + 20) / 400 = 0.5.
     ''' </summary>
-    Private Function ComputeBlockedCapacity(ByVal giveWay As StoplineBase, ByVal oppCon As Conflict2) As FrameworkModelUnits.Flow.UnitFlowPCU
+    Private Function ComputeBlockedCapacity(ByVal giveWay As StoplineBase, ByVal oppCon As GivewayConflict) As FrameworkModelUnits.Flow.UnitFlowPCU
 
         Dim giveWayLink = giveWay
         Dim opposingStopline As Cpdm.Stoplines.Approach = oppCon.GivewayLink.StoplineVbmixed
@@ -1211,7 +1211,7 @@ Public Class GivewayCtmLink
         Dim weightedSlope As Double = 0
 
 
-        For Each comNoConflict As Conflict2 In giveWayLink.GivewayData.Conflicts
+        For Each comNoConflict As GivewayConflict In giveWayLink.GivewayData.Conflicts
 
 
             Dim onConCons As StoplineBase = comNoConflict.GivewayLink

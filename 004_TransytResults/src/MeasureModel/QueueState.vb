@@ -82,7 +82,7 @@ Public Structure QueueState
     ''' (2700 PCU/hr).
     ''' </summary>
     Public Shared Function ToFlow(l As QueueState, timeIn As Duration) As FlowRate
-        Return New FlowRate(New UnitFlowPCU(l.mPcu.value / timeIn.hour, Kind.Hours), New FlowRate2(l.mVeh.value / timeIn.hour, Kind.Hours))
+        Return New FlowRate(New UnitFlowPCU(l.mPcu.value / timeIn.hour, Kind.Hours), New VehicleFlowRate(l.mVeh.value / timeIn.hour, Kind.Hours))
     End Function
 
     <DebuggerStepThrough()>

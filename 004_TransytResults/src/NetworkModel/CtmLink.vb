@@ -247,7 +247,7 @@ Namespace NetworkModel
             _walkOnRedData = Nothing
         End Sub
 
-        Public Sub UpdateSignalState(changedControllers As List(Of ControllerStream2))
+        Public Sub UpdateSignalState(changedControllers As List(Of ControllerStreamModel))
             ' Cleared on each call, so SignalsChanged reflects only the latest call.
             _signalsChanged = False
             If _phase IsNot Nothing Then

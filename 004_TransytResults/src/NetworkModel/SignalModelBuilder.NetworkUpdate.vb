@@ -126,7 +126,7 @@ Partial Friend Class SignalModelBuilder
 
         Dim phase As SignalControl.CompositeController = Nothing
         If link.IsSignalControlled.Value Then
-            Dim controller As SignalControl.ControllerStream2 = network.signals.ControllerStreams(link.Signals.ControllerStream.Value)
+            Dim controller As SignalControl.ControllerStreamModel = network.signals.ControllerStreams(link.Signals.ControllerStream.Value)
             Dim phases As New List(Of SignalControl.ControllerStreamPhase)
             phases.Add(controller.Phases(link.Signals.Phase.Value))
             If link.Signals.Phase2Enabled.Value Then

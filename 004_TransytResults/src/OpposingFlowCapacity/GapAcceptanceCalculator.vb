@@ -11,7 +11,7 @@ Class GapAcceptanceCalculator
     ''' Both flows and gT are read through .second, so the arithmetic below is per second despite
     ''' the _hour names.
     ''' </summary>
-    Public Shared Function BunchedArrivalProbability(leadVehInfo As FlowRate2, followVehInfo As FlowRate2, signalDepartAnalysis As Duration, departProb_jp As Double) As Double
+    Public Shared Function BunchedArrivalProbability(leadVehInfo As VehicleFlowRate, followVehInfo As VehicleFlowRate, signalDepartAnalysis As Duration, departProb_jp As Double) As Double
         Dim prob As Double
 
         Dim flowJ_hour_veh As Double
@@ -70,7 +70,7 @@ Class GapAcceptanceCalculator
 
     End Function
 
-    Public Shared Function DelayedArrivalProbability(leadVehInfo As FlowRate2, followVehInfo As FlowRate2, signalDepartAnalysis As Duration, departProb_jp As Double) As Double
+    Public Shared Function DelayedArrivalProbability(leadVehInfo As VehicleFlowRate, followVehInfo As VehicleFlowRate, signalDepartAnalysis As Duration, departProb_jp As Double) As Double
         Dim prob As Double
 
         Dim flowJ_hour_veh As Double

@@ -20,7 +20,7 @@ Namespace OpposingFlowCapacity
         ''' Utility is a base part plus terms that each scale with expPart in seconds, so at zero
         ''' expPart only the base part applies. Example: a utility of 0 gives 0.5.
         ''' </summary>
-        Public Shared Function ComputeLogitProbability(ByVal expPart As Duration, ByVal linkLength As UnitDistance, ByVal crossSectionalArea As AverageDelayPerVeh, ByVal nlaneS As Integer, ByVal upstreamFlow As FlowRate2, ByVal rampoffType As SignalState, ByVal pedPreTimeHoCGS As Double, ByVal upChange As Duration, ByVal upFlowDirType As LinkKind, ByVal upFlowLanesType As StoplineKind, ByVal DSJFlowDir As Double, ByVal DSJFlowLanes As Double) As Double
+        Public Shared Function ComputeLogitProbability(ByVal expPart As Duration, ByVal linkLength As UnitDistance, ByVal crossSectionalArea As AverageDelayPerVeh, ByVal nlaneS As Integer, ByVal upstreamFlow As VehicleFlowRate, ByVal rampoffType As SignalState, ByVal pedPreTimeHoCGS As Double, ByVal upChange As Duration, ByVal upFlowDirType As LinkKind, ByVal upFlowLanesType As StoplineKind, ByVal DSJFlowDir As Double, ByVal DSJFlowLanes As Double) As Double
             Dim dist As Double = expPart.second
             Dim [const] As Double = -4.366
             Dim LanesMid As Double = -0.179

@@ -24,7 +24,7 @@ Friend MustInherit Class CrossingBase
     Protected StraightPropValue As Double = 0.0
     Protected vGapValue As Occupancy = Nothing
     Protected CrossingLeftPropValue As Double = 0.0
-    Protected vCrossingCapacityReal As New FlowRate(FlowRate2.Zero, 1.0)
+    Protected vCrossingCapacityReal As New FlowRate(VehicleFlowRate.Zero, 1.0)
 
 #End Region 'Members
 
@@ -100,7 +100,7 @@ Friend MustInherit Class CrossingBase
 
     End Sub
 
-    Public MustOverride Sub CalculateEntry(ByVal PedPhase As Integer, ByVal demand As FlowRate, ByVal Saturation As FlowRate2, ByVal arrivaltime As Duration, ByVal Subtype1conflictflow As FlowRate, ByVal LocalTurnLimits As Fraction, ByVal GlobalTurnLimits As Fraction, ByVal RefugeCrossing As Double)
+    Public MustOverride Sub CalculateEntry(ByVal PedPhase As Integer, ByVal demand As FlowRate, ByVal Saturation As VehicleFlowRate, ByVal arrivaltime As Duration, ByVal Subtype1conflictflow As FlowRate, ByVal LocalTurnLimits As Fraction, ByVal GlobalTurnLimits As Fraction, ByVal RefugeCrossing As Double)
 
     ''' <summary>
     ''' Keeps the caller's list itself, so later changes to it show through PedFlows and the next
@@ -178,7 +178,7 @@ Friend MustInherit Class PedestrianCrossingBase
     Protected vF As Duration = Nothing
     Private _entrySatflow As FrameworkModelUnits.Flow.UnitFlowPCU = Nothing
 
-    Public MustOverride Function ComputeBlocking(ByVal ped As FlowValue, ByVal events As FlowRate2) As Duration
+    Public MustOverride Function ComputeBlocking(ByVal ped As FlowValue, ByVal events As VehicleFlowRate) As Duration
 
     Public ReadOnly Property EntrySatFlow As FrameworkModelUnits.Flow.UnitFlowPCU
         Get
@@ -206,13 +206,13 @@ Friend MustInherit Class PedestrianCrossingBase
         _entrySatflow = SatFlowForWidth(widthForSatFlow)
     End Sub
 
-    Public Overrides Sub CalculateEntry(ByVal PedPhase As Integer, ByVal demand As FlowRate, ByVal Saturation As FlowRate2, ByVal arrivaltime As Duration, ByVal Subtype1conflictflow As FlowRate, ByVal LocalTurnLimits As Fraction, ByVal GlobalTurnLimits As Fraction, ByVal RefugeCrossing As Double)
+    Public Overrides Sub CalculateEntry(ByVal PedPhase As Integer, ByVal demand As FlowRate, ByVal Saturation As VehicleFlowRate, ByVal arrivaltime As Duration, ByVal Subtype1conflictflow As FlowRate, ByVal LocalTurnLimits As Fraction, ByVal GlobalTurnLimits As Fraction, ByVal RefugeCrossing As Double)
 
         Dim EvmaxTurn As QueueState = New QueueState(vgap, demand.PcuFactor)
         Dim evmaxTurnveh As Fraction = EvmaxTurn.veh
-        Dim linkveh As FlowRate2 = demand.veh
+        Dim linkveh As VehicleFlowRate = demand.veh
         Dim b As FlowRate = New FlowRate(EntrySatFlow, demand.PcuFactor)
-        Dim CrossingSaturationveh As FlowRate2 = b.veh
+        Dim CrossingSaturationveh As VehicleFlowRate = b.veh
         ' PedPhase indexes PedFlows directly. An out-of-range phase throws
         ' ArgumentOutOfRangeException.
         Dim arr As FlowValue = PedFlowList(PedPhase)
@@ -260,8 +260,8 @@ Friend MustInherit Class PedestrianCrossingBase
     ''' detail share of time, times the saturation flow, times attemptProp.
     ''' </summary>
     Protected Function ComputeEntryFactor(ByVal detailTime As Duration, ByVal flowTime As Duration, ByVal maxTurnVeh As Fraction,
-                              ByVal CrossSaturationVeh As FlowRate2, ByVal Demand As FlowRate, ByVal turnlimits As Fraction, ByVal Globalturnlimits As Fraction,
-                              ByVal SaturationPCU As FlowRate2, ByVal attemptProp As Double) As Double
+                              ByVal CrossSaturationVeh As VehicleFlowRate, ByVal Demand As FlowRate, ByVal turnlimits As Fraction, ByVal Globalturnlimits As Fraction,
+                              ByVal SaturationPCU As VehicleFlowRate, ByVal attemptProp As Double) As Double
 
         Dim VehEntryFactor As Double
 
@@ -273,12 +273,12 @@ Friend MustInherit Class PedestrianCrossingBase
             ' Queue space is the smaller of maxTurnVeh and the mean of the local and global turn
             ' limits.
             Dim meanTurnLimit As Double = 0.5 * (turnlimits.value + Globalturnlimits.value)
-            Dim crossingCapacity As New FlowRate2(detailTime.second / totalTime * CrossSaturationVeh.second * attemptProp, Kind.Seconds)
+            Dim crossingCapacity As New VehicleFlowRate(detailTime.second / totalTime * CrossSaturationVeh.second * attemptProp, Kind.Seconds)
             ' Queue space divided by demand gives the seconds the queue absorbs. Example: detail
             ' 20 s, flow 10 s, saturation 0.5/s, attemptProp 1, space 3, demand 0.5/s: 3/0.5 = 6
             ' s, (10-6)/30 = 0.133, entry 0.433 capped to 0.333, factor 0.667.
             Dim freeProp As Double = 1.0 - Math.Max(0.0, flowTime.second - Math.Min(maxTurnVeh.value, meanTurnLimit) / Demand.veh.second) / totalTime
-            Dim entryFlow As New FlowRate2(freeProp * Demand.veh.second, Kind.Seconds)
+            Dim entryFlow As New VehicleFlowRate(freeProp * Demand.veh.second, Kind.Seconds)
 
             If entryFlow.second > crossingCapacity.second Then
                 entryFlow = crossingCapacity
@@ -307,7 +307,7 @@ Friend Class ExponentialCrossing
     ''' Detail time spent blocked by pedestrians: A1 + (De+F) - C + (1 - e^(-qC) + e^(-q(De+F))) /
     ''' q.
     ''' </summary>
-    Public Overrides Function ComputeBlocking(ByVal ped As FlowValue, ByVal events As FlowRate2) As Duration
+    Public Overrides Function ComputeBlocking(ByVal ped As FlowValue, ByVal events As VehicleFlowRate) As Duration
 
         ' A zero flow returns 1 s with a flow term of 0, so totalTime is 1 s and the crossing
         ' capacity equals saturation times attemptProp.
@@ -337,7 +337,7 @@ Friend Class LogarithmicCrossing
         MyBase.New(flowsIn, aIn, a1In, BIn, cIn, DeIn, Fin, vgapIn, WidthForSatFlow)
     End Sub
 
-    Public Overrides Function ComputeBlocking(ByVal ped As FlowValue, ByVal events As FlowRate2) As Duration
+    Public Overrides Function ComputeBlocking(ByVal ped As FlowValue, ByVal events As VehicleFlowRate) As Duration
 
         If ped.second = 0 Then Return New Duration(1, Kind.Seconds)
 
@@ -421,7 +421,7 @@ Friend Class ZebraCrossing
             Return vCrossingCapacityVirtual
         End Get
     End Property
-    Private vCrossingCapacityVirtual As New FlowRate(FlowRate2.Zero, 1.0)
+    Private vCrossingCapacityVirtual As New FlowRate(VehicleFlowRate.Zero, 1.0)
 
     Protected Sub New()
 
@@ -453,8 +453,8 @@ Friend Class ZebraCrossing
     ''' Pedestrian rate q, crossing time t, and h seconds per vehicle. The rate is q / (q*h + queue
     ''' term). A near-zero q returns the unblocked rate 1/h to avoid 0/0.
     ''' </summary>
-    Private Function CrossingFlowBasic(ByVal bGapEntryCrossingProp As Double, ByVal arrivaltime As Duration, ByVal SecondsPerEntrant As Double) As FlowRate2
-        If bGapEntryCrossingProp < 0.000001 Then Return New FlowRate2(1 / SecondsPerEntrant, Kind.Seconds)
+    Private Function CrossingFlowBasic(ByVal bGapEntryCrossingProp As Double, ByVal arrivaltime As Duration, ByVal SecondsPerEntrant As Double) As VehicleFlowRate
+        If bGapEntryCrossingProp < 0.000001 Then Return New VehicleFlowRate(1 / SecondsPerEntrant, Kind.Seconds)
 
         Dim crossingBlockQueueProportion As Double = CrossingBlockQueueLengthFuncBasic(bGapEntryCrossingProp, arrivaltime.second, SecondsPerEntrant)
 
@@ -462,7 +462,7 @@ Friend Class ZebraCrossing
         ' against 0.5 unblocked.
         Dim perHour As Double = bGapEntryCrossingProp / (bGapEntryCrossingProp * SecondsPerEntrant + crossingBlockQueueProportion)
 
-        Return New FlowRate2(perHour, Kind.Seconds)
+        Return New VehicleFlowRate(perHour, Kind.Seconds)
     End Function
 
 
@@ -478,13 +478,13 @@ Friend Class ZebraCrossing
         Return CrossEntryQueueLength
     End Function
 
-    Public Overrides Sub CalculateEntry(ByVal PedPhase As Integer, ByVal demand As FlowRate, ByVal Saturation As FlowRate2, ByVal ArrivalTime As Duration, ByVal Subtype1conflictflow As FlowRate, ByVal LocalTurnLimits As Fraction, ByVal GlobalTurnLimits As Fraction, ByVal RefugeCrossing As Double)
+    Public Overrides Sub CalculateEntry(ByVal PedPhase As Integer, ByVal demand As FlowRate, ByVal Saturation As VehicleFlowRate, ByVal ArrivalTime As Duration, ByVal Subtype1conflictflow As FlowRate, ByVal LocalTurnLimits As Fraction, ByVal GlobalTurnLimits As Fraction, ByVal RefugeCrossing As Double)
 
-        Dim linkveh2 As FlowRate2 = demand.veh
-        Dim core As FlowRate2 = Saturation
+        Dim linkveh2 As VehicleFlowRate = demand.veh
+        Dim core As VehicleFlowRate = Saturation
         Dim maxTurnvehblock As Fraction
-        Dim kerbdemandveh As FlowRate2
-        Dim CrossVeh As FlowRate2
+        Dim kerbdemandveh As VehicleFlowRate
+        Dim CrossVeh As VehicleFlowRate
         Dim maxTurnveh2 As Fraction
 
         ' Block space uses the conflicting flow's PCU factor, while the entry side uses demand's.
@@ -500,7 +500,7 @@ Friend Class ZebraCrossing
         Dim evmaxTurn As QueueState = New QueueState(vGapValue, demand.PcuFactor)
         maxTurnveh2 = evmaxTurn.veh
 
-        Dim conflictveh As FlowRate2 = Subtype1conflictflow.veh
+        Dim conflictveh As VehicleFlowRate = Subtype1conflictflow.veh
 
         'reset
         vCrossingCapacityReal = New FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, demand.PcuFactor)
@@ -527,7 +527,7 @@ Friend Class ZebraCrossing
 
     End Sub
 
-    Protected Function ComputeZebraEntry(ByVal vGapVeh As Fraction, ByVal CrossingFlowRateVeh As FlowRate2, ByVal arrival As FlowValue, ByVal core As FlowRate2, ByVal EntrDemand As FlowRate, ByVal bGapEntryCrossingProp As Double) As Double
+    Protected Function ComputeZebraEntry(ByVal vGapVeh As Fraction, ByVal CrossingFlowRateVeh As VehicleFlowRate, ByVal arrival As FlowValue, ByVal core As VehicleFlowRate, ByVal EntrDemand As FlowRate, ByVal bGapEntryCrossingProp As Double) As Double
 
         Dim m As Double
 
@@ -536,11 +536,11 @@ Friend Class ZebraCrossing
         Else
             Dim pedRate As Double = arrival.second
             Dim SecondsPerEntrant As Double = 1 / CrossingFlowRateVeh.second
-            Dim demandveh As FlowRate2 = EntrDemand.veh
+            Dim demandveh As VehicleFlowRate = EntrDemand.veh
             ' Both capacities are combined with RefugeCrossing, which reaches here as
             ' bGapEntryCrossingProp.
-            Dim vCrossingCapacityFree As FlowRate2 = FlowRate2.Multiply(CrossingFlowBasic(pedRate, vA, SecondsPerEntrant), bGapEntryCrossingProp)
-            Dim vCrossingCapacityBlock As FlowRate2 = FlowRate2.Multiply(CrossingFlowRate2(vGapVeh, vA, SecondsPerEntrant, pedRate, EntrDemand.veh), bGapEntryCrossingProp)
+            Dim vCrossingCapacityFree As VehicleFlowRate = VehicleFlowRate.Multiply(CrossingFlowBasic(pedRate, vA, SecondsPerEntrant), bGapEntryCrossingProp)
+            Dim vCrossingCapacityBlock As VehicleFlowRate = VehicleFlowRate.Multiply(CrossingFlowRate2(vGapVeh, vA, SecondsPerEntrant, pedRate, EntrDemand.veh), bGapEntryCrossingProp)
             Dim ratio As Double = vCrossingCapacityBlock.second / demandveh.second
             Dim entryProp As Double
 
@@ -561,7 +561,7 @@ Friend Class ZebraCrossing
                 End If
             End If
 
-            Dim entryFlow As New FlowRate2(entryProp * demandveh.second, Kind.Seconds)
+            Dim entryFlow As New VehicleFlowRate(entryProp * demandveh.second, Kind.Seconds)
             vCrossingCapacityReal = New FlowRate(vCrossingCapacityFree, EntrDemand.PcuFactor)
             vCrossingCapacityVirtual = New FlowRate(vCrossingCapacityBlock, EntrDemand.PcuFactor)
             ' This is stored before the cap below, so it can exceed CrossingCapacityReal. The
@@ -583,21 +583,21 @@ Friend Class ZebraCrossing
     ''' Same as CrossingFlowBasic, but the q*h term is scaled by 1 - e^(-q(t+h)), so the rate is
     ''' never lower. With q=0.1, t=5, h=2 it gives 0.458 against 0.315.
     ''' </summary>
-    Private Function CrossingFlowRate2(ByVal vGapVeh As Fraction, ByVal arrivaltime As Duration, ByVal SecondsPerEntrant As Double, ByVal BgapEntryCrossingProp As Double, ByVal core As FlowRate2) As FlowRate2
+    Private Function CrossingFlowRate2(ByVal vGapVeh As Fraction, ByVal arrivaltime As Duration, ByVal SecondsPerEntrant As Double, ByVal BgapEntryCrossingProp As Double, ByVal core As VehicleFlowRate) As VehicleFlowRate
 
-        If BgapEntryCrossingProp < 0.000001 Then Return New FlowRate2(1 / SecondsPerEntrant, Kind.Seconds)
+        If BgapEntryCrossingProp < 0.000001 Then Return New VehicleFlowRate(1 / SecondsPerEntrant, Kind.Seconds)
 
         Dim j As Double = CrossingBlockQueueLengthFuncBasic(BgapEntryCrossingProp, arrivaltime.second, SecondsPerEntrant)
         Dim k As Double = 1 - Math.Exp(-1 * BgapEntryCrossingProp * (arrivaltime.second + SecondsPerEntrant))
         Dim l As Double = BgapEntryCrossingProp / (BgapEntryCrossingProp * SecondsPerEntrant * k + j)
 
-        Dim Crossingrate As New FlowRate2(l, Kind.Seconds)
+        Dim Crossingrate As New VehicleFlowRate(l, Kind.Seconds)
 
         Return Crossingrate
 
     End Function
 
-    Protected Function ComputeBlockingFactor(ByVal maxturnveh4h As Fraction, ByVal maxturnvehblock As FlowRate2, ByVal arrivalrate As FlowValue, ByVal core As FlowRate2) As Double
+    Protected Function ComputeBlockingFactor(ByVal maxturnveh4h As Fraction, ByVal maxturnvehblock As VehicleFlowRate, ByVal arrivalrate As FlowValue, ByVal core As VehicleFlowRate) As Double
 
         Dim y As Double
         ' With no pedestrians the exit is never blocked and ExitzebraRemote keeps its previous
@@ -608,7 +608,7 @@ Friend Class ZebraCrossing
             Dim demandspansec As Double = arrivalrate.second
             Dim timeinterval As Double = 1 / maxturnvehblock.second
 
-            Dim vCrossingCapacityBlock As FlowRate2 = CrossingFlowBasic(demandspansec, vDe, timeinterval)
+            Dim vCrossingCapacityBlock As VehicleFlowRate = CrossingFlowBasic(demandspansec, vDe, timeinterval)
             ' Conflicting flow over blocked exit capacity. Above 0.9, ExitLiableToLocking is true.
             ExitzebraRemote = core.minute / vCrossingCapacityBlock.minute
 
@@ -618,7 +618,7 @@ Friend Class ZebraCrossing
         Return y
     End Function
 
-    Protected Function ComputeBlockingRate(ByVal maxTurnVeh4 As Fraction, ByVal crossingTime As Duration, ByVal Saturation4 As FlowRate2, ByVal maxturnvehblock As FlowRate2, ByVal arrivalrate As FlowRate2) As Double
+    Protected Function ComputeBlockingRate(ByVal maxTurnVeh4 As Fraction, ByVal crossingTime As Duration, ByVal Saturation4 As VehicleFlowRate, ByVal maxturnvehblock As VehicleFlowRate, ByVal arrivalrate As VehicleFlowRate) As Double
 
 
         ' Conflicting flow over blocked exit capacity is the base y of the power lookup.

@@ -7,7 +7,7 @@ Namespace SignalControl
 Public Class CompositeController
     Public ReadOnly _phases As List(Of ControllerStreamPhase)
 
-    Public ReadOnly Property ControllerStream As ControllerStream2
+    Public ReadOnly Property ControllerStream As ControllerStreamModel
         Get
             ' Any phase would give the same controller, because the constructor requires all of
             ' them to share it.

@@ -10,7 +10,7 @@ Public Class ControllerGroup
     Public ReadOnly Property ID As String
         Get
             Dim idStr As String = ""
-            For Each cntr As ControllerStream2 In streamList
+            For Each cntr As ControllerStreamModel In streamList
                 idStr += cntr.Id & ","
             Next
             ' Removes the trailing comma: "A,B," becomes "A,B". The constructor guarantees the
@@ -24,7 +24,7 @@ Public Class ControllerGroup
             ' The group takes its most restrictive member's level. Any None gives None; otherwise
             ' any Offset2 gives Offset2; otherwise Splits.
             Dim optVal As TypeC = TypeC.Splits
-            For Each cntr As ControllerStream2 In streamList
+            For Each cntr As ControllerStreamModel In streamList
                 If optVal = TypeC.Splits And cntr.OptimisationLevel = TypeC.Offset2 Then
                     optVal = TypeC.Offset2
                 End If
@@ -36,13 +36,13 @@ Public Class ControllerGroup
         End Get
     End Property
 
-    Public ReadOnly Property FirstControllerStream As ControllerStream2
+    Public ReadOnly Property FirstControllerStream As ControllerStreamModel
         Get
             Return streamList(0)
         End Get
     End Property
 
-    Public ReadOnly Property ControllerStreams As ICollection(Of ControllerStream2)
+    Public ReadOnly Property ControllerStreams As ICollection(Of ControllerStreamModel)
         Get
             Return streamList
         End Get
@@ -61,15 +61,15 @@ Public Class ControllerGroup
             End If
         End Get
     End Property
-    Private streamList As New List(Of ControllerStream2)
+    Private streamList As New List(Of ControllerStreamModel)
 
-    Public Sub New(ByVal controllerStreamsIn As List(Of ControllerStream2))
+    Public Sub New(ByVal controllerStreamsIn As List(Of ControllerStreamModel))
         streamList = controllerStreamsIn
         If streamList.Count = 0 Then
             Throw New Exception("Error: No Signal Controllers in Group")
         End If
         Dim CycleTime As Integer = Me.FirstControllerStream.CycleTime
-        For Each controller As ControllerStream2 In streamList
+        For Each controller As ControllerStreamModel In streamList
             If controller.CycleTime <> CycleTime Then
                 Throw New Exception("Error: Group Signal Controllers Must have Common Cycletime")
             End If
@@ -77,7 +77,7 @@ Public Class ControllerGroup
     End Sub
 
     Public Function AllControllersMatch(ByVal checkValue As Boolean) As Boolean
-        For Each SCS As ControllerStream2 In streamList
+        For Each SCS As ControllerStreamModel In streamList
             If SCS.CheckSignals(checkValue) = False Then
                 Return False
             End If
@@ -87,7 +87,7 @@ Public Class ControllerGroup
 
     Public Function CollectStreamOffsets() As Dictionary(Of String, Dictionary(Of Integer, Integer))
         Dim result As New Dictionary(Of String, Dictionary(Of Integer, Integer))
-        For Each SCS As ControllerStream2 In streamList
+        For Each SCS As ControllerStreamModel In streamList
             result.Add(SCS.Id, SCS.GetStartTimes)
         Next
         Return result
@@ -97,7 +97,7 @@ Public Class ControllerGroup
     ''' KeyNotFoundException.
     ''' </summary>
     Public Sub ApplyStreamOffsets(ByVal offsets As Dictionary(Of String, Dictionary(Of Integer, Integer)))
-        For Each SCS As ControllerStream2 In streamList
+        For Each SCS As ControllerStreamModel In streamList
             SCS.RestoreStartTimes(offsets(SCS.Id))
         Next
     End Sub

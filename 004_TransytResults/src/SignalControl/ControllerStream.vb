@@ -5,7 +5,7 @@ Namespace SignalControl
     ''' One controller stream: its stages in cyclic order, its phases and the intergreens between
     ''' them. Stage start times are kept reduced into 0 to CycleTime-1.
     ''' </summary>
-    Public Class ControllerStream2
+    Public Class ControllerStreamModel
         Public ReadOnly Signals As SignalPlan
         Public ReadOnly Id As String
         Public ReadOnly EqualLengthMultipleCycling As Boolean = False
@@ -260,13 +260,13 @@ Namespace SignalControl
         Public ReadOnly PhaseMaximumBrokenPenalty As Double = -1
         Public ReadOnly IntergreenBrokenPenalty As Double = -1
         Public ReadOnly MaximumPenalty As Double = -1
-        Private controllerStreamsDictionary As New Dictionary(Of String, ControllerStream2)
+        Private controllerStreamsDictionary As New Dictionary(Of String, ControllerStreamModel)
         Private controllerStreamGroupsList As New List(Of ControllerGroup)
-        Private controllerOffsetGroupsDictionary As New Dictionary(Of ControllerStream2, List(Of ControllerStream2))
+        Private controllerOffsetGroupsDictionary As New Dictionary(Of ControllerStreamModel, List(Of ControllerStreamModel))
         Private controllerGreenSplitGroupsDictionary As New Dictionary(Of Stage, List(Of Stage))
         Private stageConstraintsList As New List(Of StageConstraint)
 
-        ReadOnly Property ControllerStreams As IDictionary(Of String, ControllerStream2)
+        ReadOnly Property ControllerStreams As IDictionary(Of String, ControllerStreamModel)
             Get
                 Return controllerStreamsDictionary
             End Get
@@ -276,7 +276,7 @@ Namespace SignalControl
                 Return controllerStreamGroupsList
             End Get
         End Property
-        ReadOnly Property ControllerOffsetGroups As IDictionary(Of ControllerStream2, List(Of ControllerStream2))
+        ReadOnly Property ControllerOffsetGroups As IDictionary(Of ControllerStreamModel, List(Of ControllerStreamModel))
             Get
                 Return controllerOffsetGroupsDictionary
             End Get
@@ -300,23 +300,23 @@ Namespace SignalControl
             ' MaximumPenalty is not a constructor argument and is always 100000.
             MaximumPenalty = 100000
         End Sub
-        Public Sub LoadStreams(ByVal streamsIn As Dictionary(Of String, ControllerStream2), ByVal groupsIn As List(Of ControllerGroup))
+        Public Sub LoadStreams(ByVal streamsIn As Dictionary(Of String, ControllerStreamModel), ByVal groupsIn As List(Of ControllerGroup))
             controllerStreamsDictionary = streamsIn
             controllerStreamGroupsList = groupsIn
         End Sub
         Public Sub LoadConstraints(ByVal constraintsIn As List(Of StageConstraint))
             stageConstraintsList = constraintsIn
         End Sub
-        Public Sub LoadGroups(ByVal offsetGroupsIn As Dictionary(Of ControllerStream2, List(Of ControllerStream2)), ByVal greenSplitGroupsIn As Dictionary(Of Stage, List(Of Stage)))
+        Public Sub LoadGroups(ByVal offsetGroupsIn As Dictionary(Of ControllerStreamModel, List(Of ControllerStreamModel)), ByVal greenSplitGroupsIn As Dictionary(Of Stage, List(Of Stage)))
             controllerOffsetGroupsDictionary = offsetGroupsIn
             controllerGreenSplitGroupsDictionary = greenSplitGroupsIn
         End Sub
         ''' <summary>
         ''' Returns an empty string for an empty list. Trim removes the final separator.
         ''' </summary>
-        Private Function JoinStreamIds(ByVal streams As List(Of ControllerStream2)) As String
+        Private Function JoinStreamIds(ByVal streams As List(Of ControllerStreamModel)) As String
             Dim text As String = ""
-            For Each current As ControllerStream2 In streams
+            For Each current As ControllerStreamModel In streams
                 text = text & current.Id & ","
             Next
             text = text.Trim(","c)
@@ -327,7 +327,7 @@ Namespace SignalControl
         ''' after start times change.
         ''' </summary>
         Public Sub ApplyGreenPeriods()
-            For Each stream As ControllerStream2 In controllerStreamsDictionary.Values
+            For Each stream As ControllerStreamModel In controllerStreamsDictionary.Values
                 For Each phase As ControllerStreamPhase In stream.Phases.Values
                     For Each greenPeriod As PhaseGreenPeriod In phase.GreenPeriods
                         greenPeriod.ComputeTimes()
@@ -337,7 +337,7 @@ Namespace SignalControl
         End Sub
         Public Function GetStreamStartTimes() As Dictionary(Of String, Dictionary(Of Integer, Integer))
             Dim dictionary As New Dictionary(Of String, Dictionary(Of Integer, Integer))
-            For Each current As ControllerStream2 In controllerStreamsDictionary.Values
+            For Each current As ControllerStreamModel In controllerStreamsDictionary.Values
                 dictionary.Add(current.Id, current.GetStartTimes())
             Next
             Return dictionary
@@ -346,7 +346,7 @@ Namespace SignalControl
         ''' The snapshot must contain every current stream Id.
         ''' </summary>
         Public Sub RestoreStreamStartTimes(ByVal startTimes As Dictionary(Of String, Dictionary(Of Integer, Integer)))
-            For Each current As ControllerStream2 In controllerStreamsDictionary.Values
+            For Each current As ControllerStreamModel In controllerStreamsDictionary.Values
                 current.RestoreStartTimes(startTimes.Item(current.Id))
             Next
         End Sub
@@ -355,7 +355,7 @@ Namespace SignalControl
         ''' cannot be laid out validly.
         ''' </summary>
         Public Sub RunOptimisation()
-            For Each current As ControllerStream2 In controllerStreamsDictionary.Values
+            For Each current As ControllerStreamModel In controllerStreamsDictionary.Values
                 If current.CanAutoRedistribute Then
                     current.DistributeStages()
                 End If
@@ -367,7 +367,7 @@ Namespace SignalControl
         ''' Stops at the first invalid stream. With throwOnInvalid True, that stream throws instead.
         ''' </summary>
         Public Function ValidateAllStreams(ByVal throwOnInvalid As Boolean) As Boolean
-            For Each current As ControllerStream2 In controllerStreamsDictionary.Values
+            For Each current As ControllerStreamModel In controllerStreamsDictionary.Values
                 If Not current.CheckSignals(throwOnInvalid) Then
                     Return False
                 End If
@@ -379,7 +379,7 @@ Namespace SignalControl
         ''' the second phase's green that fall inside the first phase's intergreen after its green
         ''' ends.
         ''' </summary>
-        Public Function CalculateOverlapPenalty(ByVal controllerStream As ControllerStream2) As Integer
+        Public Function CalculateOverlapPenalty(ByVal controllerStream As ControllerStreamModel) As Integer
             Dim totalOverlap As Integer = 0
             For Each phase As ControllerStreamPhase In controllerStream.Phases.Values
                 For Each otherPhase As ControllerStreamPhase In controllerStream.Phases.Values
@@ -411,7 +411,7 @@ Namespace SignalControl
         ''' Totals the seconds by which constrained stage pairs miss their required start and end
         ''' offsets.
         ''' </summary>
-        Public Function CalculateConstraintPenalty(ByVal controllerStream As ControllerStream2) As Integer
+        Public Function CalculateConstraintPenalty(ByVal controllerStream As ControllerStreamModel) As Integer
             Dim num As Integer = 0
             For Each current As StageConstraint In stageConstraintsList
                 ' A constraint counts for a stream if either of its stages belongs to it.
@@ -430,7 +430,7 @@ Namespace SignalControl
         End Function
         Public Function DescribeStreams() As String
             Dim text As String = ""
-            For Each current As ControllerStream2 In ControllerStreams.Values
+            For Each current As ControllerStreamModel In ControllerStreams.Values
                 text += String.Format("{0} - {1}", current.Id, current.BuildReport() + ControlChars.NewLine)
             Next
             Return text
@@ -440,7 +440,7 @@ Namespace SignalControl
     ''' A stage's length runs from its start to the next stage's start, wrapping at the cycle end.
     ''' </summary>
     Public Class Stage
-        Public ReadOnly Controller As ControllerStream2
+        Public ReadOnly Controller As ControllerStreamModel
         Public ReadOnly Id As Integer
         Public ReadOnly MinimumLength As Integer
         Public ReadOnly InterstageLength As Integer
@@ -500,7 +500,7 @@ Namespace SignalControl
             End Get
         End Property
 
-        Public Sub New(ByVal controllerStreamIn As ControllerStream2, ByVal idIn As Integer, ByVal initialStartTimeIn As Integer, ByVal minimumIn As Integer, ByVal interstageIn As Integer)
+        Public Sub New(ByVal controllerStreamIn As ControllerStreamModel, ByVal idIn As Integer, ByVal initialStartTimeIn As Integer, ByVal minimumIn As Integer, ByVal interstageIn As Integer)
             Me.Controller = controllerStreamIn
             Me.Id = idIn
             Me.MinimumLength = minimumIn

@@ -4,7 +4,7 @@ Namespace SignalControl
 ''' </summary>
 Public Class ControllerStreamPhase
 
-    Public ReadOnly Controller As ControllerStream2
+    Public ReadOnly Controller As ControllerStreamModel
     Public ReadOnly Id As String
     Public ReadOnly MinimumGreen As Integer = -1
     Public ReadOnly MaximumGreen As Integer = -1
@@ -23,7 +23,7 @@ Public Class ControllerStreamPhase
         End Get
     End Property
 
-    Public Sub New(ByVal controllerStreamIn As ControllerStream2, ByVal idIn As String, ByVal minimumIn As Integer, ByVal maximumIn As Integer, ByVal startDisplacementIn As Integer, ByVal endDisplacementIn As Integer, ByVal pedestrianIn As Boolean, ByVal blackoutIn As Integer)
+    Public Sub New(ByVal controllerStreamIn As ControllerStreamModel, ByVal idIn As String, ByVal minimumIn As Integer, ByVal maximumIn As Integer, ByVal startDisplacementIn As Integer, ByVal endDisplacementIn As Integer, ByVal pedestrianIn As Boolean, ByVal blackoutIn As Integer)
 
         Controller = controllerStreamIn
         Id = idIn

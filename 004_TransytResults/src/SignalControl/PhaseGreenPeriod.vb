@@ -1,6 +1,6 @@
 Namespace SignalControl
 Public Class PhaseGreenPeriod
-    Public ReadOnly Controller As ControllerStream2
+    Public ReadOnly Controller As ControllerStreamModel
     Public ReadOnly Phase As ControllerStreamPhase
     Public ReadOnly StartLag As Integer = -1
     Public ReadOnly EndLag As Integer = -1
@@ -63,7 +63,7 @@ Public Class PhaseGreenPeriod
             End If
         End Get
     End Property
-    Public Sub New(ByVal controllerStreamIn As ControllerStream2, ByVal phaseIn As ControllerStreamPhase, ByVal startStageIn As Stage, ByVal endStageIn As Stage, ByVal startLagIn As Integer, ByVal endLagIn As Integer)
+    Public Sub New(ByVal controllerStreamIn As ControllerStreamModel, ByVal phaseIn As ControllerStreamPhase, ByVal startStageIn As Stage, ByVal endStageIn As Stage, ByVal startLagIn As Integer, ByVal endLagIn As Integer)
         Controller = controllerStreamIn
         Phase = phaseIn
         StartStage = startStageIn

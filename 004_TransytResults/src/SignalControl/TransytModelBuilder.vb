@@ -20,10 +20,10 @@ Friend Class TransytModelBuilder
         'store global optimiser settings
         config = New SignalPlan(displaceMinBounds, displaceMaxBounds, minimumBrokenPenalty, maximumBrokenPenalty, intergreenBrokenPenalty)
 
-        Dim controllerStreams As New Dictionary(Of String, ControllerStream2)
+        Dim controllerStreams As New Dictionary(Of String, ControllerStreamModel)
 
         For Each con As TRANSYTDataModel.TRANSYTData.ControllerStream In data.Network.ControllerStreams.ControllerStreams
-            Dim newCon As ControllerStream2 = CreateControllerStream(config, con)
+            Dim newCon As ControllerStreamModel = CreateControllerStream(config, con)
             ' A duplicate UniqueID throws, because Dictionary.Add rejects repeated keys.
             controllerStreams.Add(newCon.Id, newCon)
         Next
@@ -37,7 +37,7 @@ Friend Class TransytModelBuilder
         ' the entry after it. For example, "-A","-B","C","D" gives groups [A,B,C] and [D]. Trim
         ' strips dashes at both ends. A name that is not a stream Id throws KeyNotFoundException.
         ' Streams never named in the order end up in no group.
-        Dim vect As New List(Of ControllerStream2)
+        Dim vect As New List(Of ControllerStreamModel)
 
         'cycle through optimisation hierarchy instructions
         For Each optStr As String In tempList
@@ -48,7 +48,7 @@ Friend Class TransytModelBuilder
                 orderedOptimisation.Add(New ControllerGroup(vect))
                 ' A fresh list is needed because ControllerGroup keeps the list it is given by
                 ' reference, not a copy.
-                vect = New List(Of ControllerStream2)
+                vect = New List(Of ControllerStreamModel)
             End If
         Next
 
@@ -88,8 +88,8 @@ Friend Class TransytModelBuilder
                         Exit For
                     End If
                 Next
-                Dim controller1 As ControllerStream2 = controllerStreams(csData.UniqueID.Value)
-                Dim controller2 As ControllerStream2 = controllerStreams(controllerStreamAobj.UniqueID.Value)
+                Dim controller1 As ControllerStreamModel = controllerStreams(csData.UniqueID.Value)
+                Dim controller2 As ControllerStreamModel = controllerStreams(controllerStreamAobj.UniqueID.Value)
                 Dim stage1 As Stage = Nothing
                 Dim stage2 As Stage = Nothing
                 For Each tstage As Stage In controller1.TRANSYTStages.Values
@@ -124,11 +124,11 @@ Friend Class TransytModelBuilder
         ' Each stream and each stage is seeded with a list holding itself. This ensures every
         ' stage used below already has a key. A NextStage outside this stream's stages would throw
         ' KeyNotFoundException.
-        Dim con1Stages As New Dictionary(Of ControllerStream2, List(Of ControllerStream2))
+        Dim con1Stages As New Dictionary(Of ControllerStreamModel, List(Of ControllerStreamModel))
         Dim stage1Stages As New Dictionary(Of Stage, List(Of Stage))
 
-        For Each con As ControllerStream2 In controllerStreams.Values
-            con1Stages.Add(con, New List(Of ControllerStream2)({con}))
+        For Each con As ControllerStreamModel In controllerStreams.Values
+            con1Stages.Add(con, New List(Of ControllerStreamModel)({con}))
             For Each st As Stage In con.TRANSYTStages.Values
                 stage1Stages.Add(st, New List(Of Stage)({st}))
             Next
@@ -178,7 +178,7 @@ Friend Class TransytModelBuilder
     ''' Stages are built before phases, since green periods refer to stages by Index. Throws when
     ''' the stream has no stage sequence in use.
     ''' </summary>
-    Private Shared Function CreateControllerStream(ByVal plan As SignalPlan, ByVal con As TRANSYTDataModel.TRANSYTData.ControllerStream) As ControllerStream2
+    Private Shared Function CreateControllerStream(ByVal plan As SignalPlan, ByVal con As TRANSYTDataModel.TRANSYTData.ControllerStream) As ControllerStreamModel
 
         Dim controllerID As String = con.UniqueID.Value
         Dim cycleTime As Integer = con.CycleTime.Value
@@ -207,7 +207,7 @@ Friend Class TransytModelBuilder
             If StageSequence.MultipleCycling.Value = BendContracts.CyclingMultiplicity.CyclingMultiplicityValue.Quadruple Then multipleCycling = 4
         End If
 
-        Dim signalControllerStreamConfig As New ControllerStream2(plan, controllerID, cycleTime, optimisationLevel, autoRedistribute, stageSeq_equalLengthMultipleCycling, multipleCycling)
+        Dim signalControllerStreamConfig As New ControllerStreamModel(plan, controllerID, cycleTime, optimisationLevel, autoRedistribute, stageSeq_equalLengthMultipleCycling, multipleCycling)
 
         Dim con1Stages As New Dictionary(Of Integer, Stage)
         Dim tempStages As List(Of TRANSYTDataModel.TRANSYTData.ResultantStage) = con.Stages.Stages.ToSortedList
@@ -254,13 +254,13 @@ Friend Class TransytModelBuilder
 
     End Function
 
-    Private Shared Function CreateStage(ByVal controller As ControllerStream2, ByVal resultantStage As TRANSYTDataModel.TRANSYTData.ResultantStage) As Stage
+    Private Shared Function CreateStage(ByVal controller As ControllerStreamModel, ByVal resultantStage As TRANSYTDataModel.TRANSYTData.ResultantStage) As Stage
 
         Return New Stage(controller, resultantStage.Index.Value, resultantStage.TRANSYTStageStart.Value, resultantStage.TRANSYTStageMinimum.Value, resultantStage.TRANSYTPrecedingInterstage.Value)
 
     End Function
 
-    Private Shared Function CreatePhase(ByVal controller As ControllerStream2, ByVal signalPhase As TRANSYTDataModel.TRANSYTData.SignalPhase, ByVal con1Stages As Dictionary(Of Integer, Stage)) As ControllerStreamPhase
+    Private Shared Function CreatePhase(ByVal controller As ControllerStreamModel, ByVal signalPhase As TRANSYTDataModel.TRANSYTData.SignalPhase, ByVal con1Stages As Dictionary(Of Integer, Stage)) As ControllerStreamPhase
 
         Dim transytPhaseID As String = signalPhase.UniqueID.Value
         Dim minimumGreen As Integer = signalPhase.MinimumGreen.Value
@@ -282,7 +282,7 @@ Friend Class TransytModelBuilder
         Return controllerPhase
 
     End Function
-    Private Shared Function CreateGreenPeriod(ByVal controller As ControllerStream2, ByVal controllerPhase As ControllerStreamPhase, ByVal trnPhaseGreen As TRANSYTDataModel.TRANSYTData.GreenPeriod, ByVal TransytStages As Dictionary(Of Integer, Stage)) As PhaseGreenPeriod
+    Private Shared Function CreateGreenPeriod(ByVal controller As ControllerStreamModel, ByVal controllerPhase As ControllerStreamPhase, ByVal trnPhaseGreen As TRANSYTDataModel.TRANSYTData.GreenPeriod, ByVal TransytStages As Dictionary(Of Integer, Stage)) As PhaseGreenPeriod
 
         ' Throws KeyNotFoundException if the starting or ending stage index is not a stage of this
         ' stream.
@@ -295,7 +295,7 @@ Friend Class TransytModelBuilder
     ''' </summary>
     Public Shared Sub WriteResultsBack(ByVal plan As SignalPlan, ByVal data As TRANSYTDataModel.TRANSYTData.TRANSYTDATA)
 
-        For Each c2 As ControllerStream2 In plan.ControllerStreams.Values
+        For Each c2 As ControllerStreamModel In plan.ControllerStreams.Values
 
             Dim transytControllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream = data.Network.GetControllerStream(c2.Id)
 

@@ -396,7 +396,7 @@ End Class
 
 Friend Class NodeOffset
 
-    Private controllers As New List(Of SignalControl.ControllerStream2)
+    Private controllers As New List(Of SignalControl.ControllerStreamModel)
 
     Public ReadOnly Property StreamNames As String
         Get
@@ -410,7 +410,7 @@ Friend Class NodeOffset
         End Get
     End Property
 
-    Public ReadOnly Property ControllerStreams As List(Of SignalControl.ControllerStream2)
+    Public ReadOnly Property ControllerStreams As List(Of SignalControl.ControllerStreamModel)
         Get
             Return controllers
         End Get
@@ -420,7 +420,7 @@ Friend Class NodeOffset
     ''' Contains removes duplicates. Grouped controllers are pulled in only when includeGroupedItems
     ''' is set, which SignalOptimiser does in Network mode only.
     ''' </summary>
-    Public Sub New(controllerStreamsIn As ICollection(Of SignalControl.ControllerStream2), includeGroupedItems As Boolean)
+    Public Sub New(controllerStreamsIn As ICollection(Of SignalControl.ControllerStreamModel), includeGroupedItems As Boolean)
 
         For Each controller In controllerStreamsIn
             If Not Me.controllers.Contains(controller) Then

@@ -21,7 +21,7 @@ Namespace SignalOptimisation
         ''' </summary>
         Public Sub AdjustStreamOffsets()
             Dim startingDelay As Double = Me.network.ComputeValue(0, True)
-            For Each current As ControllerStream2 In Me.signalPlan.ControllerStreams.Values
+            For Each current As ControllerStreamModel In Me.signalPlan.ControllerStreams.Values
                 Dim dictionary As Dictionary(Of Integer, Integer) = current.GetStartTimes()
                 current.ShiftStages(1)
                 Dim newDelay = Me.network.ComputeValue(0, True)
@@ -38,7 +38,7 @@ Namespace SignalOptimisation
         ''' </summary>
         Public Sub AdjustStageOffsets()
             Dim startingDelay As Double = Me.network.ComputeValue(0, True)
-            For Each current As ControllerStream2 In Me.signalPlan.ControllerStreams.Values
+            For Each current As ControllerStreamModel In Me.signalPlan.ControllerStreams.Values
                 For Each current2 As Stage In current.TRANSYTStages.Values
                     Dim dictionary As Dictionary(Of Integer, Integer) = current.GetStartTimes()
                     current2.AdvanceStartTime(1)

@@ -5,13 +5,13 @@ Namespace SignalOptimisation
     ''' </summary>
     Friend Class StageSet
         Private stageList As List(Of SignalControl.Stage)
-        Private controllerStreamList As List(Of SignalControl.ControllerStream2)
+        Private controllerStreamList As List(Of SignalControl.ControllerStreamModel)
         ReadOnly Property Stages As List(Of SignalControl.Stage)
             Get
                 Return Me.stageList
             End Get
         End Property
-        ReadOnly Property ControllerStreams As List(Of SignalControl.ControllerStream2)
+        ReadOnly Property ControllerStreams As List(Of SignalControl.ControllerStreamModel)
             Get
                 Return Me.controllerStreamList
             End Get
@@ -35,7 +35,7 @@ Namespace SignalOptimisation
                 End If
             Next
 
-            controllerStreamList = New List(Of SignalControl.ControllerStream2)
+            controllerStreamList = New List(Of SignalControl.ControllerStreamModel)
             For Each stage As SignalControl.Stage In stageList
                 If Not controllerStreamList.Contains(stage.Controller) Then
                     controllerStreamList.Add(stage.Controller)
@@ -47,13 +47,13 @@ Namespace SignalOptimisation
         ''' </summary>
         Public Function GetStreamStartTimes() As Dictionary(Of String, Dictionary(Of Integer, Integer))
             Dim dictionary As New Dictionary(Of String, Dictionary(Of Integer, Integer))
-            For Each current As SignalControl.ControllerStream2 In Me.controllerStreamList
+            For Each current As SignalControl.ControllerStreamModel In Me.controllerStreamList
                 dictionary.Add(current.Id, current.GetStartTimes())
             Next
             Return dictionary
         End Function
         Public Sub RestoreStartTimes(ByVal startTimes As Dictionary(Of String, Dictionary(Of Integer, Integer)))
-            For Each current As SignalControl.ControllerStream2 In Me.controllerStreamList
+            For Each current As SignalControl.ControllerStreamModel In Me.controllerStreamList
                 current.RestoreStartTimes(startTimes.Item(current.Id))
             Next
         End Sub
@@ -67,7 +67,7 @@ Namespace SignalOptimisation
             Next
         End Sub
         Public Function ValidateStreams(ByVal throwOnInvalid As Boolean) As Boolean
-            For Each current As SignalControl.ControllerStream2 In Me.controllerStreamList
+            For Each current As SignalControl.ControllerStreamModel In Me.controllerStreamList
                 If Not current.CheckSignals(throwOnInvalid) Then
                     Return False
                 End If

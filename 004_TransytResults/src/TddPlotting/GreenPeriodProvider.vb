@@ -251,7 +251,7 @@ Friend Class GreenPeriodProvider
                     'No stream? No green
                     Return New System.Collections.Generic.List(Of TddPlotting.TimeWindow)
                 End If
-                Dim stream As SignalControl.ControllerStream2 = Me.mSignals.ControllerStreams(controllerStream)
+                Dim stream As SignalControl.ControllerStreamModel = Me.mSignals.ControllerStreams(controllerStream)
 
                 If Not stream.Phases.ContainsKey(signalStage) Then
                     'No stage? No green then

@@ -157,7 +157,7 @@ Partial Friend Class FlowAllocationPathCalculation
                     result.TramCalculatedFlowPCU.Value = flows(TRANSYTDataModel.Utilities.VehicleType.Kind2).pcu
                     result.TramCalculatedFlowVeh.Value = flows(TRANSYTDataModel.Utilities.VehicleType.Kind2).veh
                     result.CalculatedTotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Add(FrameworkModelUnits.Flow.UnitFlowPCU.Add(result.NormalCalculatedFlowPCU.Value, result.BusCalculatedFlowPCU.Value), result.TramCalculatedFlowPCU.Value)
-                    result.CalculatedTotalFlowVeh.Value = Cpdm.Units.FlowRate2.Add(Cpdm.Units.FlowRate2.Add(result.NormalCalculatedFlowVeh.Value, result.BusCalculatedFlowVeh.Value), result.TramCalculatedFlowVeh.Value)
+                    result.CalculatedTotalFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Add(Cpdm.Units.VehicleFlowRate.Add(result.NormalCalculatedFlowVeh.Value, result.BusCalculatedFlowVeh.Value), result.TramCalculatedFlowVeh.Value)
 
                     result.NormalCalculatedCost.Value = pathCost.Value.Costs(TRANSYTDataModel.Utilities.VehicleType.Kind0)
                     result.BusCalculatedCost.Value = pathCost.Value.Costs(TRANSYTDataModel.Utilities.VehicleType.Kind1)

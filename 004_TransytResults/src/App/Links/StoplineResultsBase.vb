@@ -13,7 +13,7 @@ Namespace App.Links
     ''' Stopline results worked out from one simulated cycle of timestep results: capacity and
     ''' degree of saturation from the go flows, the uniform queue from the arrival and departure
     ''' profiles, and the random-plus-oversaturated part over the time segment with
-    ''' DelayCalculator2. FlowCalculator and CtmResult supply the profiles of their own models.
+    ''' QueueDelayFormulas. FlowCalculator and CtmResult supply the profiles of their own models.
     ''' </summary>
     Friend MustInherit Class StoplineResultsBase
         Implements IStoplineDetailedResults
@@ -179,15 +179,15 @@ Namespace App.Links
         ''' </summary>
         Private Sub CalculateRandomPlusOversaturated()
             Dim period As Duration = Network.timeSegmentLength
-            Dim demand As New Cpdm.Units.FlowRate2(_totalEntryFlow.hour, Kind.Hours)
-            Dim supply As New Cpdm.Units.FlowRate2(_averageCapacity.hour, Kind.Hours)
+            Dim demand As New Cpdm.Units.VehicleFlowRate(_totalEntryFlow.hour, Kind.Hours)
+            Dim supply As New Cpdm.Units.VehicleFlowRate(_averageCapacity.hour, Kind.Hours)
             If Network.UseSimplifiedRandomPlusOversat Then
-                _randomQueue = DelayCalculator2.ComputeRandomPlusOversatQuantity(DelayCalculator2.DelayDistribution.Stochastic, period, demand, supply).value
+                _randomQueue = QueueDelayFormulas.ComputeRandomPlusOversatQuantity(QueueDelayFormulas.DelayDistribution.Stochastic, period, demand, supply).value
                 _endRandomQueue = _randomQueue
             Else
                 Dim initialQueue As New Fraction(_inputData._initialQueue.value)
-                _randomQueue = DelayCalculator2.ComputeRandomDelay(_inputData._lr909RandomParameterC, supply, demand, period, initialQueue).hour.hour
-                _endRandomQueue = DelayCalculator2.ComputeRandomQueue(_inputData._lr909RandomParameterC, supply, demand, period, initialQueue).value
+                _randomQueue = QueueDelayFormulas.ComputeRandomDelay(_inputData._lr909RandomParameterC, supply, demand, period, initialQueue).hour.hour
+                _endRandomQueue = QueueDelayFormulas.ComputeRandomQueue(_inputData._lr909RandomParameterC, supply, demand, period, initialQueue).value
             End If
         End Sub
 

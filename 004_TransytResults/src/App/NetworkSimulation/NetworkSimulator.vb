@@ -214,7 +214,7 @@ Public Class NetworkSimulator
                     If stopline.InputData._isGiveway Then
                         For Each link As StoplineBase In stopline.links
                             If link.GivewayData IsNot Nothing Then
-                                For Each conflict As Conflict2 In link.GivewayData.Conflicts
+                                For Each conflict As GivewayConflict In link.GivewayData.Conflicts
                                     If conflict.GivewayLink.StoplineVbmixed.WarmedUp = False Then
                                         conflictsWarmedUp = False
                                     End If
@@ -515,7 +515,7 @@ Public Class NetworkSimulator
 
             If link.GivewayData IsNot Nothing Then
                 Dim link1 As StoplineBase = Me._links(link)
-                Dim conflicts As List(Of Conflict2) = New List(Of Conflict2)
+                Dim conflicts As List(Of GivewayConflict) = New List(Of GivewayConflict)
 
                 For Each conflict As GivewayInfo In link.GivewayData.Conflicts
                     Dim link2 As StoplineBase = Me._links(conflict.ControllingLink)
@@ -525,7 +525,7 @@ Public Class NetworkSimulator
                         conflictStoplines.Add(Me._stoplines(stopline))
                     Next
 
-                    conflicts.Add(New Conflict2(conflict, link2, conflictStoplines))
+                    conflicts.Add(New GivewayConflict(conflict, link2, conflictStoplines))
                 Next
 
                 ' Assumes the link's stopline also has GivewayData whenever the link does.
@@ -638,11 +638,11 @@ Public Class NetworkSimulator
         Me.InputData.signals.ValidateAllStreams(True)
 
         Me.InputData.signals.ApplyGreenPeriods()
-        Dim changedStreams As List(Of ControllerStream2) = New List(Of ControllerStream2)
+        Dim changedStreams As List(Of ControllerStreamModel) = New List(Of ControllerStreamModel)
 
         ' A stream seen for the first time counts as changed. Later calls count it only if a
         ' stored stage start time differs.
-        For Each controllerStream As ControllerStream2 In Me.InputData.signals.ControllerStreams.Values
+        For Each controllerStream As ControllerStreamModel In Me.InputData.signals.ControllerStreams.Values
 
             If Not Me._stageStartTimes.ContainsKey(controllerStream.Id) Then
                 Me._stageStartTimes.Add(controllerStream.Id, controllerStream.GetStartTimes())
@@ -774,7 +774,7 @@ Public Class NetworkSimulator
                     stopline.InitializeRun()
                     If stopline.InputData._isGiveway Then
                         For Each link As StoplineBase In stopline.links
-                            For Each conflict As Conflict2 In link.GivewayData.Conflicts
+                            For Each conflict As GivewayConflict In link.GivewayData.Conflicts
                                 If conflict.GivewayLink.StoplineVbmixed.InputData._modelType <> SideKind.Mixed Then
                                     conflict.GivewayLink.StoplineVbmixed.InitializeRun()
                                 End If
@@ -940,7 +940,7 @@ Public Class NetworkSimulator
                         If stopline.InputData._isGiveway Then
                             For Each link As StoplineBase In stopline.links
                                 If link.GivewayData IsNot Nothing Then
-                                    For Each conflict As Conflict2 In link.GivewayData.Conflicts
+                                    For Each conflict As GivewayConflict In link.GivewayData.Conflicts
                                         If conflict.GivewayLink.StoplineVbmixed.WarmedUp = False Then
                                             conflictsWarmedUp = False
                                         End If

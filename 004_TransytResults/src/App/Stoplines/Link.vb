@@ -164,7 +164,7 @@ Namespace App.Stoplines
         ''' </summary>
         Public Function CanGiveWay() As Boolean
             Dim noActiveConflicts As Boolean = True
-            For Each conflict As Conflict2 In Me.GivewayData.Conflicts
+            For Each conflict As GivewayConflict In Me.GivewayData.Conflicts
                 If conflict.GivewayLink.StoplineVbmixed.CurrentFlow.Input._isEnabled Then
                     noActiveConflicts = False
                 End If
@@ -173,7 +173,7 @@ Namespace App.Stoplines
                 Return True
             End If
             Dim anyOffset As Boolean = False
-            For Each conflict As Conflict2 In Me.GivewayData.Conflicts
+            For Each conflict As GivewayConflict In Me.GivewayData.Conflicts
                 If conflict.Offsets.UpstreamSignalsVisible Then
                     anyOffset = True
                 End If
@@ -181,7 +181,7 @@ Namespace App.Stoplines
             If anyOffset Then
                 Dim upstreamsInactive As Boolean = True
                 Dim conflictsClear As Boolean = True
-                For Each conflict As Conflict2 In Me.GivewayData.Conflicts
+                For Each conflict As GivewayConflict In Me.GivewayData.Conflicts
                     If conflict.Offsets.UpstreamSignalsVisible Then
                         ' Any upstream of the conflicting link with the flag set blocks the
                         ' movement.
@@ -214,7 +214,7 @@ Namespace App.Stoplines
         ''' timesteps. The flagged branch uses each link's current state. The unflagged CTM branch
         ''' uses the link's PreviousState. The non-CTM branch uses the previous step's AccumulatedQueue.
         ''' </summary>
-        Private Function GetConflictOccupancy(ByVal conflict As Conflict2) As Occupancy
+        Private Function GetConflictOccupancy(ByVal conflict As GivewayConflict) As Occupancy
             Dim total As Double = 0.0#
             Dim conflictStopline As Approach = conflict.GivewayLink.StoplineVbmixed
             If (conflictStopline.InputData._modelType = NetworkModel.SideKind.Mixed) Then
@@ -256,7 +256,7 @@ Namespace App.Stoplines
         ''' Reads each link's _currentState, so every link of the conflicting stopline must have run
         ''' BeginTimestep for this step. Otherwise a stale or Nothing state is read.
         ''' </summary>
-        Private Function GetConflictOutFlow(ByVal conflict As Conflict2) As Double
+        Private Function GetConflictOutFlow(ByVal conflict As GivewayConflict) As Double
             Dim total As Double = 0.0#
             For Each link As StoplineBase In conflict.GivewayLink.StoplineVbmixed.links
                 Dim somekindofunifiedresultoutflow As Double = link._currentState.getSomeKindOfUnifiedResultOutFlow

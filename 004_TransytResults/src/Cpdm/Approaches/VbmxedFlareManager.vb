@@ -131,7 +131,7 @@ End Namespace
 
 Namespace App.Stoplines
     Public Class ConflictCollection
-        Private ReadOnly _conflicts As List(Of Conflict2)
+        Private ReadOnly _conflicts As List(Of GivewayConflict)
 
         Private ReadOnly _conflictsByStopline As List(Of StoplineConflicts)
 
@@ -143,7 +143,7 @@ Namespace App.Stoplines
             End Get
         End Property
 
-        Public ReadOnly Property Conflicts As IList(Of Conflict2)
+        Public ReadOnly Property Conflicts As IList(Of GivewayConflict)
             Get
                 Return Me._conflicts
             End Get
@@ -155,26 +155,26 @@ Namespace App.Stoplines
             End Get
         End Property
 
-        Public Sub New(ByVal inputDataIn As GivewayParameters, ByVal conflictsIn As List(Of Conflict2), ByVal rr67 As Boolean)
+        Public Sub New(ByVal inputDataIn As GivewayParameters, ByVal conflictsIn As List(Of GivewayConflict), ByVal rr67 As Boolean)
             Me._inputData = inputDataIn
             Me._conflicts = conflictsIn
             ' Conflicts are grouped by the stopline of their give-way link, keeping input order
             ' within each group.
-            Dim byStopline As New Dictionary(Of Cpdm.Stoplines.Approach, List(Of Conflict2))()
-            For Each conflict As Conflict2 In Me._conflicts
+            Dim byStopline As New Dictionary(Of Cpdm.Stoplines.Approach, List(Of GivewayConflict))()
+            For Each conflict As GivewayConflict In Me._conflicts
                 If Not byStopline.ContainsKey(conflict.GivewayLink.StoplineVbmixed) Then
-                    byStopline.Add(conflict.GivewayLink.StoplineVbmixed, New List(Of Conflict2)())
+                    byStopline.Add(conflict.GivewayLink.StoplineVbmixed, New List(Of GivewayConflict)())
                 End If
                 byStopline(conflict.GivewayLink.StoplineVbmixed).Add(conflict)
             Next
             ' When rr67 is False, ConflictsByStopline stays Nothing.
             If rr67 Then
                 Me._conflictsByStopline = New List(Of StoplineConflicts)()
-                For Each pair As KeyValuePair(Of Cpdm.Stoplines.Approach, List(Of Conflict2)) In byStopline
+                For Each pair As KeyValuePair(Of Cpdm.Stoplines.Approach, List(Of GivewayConflict)) In byStopline
                     Me._conflictsByStopline.Add(New StoplineConflicts(pair.Key, pair.Value))
                     ' Both offsets of each conflict are checked against the first conflict of its
                     ' group. The first conflict is checked against itself.
-                    For Each conflict As Conflict2 In pair.Value
+                    For Each conflict As GivewayConflict In pair.Value
                         'Giveway Conflict Offsets Must all be the same for the same stopline
                         If Duration.AreNotEqual(conflict.Offsets.GivewayOffset, byStopline(pair.Key)(0).Offsets.GivewayOffset) Then
                             Throw New System.Exception("Giveway Conflict Offsets Must all be the same for the same stopline")
@@ -192,7 +192,7 @@ Namespace App.Stoplines
     Public Class StoplineConflicts
         Private ReadOnly _stopline As Cpdm.Stoplines.Approach
 
-        Private ReadOnly _conflicts As List(Of Conflict2)
+        Private ReadOnly _conflicts As List(Of GivewayConflict)
 
         Public ReadOnly Property stopline As Cpdm.Stoplines.Approach
             Get
@@ -200,19 +200,19 @@ Namespace App.Stoplines
             End Get
         End Property
 
-        Public ReadOnly Property conflicts As List(Of Conflict2)
+        Public ReadOnly Property conflicts As List(Of GivewayConflict)
             Get
                 Return Me._conflicts
             End Get
         End Property
 
-        Public Sub New(ByVal stoplineIn As Cpdm.Stoplines.Approach, ByVal conflictsIn As List(Of Conflict2))
+        Public Sub New(ByVal stoplineIn As Cpdm.Stoplines.Approach, ByVal conflictsIn As List(Of GivewayConflict))
             Me._stopline = stoplineIn
             Me._conflicts = conflictsIn
         End Sub
     End Class
 
-    Public Class Conflict2
+    Public Class GivewayConflict
 
         Public ReadOnly GivewayLink As StoplineBase
 

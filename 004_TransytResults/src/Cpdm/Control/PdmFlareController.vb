@@ -938,7 +938,7 @@ Public Class PdmFlareController
                                 If ModuloWrapper.WrapIntoRange(Clock.CurrentTime - startTime, _network.InputData.TimeSteps) >= Me._queueDischargeTime Then
                                     rootStopline.CurrentState.CarryOverDelay += ((DirectCast(source.UpstreamLink, GivewayController).States(timestep).Inflow * flowMultiplier) / pcuFactor)
                                 Else
-                                    Dim rate As FlowRate2 = New FlowRate(DirectCast(source.UpstreamLink, GivewayController).InputData.Stopline._saturationFlow, pcuFactor).veh
+                                    Dim rate As VehicleFlowRate = New FlowRate(DirectCast(source.UpstreamLink, GivewayController).InputData.Stopline._saturationFlow, pcuFactor).veh
                                     rootStopline.CurrentState.CarryOverDelay += ((rate.second * flowMultiplier) / Me._approachLinks.Count)
                                 End If
                             Next
@@ -973,7 +973,7 @@ Public Class PdmFlareController
                                             If ModuloWrapper.WrapIntoRange(Clock.CurrentTime - startTime, _network.InputData.TimeSteps) >= Me._queueDischargeTime And (Me.ScaleFactor >= 1) Then
                                                 innerStopline.CurrentState.CarryOverDelay += (((DirectCast(upstreamSource.UpstreamLink, GivewayController).States(timestep).Inflow * reduceFrom) * flowMultiplier2) / pcuFactor2)
                                             Else
-                                                Dim rate As FlowRate2 = New FlowRate(DirectCast(upstreamSource.UpstreamLink, GivewayController).InputData.Stopline._saturationFlow, pcuFactor2).veh
+                                                Dim rate As VehicleFlowRate = New FlowRate(DirectCast(upstreamSource.UpstreamLink, GivewayController).InputData.Stopline._saturationFlow, pcuFactor2).veh
                                                 innerStopline.CurrentState.CarryOverDelay += ((rate.second * reduceFrom) * flowMultiplier2)
                                             End If
                                         Next

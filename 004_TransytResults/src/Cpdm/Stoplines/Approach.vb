@@ -351,7 +351,7 @@ Public MustInherit Class Approach
             Next
         Next
     End Sub
-    Protected Function ComputeConflictFlow(ByVal conflict As Conflict2) As FrameworkModelUnits.Flow.UnitFlowPCU
+    Protected Function ComputeConflictFlow(ByVal conflict As GivewayConflict) As FrameworkModelUnits.Flow.UnitFlowPCU
 
         Dim givewayLink As StoplineBase = conflict.GivewayLink
         Dim timestepCount As Int32 = _network.InputData.TimeSteps
@@ -387,7 +387,7 @@ Public MustInherit Class Approach
             Dim goFlow As Double = conflictSet.stopline.Timesteps(index).GoFlowSnapshot
             Dim conflictFlow As Double = 0
 
-            For Each conflict As Conflict2 In conflictSet.conflicts
+            For Each conflict As GivewayConflict In conflictSet.conflicts
                 conflictFlow = conflictFlow + conflict.GivewayLink._stoplineStates(index)._previousInFlow * conflict.Offsets.PercentOpposing
             Next
 

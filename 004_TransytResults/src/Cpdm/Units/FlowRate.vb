@@ -8,7 +8,7 @@ Namespace Cpdm.Units
 ''' </summary>
 Public Structure FlowRate
     Private mPcu As UnitFlowPCU
-    Private mVeh As FlowRate2
+    Private mVeh As VehicleFlowRate
     Private mPcuFactor As Double
 
     ''' <summary>
@@ -21,7 +21,7 @@ Public Structure FlowRate
             Return mPcu
         End Get
     End Property
-    Public ReadOnly Property veh As FlowRate2
+    Public ReadOnly Property veh As VehicleFlowRate
         Get
             Return mVeh
         End Get
@@ -42,26 +42,26 @@ Public Structure FlowRate
     Public Sub New(ByVal pcuIn As UnitFlowPCU, ByVal factor As Double)
         mPcu = pcuIn
         mPcuFactor = factor
-        mVeh = New FlowRate2(mPcu.hour / mPcuFactor, Kind.Hours)
+        mVeh = New VehicleFlowRate(mPcu.hour / mPcuFactor, Kind.Hours)
     End Sub
     ''' <summary>
     ''' 600 vehicles/hr with factor 1.5 is 900 PCU/hr.
     ''' </summary>
     <DebuggerStepThrough()>
-    Public Sub New(ByVal vehIn As FlowRate2, ByVal factor As Double)
+    Public Sub New(ByVal vehIn As VehicleFlowRate, ByVal factor As Double)
         Me.New(New UnitFlowPCU(vehIn.hour * factor, Kind.Hours), factor)
     End Sub
     ''' <summary>
     ''' Keeps both flows as given and works out the factor from their ratio.
     ''' </summary>
     <DebuggerStepThrough()>
-    Public Sub New(ByVal pcuIn As UnitFlowPCU, ByVal vehIn As FlowRate2)
+    Public Sub New(ByVal pcuIn As UnitFlowPCU, ByVal vehIn As VehicleFlowRate)
         mPcu = pcuIn
         mVeh = vehIn
         mPcuFactor = CalculateFactor(pcuIn, vehIn)
     End Sub
     <DebuggerStepThrough()>
-    Private Shared Function CalculateFactor(ByVal pcuIn As UnitFlowPCU, ByVal vehIn As FlowRate2) As Double
+    Private Shared Function CalculateFactor(ByVal pcuIn As UnitFlowPCU, ByVal vehIn As VehicleFlowRate) As Double
         ' A zero vehicle flow has no defined ratio, so the factor falls back to 1.
         If vehIn.hour = 0 Then Return 1
         Return pcuIn.hour / vehIn.hour

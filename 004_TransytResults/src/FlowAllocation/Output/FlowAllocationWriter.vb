@@ -48,7 +48,7 @@ Namespace FlowAllocation.Output
 
                     ' The total is car plus bus plus tram, e.g. 100 + 20 + 6 = 126 PCU.
                     flowResult.CalculatedTotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Add(FrameworkModelUnits.Flow.UnitFlowPCU.Add(flowResult.NormalCalculatedFlowPCU.Value, flowResult.BusCalculatedFlowPCU.Value), flowResult.TramCalculatedFlowPCU.Value)
-                    flowResult.CalculatedTotalFlowVeh.Value = Cpdm.Units.FlowRate2.Add(Cpdm.Units.FlowRate2.Add(flowResult.NormalCalculatedFlowVeh.Value, flowResult.BusCalculatedFlowVeh.Value), flowResult.TramCalculatedFlowVeh.Value)
+                    flowResult.CalculatedTotalFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Add(Cpdm.Units.VehicleFlowRate.Add(flowResult.NormalCalculatedFlowVeh.Value, flowResult.BusCalculatedFlowVeh.Value), flowResult.TramCalculatedFlowVeh.Value)
 
                     ' A kind with no cost counts as 0, so the total covers only the kinds that
                     ' have one.

@@ -135,7 +135,7 @@ Namespace FlowAllocation.Paths
                 ' Pedestrians have a single calculated flow. It fills the PCU field directly, and
                 ' the vehicle field is rebuilt from its hourly value.
                 _odMatrixPath.PedestrianFlows.FixedFlowPCU.Value = _odMatrixPath.GetFlowsAndResultsAt(n).PedestrianCalculatedFlow.Value
-                _odMatrixPath.PedestrianFlows.FixedFlowVeh.Value = New FlowRate2(_odMatrixPath.GetFlowsAndResultsAt(n).PedestrianCalculatedFlow.Value.hour, Kind.Hours)
+                _odMatrixPath.PedestrianFlows.FixedFlowVeh.Value = New VehicleFlowRate(_odMatrixPath.GetFlowsAndResultsAt(n).PedestrianCalculatedFlow.Value.hour, Kind.Hours)
             End If
         End Sub
 

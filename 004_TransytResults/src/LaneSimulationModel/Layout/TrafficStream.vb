@@ -42,15 +42,15 @@ Public Class TrafficStream
 
     Private _arrivingStreams As New List(Of TrafficStream)
 
-    Private _paths As New HashSet(Of Path2)
+    Private _paths As New HashSet(Of OdMatrixPath)
 
-    Private _pathsByMovement As Dictionary(Of TrafficStreamPair, List(Of Path2))
+    Private _pathsByMovement As Dictionary(Of TrafficStreamPair, List(Of OdMatrixPath))
 
     Private _unitFlowPCUByMovement As Dictionary(Of TrafficStreamPair, FrameworkModelUnits.Flow.UnitFlowPCU)
 
     Private _downstreamLanes As HashSet(Of Lane)
 
-    Private _laneCountsByPath As Dictionary(Of Path2, Dictionary(Of TrafficStream, Integer))
+    Private _laneCountsByPath As Dictionary(Of OdMatrixPath, Dictionary(Of TrafficStream, Integer))
 
     Public IsSignalised As Boolean
 
@@ -58,7 +58,7 @@ Public Class TrafficStream
 
     Public IsLocked As Boolean
 
-    Public Parameters As Location2
+    Public Parameters As OdMatrixLocation
 
     Private _timesegments() As DelayQueueMetrics
 
@@ -98,13 +98,13 @@ Public Class TrafficStream
             Return _arrivingStreams
         End Get
     End Property
-    Public ReadOnly Property Paths() As HashSet(Of Path2)
+    Public ReadOnly Property Paths() As HashSet(Of OdMatrixPath)
         Get
             Return _paths
         End Get
     End Property
 
-    Public ReadOnly Property PathsByMovement() As Dictionary(Of TrafficStreamPair, List(Of Path2))
+    Public ReadOnly Property PathsByMovement() As Dictionary(Of TrafficStreamPair, List(Of OdMatrixPath))
         Get
             Return _pathsByMovement
         End Get
@@ -247,7 +247,7 @@ Public Class TrafficStream
         If _unitFlowPCUByMovement Is Nothing Then
             _unitFlowPCUByMovement = New Dictionary(Of TrafficStreamPair, FrameworkModelUnits.Flow.UnitFlowPCU)
             _downstreamLanes = New HashSet(Of Lane)
-            _laneCountsByPath = New Dictionary(Of Path2, Dictionary(Of TrafficStream, Integer))
+            _laneCountsByPath = New Dictionary(Of OdMatrixPath, Dictionary(Of TrafficStream, Integer))
 
             'for each movement create a dictionary entry
             For Each movement As TrafficStreamPair In Movements
@@ -318,9 +318,9 @@ Public Class TrafficStream
     Public Sub BuildPathsByMovement()
         ' Rebuilt from scratch on every call. A path that passes this stream twice is listed once
         ' per pass.
-        _pathsByMovement = New Dictionary(Of TrafficStreamPair, List(Of Path2))
+        _pathsByMovement = New Dictionary(Of TrafficStreamPair, List(Of OdMatrixPath))
         For Each m As TrafficStreamPair In Movements
-            _pathsByMovement.Add(m, New List(Of Path2))
+            _pathsByMovement.Add(m, New List(Of OdMatrixPath))
             For Each p In _paths
                 For pStrmLane As Integer = 0 To p.Streams.Count - 1
                     If p.Streams(pStrmLane).Equals(Me) Then

@@ -126,10 +126,10 @@ Namespace LaneSimulationModel.Vehicles
         Public Sub Unpause(runItems As SimulationContext, currentTime As SimulationStep) Implements IFlowSource.Unpause
         End Sub
 
-        Public Sub AddPath(currentTime As SimulationStep, movement As Path2) Implements IFlowSource.AddPath
+        Public Sub AddPath(currentTime As SimulationStep, movement As OdMatrixPath) Implements IFlowSource.AddPath
         End Sub
 
-        Public Sub RemovePath(currentTime As SimulationStep, movement As Path2) Implements IFlowSource.RemovePath
+        Public Sub RemovePath(currentTime As SimulationStep, movement As OdMatrixPath) Implements IFlowSource.RemovePath
         End Sub
 
         Public Delegate Sub FlowChangedHandler(ByVal runItems As SimulationContext, ByVal currentTime As SimulationStep, ByVal reason As String)

@@ -16,15 +16,15 @@ Namespace LaneSimulationModel.Vehicles
         ''' </summary>
         Event UpstreamFlowPaused As UpstreamPausedHandler
         Event UpstreamFlowUnpaused As UpstreamUnpausedHandler
-        Sub AddPath(ByVal currentTime As SimulationStep, ByVal path As Global.Control.Path2)
-        Sub RemovePath(ByVal currentTime As SimulationStep, ByVal path As Global.Control.Path2)
+        Sub AddPath(ByVal currentTime As SimulationStep, ByVal path As Global.Control.OdMatrixPath)
+        Sub RemovePath(ByVal currentTime As SimulationStep, ByVal path As Global.Control.OdMatrixPath)
         Sub ApplyDelay(ByVal context As LaneSimulation.Context.SimulationContext, ByVal currentTime As SimulationStep, ByVal vehicle As Vehicle)
         ''' <summary>
         ''' ApplyQueue takes a RemoveFromWindowEvent, while ApplyDelay takes the vehicle itself.
         ''' </summary>
         Sub ApplyQueue(ByVal context As LaneSimulation.Context.SimulationContext, ByVal currentTime As SimulationStep, ByVal removeEvent As Events.RemoveFromWindowEvent)
         Delegate Sub FlowChangedHandler(ByVal runItems As LaneSimulation.Context.SimulationContext, ByVal currentTime As SimulationStep, ByVal reason As String)
-        Delegate Sub UpstreamPausedHandler(ByVal runItems As LaneSimulation.Context.SimulationContext, ByVal currentTime As SimulationStep, ByVal paths As ICollection(Of Global.Control.Path2))
-        Delegate Sub UpstreamUnpausedHandler(ByVal runItems As LaneSimulation.Context.SimulationContext, ByVal currentTime As SimulationStep, ByVal paths As ICollection(Of Global.Control.Path2))
+        Delegate Sub UpstreamPausedHandler(ByVal runItems As LaneSimulation.Context.SimulationContext, ByVal currentTime As SimulationStep, ByVal paths As ICollection(Of Global.Control.OdMatrixPath))
+        Delegate Sub UpstreamUnpausedHandler(ByVal runItems As LaneSimulation.Context.SimulationContext, ByVal currentTime As SimulationStep, ByVal paths As ICollection(Of Global.Control.OdMatrixPath))
     End Interface
 End Namespace

@@ -56,13 +56,13 @@ Namespace LaneSimulationModel.Layout
 
         Private _trafficStreams As List(Of TrafficStream)
 
-        Private _locations As List(Of Location2)
+        Private _locations As List(Of OdMatrixLocation)
 
         Private _controllers As List(Of SignalsController)
 
         Private _crossings As List(Of Crossing)
 
-        Public Sub New(trafficStreamsIn As List(Of TrafficStream), locationsIn As List(Of Location2), controllerStreamsIn As List(Of SignalsController), crossingsIn As List(Of Crossing))
+        Public Sub New(trafficStreamsIn As List(Of TrafficStream), locationsIn As List(Of OdMatrixLocation), controllerStreamsIn As List(Of SignalsController), crossingsIn As List(Of Crossing))
 
             Me._trafficStreams = trafficStreamsIn
             Me._locations = locationsIn
@@ -110,7 +110,7 @@ Namespace LaneSimulationModel.Layout
 
         End Property
 
-        Public ReadOnly Property Locations() As List(Of Location2)
+        Public ReadOnly Property Locations() As List(Of OdMatrixLocation)
             Get
                 Return Me._locations
             End Get
@@ -171,13 +171,13 @@ End Namespace
 
 
 Namespace Control
-    Public Class Location2
+    Public Class OdMatrixLocation
 
         Public Name As String
 
         Public MatrixName As String
 
-        Public Paths As List(Of Path2)
+        Public Paths As List(Of OdMatrixPath)
 
         Public Colour As System.Drawing.Color
 
@@ -191,7 +191,7 @@ Namespace Control
 
         Public Sub New()
 
-            Me.Paths = New List(Of Path2)
+            Me.Paths = New List(Of OdMatrixPath)
 
         End Sub
 
@@ -206,7 +206,7 @@ Namespace Control
             If Me.GenerateTraffic = False Then Exit Sub
 
             'Sum the total arriving traffic for the current timeSegment
-            Dim totalTraffic As FlowRate2 = Nothing
+            Dim totalTraffic As VehicleFlowRate = Nothing
 
             For Each odPath In Me.Paths
 
@@ -221,7 +221,7 @@ Namespace Control
 
             Dim Count = 0.0
 
-            Dim chosenOD As Path2 = Nothing
+            Dim chosenOD As OdMatrixPath = Nothing
 
             For Each odPath In Me.Paths
 
@@ -314,7 +314,7 @@ Namespace Control
             End If
 
             'Select OD path at random proportional to arriving traffic for current timeSegment
-            Dim totalTraffic As FlowRate2 = Nothing
+            Dim totalTraffic As VehicleFlowRate = Nothing
 
             For Each c In Me.Paths
 
@@ -327,7 +327,7 @@ Namespace Control
 
             Dim factor = 0.0
 
-            Dim OD_Path As Path2 = Nothing
+            Dim OD_Path As OdMatrixPath = Nothing
 
             For Each c In Me.Paths
 
@@ -368,15 +368,15 @@ End Namespace
 
 
 Namespace Control
-    Public Class Path2
+    Public Class OdMatrixPath
         Public Name As String
 
-        Public Flows() As FlowRate2
+        Public Flows() As VehicleFlowRate
 
         Public Streams As List(Of TrafficStream)
 
-        Public StartLocation As Location2
-        Public EndLocation As Location2
+        Public StartLocation As OdMatrixLocation
+        Public EndLocation As OdMatrixLocation
 
         Public Label As String
 
@@ -426,11 +426,11 @@ End Namespace
 Namespace Control
     Public Class PathTraverser
 
-        Public Path As Path2
+        Public Path As OdMatrixPath
 
         Public _position As Integer
 
-        Public Sub New(pathIn As Path2)
+        Public Sub New(pathIn As OdMatrixPath)
 
             Me.Path = pathIn
             ' A position of -1 means the first stream has not been entered yet. CurrentStream

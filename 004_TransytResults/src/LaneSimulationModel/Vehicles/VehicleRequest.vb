@@ -12,11 +12,11 @@ Namespace LaneSimulationModel.Vehicles
 
         Public ReadOnly VehicleId As Integer
         Public ReadOnly Movement As TrafficStreamPair
-        Public ReadOnly Path As Path2
+        Public ReadOnly Path As OdMatrixPath
         Public ReadOnly PcuValue As Occupancy
         Public ReadOnly EventTime As Duration
 
-        Public Sub New(ByVal IDin As Integer, ByVal movementIn As TrafficStreamPair, ByVal pcuValueIn As Occupancy, ByVal eventTimeIn As Duration, ByVal pathIn As Path2)
+        Public Sub New(ByVal IDin As Integer, ByVal movementIn As TrafficStreamPair, ByVal pcuValueIn As Occupancy, ByVal eventTimeIn As Duration, ByVal pathIn As OdMatrixPath)
             Me.VehicleId = IDin
             Me.Movement = movementIn
             Me.PcuValue = pcuValueIn

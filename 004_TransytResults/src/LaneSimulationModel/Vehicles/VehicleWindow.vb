@@ -32,11 +32,11 @@ Namespace LaneSimulationModel.Vehicles
         Private ReadOnly strName As String
         Private ReadOnly windowSize As Duration = Nothing
         Private windowPaused As Boolean = False
-        Private ReadOnly paths As ICollection(Of Path2)
-        Private ReadOnly Pauses As Dictionary(Of Path2, PathState)
-        Private ReadOnly pathsByMovement As Dictionary(Of TrafficStreamPair, List(Of Path2))
+        Private ReadOnly paths As ICollection(Of OdMatrixPath)
+        Private ReadOnly Pauses As Dictionary(Of OdMatrixPath, PathState)
+        Private ReadOnly pathsByMovement As Dictionary(Of TrafficStreamPair, List(Of OdMatrixPath))
         Private ReadOnly movementCapacities As Dictionary(Of TrafficStreamPair, UnitFlowPCU)
-        Private ReadOnly movementByPath As Dictionary(Of Path2, TrafficStreamPair)
+        Private ReadOnly movementByPath As Dictionary(Of OdMatrixPath, TrafficStreamPair)
 
 
         Public ReadOnly Property Paused As Boolean Implements IFlowSource.Paused
@@ -53,7 +53,7 @@ Namespace LaneSimulationModel.Vehicles
                 ' movement with an empty path list counts as paused.
                 Dim flag As Boolean = True
 
-                For Each path As Path2 In Me.pathsByMovement(movement)
+                For Each path As OdMatrixPath In Me.pathsByMovement(movement)
                     If Not Me.Pauses(path).IsPaused Then flag = False
                 Next
                 Return (flag)
@@ -86,7 +86,7 @@ Namespace LaneSimulationModel.Vehicles
                     Dim pathFlow As Tuple(Of FlowRate, Boolean)
 
                     ' The selection is passed down, so Raw leaves each path flow uncapped as well.
-                    For Each path As Path2 In pathsByMovement(movement)
+                    For Each path As OdMatrixPath In pathsByMovement(movement)
                         pathFlow = GetPathFlow(path, capacity, simulationStep, selection)
                         rawFlow = FlowRate.Add(rawFlow, pathFlow.Item1)
                         If Not pathFlow.Item2 Then allPaused = False
@@ -138,18 +138,18 @@ Namespace LaneSimulationModel.Vehicles
         ''' Dictionary.Add throws if a path is listed under two movements or a movement appears
         ''' twice in movementsIn.
         ''' </summary>
-        Public Sub New(ByVal movementsIn As ICollection(Of TrafficStreamPair), ByVal optionsIn As SimulationOptions, ByVal windowSizeIn As Duration, ByVal nameIn As String, ByVal laneIn As LaneSimulationModel.Layout.Lane, ByVal pathsIn As ICollection(Of Path2), ByVal pathsByMovementIn As Dictionary(Of TrafficStreamPair, List(Of Path2)))
+        Public Sub New(ByVal movementsIn As ICollection(Of TrafficStreamPair), ByVal optionsIn As SimulationOptions, ByVal windowSizeIn As Duration, ByVal nameIn As String, ByVal laneIn As LaneSimulationModel.Layout.Lane, ByVal pathsIn As ICollection(Of OdMatrixPath), ByVal pathsByMovementIn As Dictionary(Of TrafficStreamPair, List(Of OdMatrixPath)))
 
             Me.windowSize = windowSizeIn
             Me.strName = nameIn
 
             Me.Lane = laneIn
-            Me.Pauses = New Dictionary(Of Path2, PathState)
+            Me.Pauses = New Dictionary(Of OdMatrixPath, PathState)
 
             Me.paths = pathsIn
             Me.pathsByMovement = pathsByMovementIn
 
-            Me.movementByPath = New Dictionary(Of Path2, TrafficStreamPair)
+            Me.movementByPath = New Dictionary(Of OdMatrixPath, TrafficStreamPair)
             For Each m In pathsByMovementIn
                 For Each p In m.Value
                     Pauses.Add(p, New PathState())
@@ -171,7 +171,7 @@ Namespace LaneSimulationModel.Vehicles
         ''' Works out the flow on one path of the window, optionally updating its elapsed time first.
         ''' </summary>
         ''' <returns>The flow and whether the path is paused.</returns>
-        Private Function GetPathFlow(ByVal path As Path2, ByVal capacity As UnitFlowPCU, Optional ByVal simulationStep As SimulationStep = Nothing, Optional ByVal selection As FlowSelection = FlowSelection.Adjusted) As Tuple(Of FlowRate, Boolean)
+        Private Function GetPathFlow(ByVal path As OdMatrixPath, ByVal capacity As UnitFlowPCU, Optional ByVal simulationStep As SimulationStep = Nothing, Optional ByVal selection As FlowSelection = FlowSelection.Adjusted) As Tuple(Of FlowRate, Boolean)
             Dim result As Tuple(Of FlowRate, Boolean)
             Dim state As PathState = Pauses(path)
             ' Only with a step is the elapsed time recomputed and stored; without one the last
@@ -239,7 +239,7 @@ Namespace LaneSimulationModel.Vehicles
         End Sub
 
 
-        Public Sub AddPath(ByVal simulationStep As SimulationStep, ByVal path As Path2) Implements IFlowSource.AddPath
+        Public Sub AddPath(ByVal simulationStep As SimulationStep, ByVal path As OdMatrixPath) Implements IFlowSource.AddPath
             ' Paths that do not belong to this window are ignored.
             If Me.Pauses.ContainsKey(path) Then Pauses(path).IsPaused = True
         End Sub
@@ -267,7 +267,7 @@ Namespace LaneSimulationModel.Vehicles
         ''' </summary>
         ''' <param name="simulationStep">The current step of the lane simulation model</param>
         ''' <param name="path">The path being released in this window</param>
-        Public Sub RemovePath(ByVal simulationStep As SimulationStep, ByVal path As Path2) Implements IFlowSource.RemovePath
+        Public Sub RemovePath(ByVal simulationStep As SimulationStep, ByVal path As OdMatrixPath) Implements IFlowSource.RemovePath
             If Me.Pauses.ContainsKey(path) Then
                 Pauses(path).IsPaused = False
                 ' simulationStep must not be Nothing here. After this the elapsed time is zero, so
@@ -366,7 +366,7 @@ Namespace LaneSimulationModel.Vehicles
             movementCapacities(movementIn) = flowInput
         End Sub
 
-        Public Sub SetPathFlow(ByVal flowInput As UnitFlowPCU, ByVal pathIn As Path2)
+        Public Sub SetPathFlow(ByVal flowInput As UnitFlowPCU, ByVal pathIn As OdMatrixPath)
 
             If Not paths.Contains(pathIn) Then
                 Throw (New WindowException("Attempt to update flow for non-existent path."))

@@ -89,8 +89,8 @@ Namespace Model.PedestrianCrossing
                 ' Each state is built from the previous one and stateOffset, so the steps must be
                 ' taken in order.
                 Dim nextOpposingTraffic As OpposingFlowCapacity.OpposingFlowState = OpposingFlowCapacity.OpposingFlowCalculator.NextOpposingFlowState(OpposingTraffic, pedestrianStopline, timestep, timestepIndex + 1, stateOffset)
-                Dim linkTimestep_Pedestrians As Cpdm.Units.FlowRate2 = New Cpdm.Units.FlowRate2(nextOpposingTraffic.OpposingVehicleSatFlowVehHour, Kind.Hours)
-                Dim linkTimestep24hr As Cpdm.Units.FlowRate2 = New Cpdm.Units.FlowRate2(nextOpposingTraffic.OpposingFlowVehHour, Kind.Hours)  'Long term intergreen average hourly arrivals
+                Dim linkTimestep_Pedestrians As Cpdm.Units.VehicleFlowRate = New Cpdm.Units.VehicleFlowRate(nextOpposingTraffic.OpposingVehicleSatFlowVehHour, Kind.Hours)
+                Dim linkTimestep24hr As Cpdm.Units.VehicleFlowRate = New Cpdm.Units.VehicleFlowRate(nextOpposingTraffic.OpposingFlowVehHour, Kind.Hours)  'Long term intergreen average hourly arrivals
                 ' Zero vehicle flow would divide by zero, so the value is forced to 1 in that
                 ' case.
                 Dim probNoOpposingTraffic As Double = nextOpposingTraffic.OpposingFlowPcuHour / nextOpposingTraffic.OpposingFlowVehHour
@@ -292,11 +292,11 @@ Namespace Model.PedestrianCrossing
             If pedestrianStopline.WalkOnRedData.Conflicts.Count = 0 Then 'No demand
                 ' With no conflicts, the flow is a fixed zero arrivals, 30 km/h and a saturation
                 ' of 1800 per hour.
-                Return New ApproachFlow(New Cpdm.Units.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, New Cpdm.Units.FlowRate2(0, Kind.Hours)), New Speed(30, SpeedUnit.KilometresPerHour), New Cpdm.Units.FlowRate(New FrameworkModelUnits.Flow.UnitFlowPCU(1800, Kind.Hours), New Cpdm.Units.FlowRate2(1800, Kind.Hours)))
+                Return New ApproachFlow(New Cpdm.Units.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, New Cpdm.Units.VehicleFlowRate(0, Kind.Hours)), New Speed(30, SpeedUnit.KilometresPerHour), New Cpdm.Units.FlowRate(New FrameworkModelUnits.Flow.UnitFlowPCU(1800, Kind.Hours), New Cpdm.Units.VehicleFlowRate(1800, Kind.Hours)))
             End If
 
-            Dim Arrivals_Tot As Cpdm.Units.FlowRate = New Cpdm.Units.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, Cpdm.Units.FlowRate2.Zero)
-            Dim Saturation_Tot As Cpdm.Units.FlowRate = New Cpdm.Units.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, Cpdm.Units.FlowRate2.Zero)
+            Dim Arrivals_Tot As Cpdm.Units.FlowRate = New Cpdm.Units.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, Cpdm.Units.VehicleFlowRate.Zero)
+            Dim Saturation_Tot As Cpdm.Units.FlowRate = New Cpdm.Units.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, Cpdm.Units.VehicleFlowRate.Zero)
 
             'Speed
             Dim linkTotalSpeed As Speed = New Speed(0, SpeedUnit.KilometresPerHour)
@@ -311,22 +311,22 @@ Namespace Model.PedestrianCrossing
                 ' even number.
                 offsetTimestep = Cpdm.Timing.ModuloWrapper.WrapIntoRange(timestep - CInt(Duration.Divide(obj.ApproachInput._clearanceTime, intergreenPeriodDataIn.TimestepLength)), timeSteps)
 
-                Dim arrivals_Part As Cpdm.Units.FlowRate = New Cpdm.Units.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, Cpdm.Units.FlowRate2.Zero)
+                Dim arrivals_Part As Cpdm.Units.FlowRate = New Cpdm.Units.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, Cpdm.Units.VehicleFlowRate.Zero)
 
                 For Each configurationLink As App.Stoplines.StoplineBase In obj.Stopline.links
 
                     Dim configurationLinkHourlyArrivals As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                    Dim congurationLink24Pcu As Cpdm.Units.FlowRate2 = Cpdm.Units.FlowRate2.Zero
+                    Dim congurationLink24Pcu As Cpdm.Units.VehicleFlowRate = Cpdm.Units.VehicleFlowRate.Zero
 
                     Select Case obj.ApproachInput._trafficDirection
                         Case NetworkModel.SignalState.OutOfJunction
                             configurationLinkHourlyArrivals = New FrameworkModelUnits.Flow.UnitFlowPCU(configurationLink._stoplineStates(offsetTimestep)._outFlow, Kind.Seconds)
                             ' Vehicle flow is pcu flow divided by the link's PcuFactor. For
                             ' example, 0.5 pcu/s at 1.25 gives 0.4 veh/s.
-                            congurationLink24Pcu = New Cpdm.Units.FlowRate2(configurationLinkHourlyArrivals.second / configurationLink.InputData.Flow.PcuFactor, Kind.Seconds)
+                            congurationLink24Pcu = New Cpdm.Units.VehicleFlowRate(configurationLinkHourlyArrivals.second / configurationLink.InputData.Flow.PcuFactor, Kind.Seconds)
                         Case NetworkModel.SignalState.IntoJunction
                             configurationLinkHourlyArrivals = New FrameworkModelUnits.Flow.UnitFlowPCU(configurationLink._stoplineStates(offsetTimestep).getSomeKindOfUnifiedResultOutFlow, Kind.Seconds)
-                            congurationLink24Pcu = New Cpdm.Units.FlowRate2(configurationLinkHourlyArrivals.second / configurationLink.InputData.Flow.PcuFactor, Kind.Seconds)
+                            congurationLink24Pcu = New Cpdm.Units.VehicleFlowRate(configurationLinkHourlyArrivals.second / configurationLink.InputData.Flow.PcuFactor, Kind.Seconds)
                         Case Else
                             Throw New System.NotImplementedException("Unknown Traffic Direction")
                     End Select
@@ -341,17 +341,17 @@ Namespace Model.PedestrianCrossing
                 Next
 
                 Dim saturationPart As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                Dim saturationPart24Pcu As Cpdm.Units.FlowRate2 = Cpdm.Units.FlowRate2.Zero
+                Dim saturationPart24Pcu As Cpdm.Units.VehicleFlowRate = Cpdm.Units.VehicleFlowRate.Zero
 
                 Select Case obj.ApproachInput._trafficDirection
                     Case NetworkModel.SignalState.OutOfJunction
                         saturationPart = obj.ApproachInput._conflictFlow
                         ' The conversion uses the PcuFactor of this conflict's summed arrivals,
                         ' not a single link's factor.
-                        saturationPart24Pcu = New Cpdm.Units.FlowRate2(saturationPart.second / arrivals_Part.PcuFactor, Kind.Seconds)
+                        saturationPart24Pcu = New Cpdm.Units.VehicleFlowRate(saturationPart.second / arrivals_Part.PcuFactor, Kind.Seconds)
                     Case NetworkModel.SignalState.IntoJunction
                         saturationPart = obj.Stopline.InputData._saturationFlow
-                        saturationPart24Pcu = New Cpdm.Units.FlowRate2(saturationPart.second / arrivals_Part.PcuFactor, Kind.Seconds)
+                        saturationPart24Pcu = New Cpdm.Units.VehicleFlowRate(saturationPart.second / arrivals_Part.PcuFactor, Kind.Seconds)
                     Case Else
                         Throw New System.NotImplementedException("Unknown Traffic Direction!")
                 End Select

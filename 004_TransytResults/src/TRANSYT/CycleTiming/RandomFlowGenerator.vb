@@ -25,14 +25,14 @@ Friend Class RandomFlowGenerator
           ' Next(0, 400) yields 0 to 399 per hour. Total and normal flows share the draw, so total
           ' equals normal, and bus, tram and pedestrian flows are zeroed.
           Dim randomFlow = randomNumbers.Next(0, 400)
-          pth.FlowsAndResultss(timeSegmentIndex).CalculatedTotalFlowVeh.Value = New Cpdm.Units.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
+          pth.FlowsAndResultss(timeSegmentIndex).CalculatedTotalFlowVeh.Value = New Cpdm.Units.VehicleFlowRate(randomFlow, Cpdm.Units.Kind.Hours)
           pth.FlowsAndResultss(timeSegmentIndex).CalculatedTotalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
           pth.FlowsAndResultss(timeSegmentIndex).NormalCalculatedFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
-          pth.FlowsAndResultss(timeSegmentIndex).NormalCalculatedFlowVeh.Value = New Cpdm.Units.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
+          pth.FlowsAndResultss(timeSegmentIndex).NormalCalculatedFlowVeh.Value = New Cpdm.Units.VehicleFlowRate(randomFlow, Cpdm.Units.Kind.Hours)
           pth.FlowsAndResultss(timeSegmentIndex).BusCalculatedFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-          pth.FlowsAndResultss(timeSegmentIndex).BusCalculatedFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+          pth.FlowsAndResultss(timeSegmentIndex).BusCalculatedFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
           pth.FlowsAndResultss(timeSegmentIndex).TramCalculatedFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-          pth.FlowsAndResultss(timeSegmentIndex).TramCalculatedFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+          pth.FlowsAndResultss(timeSegmentIndex).TramCalculatedFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
           pth.FlowsAndResultss(timeSegmentIndex).PedestrianCalculatedFlow.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
 
         Next
@@ -44,13 +44,13 @@ Friend Class RandomFlowGenerator
 
           Dim randomFlow = randomNumbers.Next(0, 400)
           ts.GetFlowAt(timeSegmentIndex).TotalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
-          ts.GetFlowAt(timeSegmentIndex).TotalFlowVeh.Value = New Cpdm.Units.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
+          ts.GetFlowAt(timeSegmentIndex).TotalFlowVeh.Value = New Cpdm.Units.VehicleFlowRate(randomFlow, Cpdm.Units.Kind.Hours)
           ts.GetFlowAt(timeSegmentIndex).NormalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
-          ts.GetFlowAt(timeSegmentIndex).NormalFlowVeh.Value = New Cpdm.Units.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
+          ts.GetFlowAt(timeSegmentIndex).NormalFlowVeh.Value = New Cpdm.Units.VehicleFlowRate(randomFlow, Cpdm.Units.Kind.Hours)
           ts.GetFlowAt(timeSegmentIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-          ts.GetFlowAt(timeSegmentIndex).BusFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+          ts.GetFlowAt(timeSegmentIndex).BusFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
           ts.GetFlowAt(timeSegmentIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-          ts.GetFlowAt(timeSegmentIndex).TramFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+          ts.GetFlowAt(timeSegmentIndex).TramFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
 
           ' Saturation flow is a separate draw from 800 to 2499 PCU per hour and is rewritten for
           ' every time segment.
@@ -61,13 +61,13 @@ Friend Class RandomFlowGenerator
           For Each sr In ts.Sources.Sources
             randomFlow = randomNumbers.Next(0, 400)
             sr.GetFlowAt(timeSegmentIndex).TotalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
-            sr.GetFlowAt(timeSegmentIndex).TotalFlowVeh.Value = New Cpdm.Units.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
+            sr.GetFlowAt(timeSegmentIndex).TotalFlowVeh.Value = New Cpdm.Units.VehicleFlowRate(randomFlow, Cpdm.Units.Kind.Hours)
             sr.GetFlowAt(timeSegmentIndex).NormalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
-            sr.GetFlowAt(timeSegmentIndex).NormalFlowVeh.Value = New Cpdm.Units.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
+            sr.GetFlowAt(timeSegmentIndex).NormalFlowVeh.Value = New Cpdm.Units.VehicleFlowRate(randomFlow, Cpdm.Units.Kind.Hours)
             sr.GetFlowAt(timeSegmentIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-            sr.GetFlowAt(timeSegmentIndex).BusFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+            sr.GetFlowAt(timeSegmentIndex).BusFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
             sr.GetFlowAt(timeSegmentIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-            sr.GetFlowAt(timeSegmentIndex).TramFlowVeh.Value = Cpdm.Units.FlowRate2.Zero
+            sr.GetFlowAt(timeSegmentIndex).TramFlowVeh.Value = Cpdm.Units.VehicleFlowRate.Zero
           Next
         Next
       Next
@@ -78,7 +78,7 @@ Friend Class RandomFlowGenerator
         Dim randomFlow = randomNumbers.Next(0, 400)
         link.Flows.getFlowsObj(timeSegmentIndex).TotalFlow.Value = New Cpdm.Units.FlowValue(randomFlow, Cpdm.Units.Kind.Hours)
         link.Flows.getFlowsObj(timeSegmentIndex).TotalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
-        link.Flows.getFlowsObj(timeSegmentIndex).TotalFlowVeh.Value = New Cpdm.Units.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
+        link.Flows.getFlowsObj(timeSegmentIndex).TotalFlowVeh.Value = New Cpdm.Units.VehicleFlowRate(randomFlow, Cpdm.Units.Kind.Hours)
 
         link.SaturationFlow.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomNumbers.Next(800, 2500), Cpdm.Units.Kind.Hours)
 
@@ -86,7 +86,7 @@ Friend Class RandomFlowGenerator
           randomFlow = randomNumbers.Next(0, 400)
           lsr(timeSegmentIndex).TotalFlow.Value = New Cpdm.Units.FlowValue(randomFlow, Cpdm.Units.Kind.Hours)
           lsr(timeSegmentIndex).TotalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
-          lsr(timeSegmentIndex).TotalFlowVeh.Value = New Cpdm.Units.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
+          lsr(timeSegmentIndex).TotalFlowVeh.Value = New Cpdm.Units.VehicleFlowRate(randomFlow, Cpdm.Units.Kind.Hours)
 
         Next
 

@@ -15,10 +15,10 @@ Public MustInherit Class FlowUnitBase
     ''' ToBaseFlow. The reverse helpers wrap the ToDisplayFlow result as Kind.Hours.
     ''' </summary>
     Public MustOverride Function ToBaseFlowFromUnit(dataFile As Framework.DataFileNS.DataFile, ByVal flowUnit As FrameworkModelUnits.Flow.UnitFlowPCU) As Double
-    Public MustOverride Function ToBaseFlowFromValue(dataFile As Framework.DataFileNS.DataFile, ByVal perHourTimeSegment As Cpdm.Units.FlowRate2) As Double
+    Public MustOverride Function ToBaseFlowFromValue(dataFile As Framework.DataFileNS.DataFile, ByVal perHourTimeSegment As Cpdm.Units.VehicleFlowRate) As Double
 
     Public MustOverride Function ToUnitFlow(dataFile As Framework.DataFileNS.DataFile, unitvalue As Double) As FrameworkModelUnits.Flow.UnitFlowPCU
-    Public MustOverride Function ToFlowValue(dataFile As Framework.DataFileNS.DataFile, internalvalue As Double) As Cpdm.Units.FlowRate2
+    Public MustOverride Function ToFlowValue(dataFile As Framework.DataFileNS.DataFile, internalvalue As Double) As Cpdm.Units.VehicleFlowRate
 
     Public MustOverride Function ToBaseFlow(dataFile As Framework.DataFileNS.DataFile, ByVal flowPerHour As Double) As Double
     Public MustOverride Function ToDisplayFlow(dataFile As Framework.DataFileNS.DataFile, ByVal flowPerSecond As Double) As Double
@@ -66,14 +66,14 @@ Class PerHourFlowUnit
     Public Overrides Function ToBaseFlowFromUnit(dataFile As Framework.DataFileNS.DataFile, ByVal flowUnit As FrameworkModelUnits.Flow.UnitFlowPCU) As Double
         Return Me.ToBaseFlow(dataFile, flowUnit.hour)
     End Function
-    Public Overrides Function ToBaseFlowFromValue(dataFile As Framework.DataFileNS.DataFile, ByVal perHourTimeSegment As Cpdm.Units.FlowRate2) As Double
+    Public Overrides Function ToBaseFlowFromValue(dataFile As Framework.DataFileNS.DataFile, ByVal perHourTimeSegment As Cpdm.Units.VehicleFlowRate) As Double
         Return Me.ToBaseFlow(dataFile, perHourTimeSegment.hour)
     End Function
     Public Overrides Function ToUnitFlow(dataFile As Framework.DataFileNS.DataFile, unitvalue As Double) As FrameworkModelUnits.Flow.UnitFlowPCU
         Return New FrameworkModelUnits.Flow.UnitFlowPCU(Me.ToDisplayFlow(dataFile, unitvalue), Cpdm.Units.Kind.Hours)
     End Function
-    Public Overrides Function ToFlowValue(dataFile As Framework.DataFileNS.DataFile, internalvalue As Double) As Cpdm.Units.FlowRate2
-        Return New Cpdm.Units.FlowRate2(Me.ToDisplayFlow(dataFile, internalvalue), Cpdm.Units.Kind.Hours)
+    Public Overrides Function ToFlowValue(dataFile As Framework.DataFileNS.DataFile, internalvalue As Double) As Cpdm.Units.VehicleFlowRate
+        Return New Cpdm.Units.VehicleFlowRate(Me.ToDisplayFlow(dataFile, internalvalue), Cpdm.Units.Kind.Hours)
     End Function
 #End Region
 
@@ -105,14 +105,14 @@ Class PerMinuteFlowUnit
     Public Overrides Function ToBaseFlowFromUnit(dataFile As Framework.DataFileNS.DataFile, ByVal flowUnit As FrameworkModelUnits.Flow.UnitFlowPCU) As Double
         Return Me.ToBaseFlow(dataFile, flowUnit.hour)
     End Function
-    Public Overrides Function ToBaseFlowFromValue(dataFile As Framework.DataFileNS.DataFile, ByVal perHourTimeSegment As Cpdm.Units.FlowRate2) As Double
+    Public Overrides Function ToBaseFlowFromValue(dataFile As Framework.DataFileNS.DataFile, ByVal perHourTimeSegment As Cpdm.Units.VehicleFlowRate) As Double
         Return Me.ToBaseFlow(dataFile, perHourTimeSegment.hour)
     End Function
     Public Overrides Function ToUnitFlow(dataFile As Framework.DataFileNS.DataFile, unitvalue As Double) As FrameworkModelUnits.Flow.UnitFlowPCU
         Return New FrameworkModelUnits.Flow.UnitFlowPCU(Me.ToDisplayFlow(dataFile, unitvalue), Cpdm.Units.Kind.Hours)
     End Function
-    Public Overrides Function ToFlowValue(dataFile As Framework.DataFileNS.DataFile, internalvalue As Double) As Cpdm.Units.FlowRate2
-        Return New Cpdm.Units.FlowRate2(Me.ToDisplayFlow(dataFile, internalvalue), Cpdm.Units.Kind.Hours)
+    Public Overrides Function ToFlowValue(dataFile As Framework.DataFileNS.DataFile, internalvalue As Double) As Cpdm.Units.VehicleFlowRate
+        Return New Cpdm.Units.VehicleFlowRate(Me.ToDisplayFlow(dataFile, internalvalue), Cpdm.Units.Kind.Hours)
     End Function
 #End Region
 
@@ -143,14 +143,14 @@ Class PerSecondFlowUnit
     Public Overrides Function ToBaseFlowFromUnit(dataFile As Framework.DataFileNS.DataFile, ByVal flowUnit As FrameworkModelUnits.Flow.UnitFlowPCU) As Double
         Return Me.ToBaseFlow(dataFile, flowUnit.hour)
     End Function
-    Public Overrides Function ToBaseFlowFromValue(dataFile As Framework.DataFileNS.DataFile, ByVal perHourTimeSegment As Cpdm.Units.FlowRate2) As Double
+    Public Overrides Function ToBaseFlowFromValue(dataFile As Framework.DataFileNS.DataFile, ByVal perHourTimeSegment As Cpdm.Units.VehicleFlowRate) As Double
         Return Me.ToBaseFlow(dataFile, perHourTimeSegment.hour)
     End Function
     Public Overrides Function ToUnitFlow(dataFile As Framework.DataFileNS.DataFile, unitvalue As Double) As FrameworkModelUnits.Flow.UnitFlowPCU
         Return New FrameworkModelUnits.Flow.UnitFlowPCU(Me.ToDisplayFlow(dataFile, unitvalue), Cpdm.Units.Kind.Hours)
     End Function
-    Public Overrides Function ToFlowValue(dataFile As Framework.DataFileNS.DataFile, internalvalue As Double) As Cpdm.Units.FlowRate2
-        Return New Cpdm.Units.FlowRate2(Me.ToDisplayFlow(dataFile, internalvalue), Cpdm.Units.Kind.Hours)
+    Public Overrides Function ToFlowValue(dataFile As Framework.DataFileNS.DataFile, internalvalue As Double) As Cpdm.Units.VehicleFlowRate
+        Return New Cpdm.Units.VehicleFlowRate(Me.ToDisplayFlow(dataFile, internalvalue), Cpdm.Units.Kind.Hours)
     End Function
 #End Region
 
@@ -187,14 +187,14 @@ Class PerTimeSegmentFlowUnit
     Public Overrides Function ToBaseFlowFromUnit(dataFile As Framework.DataFileNS.DataFile, ByVal flowUnit As FrameworkModelUnits.Flow.UnitFlowPCU) As Double
         Return Me.ToBaseFlow(dataFile, flowUnit.hour)
     End Function
-    Public Overrides Function ToBaseFlowFromValue(dataFile As Framework.DataFileNS.DataFile, ByVal perHourTimeSegment As Cpdm.Units.FlowRate2) As Double
+    Public Overrides Function ToBaseFlowFromValue(dataFile As Framework.DataFileNS.DataFile, ByVal perHourTimeSegment As Cpdm.Units.VehicleFlowRate) As Double
         Return Me.ToBaseFlow(dataFile, perHourTimeSegment.hour)
     End Function
     Public Overrides Function ToUnitFlow(dataFile As Framework.DataFileNS.DataFile, unitvalue As Double) As FrameworkModelUnits.Flow.UnitFlowPCU
         Return New FrameworkModelUnits.Flow.UnitFlowPCU(Me.ToDisplayFlow(dataFile, unitvalue), Cpdm.Units.Kind.Hours)
     End Function
-    Public Overrides Function ToFlowValue(dataFile As Framework.DataFileNS.DataFile, internalvalue As Double) As Cpdm.Units.FlowRate2
-        Return New Cpdm.Units.FlowRate2(Me.ToDisplayFlow(dataFile, internalvalue), Cpdm.Units.Kind.Hours)
+    Public Overrides Function ToFlowValue(dataFile As Framework.DataFileNS.DataFile, internalvalue As Double) As Cpdm.Units.VehicleFlowRate
+        Return New Cpdm.Units.VehicleFlowRate(Me.ToDisplayFlow(dataFile, internalvalue), Cpdm.Units.Kind.Hours)
     End Function
 #End Region
 

@@ -396,7 +396,7 @@ Public Class VissimConnector
         If vissimApp Is Nothing Then
             Throw New Exception("VISSIM Connection Lost")
         End If
-        For Each loStream As ControllerStream2 In signalPlan.ControllerStreams.Values
+        For Each loStream As ControllerStreamModel In signalPlan.ControllerStreams.Values
             Dim lsControllerId As String = loStream.Id
             Dim loVissimController As Object = Nothing
             For Each loController As Object In vissimApp.Net.SignalControllers
@@ -421,7 +421,7 @@ Public Class VissimConnector
         Next
     End Sub
 
-    Private Sub WriteControllerTimings(controllerStream As ControllerStream2, vissimController As Object, cycleTime As Integer)
+    Private Sub WriteControllerTimings(controllerStream As ControllerStreamModel, vissimController As Object, cycleTime As Integer)
         Dim lsWorkingFolder As String = vissimApp.AttValue("WORKINGFOLDER")
         Dim lsExeFolder As String = vissimApp.AttValue("EXEFOLDER")
         Dim lsSupplyFile1 As String = vissimController.AttValue("SUPPLYFILE1")

@@ -14,10 +14,10 @@ Namespace App.Stopline.Timesteps
     ''' </summary>
     Friend Class ControllerDelayTable
 
-        Public ReadOnly ControllerDelays As Dictionary(Of ControllerStream2, ControllerDelay)
+        Public ReadOnly ControllerDelays As Dictionary(Of ControllerStreamModel, ControllerDelay)
         Public Sub New(ByVal signals As SignalPlan)
-            Me.ControllerDelays = New Dictionary(Of ControllerStream2, ControllerDelay)()
-            For Each item As ControllerStream2 In signals.ControllerStreams.Values
+            Me.ControllerDelays = New Dictionary(Of ControllerStreamModel, ControllerDelay)()
+            For Each item As ControllerStreamModel In signals.ControllerStreams.Values
                 Me.ControllerDelays.Add(item, New ControllerDelay(signals, item))
             Next
         End Sub
@@ -36,7 +36,7 @@ Namespace App.Stopline.Timesteps
         ''' actual 35 s and PhaseMaximumBrokenPenalty 2 give 10. A period exactly at a limit adds
         ''' nothing.
         ''' </summary>
-        Public Sub New(ByVal signals As SignalPlan, ByVal signalController As ControllerStream2)
+        Public Sub New(ByVal signals As SignalPlan, ByVal signalController As ControllerStreamModel)
             Dim underGreen As Double = 0.0
             Dim overGreen As Double = 0.0
 

@@ -61,7 +61,7 @@ Namespace App.Traffic.Flow
                 ' Each conflicting give-way link, and its upstream links when Offsets.UpstreamSignalsVisible is
                 ' set, is brought to the same timestep before this approach uses its flows.
                 For Each link As StoplineBase In links
-                    For Each conflict As Conflict2 In link.GivewayData.Conflicts
+                    For Each conflict As GivewayConflict In link.GivewayData.Conflicts
                         conflict.GivewayLink.StoplineVbmixed.Clock.Reset(timeIndex, _network.InputData)
                         conflict.GivewayLink.StoplineVbmixed.UpdateLinkTimesteps()
                         conflict.GivewayLink.StoplineVbmixed.Prepare()
@@ -194,7 +194,7 @@ Namespace App.Traffic.Flow
 
             ' Every conflict adds into combinedFlow in list order. firstFlow below repeats the
             ' same steps using only Conflicts(0).
-            For Each conflict As Conflict2 In link.GivewayData.Conflicts
+            For Each conflict As GivewayConflict In link.GivewayData.Conflicts
                 Dim conflictFlow As UnitFlowPCU = Me.ComputeConflictFlow(conflict)
                 combinedFlow = UnitFlowPCU.Subtract(combinedFlow, UnitFlowPCU.Multiply(conflictFlow, conflict.Offsets.Slope))
                 combinedFlow = UnitFlowPCU.Max(UnitFlowPCU.Zero, combinedFlow)
@@ -204,7 +204,7 @@ Namespace App.Traffic.Flow
 
                 Dim firstFlow As UnitFlowPCU = link.GivewayData.InputData.MaxFlowOpposed
 
-                Dim firstConflict As Conflict2 = link.GivewayData.Conflicts(0)
+                Dim firstConflict As GivewayConflict = link.GivewayData.Conflicts(0)
                 Dim firstConflictFlow As UnitFlowPCU = Me.ComputeConflictFlow(firstConflict)
                 firstFlow = UnitFlowPCU.Subtract(firstFlow, UnitFlowPCU.Multiply(firstConflictFlow, firstConflict.Offsets.Slope))
                 firstFlow = UnitFlowPCU.Max(UnitFlowPCU.Zero, firstFlow)

@@ -136,7 +136,7 @@ Public Class ConvertTrafficStreamsToPathSegments
                 End If
                 pathSegmentSource(timeSegment).TotalFlow.Value = FlowValue.Zero
                 pathSegmentSource(timeSegment).TotalFlowPCU.Value = UnitFlowPCU.Zero
-                pathSegmentSource(timeSegment).TotalFlowVeh.Value = FlowRate2.Zero
+                pathSegmentSource(timeSegment).TotalFlowVeh.Value = VehicleFlowRate.Zero
                 pathSegmentSource(timeSegment).PCUFactor.Value = 1.0
             Next
         Next

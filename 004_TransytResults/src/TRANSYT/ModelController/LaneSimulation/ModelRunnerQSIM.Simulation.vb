@@ -92,12 +92,12 @@ Partial Public Class ModelRunnerQSIM
         Next
 
         ' Locations and paths of every OD matrix
-        Dim locations As New List(Of Location2)
+        Dim locations As New List(Of OdMatrixLocation)
         For Each odMatrix In transytData.Network.ODMatrices.ODMatrixs
 
-            Dim locationsById As New Dictionary(Of String, Location2)
+            Dim locationsById As New Dictionary(Of String, OdMatrixLocation)
             For Each dataLocation In odMatrix.Locations.Locations
-                Dim location As New Location2()
+                Dim location As New OdMatrixLocation()
                 location.Name = dataLocation.UniqueID.Value
                 location.MatrixName = odMatrix.Name.Value
                 locations.Add(location)
@@ -106,7 +106,7 @@ Partial Public Class ModelRunnerQSIM
 
             For Each dataPath In odMatrix.Paths.Paths
 
-                Dim path As New Path2()
+                Dim path As New OdMatrixPath()
                 path.Name = If(String.IsNullOrEmpty(dataPath.Description.Value), dataPath.UniqueID.Value, dataPath.Description.Value)
                 path.Label = dataPath.UniqueID.Value
 
@@ -122,9 +122,9 @@ Partial Public Class ModelRunnerQSIM
                 For segment As Integer = 0 To numberOfTimeSegments - 1
                     Dim flowsAndResults = dataPath.GetFlowsAndResultsItem(segment + 1)
                     If flowsAndResults Is Nothing Then
-                        path.Flows(segment) = Cpdm.Units.FlowRate2.Zero
+                        path.Flows(segment) = Cpdm.Units.VehicleFlowRate.Zero
                     Else
-                        path.Flows(segment) = New Cpdm.Units.FlowRate2(flowsAndResults.CalculatedTotalFlowPCU.Value.hour, Kind.Hours)
+                        path.Flows(segment) = New Cpdm.Units.VehicleFlowRate(flowsAndResults.CalculatedTotalFlowPCU.Value.hour, Kind.Hours)
                     End If
                 Next
 

@@ -112,7 +112,7 @@ Friend Class StoplineLinkBuilder
         For Each parentLink As Cpdm.Stoplines.Approach In ilinks
             For Each link2 As App.Stoplines.StoplineBase In parentLink.links
                 If link2.GivewayData IsNot Nothing Then
-                    For Each conflict As App.Stoplines.Conflict2 In link2.GivewayData.Conflicts
+                    For Each conflict As App.Stoplines.GivewayConflict In link2.GivewayData.Conflicts
                         ' The link is added to the list of the stopline it gives way to, not to
                         ' its own list.
                         If Not dictionary.Item(conflict.GivewayLink.StoplineVbmixed).Contains(parentLink) Then

@@ -44,7 +44,7 @@ Friend Class frmGraphPIOffset
         Dim network As App.NetworkSimulation.INetwork = file(file.TimeSegmentManager.CurrentTimeSegment)
         If network Is Nothing OrElse network.InputData.signals Is Nothing Then Return values
         If Not network.InputData.signals.ControllerStreams.ContainsKey(controllerStreamId) Then Return values
-        Dim stream As SignalControl.ControllerStream2 = network.InputData.signals.ControllerStreams(controllerStreamId)
+        Dim stream As SignalControl.ControllerStreamModel = network.InputData.signals.ControllerStreams(controllerStreamId)
         Dim startTimes As Dictionary(Of Integer, Integer) = stream.GetStartTimes()
         ' The stored model keeps the run's results only (its working state is released after the
         ' run), so the sweep runs models built on the run's signal plan, from path segments built

@@ -289,6 +289,6 @@ Namespace TransytFlowAllocation.LocalAllocation.EntryLaneBalancing
         ''' The flow transferred in the last balancing step
         ''' </summary>
         ''' <remarks></remarks>
-        Protected _flow As FlowRate = New FlowRate(New UnitFlowPCU(-1, Kind.Hours), New FlowRate2(-1, Kind.Hours))
+        Protected _flow As FlowRate = New FlowRate(New UnitFlowPCU(-1, Kind.Hours), New VehicleFlowRate(-1, Kind.Hours))
     End Class
 End Namespace

@@ -69,7 +69,7 @@ Namespace TransytFlowAllocation.WideAreaAssignment.UserEquilibrium
             ' The mean queue over the period, divided by the flow, is the delay of each pcu.
             Dim randomDelay As Double = 0.0
             If flow > 0 Then
-                Dim meanQueue As Double = Global.Capacity.Delay.DelayCalculator2.ComputeRandomDelay(_item.Randomness, New FlowRate2(capacity, Kind.Hours), New FlowRate2(flow, Kind.Hours), _settings.ModelledTimePeriod, MeasureModel.Fraction.Zero).hour.hour
+                Dim meanQueue As Double = Global.Capacity.Delay.QueueDelayFormulas.ComputeRandomDelay(_item.Randomness, New VehicleFlowRate(capacity, Kind.Hours), New VehicleFlowRate(flow, Kind.Hours), _settings.ModelledTimePeriod, MeasureModel.Fraction.Zero).hour.hour
                 randomDelay = meanQueue / flow * 3600.0
             End If
 

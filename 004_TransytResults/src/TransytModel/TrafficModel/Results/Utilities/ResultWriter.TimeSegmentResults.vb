@@ -64,7 +64,7 @@ Partial Public Class ResultWriter
         Next
 
         Dim delays As New ControllerDelayTable(model.signals)
-        For Each controllerDelay As KeyValuePair(Of SignalControl.ControllerStream2, ControllerDelay) In delays.ControllerDelays
+        For Each controllerDelay As KeyValuePair(Of SignalControl.ControllerStreamModel, ControllerDelay) In delays.ControllerDelays
             Dim controllerStream As ControllerStream = transytData.Network.GetControllerStream(controllerDelay.Key.Id)
             If controllerStream IsNot Nothing Then
                 WriteControllerPenalties(controllerStream.Resultss(index), controllerDelay.Value)

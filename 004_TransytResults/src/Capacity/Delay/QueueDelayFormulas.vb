@@ -3,7 +3,7 @@ Namespace Capacity.Delay
 ''' Shared queueing formulas over a modelled period. Every rate and duration is read in hours, and
 ''' the public wrappers throw when a result comes out NaN.
 ''' </summary>
-Class DelayCalculator2
+Class QueueDelayFormulas
     Enum DelayDistribution
         Deterministic = 0
         Stochastic = 1
@@ -14,7 +14,7 @@ Class DelayCalculator2
     ''' For example, demand 190, capacity 0, period 1 and Stochastic give 1/2 * (sqrt(190^2 + 380) +
     ''' 190) = 190.499.
     ''' </summary>
-    Public Shared Function ComputeRandomPlusOversat(ByVal distribution As DelayDistribution, ByVal timePeriod As Cpdm.Units.Duration, ByVal demandRate As Cpdm.Units.FlowRate2, ByVal capacityRate As Cpdm.Units.FlowRate2) As Double
+    Public Shared Function ComputeRandomPlusOversat(ByVal distribution As DelayDistribution, ByVal timePeriod As Cpdm.Units.Duration, ByVal demandRate As Cpdm.Units.VehicleFlowRate, ByVal capacityRate As Cpdm.Units.VehicleFlowRate) As Double
         Dim c_excess As Double = demandRate.hour - capacityRate.hour
         Dim calc As Double = 0
         If distribution = DelayDistribution.Deterministic Then
@@ -29,13 +29,13 @@ Class DelayCalculator2
         Return calc
     End Function
 
-    Public Shared Function ComputeRandomPlusOversatQuantity(ByVal distribution As DelayDistribution, ByVal timePeriod As Cpdm.Units.Duration, ByVal demandRate As Cpdm.Units.FlowRate2, ByVal capacityRate As Cpdm.Units.FlowRate2) As MeasureModel.Fraction
+    Public Shared Function ComputeRandomPlusOversatQuantity(ByVal distribution As DelayDistribution, ByVal timePeriod As Cpdm.Units.Duration, ByVal demandRate As Cpdm.Units.VehicleFlowRate, ByVal capacityRate As Cpdm.Units.VehicleFlowRate) As MeasureModel.Fraction
         ' This returns the same number as ComputeRandomPlusOversatDelay, and the self test expects
         ' equal oversaturation queue and delay values.
         Return New MeasureModel.Fraction(ComputeRandomPlusOversat(distribution, timePeriod, demandRate, capacityRate))
     End Function
 
-    Public Shared Function ComputeRandomPlusOversatDelay(ByVal distribution As DelayDistribution, ByVal timePeriod As Cpdm.Units.Duration, ByVal demandRate As Cpdm.Units.FlowRate2, ByVal capacityRate As Cpdm.Units.FlowRate2) As DelayMetrics.VehicleDelayRate
+    Public Shared Function ComputeRandomPlusOversatDelay(ByVal distribution As DelayDistribution, ByVal timePeriod As Cpdm.Units.Duration, ByVal demandRate As Cpdm.Units.VehicleFlowRate, ByVal capacityRate As Cpdm.Units.VehicleFlowRate) As DelayMetrics.VehicleDelayRate
         ' This is the same raw value as ComputeRandomPlusOversatQuantity, labelled as total delay
         ' in hours and then as a rate in hours.
         Return New DelayMetrics.VehicleDelayRate(New DelayMetrics.VehicleTotalDelay(ComputeRandomPlusOversat(distribution, timePeriod, demandRate, capacityRate), Cpdm.Units.Kind.Hours), Cpdm.Units.Kind.Hours)
@@ -45,7 +45,7 @@ Class DelayCalculator2
     ''' Mean queue over the period, starting from initialQueue. Unlike the Alternate form, its
     ''' baseline has no added flowRatio term and start offsets come from CalcDelay.
     ''' </summary>
-    Public Shared Function ComputeRandomDelay(ByVal randomFactor As Double, ByVal capacityRate As Cpdm.Units.FlowRate2, ByVal demandRate As Cpdm.Units.FlowRate2, ByVal timePeriod As Cpdm.Units.Duration, ByVal initialQueue As MeasureModel.Fraction) As DelayMetrics.VehicleDelayRate
+    Public Shared Function ComputeRandomDelay(ByVal randomFactor As Double, ByVal capacityRate As Cpdm.Units.VehicleFlowRate, ByVal demandRate As Cpdm.Units.VehicleFlowRate, ByVal timePeriod As Cpdm.Units.Duration, ByVal initialQueue As MeasureModel.Fraction) As DelayMetrics.VehicleDelayRate
         Dim c_ratio As Double = ComputeFlowRatio(capacityRate, demandRate)
         Dim c_delay As Double = CalculateRandomDelay(randomFactor, c_ratio, capacityRate.hour, demandRate.hour, timePeriod.hour, initialQueue.value)
 
@@ -57,7 +57,7 @@ Class DelayCalculator2
     ''' The Alternate form adds flowRatio to the baseline and takes start offsets from
     ''' CalculateQueue3.
     ''' </summary>
-    Public Shared Function ComputeRandomDelayAlternate(ByVal randomFactor As Double, ByVal capacityRate As Cpdm.Units.FlowRate2, ByVal demandRate As Cpdm.Units.FlowRate2, ByVal timePeriod As Cpdm.Units.Duration, ByVal initialQueue As MeasureModel.Fraction) As DelayMetrics.VehicleDelayRate
+    Public Shared Function ComputeRandomDelayAlternate(ByVal randomFactor As Double, ByVal capacityRate As Cpdm.Units.VehicleFlowRate, ByVal demandRate As Cpdm.Units.VehicleFlowRate, ByVal timePeriod As Cpdm.Units.Duration, ByVal initialQueue As MeasureModel.Fraction) As DelayMetrics.VehicleDelayRate
         Dim c_ratio As Double = ComputeFlowRatio(capacityRate, demandRate)
         Dim c_delay As Double = CalculateDelay(randomFactor, c_ratio, capacityRate.hour, demandRate.hour, timePeriod.hour, initialQueue.value)
 
@@ -69,7 +69,7 @@ Class DelayCalculator2
     ''' Queue reached at the end of the period. With capacity 0, demand 190, one hour and an empty
     ''' start it gives 190.
     ''' </summary>
-    Public Shared Function ComputeRandomQueue(ByVal randomFactor As Double, ByVal capacityRate As Cpdm.Units.FlowRate2, ByVal demandRate As Cpdm.Units.FlowRate2, ByVal timePeriod As Cpdm.Units.Duration, ByVal initialQueue As MeasureModel.Fraction) As MeasureModel.Fraction
+    Public Shared Function ComputeRandomQueue(ByVal randomFactor As Double, ByVal capacityRate As Cpdm.Units.VehicleFlowRate, ByVal demandRate As Cpdm.Units.VehicleFlowRate, ByVal timePeriod As Cpdm.Units.Duration, ByVal initialQueue As MeasureModel.Fraction) As MeasureModel.Fraction
         Dim c_ratio As Double = ComputeFlowRatio(capacityRate, demandRate)
         Dim c_Queue As Double = CalculateRandomQueueLength(randomFactor, c_ratio, capacityRate.hour, demandRate.hour, timePeriod.hour, initialQueue.value)
 
@@ -77,7 +77,7 @@ Class DelayCalculator2
         Return New MeasureModel.Fraction(c_Queue)
     End Function
 
-    Public Shared Function ComputeRandomQueueAlternate(ByVal randomFactor As Double, ByVal capacityRate As Cpdm.Units.FlowRate2, ByVal demandRate As Cpdm.Units.FlowRate2, ByVal timePeriod As Cpdm.Units.Duration, ByVal initialQueue As MeasureModel.Fraction) As MeasureModel.Fraction
+    Public Shared Function ComputeRandomQueueAlternate(ByVal randomFactor As Double, ByVal capacityRate As Cpdm.Units.VehicleFlowRate, ByVal demandRate As Cpdm.Units.VehicleFlowRate, ByVal timePeriod As Cpdm.Units.Duration, ByVal initialQueue As MeasureModel.Fraction) As MeasureModel.Fraction
         Dim c_ratio As Double = ComputeFlowRatio(capacityRate, demandRate)
         Dim c_Queue As Double = CalculateRandomQueueLengthAlternate(randomFactor, c_ratio, capacityRate.hour, demandRate.hour, timePeriod.hour, initialQueue.value)
 
@@ -90,7 +90,7 @@ Class DelayCalculator2
     ''' capacity with demand returns 999999, which the calculators treat as flowRatio &gt;= 1. The
     ''' division runs first on doubles, so it never throws, and NaN or infinity is overwritten.
     ''' </summary>
-    Public Shared Function ComputeFlowRatio(ByVal capacityRate As Cpdm.Units.FlowRate2, ByVal demandRate As Cpdm.Units.FlowRate2) As Double
+    Public Shared Function ComputeFlowRatio(ByVal capacityRate As Cpdm.Units.VehicleFlowRate, ByVal demandRate As Cpdm.Units.VehicleFlowRate) As Double
         Dim calc As Double = demandRate.hour / capacityRate.hour
         If capacityRate.hour = 0 Then
             calc = 999999
@@ -563,12 +563,12 @@ Class DelayCalculator2
     ''' </summary>
     Public Shared Sub RunSelfTests()
         VerifyDelayResults(0.5, 999999.0, 0, 190.00000000000003, 1, 0,
-                  New Cpdm.Units.FlowRate2(190.00000000000003, Cpdm.Units.Kind.Hours),    ' Flow
-                  New Cpdm.Units.FlowRate2(0, Cpdm.Units.Kind.Hours),     ' Capacity
+                  New Cpdm.Units.VehicleFlowRate(190.00000000000003, Cpdm.Units.Kind.Hours),    ' Flow
+                  New Cpdm.Units.VehicleFlowRate(0, Cpdm.Units.Kind.Hours),     ' Capacity
                   190.498, 190.498, 190, 95, 190, 95)
 
         VerifyDelayResults(0.329118995614871, 4580.05141823648, 0.0, 122.495542803079, 0.57697657662303, 47.9805897213428,
-                  New Cpdm.Units.FlowRate2(133.489653530293, Cpdm.Units.Kind.Hours), New Cpdm.Units.FlowRate2(560.64335282922, Cpdm.Units.Kind.Hours),
+                  New Cpdm.Units.VehicleFlowRate(133.489653530293, Cpdm.Units.Kind.Hours), New Cpdm.Units.VehicleFlowRate(560.64335282922, Cpdm.Units.Kind.Hours),
                   0.156, 0.156, 70.6636, 59.33, 118.6677, 59.33)
     End Sub
 
@@ -578,17 +578,17 @@ Class DelayCalculator2
     ''' </summary>
     Public Shared Sub VerifyDelayResults(randomFactor As Double, maxCapacity As Double, capacityFlow As Double, demandFlow As Double,
                                 timePeriod As Double, initialQueue As Double,
-                                testFlow As Cpdm.Units.FlowRate2, testCapacity As Cpdm.Units.FlowRate2,
+                                testFlow As Cpdm.Units.VehicleFlowRate, testCapacity As Cpdm.Units.VehicleFlowRate,
                                 exp_oversat_queue As Double, exp_oversat_delay As Double,
                                 exp_mean_queue_alt As Double, exp_mean_delay_alt As Double,
                                 exp_mean_queue As Double, exp_mean_delay As Double)
 
         If Math.Abs(ComputeRandomPlusOversatQuantity(DelayDistribution.Stochastic, New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), testFlow, testCapacity).value - exp_oversat_queue) > 0.1 Then : Throw New Exception("Unit Test Failed") : End If
         If Math.Abs(ComputeRandomPlusOversatDelay(DelayDistribution.Stochastic, New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), testFlow, testCapacity).hour.hour - exp_oversat_delay) > 0.1 Then : Throw New Exception("Unit Test Failed") : End If
-        If Math.Abs(ComputeRandomQueueAlternate(randomFactor, New Cpdm.Units.FlowRate2(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.FlowRate2(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).value - exp_mean_queue_alt) > 0.1 Then : Throw New Exception("Unit Test Failed") : End If
-        If Math.Abs(ComputeRandomQueue(randomFactor, New Cpdm.Units.FlowRate2(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.FlowRate2(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).value - exp_mean_queue) > 0.1 Then : Throw New Exception("Unit Test Failed") : End If
-        If Math.Abs(ComputeRandomDelayAlternate(randomFactor, New Cpdm.Units.FlowRate2(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.FlowRate2(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).hour.hour - exp_mean_delay_alt) > 0.1 Then : Throw New Exception("Unit Test Failed") : End If
-        If Math.Abs(ComputeRandomDelay(randomFactor, New Cpdm.Units.FlowRate2(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.FlowRate2(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).hour.hour - exp_mean_delay) > 0.1 Then : Throw New Exception("Unit Test Failed") : End If
+        If Math.Abs(ComputeRandomQueueAlternate(randomFactor, New Cpdm.Units.VehicleFlowRate(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.VehicleFlowRate(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).value - exp_mean_queue_alt) > 0.1 Then : Throw New Exception("Unit Test Failed") : End If
+        If Math.Abs(ComputeRandomQueue(randomFactor, New Cpdm.Units.VehicleFlowRate(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.VehicleFlowRate(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).value - exp_mean_queue) > 0.1 Then : Throw New Exception("Unit Test Failed") : End If
+        If Math.Abs(ComputeRandomDelayAlternate(randomFactor, New Cpdm.Units.VehicleFlowRate(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.VehicleFlowRate(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).hour.hour - exp_mean_delay_alt) > 0.1 Then : Throw New Exception("Unit Test Failed") : End If
+        If Math.Abs(ComputeRandomDelay(randomFactor, New Cpdm.Units.VehicleFlowRate(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.VehicleFlowRate(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).hour.hour - exp_mean_delay) > 0.1 Then : Throw New Exception("Unit Test Failed") : End If
     End Sub
 
     ''' <summary>
@@ -597,14 +597,14 @@ Class DelayCalculator2
     ''' </summary>
     Public Shared Sub ExerciseDelayFunctions(randomFactor As Double, maxCapacity As Double, capacityFlow As Double, demandFlow As Double,
                                 timePeriod As Double, initialQueue As Double,
-                                testFlow As Cpdm.Units.FlowRate2, testCapacity As Cpdm.Units.FlowRate2)
+                                testFlow As Cpdm.Units.VehicleFlowRate, testCapacity As Cpdm.Units.VehicleFlowRate)
 
         Dim oversatQueue As Double = ComputeRandomPlusOversatQuantity(DelayDistribution.Stochastic, New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), testFlow, testCapacity).value
         Dim oversatDelay As Double = ComputeRandomPlusOversatDelay(DelayDistribution.Stochastic, New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), testFlow, testCapacity).hour.hour
-        Dim meanQueueAlt As Double = ComputeRandomQueueAlternate(randomFactor, New Cpdm.Units.FlowRate2(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.FlowRate2(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).value
-        Dim meanQueue As Double = ComputeRandomQueue(randomFactor, New Cpdm.Units.FlowRate2(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.FlowRate2(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).value
-        Dim meanDelayAlt As Double = ComputeRandomDelayAlternate(randomFactor, New Cpdm.Units.FlowRate2(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.FlowRate2(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).hour.hour
-        Dim meanDelay As Double = ComputeRandomDelay(randomFactor, New Cpdm.Units.FlowRate2(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.FlowRate2(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).hour.hour
+        Dim meanQueueAlt As Double = ComputeRandomQueueAlternate(randomFactor, New Cpdm.Units.VehicleFlowRate(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.VehicleFlowRate(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).value
+        Dim meanQueue As Double = ComputeRandomQueue(randomFactor, New Cpdm.Units.VehicleFlowRate(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.VehicleFlowRate(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).value
+        Dim meanDelayAlt As Double = ComputeRandomDelayAlternate(randomFactor, New Cpdm.Units.VehicleFlowRate(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.VehicleFlowRate(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).hour.hour
+        Dim meanDelay As Double = ComputeRandomDelay(randomFactor, New Cpdm.Units.VehicleFlowRate(capacityFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.VehicleFlowRate(demandFlow, Cpdm.Units.Kind.Hours), New Cpdm.Units.Duration(timePeriod, Cpdm.Units.Kind.Hours), New MeasureModel.Fraction(initialQueue)).hour.hour
 
     End Sub
 End Class

@@ -5,13 +5,13 @@ Namespace Cpdm.Units
 ''' A flow of vehicles per unit of time, held as vehicles per hour. Minutes and seconds are worked
 ''' out on each read.
 ''' </summary>
-Public Structure FlowRate2
+Public Structure VehicleFlowRate
     ''' <summary>
     ''' Private variable for the rate per hour.
     ''' </summary>
     Private mvarPerHour As Double
 
-    Public Shared ReadOnly Zero As FlowRate2 = New FlowRate2(0.0)
+    Public Shared ReadOnly Zero As VehicleFlowRate = New VehicleFlowRate(0.0)
 
     ''' <summary>
     ''' (Read Only) Rate per hour.
@@ -62,23 +62,23 @@ Public Structure FlowRate2
         mvarPerHour = value_h_in
     End Sub
 
-    Public Shared Function Add(l As FlowRate2, r As FlowRate2) As FlowRate2
-        Return New FlowRate2(l.mvarPerHour + r.mvarPerHour)
+    Public Shared Function Add(l As VehicleFlowRate, r As VehicleFlowRate) As VehicleFlowRate
+        Return New VehicleFlowRate(l.mvarPerHour + r.mvarPerHour)
     End Function
-    Public Shared Function Multiply(l As FlowRate2, r As Double) As FlowRate2
-        Return New FlowRate2(l.mvarPerHour * r)
+    Public Shared Function Multiply(l As VehicleFlowRate, r As Double) As VehicleFlowRate
+        Return New VehicleFlowRate(l.mvarPerHour * r)
     End Function
 
     <DebuggerStepThrough()>
-    Public Shared Operator +(l As FlowRate2, r As FlowRate2) As FlowRate2
+    Public Shared Operator +(l As VehicleFlowRate, r As VehicleFlowRate) As VehicleFlowRate
         Return Add(l, r)
     End Operator
     <DebuggerStepThrough()>
-    Public Shared Operator -(l As FlowRate2, r As FlowRate2) As FlowRate2
-        Return New FlowRate2(l.mvarPerHour - r.mvarPerHour)
+    Public Shared Operator -(l As VehicleFlowRate, r As VehicleFlowRate) As VehicleFlowRate
+        Return New VehicleFlowRate(l.mvarPerHour - r.mvarPerHour)
     End Operator
     <DebuggerStepThrough()>
-    Public Shared Operator *(l As FlowRate2, r As Double) As FlowRate2
+    Public Shared Operator *(l As VehicleFlowRate, r As Double) As VehicleFlowRate
         Return Multiply(l, r)
     End Operator
 
