@@ -116,7 +116,7 @@ Public Class FileImportTests
     End Sub
 
     <Fact> Public Sub Transyt7SetCardFileWithoutHeadingTakesItsStageMinimumsLessTheInterstage()
-        Dim imported = WithoutDialogues(Function() New Global.TransytImport.Transyt12Importer2().LoadDataFile(TestFilePath("t7set-two-links.in"), True))
+        Dim imported = WithoutDialogues(Function() New Global.TransytImport.Transyt12CardImporter().LoadDataFile(TestFilePath("t7set-two-links.in"), True))
         Dim data As TRANSYTDATA = DirectCast(imported, DataFileTransyt).TransytData
 
         ' An older file has no heading: its first line is the title.
@@ -132,7 +132,7 @@ Public Class FileImportTests
 
     <Fact> Public Sub Transyt12LayoutFileBesideTheCardFilePlacesTheStopLineNodes()
         ' The layout file is read only in an interactive import.
-        Dim imported = WithoutDialogues(Function() New Global.TransytImport.Transyt12Importer2().LoadDataFile(TestFilePath("t12-two-links.dat"), False))
+        Dim imported = WithoutDialogues(Function() New Global.TransytImport.Transyt12CardImporter().LoadDataFile(TestFilePath("t12-two-links.dat"), False))
         Dim network As Network = DirectCast(imported, DataFileTransyt).TransytData.Network
 
         ' Link 101's drawn points end at its stop line, (300, 200) drawn downwards.

@@ -95,7 +95,7 @@ Public Class VissimLinkTests
         GetType(VissimConnector).Assembly.GetType("App.VissimIntegration.VissimImporter").GetMethod("ExportSignalsNoCatch", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {dataFile})
         Dim reader As New VissimConnector
         reader.ConnectAndLoadNetwork(networkFile)
-        Dim readBack As GreenPeriod2 = reader.GetFixedTimeSignalPlans().Single().SignalGroups(1).GreenPeriods.Single()
+        Dim readBack As SignalGroupGreenPeriod = reader.GetFixedTimeSignalPlans().Single().SignalGroups(1).GreenPeriods.Single()
         Assert.Equal({2000, 30000}, {readBack.GreenStartMs, readBack.GreenEndMs})
         Assert.True(GroupOneDelay(networkFile) < delayBefore)
         IO.Directory.Delete(IO.Path.GetDirectoryName(networkFile), True)

@@ -8,13 +8,13 @@ Namespace TransytImport
         ''' Keyed by set number. Adding a duplicate key throws ArgumentException, and callers get
         ''' this same instance, not a copy.
         ''' </summary>
-        Private _analysisSets As New Dictionary(Of Integer, AnalysisSet2)
+        Private _analysisSets As New Dictionary(Of Integer, LinSigAnalysisSet)
 
 #End Region ' Attributes
 
 #Region "Properties"
 
-        ReadOnly Property AnalysisSets() As IDictionary(Of Integer, AnalysisSet2)
+        ReadOnly Property AnalysisSets() As IDictionary(Of Integer, LinSigAnalysisSet)
             Get
                 Return _analysisSets
             End Get
@@ -24,7 +24,7 @@ Namespace TransytImport
 
     End Class
 
-    Class AnalysisSet2
+    Class LinSigAnalysisSet
 
 #Region "Attributes"
 
@@ -61,11 +61,11 @@ Namespace TransytImport
         ''' <summary>
         ''' A phase may hold several green periods, kept in the order they were added.
         ''' </summary>
-        Private _greenPeriods As New List(Of GreenPeriod2)
+        Private _greenPeriods As New List(Of LinSigGreenPeriod)
 
 #End Region ' Attributes
 
-        ReadOnly Property GreenPeriods As IList(Of GreenPeriod2)
+        ReadOnly Property GreenPeriods As IList(Of LinSigGreenPeriod)
             Get
                 Return _greenPeriods
             End Get
@@ -85,7 +85,7 @@ Namespace TransytImport
 
     End Class
 
-    Class GreenPeriod2
+    Class LinSigGreenPeriod
         ''' <summary>
         ''' Times stay as strings, and no numeric conversion happens here.
         ''' </summary>

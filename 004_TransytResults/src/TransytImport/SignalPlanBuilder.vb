@@ -109,7 +109,7 @@ Friend Class SignalPlanBuilder
                 ' Phases with no entry in the analysis set keep no green periods and get no
                 ' delays.
                 If analysisModels(uniqueID).AnalysisSets(currentSetIndex).Phases.ContainsKey(phase.Id) Then
-                    For Each period As GreenPeriod2 In analysisModels(uniqueID).AnalysisSets(currentSetIndex).Phases(phase.Id).GreenPeriods
+                    For Each period As LinSigGreenPeriod In analysisModels(uniqueID).AnalysisSets(currentSetIndex).Phases(phase.Id).GreenPeriods
                         Dim startStageId As String = MapStageId(baseStageIds, extraStageIds, period.Start)
                         Dim endStageId As String = MapStageId(baseStageIds, extraStageIds, period.End)
                         Dim gainingDelay As Integer = 0
@@ -139,7 +139,7 @@ Friend Class SignalPlanBuilder
             For Each phase As PlanPhase In signalController.Phases.Values
                 signalController.Phases(phase.Id).GreenPeriods.Clear()
                 If analysisModels(uniqueID).AnalysisSets(currentSetIndex).Phases.ContainsKey(phase.Id) Then
-                    For Each period As GreenPeriod2 In analysisModels(uniqueID).AnalysisSets(currentSetIndex).Phases(phase.Id).GreenPeriods
+                    For Each period As LinSigGreenPeriod In analysisModels(uniqueID).AnalysisSets(currentSetIndex).Phases(phase.Id).GreenPeriods
                         Dim startStageId As String = MapStageId(baseStageIds, extraStageIds, period.Start)
                         Dim endStageId As String = MapStageId(baseStageIds, extraStageIds, period.End)
                         Dim startStage As TransytSignals.Model.GuiResultantStage = Nothing

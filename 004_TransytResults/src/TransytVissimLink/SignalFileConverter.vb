@@ -227,7 +227,7 @@ Friend Class SignalFileConverter
             ' loading fails.
             If sigCtrlSigGrpPlan IsNot Nothing Then
                 Dim signalSequence As SignalProgram = LoadSignalSequence(sigProgTemplates, sigCtrlSigGrpPlan)
-                Dim GreenPeriods As List(Of GreenPeriod2) = GetGreenPeriods(signalSequence, cycletime, signalPlanId, signalGroupId)
+                Dim GreenPeriods As List(Of SignalGroupGreenPeriod) = GetGreenPeriods(signalSequence, cycletime, signalPlanId, signalGroupId)
                 If SignalGroups.ContainsKey(signalGroupId) Then
                     SignalGroups.Remove(signalGroupId)
                 End If
@@ -253,7 +253,7 @@ Friend Class SignalFileConverter
         For Each signalGroupXNode As Xml.XmlNode In sigGrpsXNode.SelectNodes("sg")
             Dim signalGroupId As Integer = signalGroupXNode.Attributes("id").InnerText
             Dim signalSequence As SignalProgram = LoadActuatedSignalSequence(sigProgTemplates, xmlSigCtrl, xmlSignalPlan, signalGroupId)
-            Dim GreenPeriods As List(Of GreenPeriod2) = GetGreenPeriods(signalSequence, cycletime, signalPlanId, signalGroupId)
+            Dim GreenPeriods As List(Of SignalGroupGreenPeriod) = GetGreenPeriods(signalSequence, cycletime, signalPlanId, signalGroupId)
             If SignalGroups.ContainsKey(signalGroupId) Then
                 SignalGroups.Remove(signalGroupId)
             End If
@@ -399,7 +399,7 @@ Friend Class SignalFileConverter
         Return signalGroupSequence
     End Function
 
-    Private Shared Function GetGreenPeriods(ByVal SignalSequence As ISignalTimeline, ByVal cycletime As Integer, ByVal signalControllerId As Integer, ByVal signalGroupId As Integer) As List(Of GreenPeriod2)
+    Private Shared Function GetGreenPeriods(ByVal SignalSequence As ISignalTimeline, ByVal cycletime As Integer, ByVal signalControllerId As Integer, ByVal signalGroupId As Integer) As List(Of SignalGroupGreenPeriod)
         Dim RedPresent As Boolean = False
         Dim GreenPresent As Boolean = False
 
@@ -415,14 +415,14 @@ Friend Class SignalFileConverter
         ' A group that shows only red or only green has no green periods and returns an empty
         ' list. The exception below is reached only when neither red nor green appears.
         If Not RedPresent And GreenPresent Then
-            Return New List(Of GreenPeriod2)
+            Return New List(Of SignalGroupGreenPeriod)
         ElseIf RedPresent And Not GreenPresent Then
-            Return New List(Of GreenPeriod2)
+            Return New List(Of SignalGroupGreenPeriod)
         ElseIf Not (RedPresent And GreenPresent) Then
             Throw New Exception(String.Format("Permanent Off Green/Red signal sequence has been found in Vissim. Please remove any of this sequence from Signal Group in Vissim.  Signal Controller {0}, Signal Group {1}.", signalControllerId, signalGroupId))
         End If
 
-        Dim GreenPeriods As New List(Of GreenPeriod2)
+        Dim GreenPeriods As New List(Of SignalGroupGreenPeriod)
 
         Dim CurrentState As SignalTimingPoint = SignalSequence.SignalTimingInfoFirst
 
@@ -470,7 +470,7 @@ Friend Class SignalFileConverter
                     End If
                     RedStartMs = RedStartMs Mod cycletime
 
-                    GreenPeriods.Add(New GreenPeriod2(GreenStartMs, RedStartMs, Visibility.Visible))
+                    GreenPeriods.Add(New SignalGroupGreenPeriod(GreenStartMs, RedStartMs, Visibility.Visible))
                 Else
                     Throw New Exception(String.Format("Missing Red Time in Vissim for Red Start on Signal Controller {0}, Signal Group {1}.  If this persists, delete the TRANSYT signal program from the Vissim file and then try again.", signalControllerId, signalGroupId))
                 End If
@@ -601,7 +601,7 @@ Friend Class SignalFileConverter
         Dim sqCurrentState As SignalTimingPoint = signalGroupSequence.SignalTimingInfoFirst
         ' Each green period claims the next green point and the red point after it, walking
         ' forward from where the previous period stopped.
-        For Each greenPeriod As GreenPeriod2 In sigGrup.GreenPeriods
+        For Each greenPeriod As SignalGroupGreenPeriod In sigGrup.GreenPeriods
             While sqCurrentState.SignalDisplay.StateTransyt <> SignalAspect.Green
                 sqCurrentState = signalGroupSequence.GetNext(sqCurrentState)
             End While

@@ -6,14 +6,14 @@ Namespace TransytVissimLink
     ''' </summary>
     Public Class SignalGroup
 
-        Public Sub New(ByVal idIn As Integer, ByVal greenPeriodsIn As List(Of GreenPeriod2), ByVal signalSequenceIn As SignalProgram)
+        Public Sub New(ByVal idIn As Integer, ByVal greenPeriodsIn As List(Of SignalGroupGreenPeriod), ByVal signalSequenceIn As SignalProgram)
             Id = idIn
             GreenPeriods = greenPeriodsIn
             SignalSequence = signalSequenceIn
         End Sub
 
         Public ReadOnly Property Id As Integer
-        Public ReadOnly Property GreenPeriods As List(Of GreenPeriod2)
+        Public ReadOnly Property GreenPeriods As List(Of SignalGroupGreenPeriod)
         Public ReadOnly Property SignalSequence As SignalProgram
 
     End Class

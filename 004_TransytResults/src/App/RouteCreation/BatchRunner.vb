@@ -456,7 +456,7 @@ Class BatchRunner
 
         Dim loadedFile As DataFile = Nothing
         Try
-            loadedFile = (New Transyt12Importer2()).LoadDataFile(strFileName, True)
+            loadedFile = (New Transyt12CardImporter()).LoadDataFile(strFileName, True)
         Catch ex As Exception
             lastException = ex
             Return Nothing

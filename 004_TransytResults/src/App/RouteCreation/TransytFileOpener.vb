@@ -52,7 +52,7 @@ Namespace App.RouteCreation
             If Not automatedTest Then App.Base.UtilityRegistry.UtilUsageTracking.TrackEvent("Existing file loaded", Nothing, Nothing)
             ' Extensions are matched case-insensitively.
             If filePath.ToLower.EndsWith(".dat") Then
-                Return New TransytImport.Transyt12Importer2().LoadDataFile(filePath, automatedTest)
+                Return New TransytImport.Transyt12CardImporter().LoadDataFile(filePath, automatedTest)
             ElseIf filePath.ToLower.EndsWith(".t13") Then
                 Return New TransytImport.TableDataImporter().LoadDataFile(filePath, automatedTest)
             ElseIf filePath.ToLower.EndsWith(".t14") Then

@@ -343,7 +343,7 @@ Partial Public Class frmTRANSYT
 
     Private Sub OnTransyt12ImportClick(sender As Object, e As EventArgs) Handles mnuImportT12.Click
         Dim fileFilter = Localisation.Translator.Translate("TRANSYT 12 (*.dat)|*.dat|TRANSYT 7-SET (*.in)|*.in")
-        Dim importProvider As ModelImporterBase = New Transyt12Importer2()
+        Dim importProvider As ModelImporterBase = New Transyt12CardImporter()
         Dim importedFile As DataFile = OpenDataFile(fileFilter, importProvider, Localisation.Translator.Translate("T12 Import failed:{0}{1}"))
         ' The imported file is opened only when the import returned one.
         If importedFile IsNot Nothing Then

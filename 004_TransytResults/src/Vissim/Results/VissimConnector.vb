@@ -370,12 +370,12 @@ Public Class VissimConnector
             Dim liRedEnd2 As Integer = loGroup.AttValue("REDEND2")
             Dim liGreenEnd2 As Integer = loGroup.AttValue("GREENEND2")
             Dim liGreenStart2 As Integer = (liRedEnd2 + liRedAmber) Mod liCycleTime
-            Dim loGreenPeriods As New List(Of GreenPeriod2)
-            loGreenPeriods.Add(New GreenPeriod2(liGreenStart, liGreenEnd, Visibility.Visible))
+            Dim loGreenPeriods As New List(Of SignalGroupGreenPeriod)
+            loGreenPeriods.Add(New SignalGroupGreenPeriod(liGreenStart, liGreenEnd, Visibility.Visible))
             ' A second green is kept only when three things hold: the second red/green pair is set
             ' (not both 0), its two ends differ, and it does not repeat the first pair exactly.
             If (liRedEnd2 > 0 Or liGreenEnd2 > 0) And Not (liRedEnd2 = liGreenEnd2) AndAlso Not (liRedEnd = liRedEnd2 And liGreenEnd = liGreenEnd2) Then
-                loGreenPeriods.Add(New GreenPeriod2(liGreenStart2, liGreenEnd2, Visibility.Visible))
+                loGreenPeriods.Add(New SignalGroupGreenPeriod(liGreenStart2, liGreenEnd2, Visibility.Visible))
             End If
             loSignalGroups.Add(liGroupId, New SignalGroup(liGroupId, loGreenPeriods, Nothing))
         Next
@@ -443,7 +443,7 @@ Public Class VissimConnector
                     ' held.
                     loGroup.GreenPeriods.Clear()
                     For Each loGreen As PhaseGreenPeriod In loPhase.GreenPeriods
-                        loGroup.GreenPeriods.Add(New GreenPeriod2(loGreen.ActualStartTime * 1000, loGreen.ActualEndTime * 1000, Visibility.Visible))
+                        loGroup.GreenPeriods.Add(New SignalGroupGreenPeriod(loGreen.ActualStartTime * 1000, loGreen.ActualEndTime * 1000, Visibility.Visible))
                     Next
                 End If
             End If

@@ -3,7 +3,7 @@ Namespace TransytVissimLink
     ''' <summary>
     ''' One green period of a signal group, start and end in ms within the cycle.
     ''' </summary>
-    Public Class GreenPeriod2
+    Public Class SignalGroupGreenPeriod
 
         Public Sub New(ByVal greenStartMsIn As Integer, ByVal greenEndMsIn As Integer, ByVal visibilityIn As Visibility)
             GreenStartMs = greenStartMsIn

@@ -18,7 +18,7 @@ Namespace TransytImport
     ''' <summary>
     ''' Import of TRANSYT 12 and TRANSYT/11 .dat or .in data files.
     ''' </summary>
-    Partial Friend Class Transyt12Importer2
+    Partial Friend Class Transyt12CardImporter
         Inherits ModelImporterBase
 
         Private _importNetconFile As Boolean = True
