@@ -75,46 +75,46 @@ Friend Class DiagramPainter
             stringFormat.Alignment = StringAlignment.Center
             stringFormat.LineAlignment = StringAlignment.Near
             stringFormat.FormatFlags = StringFormatFlags.NoClip
-            Dim num As Integer
-            Dim num2 As Integer
-            ' num is the minor tick step and num2 is the labelled step, both in seconds. Above 300
+            Dim tickStep As Integer
+            Dim labelStep As Integer
+            ' tickStep is the minor tick step and labelStep is the labelled step, both in seconds. Above 300
             ' s: 10 and 100. From 100 to 300 s: 2 and 20. Below 15 s: every second is labelled.
             ' Otherwise: 1 and 10.
             If Controller.Cycletime > 300 Then
-                num = 10
-                num2 = 100
+                tickStep = 10
+                labelStep = 100
             ElseIf Controller.Cycletime > 99 Then
-                num = 2
-                num2 = 20
+                tickStep = 2
+                labelStep = 20
             ElseIf Controller.Cycletime < 15 Then
-                num = 1
-                num2 = 1
+                tickStep = 1
+                labelStep = 1
             Else
-                num = 1
-                num2 = 10
+                tickStep = 1
+                labelStep = 10
             End If
 
-            Dim num5 As Integer
+            Dim tickLength As Integer
             Dim cycletime As Integer = Controller.Cycletime
-            For num3 As Integer = 0 To cycletime Step num
-                num5 = 5
-                Dim point As Point = New Point(GetXForCycleTime(num3), GetPhaseY(0))
-                If num3 Mod num2 = 0 Then
-                    num5 = 10
+            For tickTime As Integer = 0 To cycletime Step tickStep
+                tickLength = 5
+                Dim point As Point = New Point(GetXForCycleTime(tickTime), GetPhaseY(0))
+                If tickTime Mod labelStep = 0 Then
+                    tickLength = 10
                     ' Cycle time equal to Cycletime would wrap to the left edge, so its tick is
                     ' moved to the right edge. When CycleOffset is non-zero, that time lands at
                     ' the same X as tick 0 and is skipped.
-                    If num3 = Controller.Cycletime Then
+                    If tickTime = Controller.Cycletime Then
                         If CycleOffset <> 0 Then Continue For
                         point.X = Bounds.Right
                     End If
 
-                    g.DrawString(CStr(num3), font, Brushes.Black, point, stringFormat)
+                    g.DrawString(CStr(tickTime), font, Brushes.Black, point, stringFormat)
                 End If
 
                 ' Ticks grow upward from the axis, 10 px where a label is drawn and 5 px
                 ' elsewhere.
-                g.DrawLine(Pens.Black, point, point + New Size(0, -num5))
+                g.DrawLine(Pens.Black, point, point + New Size(0, -tickLength))
             Next
         End If
     End Sub
@@ -158,10 +158,10 @@ Friend Class DiagramPainter
         Dim font As Font = New Font("Arial", 8.0!)
         Dim location As Point = New Point(LabelWidth, Bounds.Bottom + 20)
         Dim size As Size = New Size(18, 13)
-        Dim num As Integer = 21
-        Dim num2 As Integer = 12
-        Dim num3 As Integer = 15
-        Dim num4 As Integer = Bounds.Width + RightLabelWidth
+        Dim swatchGap As Integer = 21
+        Dim entryGap As Integer = 12
+        Dim lineHeight As Integer = 15
+        Dim maxRight As Integer = Bounds.Width + RightLabelWidth
         ' Only phase types present on this controller get legend entries. Types that share a
         ' swatch colour share one entry.
         _phaseTypes.Clear()
@@ -169,7 +169,7 @@ Friend Class DiagramPainter
             If Not _phaseTypes.Contains(item.PhaseType) Then _phaseTypes.Add(item.PhaseType)
         Next
 
-        Dim num5 As Integer = num3
+        Dim totalHeight As Integer = lineHeight
         If _phaseTypes.Contains(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.NotSpecified) Or _phaseTypes.Contains(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Traffic) Or _phaseTypes.Contains(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Wigwag) Then
             Dim text = ""
             If _phaseTypes.Contains(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Traffic) Then text &= "Traffic, "
@@ -181,33 +181,33 @@ Friend Class DiagramPainter
             Dim sizeF As SizeF = g.MeasureString(text, font)
             ' An entry wraps to a new line when its swatch gap, text and current X would go past
             ' Bounds.Width + RightLabelWidth.
-            If sizeF.Width + num + location.X > num4 Then
+            If sizeF.Width + swatchGap + location.X > maxRight Then
                 location.X = LabelWidth
-                location.Y += num3
-                num5 += num3
+                location.Y += lineHeight
+                totalHeight += lineHeight
             End If
 
             Dim rectangle As Rectangle = New Rectangle(location, size)
             If measureOnly = False Then g.FillRectangle(GetPhaseTypeBrush(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Traffic), rectangle)
-            location.X += num
+            location.X += swatchGap
             If measureOnly = False Then g.DrawString(text, font, Brushes.Black, location)
-            location.X += CInt(sizeF.Width + num2)
+            location.X += CInt(sizeF.Width + entryGap)
         End If
 
         If _phaseTypes.Contains(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian) Then
             Dim text As String = "Pedestrian"
             Dim sizeF As SizeF = g.MeasureString(text, font)
-            If sizeF.Width + num + location.X > num4 Then
+            If sizeF.Width + swatchGap + location.X > maxRight Then
                 location.X = LabelWidth
-                location.Y += num3
-                num5 += num3
+                location.Y += lineHeight
+                totalHeight += lineHeight
             End If
 
             Dim rectangle As Rectangle = New Rectangle(location, size)
             If measureOnly = False Then g.FillRectangle(GetPhaseTypeBrush(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian), rectangle)
-            location.X += num
+            location.X += swatchGap
             If measureOnly = False Then g.DrawString(text, font, Brushes.Black, location)
-            location.X += CInt(sizeF.Width + num2)
+            location.X += CInt(sizeF.Width + entryGap)
         End If
 
         If _phaseTypes.Contains(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Indicativearrow) Or _phaseTypes.Contains(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Filter) Then
@@ -216,17 +216,17 @@ Friend Class DiagramPainter
             If _phaseTypes.Contains(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Filter) Then text &= "Filter, "
             text = text.Substring(0, text.Length - 2)
             Dim sizeF As SizeF = g.MeasureString(text, font)
-            If sizeF.Width + num + location.X > num4 Then
+            If sizeF.Width + swatchGap + location.X > maxRight Then
                 location.X = LabelWidth
-                location.Y += num3
-                num5 += num3
+                location.Y += lineHeight
+                totalHeight += lineHeight
             End If
 
             Dim rectangle As Rectangle = New Rectangle(location, size)
             If measureOnly = False Then g.FillRectangle(GetPhaseTypeBrush(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Indicativearrow), rectangle)
-            location.X += num
+            location.X += swatchGap
             If measureOnly = False Then g.DrawString(text, font, Brushes.Black, location)
-            location.X += CInt(sizeF.Width + num2)
+            location.X += CInt(sizeF.Width + entryGap)
         End If
 
         If _phaseTypes.Contains(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Bus) Or _phaseTypes.Contains(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Cycle) Or _phaseTypes.Contains(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.LRT) Or _phaseTypes.Contains(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Tram) Then
@@ -237,35 +237,35 @@ Friend Class DiagramPainter
             If _phaseTypes.Contains(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Tram) Then text &= "Tram, "
             text = text.Substring(0, text.Length - 2)
             Dim sizeF As SizeF = g.MeasureString(text, font)
-            If sizeF.Width + num + location.X > num4 Then
+            If sizeF.Width + swatchGap + location.X > maxRight Then
                 location.X = LabelWidth
-                location.Y += num3
-                num5 += num3
+                location.Y += lineHeight
+                totalHeight += lineHeight
             End If
 
             Dim rectangle As Rectangle = New Rectangle(location, size)
             If measureOnly = False Then g.FillRectangle(GetPhaseTypeBrush(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Bus), rectangle)
-            location.X += num
+            location.X += swatchGap
             If measureOnly = False Then g.DrawString(text, font, Brushes.Black, location)
-            location.X += CInt(sizeF.Width + num2)
+            location.X += CInt(sizeF.Width + entryGap)
         End If
 
         If _phaseTypes.Contains(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Dummy) Then
             Dim text As String = "Dummy"
             Dim sizeF As SizeF = g.MeasureString(text, font)
-            If sizeF.Width + num + location.X > num4 Then
+            If sizeF.Width + swatchGap + location.X > maxRight Then
                 location.X = LabelWidth
-                location.Y += num3
-                num5 += num3
+                location.Y += lineHeight
+                totalHeight += lineHeight
             End If
 
             Dim rectangle As Rectangle = New Rectangle(location, size)
             If measureOnly = False Then g.FillRectangle(GetPhaseTypeBrush(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Dummy), rectangle)
-            location.X += num
+            location.X += swatchGap
             If measureOnly = False Then g.DrawString(text, font, Brushes.Black, location)
         End If
 
-        Return num5
+        Return totalHeight
     End Function
 
     ''' <summary>
@@ -327,9 +327,9 @@ Friend Class DiagramPainter
                     record._names.Add(num, "")
                     num += 1
                 Else
-                    For Each item2 In list
+                    For Each rowName In list
                         record._hits.Add(num)
-                        record._names.Add(num, item2)
+                        record._names.Add(num, rowName)
                         num += 1
                     Next
                 End If
@@ -479,15 +479,15 @@ Friend Class DiagramPainter
 
             g.FillRegion(brush5, pick._region)
             Dim stageRect As Rectangle = Rectangle.Truncate(pick._region.GetBounds(g))
-            Dim flag As Boolean = False
-            ' flag is true only for the piece whose left edge is the stage's real start. The
+            Dim isStartPiece As Boolean = False
+            ' isStartPiece is true only for the piece whose left edge is the stage's real start. The
             ' continuation of a wrapped stage at the left edge fails this test, so the start time
             ' is labelled once.
-            If Math.Abs(GetCycleTimeAtX(stageRect.X) Mod Controller.Cycletime - stage.StartTime) < 0.5R Then flag = True
-            Dim flag2 As Boolean = False
-            ' flag2 marks the piece that holds the stage's real end. The end label and the
+            If Math.Abs(GetCycleTimeAtX(stageRect.X) Mod Controller.Cycletime - stage.StartTime) < 0.5R Then isStartPiece = True
+            Dim isEndPiece As Boolean = False
+            ' isEndPiece marks the piece that holds the stage's real end. The end label and the
             ' banned-change marker are drawn only on that piece.
-            If Math.Abs(GetCycleTimeAtX(stageRect.X + stageRect.Width) Mod Controller.Cycletime - stage.EndTime) < 0.5R Then flag2 = True
+            If Math.Abs(GetCycleTimeAtX(stageRect.X + stageRect.Width) Mod Controller.Cycletime - stage.EndTime) < 0.5R Then isEndPiece = True
             stageRect.Offset(3, 3)
             Dim libraryStageID As String = stage.LibraryStageID
             g.DrawString(libraryStageID, font3, Brushes.Black, stageRect, New StringFormat(StringFormatFlags.NoClip))
@@ -499,47 +499,47 @@ Friend Class DiagramPainter
             End If
 
             If _showTimingLabels Then
-                Dim text As String = stage.StartTime.ToString()
-                Dim text2 As String = stage.EndTime.ToString()
-                Dim text3 As String = String.Format("({0})", stage.Length.ToString())
-                Dim sizeF As SizeF = g.MeasureString(text, font5, stageRect.Location, sF)
-                Dim sizeF2 As SizeF = g.MeasureString(text3, font5, stageRect.Location, sF)
-                Dim sizeF3 As SizeF = g.MeasureString(text2, font5, stageRect.Location, sF)
+                Dim startLabel As String = stage.StartTime.ToString()
+                Dim endLabel As String = stage.EndTime.ToString()
+                Dim lengthLabel As String = String.Format("({0})", stage.Length.ToString())
+                Dim sizeF As SizeF = g.MeasureString(startLabel, font5, stageRect.Location, sF)
+                Dim sizeF2 As SizeF = g.MeasureString(lengthLabel, font5, stageRect.Location, sF)
+                Dim sizeF3 As SizeF = g.MeasureString(endLabel, font5, stageRect.Location, sF)
                 ' The timing labels sit just above the stage's top edge, which was offset 3 px
                 ' down just above.
-                Dim num As Integer = CInt(stageRect.Y - 3 - sizeF2.Height / 2.0F)
-                If flag Then App.FileLoading.ColorPalette.DrawLabel(g, text, font5, fillBrush, stageRect.X, stageRect.X, num)
-                If flag2 Then App.FileLoading.ColorPalette.DrawLabel(g, text2, font5, fillBrush, stageRect.X + stageRect.Width, stageRect.X + stageRect.Width, num)
+                Dim labelY As Integer = CInt(stageRect.Y - 3 - sizeF2.Height / 2.0F)
+                If isStartPiece Then App.FileLoading.ColorPalette.DrawLabel(g, startLabel, font5, fillBrush, stageRect.X, stageRect.X, labelY)
+                If isEndPiece Then App.FileLoading.ColorPalette.DrawLabel(g, endLabel, font5, fillBrush, stageRect.X + stageRect.Width, stageRect.X + stageRect.Width, labelY)
                 ' The length label is drawn only when the piece is wider than half the length
                 ' label plus half the end label plus 5 px.
                 If stageRect.Width - (sizeF2.Width / 2.0F + sizeF3.Width / 2.0F + 5.0F) > 0 Then
-                    Dim num2 As Double = GetCycleTimeAtX(stageRect.X)
-                    Dim num3 As Double = GetCycleTimeAtX(stageRect.X + stageRect.Width)
+                    Dim pieceStart As Double = GetCycleTimeAtX(stageRect.X)
+                    Dim pieceEnd As Double = GetCycleTimeAtX(stageRect.X + stageRect.Width)
                     ' Unwraps both the piece's time range and the stage's time range so their
                     ' midpoints can be compared across the cycle end.
-                    If num3 < num2 Then num3 += Controller.Cycletime
-                    Dim num4 As Double = stage.StartTime
-                    Dim num5 As Double = stage.EndTime
-                    If num5 < num4 Then num5 += Controller.Cycletime
+                    If pieceEnd < pieceStart Then pieceEnd += Controller.Cycletime
+                    Dim stageStart As Double = stage.StartTime
+                    Dim stageEnd As Double = stage.EndTime
+                    If stageEnd < stageStart Then stageEnd += Controller.Cycletime
 
-                    ' num6 is where the stage midpoint falls within this piece, as a fraction from
+                    ' midFraction is where the stage midpoint falls within this piece, as a fraction from
                     ' 0 to 1. Example: stage 50→10 in a 60 s cycle has midpoint 0. On the piece
                     ' 50..60 the fraction is -5, so nothing is drawn. On the piece 0..10 it is 0,
                     ' so the label goes at its left edge. This keeps the length label to one
                     ' piece.
-                    Dim num6 As Double = ((num4 + (num5 - num4) / 2.0R) Mod Controller.Cycletime - num2) / (num3 - num2)
-                    If num6 >= 0 And num6 < 1 Then App.FileLoading.ColorPalette.DrawLabel(g, text3, font5, fillBrush, CInt(Math.Round(stageRect.X + stageRect.Width * num6)), CInt(Math.Round(stageRect.X + stageRect.Width * num6)), num)
+                    Dim midFraction As Double = ((stageStart + (stageEnd - stageStart) / 2.0R) Mod Controller.Cycletime - pieceStart) / (pieceEnd - pieceStart)
+                    If midFraction >= 0 And midFraction < 1 Then App.FileLoading.ColorPalette.DrawLabel(g, lengthLabel, font5, fillBrush, CInt(Math.Round(stageRect.X + stageRect.Width * midFraction)), CInt(Math.Round(stageRect.X + stageRect.Width * midFraction)), labelY)
                 End If
             End If
 
             g.DrawRectangle(New Pen(Color.Black, 1.0!), Rectangle.Truncate(pick._region.GetBounds(g)))
             ' The banned-change text is rotated 90° about the middle of the stage's right edge and
             ' centred along it. The transform is reset afterwards so later drawing is not rotated.
-            If Controller.BannedStageChanges(stage.LibraryStage)(stage.FindNextStage(Controller.ResultantStages).LibraryStage) AndAlso flag2 Then
-                Dim num7 As Single = pick._region.GetBounds(g).Right
+            If Controller.BannedStageChanges(stage.LibraryStage)(stage.FindNextStage(Controller.ResultantStages).LibraryStage) AndAlso isEndPiece Then
+                Dim rightEdgeX As Single = pick._region.GetBounds(g).Right
                 Dim midY As Single = pick._region.GetBounds(g).Top + pick._region.GetBounds(g).Height / 2.0F
                 g.DrawLine(New Pen(Color.Red, 2.0!), pick._region.GetBounds(g).Right, pick._region.GetBounds(g).Top, pick._region.GetBounds(g).Right, pick._region.GetBounds(g).Top + pick._region.GetBounds(g).Height)
-                g.TranslateTransform(num7, midY)
+                g.TranslateTransform(rightEdgeX, midY)
                 g.RotateTransform(90.0F)
                 g.TranslateTransform(-g.MeasureString(String.Format(Translator.Translate("Banned Stage Change {0} -> {1}"), stage.LibraryStageID, stage.FindNextStage(Controller.ResultantStages).LibraryStageID), font3).Width / 2.0F, -g.MeasureString("Banned", font3).Height)
                 g.DrawString(String.Format(Translator.Translate("Banned Stage Change {0} -> {1}"), stage.LibraryStageID, stage.FindNextStage(Controller.ResultantStages).LibraryStageID), font3, Brushes.Red, 0.0F, 0.0F)
@@ -608,12 +608,12 @@ Friend Class DiagramPainter
             g.FillRegion(solidBrush3, pick._region)
             If _showTimingLabels Then
                 Dim bounds2 As RectangleF = pick._region.GetBounds(g)
-                Dim num6 As Single = bounds2.Left + bounds2.Width / 2.0F
+                Dim centreX As Single = bounds2.Left + bounds2.Width / 2.0F
                 Dim midY As Single = pick._region.GetBounds(g).Top + pick._region.GetBounds(g).Height / 2.0F
-                g.TranslateTransform(num6, midY)
-                Dim text4 As String = String.Format("{0}", CType(pick._objectRef, LosingDelay).Length)
-                g.TranslateTransform(-g.MeasureString(text4, font4).Width / 2.0F, -g.MeasureString(text4, font4).Height / 2.0F)
-                g.DrawString(text4, font4, Brushes.Black, 0.0F, 0.0F)
+                g.TranslateTransform(centreX, midY)
+                Dim lengthLabel As String = String.Format("{0}", CType(pick._objectRef, LosingDelay).Length)
+                g.TranslateTransform(-g.MeasureString(lengthLabel, font4).Width / 2.0F, -g.MeasureString(lengthLabel, font4).Height / 2.0F)
+                g.DrawString(lengthLabel, font4, Brushes.Black, 0.0F, 0.0F)
                 g.ResetTransform()
             End If
         Next
@@ -626,22 +626,22 @@ Friend Class DiagramPainter
             If Not TypeOf pick._objectRef Is GainingDelay Then Continue For
             Dim bounds2 As RectangleF = pick._region.GetBounds(g)
             pen.DashStyle = DashStyle.Dash
-            Dim num8 As Integer = CInt(Math.Round(bounds2.Y + bounds2.Height / 2.0F))
-            g.DrawLine(pen, bounds2.X, CSng(num8), bounds2.Right, CSng(num8))
+            Dim lineY As Integer = CInt(Math.Round(bounds2.Y + bounds2.Height / 2.0F))
+            g.DrawLine(pen, bounds2.X, CSng(lineY), bounds2.Right, CSng(lineY))
             If _showTimingLabels Then
-                Dim num6 As Single = bounds2.Left + bounds2.Width / 2.0F
+                Dim centreX As Single = bounds2.Left + bounds2.Width / 2.0F
                 Dim midY As Single = pick._region.GetBounds(g).Top + pick._region.GetBounds(g).Height / 2.0F
-                g.TranslateTransform(num6, midY)
-                Dim text5 As String = "?"
+                g.TranslateTransform(centreX, midY)
+                Dim lengthLabel As String = "?"
                 Select Case Controller.GainingDelayType
                     Case Flag.Relative
-                        text5 = String.Format("{0}", CType(pick._objectRef, GainingDelay).LengthRelative)
+                        lengthLabel = String.Format("{0}", CType(pick._objectRef, GainingDelay).LengthRelative)
                     Case Flag.Absolute
-                        text5 = String.Format("{0}", CType(pick._objectRef, GainingDelay).LengthAbsolute)
+                        lengthLabel = String.Format("{0}", CType(pick._objectRef, GainingDelay).LengthAbsolute)
                 End Select
 
-                g.TranslateTransform(-g.MeasureString(text5, font4).Width / 2.0F, -g.MeasureString(text5, font4).Height)
-                g.DrawString(text5, font4, Brushes.Black, 0.0F, 0.0F)
+                g.TranslateTransform(-g.MeasureString(lengthLabel, font4).Width / 2.0F, -g.MeasureString(lengthLabel, font4).Height)
+                g.DrawString(lengthLabel, font4, Brushes.Black, 0.0F, 0.0F)
                 g.ResetTransform()
             End If
         Next
@@ -668,9 +668,9 @@ Friend Class DiagramPainter
                 ' The gap is labelled only when it is longer than 1 s and does not wrap on screen.
                 ' The label is centred between the two stages at a fixed height of 32 px.
                 If nextStage.StartTime - resultantStage.EndTime > 1 AndAlso GetXForCycleTime(resultantStage.EndTime) < GetXForCycleTime(nextStage.StartTime) Then
-                    Dim num9 As Single = CSng((GetXForCycleTime(resultantStage.EndTime) + GetXForCycleTime(nextStage.StartTime)) / 2.0R)
+                    Dim gapCentreX As Single = CSng((GetXForCycleTime(resultantStage.EndTime) + GetXForCycleTime(nextStage.StartTime)) / 2.0R)
                     Dim labelY As Single = 32.0F
-                    Dim rectF As RectangleF = New RectangleF(num9 + 5.0F, labelY, 0.0F, 0.0F)
+                    Dim rectF As RectangleF = New RectangleF(gapCentreX + 5.0F, labelY, 0.0F, 0.0F)
                     rectF = RectangleF.Inflate(rectF, 15.0F, 10.0F)
                     g.DrawString("(" & CStr(nextStage.StartTime - resultantStage.EndTime) & ")", font5, Brushes.Black, rectF)
                 End If
@@ -713,9 +713,9 @@ Friend Class DiagramPainter
                     Dim losing As LosingDelay = CType(delay, LosingDelay)
                     If delay.FromStage = resultantStage.LibraryStageID And delay.ToStage = nextStage.LibraryStageID Then
                         For Each item In GetPhaseOffsets(delay.Phase)
-                            Dim num As Integer = resultantStage.EndTime
-                            Dim num2 As Integer = num + losing.Length
-                            For Each region In GetTimeRegions(num, num2, GetRowTop(item), GetRowBottom(item))
+                            Dim delayStart As Integer = resultantStage.EndTime
+                            Dim delayEnd As Integer = delayStart + losing.Length
+                            For Each region In GetTimeRegions(delayStart, delayEnd, GetRowTop(item), GetRowBottom(item))
                                 g.FillRegion(solidBrush, region)
                             Next
                         Next
@@ -726,19 +726,19 @@ Friend Class DiagramPainter
                 Dim gaining As GainingDelay = CType(delay, GainingDelay)
                 If delay.FromStage = resultantStage.LibraryStageID And delay.ToStage = nextStage.LibraryStageID Then
                     For Each item In GetPhaseOffsets(delay.Phase)
-                        Dim num3 As Integer = 0
-                        Dim num4 As Integer = 0
+                        Dim delayStart As Integer = 0
+                        Dim delayEnd As Integer = 0
                         If Controller.GainingDelayType = Flag.Absolute Then
-                            num3 = resultantStage.EndTime
-                            num4 = num3 + gaining.LengthAbsolute
+                            delayStart = resultantStage.EndTime
+                            delayEnd = delayStart + gaining.LengthAbsolute
                         End If
 
                         If Controller.GainingDelayType = Flag.Relative Then
-                            num3 = resultantStage.EndTime + DelayCalculator.CalculatePhaseTransitionTime(Controller, resultantStage.LibraryStage, nextStage.LibraryStage, Controller.Phases(delay.Phase), False)
-                            num4 = num3 + gaining.LengthRelative
+                            delayStart = resultantStage.EndTime + DelayCalculator.CalculatePhaseTransitionTime(Controller, resultantStage.LibraryStage, nextStage.LibraryStage, Controller.Phases(delay.Phase), False)
+                            delayEnd = delayStart + gaining.LengthRelative
                         End If
 
-                        For Each region In GetTimeRegions(num3, num4, CInt(Math.Round(item)), CInt(Math.Round(item)))
+                        For Each region In GetTimeRegions(delayStart, delayEnd, CInt(Math.Round(item)), CInt(Math.Round(item)))
                             Dim regionBounds As RectangleF = region.GetBounds(g)
                             Dim pen As Pen = New Pen(Color.DarkGreen, 2.0!)
                             pen.DashStyle = DashStyle.Dash
@@ -761,33 +761,33 @@ Friend Class DiagramPainter
                 ' Only pairs with an intergreen entry are considered, and a negative value is
                 ' skipped as no intergreen.
                 If Not Controller.Intergreens.ContainsKey(phaseFrom) OrElse Not Controller.Intergreens(phaseFrom).ContainsKey(phaseTo) Then Continue For
-                Dim num As Integer = Controller.Intergreens(phaseFrom)(phaseTo)
-                If num < 0 Then Continue For
+                Dim intergreenTime As Integer = Controller.Intergreens(phaseFrom)(phaseTo)
+                If intergreenTime < 0 Then Continue For
                 For Each period In phaseFrom.GreenPeriods
                     period.EndStage.FindPreviousStage(Controller.ResultantStages)
-                    Dim flag As Boolean = period.EndStage.LibraryStage.PhaseIds.Contains(phaseTo.Id)
-                    Dim flag2 As Boolean = SignalsValidation.CheckIntergreen(Controller, phaseFrom, phaseTo, period) <> SignalsValidation.IntergreenCheckResult.None
+                    Dim toPhaseInEndStage As Boolean = period.EndStage.LibraryStage.PhaseIds.Contains(phaseTo.Id)
+                    Dim hasIssue As Boolean = SignalsValidation.CheckIntergreen(Controller, phaseFrom, phaseTo, period) <> SignalsValidation.IntergreenCheckResult.None
                     ' The intergreen is shown when the to-phase is in the period's end stage, when
                     ' the intergreen check reports an issue, or when ShowAllIntergreens is set. A
                     ' zero value is hidden unless it has an issue or ShowZeroIntergreens is set.
-                    If flag Or flag2 Or ShowAllIntergreens Then
-                        If num = 0 And Not flag2 And Not ShowZeroIntergreens Then Continue For
-                        For Each item In GetPhaseOffsets(phaseFrom.Id)
-                            Dim num2 As Integer = period.EndTime
-                            Dim num3 As Integer = num2 + num
-                            For Each item2 In GetPhaseOffsets(phaseTo.Id)
+                    If toPhaseInEndStage Or hasIssue Or ShowAllIntergreens Then
+                        If intergreenTime = 0 And Not hasIssue And Not ShowZeroIntergreens Then Continue For
+                        For Each fromRowY In GetPhaseOffsets(phaseFrom.Id)
+                            Dim fromTime As Integer = period.EndTime
+                            Dim toTime As Integer = fromTime + intergreenTime
+                            For Each toRowY In GetPhaseOffsets(phaseTo.Id)
                                 ' A dot marks the to-phase row at the period end plus the
                                 ' intergreen. It is red, with a "from-to" label, when the check
                                 ' reports an issue.
-                                Dim rectF As RectangleF = New RectangleF(GetXForCycleTime(num3), CInt(Math.Round(item2)), 0.0F, 0.0F)
+                                Dim rectF As RectangleF = New RectangleF(GetXForCycleTime(toTime), CInt(Math.Round(toRowY)), 0.0F, 0.0F)
                                 rectF = RectangleF.Inflate(rectF, 3.0F, 3.0F)
-                                If Not flag2 Then
+                                If Not hasIssue Then
                                     g.FillEllipse(fillBrush, rectF)
                                 Else
                                     g.FillEllipse(fillBrush2, rectF)
                                 End If
 
-                                If flag2 Then
+                                If hasIssue Then
                                     Dim id = phaseFrom.Id
                                     Dim id2 = phaseTo.Id
                                     g.DrawString(String.Concat(id, "-", id2), font, Brushes.Black, rectF.Left + 5.0F, rectF.Top + 5.0F)
@@ -796,10 +796,10 @@ Friend Class DiagramPainter
                                 ' Draws the line from the from-row at the period end to the to-row
                                 ' at the dot. splitHeight keeps it straight across a wrap, and
                                 ' allowZeroWidth lets a zero intergreen draw as a vertical line.
-                                For Each region In GetTimeRegions(num2, num3, CInt(Math.Round(item)), CInt(Math.Round(item2)), True, True)
+                                For Each region In GetTimeRegions(fromTime, toTime, CInt(Math.Round(fromRowY)), CInt(Math.Round(toRowY)), True, True)
                                     Dim regionBounds As RectangleF = region.GetBounds(g)
                                     Dim point As PointF = PointF.Add(regionBounds.Location, regionBounds.Size)
-                                    If Not flag2 Then
+                                    If Not hasIssue Then
                                         g.DrawLine(pen, regionBounds.Location, point)
                                     Else
                                         g.DrawLine(pen2, regionBounds.Location, point)
@@ -893,16 +893,16 @@ Friend Class DiagramPainter
     End Sub
 
     Private Function GetLabelFont() As Font
-        Dim num As Integer = 0
+        Dim rowCount As Integer = 0
         For Each record In BuildColumns().Values
-            Dim num2 As Integer = Math.Max(1, record._names.Count)
-            num += num2
+            Dim recordRows As Integer = Math.Max(1, record._names.Count)
+            rowCount += recordRows
         Next
 
         ' Font size is the row pitch less 3, limited to 1..12. Example: Height 300 with 40 rows
         ' gives CInt(7.5) = 8, then 5.
-        Dim num3 As Integer = Math.Max(1, Math.Min(12, CInt(Bounds.Height / CDbl(Math.Max(num, 1))) - 3))
-        Dim font As Font = New Font("Arial", num3, FontStyle.Bold)
+        Dim fontSize As Integer = Math.Max(1, Math.Min(12, CInt(Bounds.Height / CDbl(Math.Max(rowCount, 1))) - 3))
+        Dim font As Font = New Font("Arial", fontSize, FontStyle.Bold)
         Return font
     End Function
 
@@ -939,12 +939,12 @@ Friend Class DiagramPainter
     ''' the clipboard, so the recording is finished first.
     ''' </summary>
     Public Sub CopyMetafileToClipboard()
-        Dim num As Integer = Bitmap.Width
-        Dim num2 As Integer = Bitmap.Height
-        Dim refImage As Bitmap = New Bitmap(num, num2)
+        Dim bitmapWidth As Integer = Bitmap.Width
+        Dim bitmapHeight As Integer = Bitmap.Height
+        Dim refImage As Bitmap = New Bitmap(bitmapWidth, bitmapHeight)
         Dim gr As Graphics = Graphics.FromImage(refImage)
         Dim hdc As IntPtr = gr.GetHdc()
-        Dim rectangleF As RectangleF = New RectangleF(0.0F, 0.0F, num, num2)
+        Dim rectangleF As RectangleF = New RectangleF(0.0F, 0.0F, bitmapWidth, bitmapHeight)
         Dim metafile As Metafile = New Metafile(hdc, rectangleF, MetafileFrameUnit.Pixel)
         gr.ReleaseHdc(hdc)
         gr.Dispose()
@@ -1121,17 +1121,17 @@ Friend Class DiagramPainter
                     ' The effective green band sits above the centre line, from half to one sixth
                     ' of the half-row. That is the strip GetRowTop leaves free when
                     ' ShowEffectiveGreen is set.
-                    Dim num As Double = Bounds.Height / CDbl(VisiblePhaseCount) / 2.0R
-                    Dim enumerable3 As IEnumerable(Of Region) = GetTimeRegions(effectiveStart, effectiveEnd, CInt(Math.Round(item - num / 2.0R)), CInt(Math.Round(item - num / 6.0R)))
+                    Dim halfRow As Double = Bounds.Height / CDbl(VisiblePhaseCount) / 2.0R
+                    Dim enumerable3 As IEnumerable(Of Region) = GetTimeRegions(effectiveStart, effectiveEnd, CInt(Math.Round(item - halfRow / 2.0R)), CInt(Math.Round(item - halfRow / 6.0R)))
                     For Each region2 In enumerable3
                         list.Add(New PickRegion(region2, period, "Eff"))
                     Next
 
                 Case EffectiveGreenState.FullCycle
-                    Dim num2 As Double = Bounds.Height / CDbl(VisiblePhaseCount) / 2.0R
+                    Dim halfRow As Double = Bounds.Height / CDbl(VisiblePhaseCount) / 2.0R
                     ' Covers 0 to Cycletime. Both ends map to the same X, so the zero width goes
                     ' through the wrap path and fills the whole row.
-                    Dim enumerable4 As IEnumerable(Of Region) = GetTimeRegions(0, Controller.Cycletime, CInt(Math.Round(item - num2 / 2.0R)), CInt(Math.Round(item - num2 / 6.0R)))
+                    Dim enumerable4 As IEnumerable(Of Region) = GetTimeRegions(0, Controller.Cycletime, CInt(Math.Round(item - halfRow / 2.0R)), CInt(Math.Round(item - halfRow / 6.0R)))
                     For Each region3 In enumerable4
                         list.Add(New PickRegion(region3, period, "Eff"))
                     Next
@@ -1229,9 +1229,9 @@ Friend Class DiagramPainter
                 ' that stage's end. Gaining delays, below, need the phase in the to-stage.
                 If delay.FromStage = resultantStage.LibraryStageID And delay.ToStage = nextStage.LibraryStageID And resultantStage.LibraryStage.PhaseIds.Contains(delay.Phase) Then
                     For Each item In GetPhaseOffsets(delay.Phase)
-                        Dim num As Integer = resultantStage.EndTime
-                        Dim num2 As Integer = num + losing.Length
-                        For Each region In GetTimeRegions(num, num2, GetRowTop(item), GetRowBottom(item))
+                        Dim delayStart As Integer = resultantStage.EndTime
+                        Dim delayEnd As Integer = delayStart + losing.Length
+                        For Each region In GetTimeRegions(delayStart, delayEnd, GetRowTop(item), GetRowBottom(item))
                             list.Add(New PickRegion(region, delay, ""))
                         Next
                     Next
@@ -1249,23 +1249,23 @@ Friend Class DiagramPainter
 
                 If delay.FromStage = resultantStage.LibraryStageID And delay.ToStage = nextStage.LibraryStageID And nextStage.LibraryStage.PhaseIds.Contains(delay.Phase) Then
                     For Each item In GetPhaseOffsets(delay.Phase)
-                        Dim num3 As Integer = 0
-                        Dim num4 As Integer = 0
+                        Dim delayStart As Integer = 0
+                        Dim delayEnd As Integer = 0
                         If Controller.GainingDelayType = Flag.Absolute Then
-                            num3 = resultantStage.EndTime
-                            num4 = num3 + gaining.LengthAbsolute
+                            delayStart = resultantStage.EndTime
+                            delayEnd = delayStart + gaining.LengthAbsolute
                         End If
 
                         If Controller.GainingDelayType = Flag.Relative Then
                             ' A relative gaining delay starts after the phase's transition time
                             ' between the two stages. An absolute one starts at the end of the
                             ' from-stage.
-                            num3 = resultantStage.EndTime + DelayCalculator.CalculatePhaseTransitionTime(Controller, resultantStage.LibraryStage, nextStage.LibraryStage, Controller.Phases(delay.Phase), False)
-                            num4 = num3 + gaining.LengthRelative
+                            delayStart = resultantStage.EndTime + DelayCalculator.CalculatePhaseTransitionTime(Controller, resultantStage.LibraryStage, nextStage.LibraryStage, Controller.Phases(delay.Phase), False)
+                            delayEnd = delayStart + gaining.LengthRelative
                         End If
 
                         ' The gaining delay band is 10 px tall, centred on the row.
-                        For Each region In GetTimeRegions(num3, num4, CInt(item) - 5, CInt(item) + 5)
+                        For Each region In GetTimeRegions(delayStart, delayEnd, CInt(item) - 5, CInt(item) + 5)
                             list.Add(New PickRegion(region, delay, ""))
                         Next
                     Next
