@@ -488,18 +488,18 @@ Partial Public Class frmNetcon
             ' Searches from the field's parent for the nearest object of one of these three kinds.
             Dim owner As IModelObject = DataFileUtilities.UtilItemFinding.FindRequiredItem(Me.dataFile, dataFile.SelectedItems.ActiveDataField.Parent, kinds, False, False)
             If owner IsNot Nothing Then
-                Dim str1 = DataModelUtilities.UtilDataModelXPathHelper.GetXPath(owner)
-                Dim str2 = DataModelUtilities.UtilDataModelXPathHelper.GetValueXPath(dataFile.SelectedItems.ActiveDataField)
+                Dim ownerPath = DataModelUtilities.UtilDataModelXPathHelper.GetXPath(owner)
+                Dim fieldPath = DataModelUtilities.UtilDataModelXPathHelper.GetValueXPath(dataFile.SelectedItems.ActiveDataField)
                 ' Prefers the path for the active time segment. When there is none, the result is
                 ' Nothing and the plain field path is used instead.
-                Dim path1 = dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(str2)
+                Dim path1 = dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(fieldPath)
 
-                If path1 Is Nothing Then path1 = str2
+                If path1 Is Nothing Then path1 = fieldPath
 
                 ' Removes the owner's path and its trailing slash, case-sensitively and at every
                 ' occurrence, leaving the field path relative to the owner. For owner "N/L" and
                 ' field "N/L/R/V" the result is "R/V".
-                Dim path2 = Replace(path1, str1 & "/", "", 1, -1, CompareMethod.Binary)
+                Dim path2 = Replace(path1, ownerPath & "/", "", 1, -1, CompareMethod.Binary)
                 NetconData.GraphicsOptions.FlowVariable = path2
                 Dim objectArray = New List(Of IXmlTextSerializable)()
                 ' The same relative path is looked up under links, traffic streams, pedestrian
@@ -587,83 +587,83 @@ Partial Public Class frmNetcon
         ' The base refresh runs before the text paths are remapped.
         MyBase.RefreshMetaStringsOnLoad(fullRefresh, sender)
 
-        Dim path As String = ""
+        Dim linkTextAPath As String = ""
         ' Each of the eleven text paths is swapped for its active time segment path when one
         ' exists. A Nothing result keeps the stored path.
-        path = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextAXPath.Value)
+        linkTextAPath = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextAXPath.Value)
 
-        If (path IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextAXPath.Value = path
+        If (linkTextAPath IsNot Nothing) Then
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextAXPath.Value = linkTextAPath
         End If
 
-        Dim str1 As String = ""
-        str1 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextBXPath.Value)
+        Dim linkTextBPath As String = ""
+        linkTextBPath = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextBXPath.Value)
 
-        If (str1 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextBXPath.Value = str1
+        If (linkTextBPath IsNot Nothing) Then
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextBXPath.Value = linkTextBPath
         End If
 
-        Dim str2 As String = ""
-        str2 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextCXPath.Value)
+        Dim linkTextCPath As String = ""
+        linkTextCPath = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextCXPath.Value)
 
-        If (str2 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextCXPath.Value = str2
+        If (linkTextCPath IsNot Nothing) Then
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextCXPath.Value = linkTextCPath
         End If
 
-        Dim str3 As String = ""
-        str3 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextDXPath.Value)
+        Dim linkTextDPath As String = ""
+        linkTextDPath = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextDXPath.Value)
 
-        If (str3 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextDXPath.Value = str3
+        If (linkTextDPath IsNot Nothing) Then
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextDXPath.Value = linkTextDPath
         End If
 
-        Dim str4 As String = ""
-        str4 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value)
+        Dim linkTextEPath As String = ""
+        linkTextEPath = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value)
 
-        If (str4 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value = str4
+        If (linkTextEPath IsNot Nothing) Then
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value = linkTextEPath
         End If
 
-        Dim str5 As String = ""
-        str5 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorXPath.Value)
+        Dim linkTextConnectorPath As String = ""
+        linkTextConnectorPath = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorXPath.Value)
 
-        If (str5 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorXPath.Value = str5
+        If (linkTextConnectorPath IsNot Nothing) Then
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorXPath.Value = linkTextConnectorPath
         End If
 
-        Dim str6 As String = ""
-        str6 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextAXPath.Value)
+        Dim armTextAPath As String = ""
+        armTextAPath = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextAXPath.Value)
 
-        If (str6 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextAXPath.Value = str6
+        If (armTextAPath IsNot Nothing) Then
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextAXPath.Value = armTextAPath
         End If
 
-        Dim str7 As String = ""
-        str7 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextBXPath.Value)
+        Dim armTextBPath As String = ""
+        armTextBPath = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextBXPath.Value)
 
-        If (str7 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextBXPath.Value = str7
+        If (armTextBPath IsNot Nothing) Then
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextBXPath.Value = armTextBPath
         End If
 
-        Dim str8 As String = ""
-        str8 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextCXPath.Value)
+        Dim armTextCPath As String = ""
+        armTextCPath = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextCXPath.Value)
 
-        If (str8 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextCXPath.Value = str8
+        If (armTextCPath IsNot Nothing) Then
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextCXPath.Value = armTextCPath
         End If
 
-        Dim str9 As String = ""
-        str9 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextEXPath.Value)
+        Dim armTextEPath As String = ""
+        armTextEPath = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextEXPath.Value)
 
-        If (str9 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextEXPath.Value = str9
+        If (armTextEPath IsNot Nothing) Then
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextEXPath.Value = armTextEPath
         End If
 
-        Dim str10 As String = ""
-        str10 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextConnectorXPath.Value)
+        Dim armTextConnectorPath As String = ""
+        armTextConnectorPath = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextConnectorXPath.Value)
 
-        If (str10 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextConnectorXPath.Value = str10
+        If (armTextConnectorPath IsNot Nothing) Then
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextConnectorXPath.Value = armTextConnectorPath
         End If
 
         ' Conversion to the active flow unit runs after the segment mapping, so it acts on the
