@@ -39,32 +39,31 @@ Public Class frmCopyPasteAll
         If Not Me._activeForm Is Nothing Then
             ' Keep the user's clipboard text, because the loop overwrites the clipboard with each
             ' block and the Finally puts it back.
-            Dim text As String = Clipboard.GetText()
+            Dim savedClipboard As String = Clipboard.GetText()
             ' The active screen's own copy is used only to count its lines, and every set is
             ' assumed to take the same count. With 10 lines, each clipboard block is 2 header
             ' lines, 10 data lines and 3 trailing lines.
             Dim transYTInputFileDataInActiveForm As String = Me._activeForm.CopyData(True)
             Dim stringReader As IO.StringReader = New IO.StringReader(transYTInputFileDataInActiveForm)
-            Dim num1 As Integer = 0
+            Dim screenLineCount As Integer = 0
             Do While Not (stringReader.ReadLine() Is Nothing)
-                num1 += 1
+                screenLineCount += 1
             Loop
-            Dim stringReader1 As IO.StringReader = New IO.StringReader(text)
+            Dim stringReader1 As IO.StringReader = New IO.StringReader(savedClipboard)
             Try
                 ' Blocks are matched to demand sets by position, not by the "DEMAND SET:" name, so
                 ' the sets must come in the same order as when copied.
                 For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(_dataFile.Data.DemandSets.DemandSet, Nothing)
-                    Dim text1 As String = ""
+                    Dim blockText As String = ""
                     stringReader1.ReadLine()
                     stringReader1.ReadLine()
-                    Dim num2 As Integer = num1
-                    For num3 As Integer = 1 To num2
-                        text1 = text1 & stringReader1.ReadLine() & vbCrLf
+                    For lineNumber As Integer = 1 To screenLineCount
+                        blockText = blockText & stringReader1.ReadLine() & vbCrLf
                     Next
                     stringReader1.ReadLine()
                     stringReader1.ReadLine()
                     stringReader1.ReadLine()
-                    If text1 = "" Then
+                    If blockText = "" Then
                         MsgBox(Localisation.Translator.Translate("Some or all data cannot be pasted because the number of rows is unexpected.  Make sure that the format of data being pasted is in exactly the same format as data originally copied from the screen."), MsgBoxStyle.Exclamation, Nothing)
                         Exit For
                     Else
@@ -72,7 +71,7 @@ Public Class frmCopyPasteAll
                         ' active screen.
                         _dataFile.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
                         _dataFile.RaiseRefresh(True, Me)
-                        Clipboard.SetText(text1)
+                        Clipboard.SetText(blockText)
                         Me._activeForm.PasteData(True)
                     End If
                 Next
@@ -82,8 +81,8 @@ Public Class frmCopyPasteAll
             Finally
                 ' Clipboard.SetText throws on an empty string, so an empty original is not
                 ' restored and the last pasted block stays on the clipboard.
-                If text <> "" Then
-                    Clipboard.SetText(text)
+                If savedClipboard <> "" Then
+                    Clipboard.SetText(savedClipboard)
                 End If
             End Try
         End If
@@ -161,34 +160,33 @@ Public Class frmCopyPasteAll
         End If
 
         If Not Me._activeForm Is Nothing Then
-            Dim text As String = Clipboard.GetText()
+            Dim savedClipboard As String = Clipboard.GetText()
             Dim transYTInputFileDataInActiveForm As String = Me._activeForm.CopyData(True)
             Dim stringReader As IO.StringReader = New IO.StringReader(transYTInputFileDataInActiveForm)
-            Dim num1 As Integer = 0
+            Dim screenLineCount As Integer = 0
             Do While Not (stringReader.ReadLine() Is Nothing)
-                num1 += 1
+                screenLineCount += 1
             Loop
-            Dim stringReader1 As IO.StringReader = New IO.StringReader(text)
+            Dim stringReader1 As IO.StringReader = New IO.StringReader(savedClipboard)
             Try
                 Dim numberOfTimeSegments As Integer = _dataFile.TimeSegmentManager.NumberOfTimeSegments
                 For i As Integer = 1 To numberOfTimeSegments
-                    Dim text1 As String = ""
+                    Dim blockText As String = ""
                     stringReader1.ReadLine()
                     stringReader1.ReadLine()
-                    Dim num2 As Integer = num1
-                    For num3 As Integer = 1 To num2
-                        text1 = text1 & stringReader1.ReadLine() & vbCrLf
+                    For lineNumber As Integer = 1 To screenLineCount
+                        blockText = blockText & stringReader1.ReadLine() & vbCrLf
                     Next
                     stringReader1.ReadLine()
                     stringReader1.ReadLine()
                     stringReader1.ReadLine()
-                    If text1 = "" Then
+                    If blockText = "" Then
                         MsgBox(Localisation.Translator.Translate("Some or all data cannot be pasted because the number of rows is unexpected.  Make sure that the format of data being pasted is in exactly the same format as data originally copied from the screen."), MsgBoxStyle.Exclamation, Nothing)
                         Exit For
                     Else
                         _dataFile.TimeSegmentManager.SetCurrentTimeSegment(i)
                         _dataFile.RaiseRefresh(True, Me)
-                        Clipboard.SetText(text1)
+                        Clipboard.SetText(blockText)
                         Me._activeForm.PasteData(True)
                     End If
                 Next
@@ -196,8 +194,8 @@ Public Class frmCopyPasteAll
             Catch exception1 As Exception
                 MsgBox(Localisation.Translator.Translate("Unexpected clipboard format.  Cannot paste."), MsgBoxStyle.Critical, Nothing)
             Finally
-                If text <> "" Then
-                    Clipboard.SetText(text)
+                If savedClipboard <> "" Then
+                    Clipboard.SetText(savedClipboard)
                 End If
             End Try
 
@@ -221,13 +219,13 @@ Public Class frmCopyPasteAll
         Dim maxLineCount As Integer = 0
         Dim setLines As List(Of List(Of String)) = New List(Of List(Of String))()
         For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(_dataFile.Data.DemandSets.DemandSet, Nothing)
-            Dim str1 As String = String.Concat(String.Concat("", "DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(_dataFile, iFrameworkDemandSet).Heading), vbCrLf & vbCrLf & vbCrLf)
+            Dim setHeader As String = String.Concat(String.Concat("", "DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(_dataFile, iFrameworkDemandSet).Heading), vbCrLf & vbCrLf & vbCrLf)
             _dataFile.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
             _dataFile.RaiseRefresh(False, Me)
             ' Each set's text is its "DEMAND SET:" line, two blank lines, then the per-segment
             ' blocks from BuildAllTimeSegmentsText. It is split into lines so the sets can be laid out in parallel
             ' columns.
-            Dim lines As List(Of String) = (str1 & Me.BuildAllTimeSegmentsText()).Split(New String() {vbCrLf}, StringSplitOptions.None).ToList()
+            Dim lines As List(Of String) = (setHeader & Me.BuildAllTimeSegmentsText()).Split(New String() {vbCrLf}, StringSplitOptions.None).ToList()
             setLines.Add(lines)
             For Each line As String In lines
                 ' maxFieldCount is the widest tab-split line and maxLineCount the longest line list over all sets.
@@ -239,15 +237,15 @@ Public Class frmCopyPasteAll
 
         Dim text As String = ""
         For i As Integer = 0 To maxLineCount - 1
-            Dim str1 As String
+            Dim setLine As String
             For Each list As List(Of String) In setLines
-                str1 = ""
+                setLine = ""
                 If (i < list.Count) Then
-                    str1 = list(i)
+                    setLine = list(i)
                 End If
 
-                text = text & str1
-                Dim fieldCount As Integer = str1.Split(New [Char]() {Chr(9)}).Count
+                text = text & setLine
+                Dim fieldCount As Integer = setLine.Split(New [Char]() {Chr(9)}).Count
                 ' Pad each set's line to maxFieldCount fields and add one empty separator field, so every
                 ' set takes maxFieldCount + 1 columns. With maxFieldCount = 4, "a<tab>b" gets 2 padding tabs plus 2
                 ' more, 5 tabs in all.
@@ -273,31 +271,31 @@ Public Class frmCopyPasteAll
 
         If Not Me._activeForm Is Nothing Then
             Try
-                Dim text As String = Clipboard.GetText()
+                Dim clipboardText As String = Clipboard.GetText()
                 Dim transYTInputFileDataInActiveForm As String = Me._activeForm.CopyData(True)
                 Dim stringReader As IO.StringReader = New IO.StringReader(transYTInputFileDataInActiveForm)
                 Dim itemLineCounts As List(Of Integer) = New List(Of Integer)()
-                Dim text1 As String = stringReader.ReadLine()
+                Dim screenLine As String = stringReader.ReadLine()
                 ' For each item, count the screen's lines up to the next line containing "Local
                 ' Matrix ID", or to the end. These counts set how many clipboard rows each item
                 ' takes and how many fields each set gets on a row.
                 For i As Integer = 0 To Me._activeForm.NumberOfItemsForCopyPaste - 1
                     If Me._activeForm.FormDataHasDescription Then
-                        text1 = stringReader.ReadLine()
-                        text1 = stringReader.ReadLine()
+                        screenLine = stringReader.ReadLine()
+                        screenLine = stringReader.ReadLine()
                     End If
                     Dim lineCount As Integer = 0
-                    Do While Not (text1 Is Nothing)
-                        If (Not text1.Contains("Local Matrix ID")) Then
+                    Do While Not (screenLine Is Nothing)
+                        If (Not screenLine.Contains("Local Matrix ID")) Then
                             lineCount += 1
-                            text1 = stringReader.ReadLine()
+                            screenLine = stringReader.ReadLine()
                         Else
                             Exit Do
                         End If
                     Loop
                     itemLineCounts.Add(lineCount)
                 Next
-                Dim stringReader2 As IO.StringReader = New IO.StringReader(text)
+                Dim stringReader2 As IO.StringReader = New IO.StringReader(clipboardText)
                 ' Skip the row of demand set headers and the two blank rows written under it.
                 stringReader2.ReadLine()
                 stringReader2.ReadLine()
@@ -317,22 +315,22 @@ Public Class frmCopyPasteAll
 
                         Dim itemLineCount As Integer = itemLineCounts(i)
                         For j As Integer = 1 To itemLineCount
-                            Dim str1 As String = stringReader2.ReadLine()
+                            Dim clipboardRow As String = stringReader2.ReadLine()
 
                             ' Running out of clipboard lines is the only way out of this loop. A
                             ' segment cut short here is dropped, because pasting only happens
                             ' after a whole segment has been read.
-                            If str1 Is Nothing Then
+                            If clipboardRow Is Nothing Then
                                 Exit Do
                             End If
 
-                            Dim fields As List(Of String) = str1.Split(New [Char]() {Chr(9)}).ToList()
+                            Dim fields As List(Of String) = clipboardRow.Split(New [Char]() {Chr(9)}).ToList()
                             Dim fieldIndex As Integer = 0
                             For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(_dataFile.Data.DemandSets.DemandSet, Nothing)
-                                Dim str2 As String = ""
+                                Dim setFields As String = ""
                                 Dim itemFieldCount As Integer = itemLineCounts(i)
-                                For num5 As Integer = 1 To itemFieldCount
-                                    str2 = str2 & fields(fieldIndex) & Chr(9)
+                                For fieldNumber As Integer = 1 To itemFieldCount
+                                    setFields = setFields & fields(fieldIndex) & Chr(9)
                                     fieldIndex = fieldIndex + 1
                                 Next
 
@@ -349,7 +347,7 @@ Public Class frmCopyPasteAll
                                 End If
                                 ' Rows are gathered per demand set, keyed by AttIndex, as
                                 ' tab-separated lines with a trailing tab.
-                                setRows(iFrameworkDemandSet.Index.Value) = setRows(iFrameworkDemandSet.Index.Value) & str2 & vbCrLf
+                                setRows(iFrameworkDemandSet.Index.Value) = setRows(iFrameworkDemandSet.Index.Value) & setFields & vbCrLf
                             Next
                         Next
                     Next
