@@ -265,53 +265,53 @@ Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IOdpathF
         ' on one line between them.
         If PermittedTrafficChecker.IsSchemaPermitted(Me, _schema) Then
             writer.WriteLine("<PedestrianFlows>")
-            Dim str1 As String = _PermittedFlowType.WriteXml()
-            If str1 = "" Then
+            Dim valueText As String = _PermittedFlowType.WriteXml()
+            If valueText = "" Then
                 writer.Write("<PermittedFlowType/>")
             Else
-                writer.Write("<PermittedFlowType>" & str1 & "</PermittedFlowType>")
+                writer.Write("<PermittedFlowType>" & valueText & "</PermittedFlowType>")
             End If
-            str1 = _AllocationType.SaveToXml()
-            If str1 = "" Then
+            valueText = _AllocationType.SaveToXml()
+            If valueText = "" Then
                 writer.Write("<AllocationType/>")
             Else
-                writer.Write("<AllocationType>" & str1 & "</AllocationType>")
+                writer.Write("<AllocationType>" & valueText & "</AllocationType>")
             End If
-            str1 = _DisabledType.SaveToXml()
-            If str1 = "" Then
+            valueText = _DisabledType.SaveToXml()
+            If valueText = "" Then
                 writer.Write("<DisabledType/>")
             Else
-                writer.Write("<DisabledType>" & str1 & "</DisabledType>")
+                writer.Write("<DisabledType>" & valueText & "</DisabledType>")
             End If
-            str1 = _Percentage.SaveToXml()
-            If str1 = "" Then
+            valueText = _Percentage.SaveToXml()
+            If valueText = "" Then
                 writer.Write("<Percentage/>")
             Else
-                writer.Write("<Percentage>" & str1 & "</Percentage>")
+                writer.Write("<Percentage>" & valueText & "</Percentage>")
             End If
-            str1 = _FixedFlow.ToXmlValue()
-            If str1 = "" Then
+            valueText = _FixedFlow.ToXmlValue()
+            If valueText = "" Then
                 writer.Write("<FixedFlow/>")
             Else
-                writer.Write("<FixedFlow>" & str1 & "</FixedFlow>")
+                writer.Write("<FixedFlow>" & valueText & "</FixedFlow>")
             End If
-            str1 = _FixedFlowPCU.ToXmlValue()
-            If str1 = "" Then
+            valueText = _FixedFlowPCU.ToXmlValue()
+            If valueText = "" Then
                 writer.Write("<FixedFlowPCU/>")
             Else
-                writer.Write("<FixedFlowPCU>" & str1 & "</FixedFlowPCU>")
+                writer.Write("<FixedFlowPCU>" & valueText & "</FixedFlowPCU>")
             End If
-            str1 = _FixedFlowVeh.ToXmlValue()
-            If str1 = "" Then
+            valueText = _FixedFlowVeh.ToXmlValue()
+            If valueText = "" Then
                 writer.Write("<FixedFlowVeh/>")
             Else
-                writer.Write("<FixedFlowVeh>" & str1 & "</FixedFlowVeh>")
+                writer.Write("<FixedFlowVeh>" & valueText & "</FixedFlowVeh>")
             End If
-            str1 = _DemandSetDataGroup.GetXmlText()
-            If str1 = "" Then
+            valueText = _DemandSetDataGroup.GetXmlText()
+            If valueText = "" Then
                 writer.Write("<DemandSetDataGroup/>")
             Else
-                writer.Write("<DemandSetDataGroup>" & str1 & "</DemandSetDataGroup>")
+                writer.Write("<DemandSetDataGroup>" & valueText & "</DemandSetDataGroup>")
             End If
             writer.WriteLine("</PedestrianFlows>")
         End If
