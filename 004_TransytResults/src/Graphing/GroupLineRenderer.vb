@@ -19,21 +19,21 @@ Friend Class GroupLineRenderer
     Public Overrides Sub Draw(gfx As System.Drawing.Graphics, series As GraphSeries, minScale As Global.Framework.GenericClasses.Geometry.Vector3D, lineWidth As Double)
         If Not TypeOf series Is GroupedSeries Then Throw (New System.Exception("The Graphlist cannot be converted to the GraphCategoryList"))
 
-        Dim val1 As Double
-        Dim val2 As Double
-        Dim val3 As Double
-        Dim val4 As Double
-        Dim list1 As GroupedSeries = DirectCast(series, GroupedSeries)
-        Dim flag1 As Boolean = True
-        Dim flag2 As Boolean = True
-        Dim brush1 As New SolidBrush(list1.PointColour)
-        Dim pen1 As New Pen(list1.PointColour, CType(lineWidth, Single))
-        Dim pen2 As New Pen(list1.InvalidPointColour, CType(lineWidth, Single))
-        Dim num1 As Integer = 1
-        Dim list2 As List(Of GraphGroup) = list1.GetGroupNames()
-        For Each currentGroup As GraphGroup In list2
+        Dim screenX As Double
+        Dim screenY As Double
+        Dim lastX As Double
+        Dim lastY As Double
+        Dim grouped As GroupedSeries = DirectCast(series, GroupedSeries)
+        Dim previousValid As Boolean = True
+        Dim noPointYet As Boolean = True
+        Dim pointBrush As New SolidBrush(grouped.PointColour)
+        Dim validPen As New Pen(grouped.PointColour, CType(lineWidth, Single))
+        Dim invalidPen As New Pen(grouped.InvalidPointColour, CType(lineWidth, Single))
+        Dim groupNumber As Integer = 1
+        Dim groups As List(Of GraphGroup) = grouped.GetGroupNames()
+        For Each currentGroup As GraphGroup In groups
             Dim groupPoint As GroupedPoint = Nothing
-            For Each item As GraphPoint In list1.Items
+            For Each item As GraphPoint In grouped.Items
                 If (TypeOf item Is GroupedPoint) AndAlso (CType(item, GroupedPoint).GraphGroup Is currentGroup) Then
                     groupPoint = CType(item, GroupedPoint)
                     Exit For
@@ -45,46 +45,46 @@ Friend Class GroupLineRenderer
             End If
             If groupPoint.ValidPoint Then
                 If Not groupPoint.Point2 Is Nothing Then
-                    val1 = Origin.x + Offset.x + num1 * Scale.x
+                    screenX = Origin.x + Offset.x + groupNumber * Scale.x
                     ' With a second point the line follows Y2; otherwise it follows Y1.
-                    val2 = (Origin.y - Offset.y) - groupPoint.Y2 * Scale.y
+                    screenY = (Origin.y - Offset.y) - groupPoint.Y2 * Scale.y
                 Else
-                    val1 = Origin.x + Offset.x + num1 * Scale.x
-                    val2 = (Origin.y - Offset.y) - groupPoint.Y1 * Scale.y
+                    screenX = Origin.x + Offset.x + groupNumber * Scale.x
+                    screenY = (Origin.y - Offset.y) - groupPoint.Y1 * Scale.y
                 End If
                 ' No segment is drawn before the first point has been stored, or when this point
-                ' rounds to the same pixel column as the stored one. val3 and val4 hold the last
+                ' rounds to the same pixel column as the stored one. lastX and lastY hold the last
                 ' stored point.
-                If Not flag2 And Not CInt(val1) = CInt(val3) Then
-                    If flag1 And groupPoint.ValidPoint Then
-                        gfx.DrawLine(pen1, CInt(val1), CInt(val2), CInt(val3), CInt(val4))
-                    ElseIf Not flag1 And groupPoint.ValidPoint Then
-                        gfx.DrawLine(pen2, CInt(val1), CInt(val2), CInt(val3), CInt(val4))
+                If Not noPointYet And Not CInt(screenX) = CInt(lastX) Then
+                    If previousValid And groupPoint.ValidPoint Then
+                        gfx.DrawLine(validPen, CInt(screenX), CInt(screenY), CInt(lastX), CInt(lastY))
+                    ElseIf Not previousValid And groupPoint.ValidPoint Then
+                        gfx.DrawLine(invalidPen, CInt(screenX), CInt(screenY), CInt(lastX), CInt(lastY))
                     End If
                 Else
-                    If flag2 And groupPoint.ValidPoint Then
-                        flag2 = False
+                    If noPointYet And groupPoint.ValidPoint Then
+                        noPointYet = False
                     End If
                 End If
 
                 If groupPoint.ValidPoint Then
-                    gfx.FillEllipse(brush1, CInt(val1 - 2), CInt(val2 - 2), 4, 4)
+                    gfx.FillEllipse(pointBrush, CInt(screenX - 2), CInt(screenY - 2), 4, 4)
                     ' The stored point moves only when the pixel column changes, so points sharing
                     ' a column all join to the first one in it.
-                    If CInt(val1) <> CInt(val3) Then
-                        val3 = val1
-                        val4 = val2
+                    If CInt(screenX) <> CInt(lastX) Then
+                        lastX = screenX
+                        lastY = screenY
                     End If
                 End If
-                flag1 = groupPoint.ValidPoint
+                previousValid = groupPoint.ValidPoint
             End If
             ' An invalid group leaves a gap in x, and the next valid point links back to the last
             ' stored one across that gap.
-            num1 += 1
+            groupNumber += 1
         Next
-        brush1.Dispose()
-        pen1.Dispose()
-        pen2.Dispose()
+        pointBrush.Dispose()
+        validPen.Dispose()
+        invalidPen.Dispose()
     End Sub
 End Class
 End Namespace
