@@ -78,8 +78,8 @@ Public Class PedestrianCrossingWorld
         Me.m_diagramData = diagramDataIn
         Me.m_parentWorld = parentIn
         Me.m_network = xtransytNetworkIn
-        For Each item In Me.m_network.PedestrianCrossings.PedestrianCrossings
-            Dim crossing As PedestrianCrossingView = New PedestrianCrossingView(Me.m_diagramData, Me, item)
+        For Each crossingModel In Me.m_network.PedestrianCrossings.PedestrianCrossings
+            Dim crossing As PedestrianCrossingView = New PedestrianCrossingView(Me.m_diagramData, Me, crossingModel)
             ' A repeated crossing ID stops construction of the whole crossing set.
             If Me.m_crossings.ContainsKey(crossing.ID) Then
                 Throw New Exception("Error, Duplicate Crossing ID")
@@ -88,33 +88,33 @@ Public Class PedestrianCrossingWorld
             Me.m_crossings.Add(crossing.ID, crossing)
         Next
 
-        For Each item2 In Me.m_network.PedestrianCrossingConnectors.PedestrianCrossingConnectors
-            Dim connector As PedestrianConnector = New PedestrianConnector(Me.m_diagramData, Me, item2)
+        For Each connectorModel In Me.m_network.PedestrianCrossingConnectors.PedestrianCrossingConnectors
+            Dim connector As PedestrianConnector = New PedestrianConnector(Me.m_diagramData, Me, connectorModel)
             ' A repeated connector Index also fails, because Dictionary.Add throws on a duplicate
             ' key.
-            Me.m_connectors.Add(DirectCast(item2, Framework.DataModel.IHasIndex).Index.Value, connector)
+            Me.m_connectors.Add(DirectCast(connectorModel, Framework.DataModel.IHasIndex).Index.Value, connector)
         Next
 
         ' Connectors are linked only after every crossing exists, since either end may name any
         ' crossing. An end whose ID is not found is passed to SetCrossings as Nothing and is
         ' attached to no crossing.
-        For Each item3 In Me.m_connectors.Values
+        For Each connector In Me.m_connectors.Values
             Dim crossingA As PedestrianCrossingView = Nothing
             Dim crossingB As PedestrianCrossingView = Nothing
-            Dim iDA As CrossingId = item3.IDA
-            Dim iDB As CrossingId = item3.IDB
+            Dim iDA As CrossingId = connector.IDA
+            Dim iDB As CrossingId = connector.IDB
             crossingA = Me.FindPedestrianCrossing(iDA.Id)
             crossingB = Me.FindPedestrianCrossing(iDB.Id)
-            item3.SetCrossings(crossingA, crossingB)
+            connector.SetCrossings(crossingA, crossingB)
             If crossingA IsNot Nothing Then
                 ' Side 1 puts the connector in the crossing's A list. Any other side value,
                 ' including 0, puts it in the B list.
                 Select Case iDA.Side
                     Case 1
-                        crossingA.AddConnectorA(item3)
+                        crossingA.AddConnectorA(connector)
                         Exit Select
                     Case Else
-                        crossingA.AddConnectorB(item3)
+                        crossingA.AddConnectorB(connector)
                         Exit Select
                 End Select
             End If
@@ -122,10 +122,10 @@ Public Class PedestrianCrossingWorld
             If crossingB IsNot Nothing Then
                 Select Case iDB.Side
                     Case 1
-                        crossingB.AddConnectorA(item3)
+                        crossingB.AddConnectorA(connector)
                         Exit Select
                     Case Else
-                        crossingB.AddConnectorB(item3)
+                        crossingB.AddConnectorB(connector)
                         Exit Select
                 End Select
             End If
@@ -133,12 +133,12 @@ Public Class PedestrianCrossingWorld
 
         ' Every crossing applies phase 0 before any crossing applies phase 1. Keep these as two
         ' separate loops so that order holds.
-        For Each item4 In Me.PedestrianCrossings
-            item4.ApplyPhase(0)
+        For Each crossing In Me.PedestrianCrossings
+            crossing.ApplyPhase(0)
         Next
 
-        For Each item5 In Me.PedestrianCrossings
-            item5.ApplyPhase(1)
+        For Each crossing In Me.PedestrianCrossings
+            crossing.ApplyPhase(1)
         Next
     End Sub
 
