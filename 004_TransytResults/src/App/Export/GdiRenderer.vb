@@ -323,43 +323,43 @@ Friend Class GdiRenderer
 		''' Uses only x and y; z plays no part in the bounds.
 		''' </summary>
 		Public Function GetMin() As Vector3D
-			Dim num As Double = _vertices(0).x
-			Dim num2 As Double = _vertices(0).y
+			Dim minX As Double = _vertices(0).x
+			Dim minY As Double = _vertices(0).y
 
-			If _vertices(1).x < num Then
-				num = _vertices(1).x
+			If _vertices(1).x < minX Then
+				minX = _vertices(1).x
 			End If
-			If _vertices(1).y < num2 Then
-				num2 = _vertices(1).y
+			If _vertices(1).y < minY Then
+				minY = _vertices(1).y
 			End If
 
-			If _vertices(2).x < num Then
-				num = _vertices(2).x
+			If _vertices(2).x < minX Then
+				minX = _vertices(2).x
 			End If
-			If _vertices(2).y < num2 Then
-				num2 = _vertices(2).y
+			If _vertices(2).y < minY Then
+				minY = _vertices(2).y
 			End If
-			Return New Vector3D(num, num2)
+			Return New Vector3D(minX, minY)
 		End Function
 
 		Public Function GetMax() As Vector3D
-			Dim num As Double = _vertices(0).x
-			Dim num2 As Double = _vertices(0).y
+			Dim maxX As Double = _vertices(0).x
+			Dim maxY As Double = _vertices(0).y
 
-			If _vertices(1).x > num Then
-				num = _vertices(1).x
+			If _vertices(1).x > maxX Then
+				maxX = _vertices(1).x
 			End If
-			If _vertices(1).y > num2 Then
-				num2 = _vertices(1).y
+			If _vertices(1).y > maxY Then
+				maxY = _vertices(1).y
 			End If
 
-			If _vertices(2).x > num Then
-				num = _vertices(2).x
+			If _vertices(2).x > maxX Then
+				maxX = _vertices(2).x
 			End If
-			If _vertices(2).y > num2 Then
-				num2 = _vertices(2).y
+			If _vertices(2).y > maxY Then
+				maxY = _vertices(2).y
 			End If
-			Return New Vector3D(num, num2)
+			Return New Vector3D(maxX, maxY)
 		End Function
 
 		''' <summary>
