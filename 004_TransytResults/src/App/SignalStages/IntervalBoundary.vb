@@ -74,45 +74,45 @@ Namespace App.SignalStages
         ''' CompareTo.
         ''' </summary>
         Public Shared Function BuildBoundaries(model As SignalModel.SignalControllerModel) As List(Of IntervalBoundary)
-            Dim list As List(Of IntervalBoundary) = New List(Of IntervalBoundary)()
+            Dim allBoundaries As List(Of IntervalBoundary) = New List(Of IntervalBoundary)()
 
             For Each phase As SignalModel.PlanPhase In model.Phases.Values
                 For Each period As SignalModel.PhaseGreenPeriod In phase.GreenPeriods
-                    list.Add(New IntervalBoundary(period, Polarity.Rising, period.StartTime))
-                    list.Add(New IntervalBoundary(period, Polarity.Falling, period.EndTime))
+                    allBoundaries.Add(New IntervalBoundary(period, Polarity.Rising, period.StartTime))
+                    allBoundaries.Add(New IntervalBoundary(period, Polarity.Falling, period.EndTime))
                 Next
             Next
-            list.Sort()
-            Dim list2 As List(Of SignalModel.PhaseGreenPeriod) = New List(Of SignalModel.PhaseGreenPeriod)()
+            allBoundaries.Sort()
+            Dim gapPeriods As List(Of SignalModel.PhaseGreenPeriod) = New List(Of SignalModel.PhaseGreenPeriod)()
 
             ' A gap is recorded where a phase's period ends and the first later start (wrapping),
             ' or any start at that time, belongs to the same phase. This loop looks forward and
             ' the one below looks backward.
-            For Each boundary As IntervalBoundary In list
-                For Each nextBoundary As IntervalBoundary In IntervalBoundary.GetAtSameTime(list, boundary.FindNextOfType(list, Polarity.Rising))
+            For Each boundary As IntervalBoundary In allBoundaries
+                For Each nextBoundary As IntervalBoundary In IntervalBoundary.GetAtSameTime(allBoundaries, boundary.FindNextOfType(allBoundaries, Polarity.Rising))
                     If (boundary.BoundaryType = Polarity.Falling And nextBoundary.BoundaryType = Polarity.Rising) AndAlso (boundary.GreenPeriod IsNot Nothing And nextBoundary.GreenPeriod IsNot Nothing) AndAlso boundary.GreenPeriod.Phase = nextBoundary.GreenPeriod.Phase Then
-                        list2.Add(New SignalModel.PhaseGreenPeriod(model, "DUMMY!", boundary.GreenPeriod.EndTime, nextBoundary.GreenPeriod.StartTime))
+                        gapPeriods.Add(New SignalModel.PhaseGreenPeriod(model, "DUMMY!", boundary.GreenPeriod.EndTime, nextBoundary.GreenPeriod.StartTime))
                     End If
                 Next
 
-                For Each previousBoundary As IntervalBoundary In IntervalBoundary.GetAtSameTime(list, boundary.FindPreviousOfType(list, Polarity.Falling))
+                For Each previousBoundary As IntervalBoundary In IntervalBoundary.GetAtSameTime(allBoundaries, boundary.FindPreviousOfType(allBoundaries, Polarity.Falling))
                     If (boundary.BoundaryType = Polarity.Rising And previousBoundary.BoundaryType = Polarity.Falling) AndAlso (boundary.GreenPeriod IsNot Nothing And previousBoundary.GreenPeriod IsNot Nothing) AndAlso boundary.GreenPeriod.Phase = previousBoundary.GreenPeriod.Phase Then
-                        list2.Add(New SignalModel.PhaseGreenPeriod(model, "DUMMY!", previousBoundary.GreenPeriod.EndTime, boundary.GreenPeriod.StartTime))
+                        gapPeriods.Add(New SignalModel.PhaseGreenPeriod(model, "DUMMY!", previousBoundary.GreenPeriod.EndTime, boundary.GreenPeriod.StartTime))
                     End If
                 Next
             Next
             ' Merging first means no two gaps overlap once their boundaries join the list.
-            list2 = IntervalBoundary.MergeOverlapping(model, list2)
+            gapPeriods = IntervalBoundary.MergeOverlapping(model, gapPeriods)
 
-            For Each gap As SignalModel.PhaseGreenPeriod In list2
-                list.Add(New IntervalBoundary(Nothing, Polarity.Rising, gap.StartTime))
-                list.Add(New IntervalBoundary(Nothing, Polarity.Falling, gap.EndTime))
+            For Each gap As SignalModel.PhaseGreenPeriod In gapPeriods
+                allBoundaries.Add(New IntervalBoundary(Nothing, Polarity.Rising, gap.StartTime))
+                allBoundaries.Add(New IntervalBoundary(Nothing, Polarity.Falling, gap.EndTime))
             Next
 
             ' Sort again so the gap boundaries, whose GreenPeriod is Nothing, fall into time
             ' order.
-            list.Sort()
-            Return list
+            allBoundaries.Sort()
+            Return allBoundaries
         End Function
 
         ''' <summary>
@@ -124,18 +124,18 @@ Namespace App.SignalStages
             Dim pair As Tuple(Of SignalModel.PhaseGreenPeriod, SignalModel.PhaseGreenPeriod, Integer) = IntervalBoundary.FindOverlappingPair(periods)
 
             While pair IsNot Nothing
-                Dim item As SignalModel.PhaseGreenPeriod = pair.Item1
-                Dim item2 As SignalModel.PhaseGreenPeriod = pair.Item2
-                periods.Remove(item)
-                periods.Remove(item2)
-                Dim startTime As Integer = item.StartTime
-                Dim endTime As Integer = item.EndTime
-                If CircularRangeMath.IsBetweenWrapping(item.StartTime, item2.StartTime, item2.EndTime) Then
-                    startTime = item2.StartTime
+                Dim firstPeriod As SignalModel.PhaseGreenPeriod = pair.Item1
+                Dim secondPeriod As SignalModel.PhaseGreenPeriod = pair.Item2
+                periods.Remove(firstPeriod)
+                periods.Remove(secondPeriod)
+                Dim startTime As Integer = firstPeriod.StartTime
+                Dim endTime As Integer = firstPeriod.EndTime
+                If CircularRangeMath.IsBetweenWrapping(firstPeriod.StartTime, secondPeriod.StartTime, secondPeriod.EndTime) Then
+                    startTime = secondPeriod.StartTime
                 End If
 
-                If CircularRangeMath.IsBetweenWrapping(item.EndTime, item2.StartTime, item2.EndTime) Then
-                    endTime = item2.EndTime
+                If CircularRangeMath.IsBetweenWrapping(firstPeriod.EndTime, secondPeriod.StartTime, secondPeriod.EndTime) Then
+                    endTime = secondPeriod.EndTime
                 End If
 
                 periods.Add(New SignalModel.PhaseGreenPeriod(model, "DUMMY!", startTime, endTime))
