@@ -74,9 +74,9 @@ Friend Class VissimFileResultReader
             Dim searchToken As String = "$QUEUECOUNTEREVALUATION:"
             Dim lst As String() = FindTokenLine(reader, searchToken).Replace(searchToken, "").Split(";"c)
             Dim queueCounters As List(Of String) = New List(Of String)()
-            Dim num As Double = 0
-            Dim num2 As Double = 0
-            Dim num3 As Double = 0
+            Dim qlenTotal As Double = 0
+            Dim qlenMaxTotal As Double = 0
+            Dim qstopsTotal As Double = 0
             Dim rowCount As Integer = 0
 
             Do
@@ -95,11 +95,11 @@ Friend Class VissimFileResultReader
                     ' "qlen" also matches "qlenmax", so QLENMAX columns are excluded here and
                     ' totalled in the next branch.
                     If (key.ToLower().Contains("qlen") AndAlso Not key.ToLower().Contains("qlenmax")) Then
-                        num += item
+                        qlenTotal += item
                     ElseIf (key.ToLower().Contains("qlenmax")) Then
-                        num2 += item
+                        qlenMaxTotal += item
                     ElseIf (key.ToLower().Contains("qstops")) Then
-                        num3 += item
+                        qstopsTotal += item
                     ElseIf (key.ToLower().Contains("queuecounter")) Then
                         queueCounters.Add(CStr(item))
                     End If
@@ -115,9 +115,9 @@ Friend Class VissimFileResultReader
             ' QSTOPS key in that exact upper case, the lookup throws and the read returns Nothing.
             If (rowCount > 0) Then
 
-                results("QLEN").Value = num / rowCount
-                results("QLENMAX").Value = num2 / rowCount
-                results("QSTOPS").Value = num3 / rowCount
+                results("QLEN").Value = qlenTotal / rowCount
+                results("QLENMAX").Value = qlenMaxTotal / rowCount
+                results("QSTOPS").Value = qstopsTotal / rowCount
 
             End If
             reader.Close()
@@ -151,8 +151,8 @@ Friend Class VissimFileResultReader
             Using reader As StreamReader = New StreamReader(filePath)
             Dim searchToken As String = "$VEHICLETRAVELTIMEMEASUREMENTEVALUATION:"
             Dim lst As String() = FindTokenLine(reader, searchToken).Replace(searchToken, "").Split(";"c)
-            Dim num As Double = 0
-            Dim num2 As Double = 0
+            Dim vehsTotal As Double = 0
+            Dim travelTimeTotal As Double = 0
             Dim rowCount As Integer = 0
             Dim measurements As List(Of String) = New List(Of String)()
 
@@ -185,9 +185,9 @@ Friend Class VissimFileResultReader
 
                     'for averaging
                     If (column1.ToLower().Contains("vehs")) Then
-                        num += CDbl(out2)
+                        vehsTotal += CDbl(out2)
                     ElseIf (column1.ToLower().Contains("travtm")) Then
-                        num2 += CDbl(out2)
+                        travelTimeTotal += CDbl(out2)
                     End If
 
                     'for storing discovered messages
@@ -205,8 +205,8 @@ Friend Class VissimFileResultReader
             'record averages
             If (rowCount > 0) Then
 
-                results("VEHS(ALL)").Value = num / rowCount
-                results("TRAVTM(ALL)").Value = num2 / rowCount
+                results("VEHS(ALL)").Value = vehsTotal / rowCount
+                results("TRAVTM(ALL)").Value = travelTimeTotal / rowCount
 
             End If
             End Using
