@@ -132,12 +132,12 @@ Public Class DiagramObjectTimingWheel
     End Sub
 
     Protected Overrides Sub OnRecalculated()
-        For Each item In Me.TimingWheelEndStageLines
-            item.RaiseRebuildEvent()
+        For Each endLine In Me.TimingWheelEndStageLines
+            endLine.RaiseRebuildEvent()
         Next
 
-        For Each item2 In Me.TimingWheelStartStageLines
-            item2.RaiseRebuildEvent()
+        For Each startLine In Me.TimingWheelStartStageLines
+            startLine.RaiseRebuildEvent()
         Next
 
         ' Skipped when no stage has Index 1.
@@ -158,15 +158,15 @@ Public Class DiagramObjectTimingWheel
         Me.m_timingWheelData = Nothing
         Me.m_position = Nothing
         If Me.m_endStageLines IsNot Nothing Then
-            For Each item In Me.m_endStageLines
-                item.Dispose()
+            For Each endLine In Me.m_endStageLines
+                endLine.Dispose()
             Next
         End If
 
         Me.m_endStageLines = Nothing
         If Me.m_startStageLines IsNot Nothing Then
-            For Each item2 In Me.m_startStageLines
-                item2.Dispose()
+            For Each startLine In Me.m_startStageLines
+                startLine.Dispose()
             Next
         End If
 
@@ -203,11 +203,11 @@ Public Class DiagramObjectTimingWheel
     ''' cy).
     ''' </summary>
     Public Function GetPointOnCircle(centre As Framework.GenericClasses.Geometry.Vector3D, time As Double, radius As Double) As Framework.GenericClasses.Geometry.Vector3D
-        Dim num As Double, num2 As Double
-        Dim num3 As Double = Me.GetAngleForTime(time)
-        num = centre.x + Me.GetYOffset(radius, num3)
-        num2 = centre.y + Me.GetXOffset(radius, num3)
-        Return New Framework.GenericClasses.Geometry.Vector3D(num, num2, 0.0)
+        Dim pointX As Double, pointY As Double
+        Dim angle As Double = Me.GetAngleForTime(time)
+        pointX = centre.x + Me.GetYOffset(radius, angle)
+        pointY = centre.y + Me.GetXOffset(radius, angle)
+        Return New Framework.GenericClasses.Geometry.Vector3D(pointX, pointY, 0.0)
     End Function
 
     ''' <summary>
