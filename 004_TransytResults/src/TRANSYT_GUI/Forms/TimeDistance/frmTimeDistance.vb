@@ -233,10 +233,10 @@ Public Class frmTimeDistance
 
         Dim timeSegment As Integer
 
-        Dim list As List(Of ActiveDataNavigation.ActiveElement) = New List(Of ActiveDataNavigation.ActiveElement)()
-        Dim list2 As List(Of ActiveDataNavigation.ActiveElement) = New List(Of ActiveDataNavigation.ActiveElement)()
+        Dim linkItems As List(Of ActiveDataNavigation.ActiveElement) = New List(Of ActiveDataNavigation.ActiveElement)()
+        Dim collectionItems As List(Of ActiveDataNavigation.ActiveElement) = New List(Of ActiveDataNavigation.ActiveElement)()
 
-        Dim list3 As List(Of ActiveDataNavigation.ActiveElement) = New List(Of ActiveDataNavigation.ActiveElement)()
+        Dim matrixPathItems As List(Of ActiveDataNavigation.ActiveElement) = New List(Of ActiveDataNavigation.ActiveElement)()
         Dim item As ActiveDataNavigation.ActiveElement = Nothing
 
 
@@ -248,7 +248,7 @@ Public Class frmTimeDistance
 
             If App.Base.UtilityRegistry.UtilSelection.ResolveSelection(Me.dataFile, item, pdlMain, typeTypeList) IsNot Nothing Then
 
-                list.Add(item)
+                linkItems.Add(item)
 
             End If
 
@@ -256,14 +256,14 @@ Public Class frmTimeDistance
 
             If App.Base.UtilityRegistry.UtilSelection.ResolveSelection(Me.dataFile, item, pdlMain, typeTypeList) IsNot Nothing Then
 
-                list2.Add(item)
+                collectionItems.Add(item)
 
             End If
 
             typeTypeList = New List(Of App.FileLoading.DataItemKind) From {App.FileLoading.DataItemKind.ODMatrixPath, App.FileLoading.DataItemKind.AssignmentMatrixPath}
             If App.Base.UtilityRegistry.UtilSelection.ResolveSelection(Me.dataFile, item, pdlMain, typeTypeList) IsNot Nothing Then
 
-                list3.Add(item)
+                matrixPathItems.Add(item)
 
             End If
 
@@ -280,17 +280,17 @@ Public Class frmTimeDistance
 
         ' Only the first non-empty group is passed: OD and assignment paths, then collections, then
         ' links and path segments. One item can land in more than one list.
-        If list3.Count > 0 Then
+        If matrixPathItems.Count > 0 Then
 
-            ctlGraph.ItemController.SetItems(list3, timeSegment)
+            ctlGraph.ItemController.SetItems(matrixPathItems, timeSegment)
 
-        ElseIf list2.Count > 0 Then
+        ElseIf collectionItems.Count > 0 Then
 
-            Me.ctlGraph.ItemController.SetItems(list2, timeSegment)
+            Me.ctlGraph.ItemController.SetItems(collectionItems, timeSegment)
 
-        ElseIf list.Count > 0 Then
+        ElseIf linkItems.Count > 0 Then
 
-            Me.ctlGraph.ItemController.SetItems(list, timeSegment)
+            Me.ctlGraph.ItemController.SetItems(linkItems, timeSegment)
 
         Else
 
