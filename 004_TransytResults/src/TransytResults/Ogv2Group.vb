@@ -185,13 +185,13 @@ Namespace TransytResults
             ' The source must be another Ogv2Group, or DirectCast throws InvalidCastException.
             ' Only values are copied; this instance keeps its own field objects, so their event
             ' hookups stay in place.
-            Dim item1 = DirectCast(source, Ogv2Group)
-            Me._A.CopyFrom(item1._A)
-            Me._B.CopyFrom(item1._B)
-            Me._C.CopyFrom(item1._C)
-            Me._D.CopyFrom(item1._D)
-            Me._E.CopyFrom(item1._E)
-            Me._ECoefficientMode.CopyFrom(item1._ECoefficientMode)
+            Dim sourceGroup = DirectCast(source, Ogv2Group)
+            Me._A.CopyFrom(sourceGroup._A)
+            Me._B.CopyFrom(sourceGroup._B)
+            Me._C.CopyFrom(sourceGroup._C)
+            Me._D.CopyFrom(sourceGroup._D)
+            Me._E.CopyFrom(sourceGroup._E)
+            Me._ECoefficientMode.CopyFrom(sourceGroup._ECoefficientMode)
         End Sub
 
         Public Sub WriteXml(ByVal xmlNode1 As Xml.XmlNode) Implements Core.IModelObject.WriteXml
