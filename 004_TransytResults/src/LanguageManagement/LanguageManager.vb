@@ -122,11 +122,11 @@ Namespace LanguageManagement
         ''' "Voie". A blank translation falls back to the key, and on a duplicate key the first line
         ''' wins.
         ''' </summary>
-        Private Shared Function ParseTranslations(text1 As String, language As Stage) As Dictionary(Of String, TranslationEntry)
+        Private Shared Function ParseTranslations(translationText As String, language As Stage) As Dictionary(Of String, TranslationEntry)
             Dim entries As New Dictionary(Of String, TranslationEntry)
-            For Each text1line In text1.Split(Chr(10))
-                If text1line.Contains("¬") Then
-                    Dim str = text1line.Split("¬"c)
+            For Each line In translationText.Split(Chr(10))
+                If line.Contains("¬") Then
+                    Dim str = line.Split("¬"c)
 
                     Dim text As String = str(0).Trim
                     Dim translation As String = str(1).Trim
@@ -234,16 +234,16 @@ Namespace LanguageManagement
         ''' after TrimEnd, giving 2 leading and 1 trailing space.
         ''' </summary>
         Private Shared Function RestorePadding(original As String, translation As String) As String
-            Dim num1 As Integer = original.Length
-            Dim num2 As Integer = original.TrimStart(CChar(" ")).Length
-            Dim num3 As Integer = original.TrimEnd(CChar(" ")).Length
+            Dim fullLength As Integer = original.Length
+            Dim trimmedStartLength As Integer = original.TrimStart(CChar(" ")).Length
+            Dim trimmedEndLength As Integer = original.TrimEnd(CChar(" ")).Length
             Dim str = translation
 
-            For index = 1 To num1 - num2
+            For index = 1 To fullLength - trimmedStartLength
                 str = " " & str
             Next
 
-            For index = 1 To num1 - num3
+            For index = 1 To fullLength - trimmedEndLength
                 str = str & " "
             Next
 
