@@ -575,19 +575,19 @@ continue_:
         End Function
 
         Private Function CombinePath(basePath As String, stepName As String, childPath As String) As String
-            Dim str3 As String
-            str3 = basePath
+            Dim path As String
+            path = basePath
 
             If Trim(stepName).Length > 0 Then
-                str3 &= "/" & stepName
+                path &= "/" & stepName
 
             End If
 
             If Trim(childPath).Length > 0 Then
-                str3 &= "/" & childPath
+                path &= "/" & childPath
             End If
 
-            Return str3
+            Return path
         End Function
 
 #End Region
