@@ -194,7 +194,7 @@ Public Class ArmDiagramItem
     Public Function CalculateTurningAngle(ByVal fractionalPostion As Double) As Double
 
 
-        Dim num1 As Double = Me.GetCachedDistance(Me.XDataNodeItem, fractionalPostion)
+        Dim sideOffset As Double = Me.GetCachedDistance(Me.XDataNodeItem, fractionalPostion)
 
         Dim bend_c As BendLineBend = Me._line.StartBend
 
@@ -204,16 +204,16 @@ Public Class ArmDiagramItem
 
             Dim vec1, vec2 As Vector3D
             If Not (bend_c.EndSegment.EndBend.EndSegment Is Nothing) Then
-                vec2 = GeometryRenderer.InterpolateBendPosition(bend_c.EndSegment, bend_c.EndSegment.EndBend.EndSegment, num1)
+                vec2 = GeometryRenderer.InterpolateBendPosition(bend_c.EndSegment, bend_c.EndSegment.EndBend.EndSegment, sideOffset)
             Else
-                vec2 = bend_c.EndSegment.EndBend.Position.Value + bend_c.EndSegment.VectorPerpendicular * num1
+                vec2 = bend_c.EndSegment.EndBend.Position.Value + bend_c.EndSegment.VectorPerpendicular * sideOffset
             End If
 
             If Not (bend_c.StartSegment Is Nothing) Then
-                vec1 = GeometryRenderer.InterpolateBendPosition(bend_c.StartSegment, bend_c.EndSegment, num1)
+                vec1 = GeometryRenderer.InterpolateBendPosition(bend_c.StartSegment, bend_c.EndSegment, sideOffset)
             Else
 
-                vec1 = bend_c.Position.Value + bend_c.EndSegment.VectorPerpendicular * num1
+                vec1 = bend_c.Position.Value + bend_c.EndSegment.VectorPerpendicular * sideOffset
 
             End If
 
