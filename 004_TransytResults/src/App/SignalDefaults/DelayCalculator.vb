@@ -58,24 +58,24 @@ Namespace App.SignalDefaults
         ''' 5 with a losing delay of 9 give 9.
         ''' </summary>
         Public Shared Function CalculateInterstageTime(model As SignalControllerModel, ByVal fromStage As PlanLibraryStage, ByVal toStage As PlanLibraryStage) As Integer
-            Dim list As List(Of PlanPhase) = DelayCalculator.GetPhasesEntering(model, fromStage, toStage)
-            Dim num As Integer = 0
+            Dim enteringPhases As List(Of PlanPhase) = DelayCalculator.GetPhasesEntering(model, fromStage, toStage)
+            Dim interstageTime As Integer = 0
 
-            For Each enteringPhase As PlanPhase In list
+            For Each enteringPhase As PlanPhase In enteringPhases
                 Dim val As Integer = DelayCalculator.CalculatePhaseTransitionTime(model, fromStage, toStage, enteringPhase, True)
-                num = Math.Max(num, val)
+                interstageTime = Math.Max(interstageTime, val)
             Next
 
-            Dim list2 = DelayCalculator.GetPhasesLeaving(model, fromStage, toStage)
+            Dim leavingPhases = DelayCalculator.GetPhasesLeaving(model, fromStage, toStage)
 
-            For Each leavingPhase As PlanPhase In list2
+            For Each leavingPhase As PlanPhase In leavingPhases
                 Dim clearance As LosingDelay = DelayCalculator.FindClearanceDelay(model, leavingPhase.Id, fromStage.Id, toStage.Id)
                 If clearance IsNot Nothing Then
-                    num = Math.Max(num, clearance.Length)
+                    interstageTime = Math.Max(interstageTime, clearance.Length)
                 End If
             Next
 
-            Return num
+            Return interstageTime
         End Function
 
         ''' <summary>
@@ -84,21 +84,21 @@ Namespace App.SignalDefaults
         ''' and an absolute one of 9 makes 9.
         ''' </summary>
         Public Shared Function CalculatePhaseTransitionTime(model As SignalControllerModel, ByVal fromStage As PlanLibraryStage, ByVal toStage As PlanLibraryStage, ByVal phase As PlanPhase, ByVal includeGainingDelay As Boolean) As Integer
-            Dim list As List(Of PlanPhase) = DelayCalculator.GetPhasesLeaving(model, fromStage, toStage)
-            Dim num As Integer = 0
+            Dim leavingPhases As List(Of PlanPhase) = DelayCalculator.GetPhasesLeaving(model, fromStage, toStage)
+            Dim transitionTime As Integer = 0
 
-            For Each current As PlanPhase In list
+            For Each current As PlanPhase In leavingPhases
                 Dim intergreen As Integer = model.Intergreens.Item(current).Item(phase)
                 ' Negative intergreens are skipped, so they never count toward the time.
                 If intergreen >= 0 Then
-                    Dim num2 As Integer = intergreen
+                    Dim leavingTime As Integer = intergreen
 
                     Dim clearance As LosingDelay = DelayCalculator.FindClearanceDelay(model, current.Id, fromStage.Id, toStage.Id)
                     If clearance IsNot Nothing Then
-                        num2 += clearance.Length
+                        leavingTime += clearance.Length
                     End If
 
-                    num = Math.Max(num, num2)
+                    transitionTime = Math.Max(transitionTime, leavingTime)
                 End If
             Next
 
@@ -107,13 +107,13 @@ Namespace App.SignalDefaults
                 If gaining IsNot Nothing Then
                     ' An absolute delay sets a floor on the total; any other type is added on top.
                     If model.GainingDelayType = Flag.Absolute Then
-                        num = Math.Max(num, gaining.LengthAbsolute)
+                        transitionTime = Math.Max(transitionTime, gaining.LengthAbsolute)
                     Else
-                        num += gaining.LengthRelative
+                        transitionTime += gaining.LengthRelative
                     End If
                 End If
             End If
-            Return num
+            Return transitionTime
         End Function
 
         ''' <summary>
