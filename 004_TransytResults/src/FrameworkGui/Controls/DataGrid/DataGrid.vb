@@ -292,12 +292,12 @@ Public Class DataGrid
             If AllCaptured Then
                 Dim x As Integer = 0
                 For Each col As DataGridViewColumn In Me._datagridview.Columns
-                    Dim str1 As String = firstRowCells(x)
-                    Dim str0 As String = col.HeaderText
+                    Dim foundHeader As String = firstRowCells(x)
+                    Dim expectedHeader As String = col.HeaderText
 
 
-                    If Not str1 = str0 Then
-                        MsgBox(String.Format(Translator.Translate("Column Headers do not match, found {0} expected {1}"), str1, str0), MsgBoxStyle.Exclamation, AppHost.ElvitroApplication.ApplicationDisplayName)
+                    If Not foundHeader = expectedHeader Then
+                        MsgBox(String.Format(Translator.Translate("Column Headers do not match, found {0} expected {1}"), foundHeader, expectedHeader), MsgBoxStyle.Exclamation, AppHost.ElvitroApplication.ApplicationDisplayName)
                         Exit Sub
                     End If
                     x += 1
