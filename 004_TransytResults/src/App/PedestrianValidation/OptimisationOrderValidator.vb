@@ -59,13 +59,13 @@ Friend Class OptimisationOrderValidator
         Dim orderCsv As MetaCSV = dataFile.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced.OptimisationOrder
         Dim stream As TRANSYTDataModel.TRANSYTData.ControllerStream = Nothing
         Dim groupList As New List(Of String)
-        For Each text As String In orderList
+        For Each orderEntry As String In orderList
             ' Replace strips every hyphen, not just the leading marker.
-            Dim text2 As String = text.Replace("-", "")
-            If text.StartsWith("-") Then
-                groupList.Add(text2)
+            Dim streamId As String = orderEntry.Replace("-", "")
+            If orderEntry.StartsWith("-") Then
+                groupList.Add(streamId)
             Else
-                stream = dataFile.TransytData.Network.GetControllerStream(text2)
+                stream = dataFile.TransytData.Network.GetControllerStream(streamId)
                 If stream Is Nothing Then
                     ' A missing stream ends all remaining group checks. The existence error was
                     ' already added by the caller.
@@ -84,7 +84,7 @@ Friend Class OptimisationOrderValidator
                 Next
                 If Not flag Then
                     ' The parent is appended so that it shows last in the reported list.
-                    groupList.Add(text2)
+                    groupList.Add(streamId)
                     issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, String.Format(Localisation.Translator.Translate("Optimisation Order"), New Object(-1) {}), String.Format(Localisation.Translator.Translate("Grouped Controller Streams {0} must have same cycle time."), String.Join(",", groupList)), "", orderCsv.Parent)
                 End If
                 ' Cleared after each parent so members never carry over into the next group.
