@@ -29,7 +29,7 @@ Partial Public Class frmODMatrixData
         Dim list As New List(Of OdFlow)()
         Dim origin As Location = Nothing
         Dim destination As Location = Nothing
-        Dim list2 As New List(Of Tuple(Of Location, Location))()
+        Dim odPairs As New List(Of Tuple(Of Location, Location))()
         For Each current In path.PathItems.ValueCsv
 
             Dim pathItem As ODMatrixPathItem = Me._pathItemsByKey(current)
@@ -40,13 +40,13 @@ Partial Public Class frmODMatrixData
                 destination = pathItem.Destination
             End If
             If origin IsNot Nothing AndAlso destination IsNot Nothing Then
-                list2.Add(Tuple.Create(Of Location, Location)(origin, destination))
+                odPairs.Add(Tuple.Create(Of Location, Location)(origin, destination))
                 origin = Nothing
                 destination = Nothing
             End If
         Next
         Dim pair As Tuple(Of Location, Location)
-        For Each pair In list2
+        For Each pair In odPairs
             Dim flowMatrixData As OdFlow = Nothing
 
             ' The first matrix, in dictionary order, that has a flow for the pair wins.
