@@ -11,11 +11,11 @@ Friend Class ListViewItemSorter
     Private objectCompare As New System.Collections.CaseInsensitiveComparer()
 
     Private Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
-        Dim item0 As System.Windows.Forms.ListViewItem = CType(x, System.Windows.Forms.ListViewItem)
-        Dim item1 As System.Windows.Forms.ListViewItem = CType(y, System.Windows.Forms.ListViewItem)
+        Dim firstItem As System.Windows.Forms.ListViewItem = CType(x, System.Windows.Forms.ListViewItem)
+        Dim secondItem As System.Windows.Forms.ListViewItem = CType(y, System.Windows.Forms.ListViewItem)
 
         ' Compare the two items
-        Dim compareResult As Integer = Me.objectCompare.Compare(item0.SubItems(Me.columnToSort).Text, item1.SubItems(Me.columnToSort).Text)
+        Dim compareResult As Integer = Me.objectCompare.Compare(firstItem.SubItems(Me.columnToSort).Text, secondItem.SubItems(Me.columnToSort).Text)
 
         ' Calculate correct return value based on object comparison
         If Me.orderOfSort = SortOrder.Ascending Then
