@@ -38,18 +38,18 @@ Namespace SignalOptimisation
         ''' </summary>
         Public Sub AdjustStageOffsets()
             Dim startingDelay As Double = Me.network.ComputeValue(0, True)
-            For Each current As ControllerStreamModel In Me.signalPlan.ControllerStreams.Values
-                For Each current2 As Stage In current.TRANSYTStages.Values
-                    Dim dictionary As Dictionary(Of Integer, Integer) = current.GetStartTimes()
-                    current2.AdvanceStartTime(1)
+            For Each stream As ControllerStreamModel In Me.signalPlan.ControllerStreams.Values
+                For Each transytStage As Stage In stream.TRANSYTStages.Values
+                    Dim dictionary As Dictionary(Of Integer, Integer) = stream.GetStartTimes()
+                    transytStage.AdvanceStartTime(1)
                     If Not Me.signalPlan.ValidateAllStreams(False) Then
                         ' Restoring this stream is enough, since AdvanceStartTime only moves
                         ' stages of its own controller.
-                        current.RestoreStartTimes(dictionary)
+                        stream.RestoreStartTimes(dictionary)
                     Else
                         Dim newDelay = Me.network.ComputeValue(0, True)
                         If newDelay > startingDelay Then
-                            current.RestoreStartTimes(dictionary)
+                            stream.RestoreStartTimes(dictionary)
                         Else
                             startingDelay = newDelay
                         End If
