@@ -210,9 +210,9 @@ Friend Class TimingWheelLineHandle
         signalData.SaveToModel()
     End Sub
     Private Function GetLineAngle() As Double
-        Dim num = Me.ParentTimingWheel.timingwheel.position.Value.x - Me.TimingWheelLine.Position.x
-        Dim num2 = Math.Atan2(Me.ParentTimingWheel.timingwheel.position.Value.y - Me.TimingWheelLine.Position.y, num) - (Math.PI)
-        Return num2
+        Dim deltaX = Me.ParentTimingWheel.timingwheel.position.Value.x - Me.TimingWheelLine.Position.x
+        Dim lineAngle = Math.Atan2(Me.ParentTimingWheel.timingwheel.position.Value.y - Me.TimingWheelLine.Position.y, deltaX) - (Math.PI)
+        Return lineAngle
     End Function
 
     ''' <summary>
