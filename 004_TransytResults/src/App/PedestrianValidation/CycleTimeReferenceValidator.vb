@@ -119,9 +119,9 @@ Friend Class CycleTimeReferenceValidator
         Dim ownCycle As Integer = CycleTimeReferenceValidator.GetCycleTime(item)
         ' Both objects are cast to IModelObject for their display names, so a non-model object
         ' here throws.
-        Dim str As String = CType(controllingItem, Core.IModelObject).Schema.DisplayName
-        Dim str2 As String = CType(item, Core.IModelObject).Schema.DisplayName
-        CycleTimeReferenceValidator.ReportCycleTimeMismatch(issues, dataFile, controllingCycle, ownCycle, str, str2, controllingItem.ID, item.ID, CType(item, Core.IModelObject))
+        Dim controllingName As String = CType(controllingItem, Core.IModelObject).Schema.DisplayName
+        Dim ownName As String = CType(item, Core.IModelObject).Schema.DisplayName
+        CycleTimeReferenceValidator.ReportCycleTimeMismatch(issues, dataFile, controllingCycle, ownCycle, controllingName, ownName, controllingItem.ID, item.ID, CType(item, Core.IModelObject))
     End Sub
 
     Private Shared Function GetControllingItem(ByVal dataFile As DataFileTransyt, ByVal conflict As TransytResults.IConflict) As Framework.DataModel.IisConnectableObject
