@@ -679,9 +679,9 @@ Namespace TRANSYT_GUI.Reports
 				' Matrix flows take their headers from the FlowMatrix parent. Any other
 				' IFlowMatrix is cast to AssignmentFlowMatrix, so a third implementation would throw here.
 				If (TypeOf flows Is FlowMatrix) Then
-					Headerscols = ReservedPlaceholder.GetMatrixFlowHeaders(DirectCast(flows, FlowMatrix).Parent)
+					Headerscols = MatrixHeadings.GetMatrixFlowHeaders(DirectCast(flows, FlowMatrix).Parent)
 				Else
-					Headerscols = ReservedPlaceholder.GetFlowHeaders(DirectCast(flows, AssignmentFlowMatrix).Parent)
+					Headerscols = MatrixHeadings.GetFlowHeaders(DirectCast(flows, AssignmentFlowMatrix).Parent)
 				End If
 
 				CrossTableWriter.WriteCrossTable(context, runSetItem, String.Format(Translate("{0} Input Flows ({1})"), titleName, transytDataFile.UnitManager.FlowInput.GetUnitsLabel()), Headerscols, flowsList, 1)

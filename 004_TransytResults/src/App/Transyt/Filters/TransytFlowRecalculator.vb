@@ -37,12 +37,12 @@ Class TransytFlowRecalculator
 
       ' Each matrix holds one element per ordered pair of its locations or phases.
       For Each m As ODMatrix In dataFileTransyt.TransytData.Network.ODMatrices.ODMatrixs
-         Global.Utilities.ListSynchronizer(Of FlowMatrix, ODMatrixFlowMatrixFlowelement).SynchronizeStringPairs(FlowAllocation.ReservedPlaceholder.GetMatrixFlowHeaders(m), m.FlowMatrix, m.FlowMatrix.Flowelements, AddressOf ODMatrixFlowMatrixFlowelementConstructor, AddressOf ODMatrixFlowMatrixFlowelementKeyGetter)
+         Global.Utilities.ListSynchronizer(Of FlowMatrix, ODMatrixFlowMatrixFlowelement).SynchronizeStringPairs(FlowAllocation.MatrixHeadings.GetMatrixFlowHeaders(m), m.FlowMatrix, m.FlowMatrix.Flowelements, AddressOf ODMatrixFlowMatrixFlowelementConstructor, AddressOf ODMatrixFlowMatrixFlowelementKeyGetter)
          ' Elements made here for new locations come after PreUpdate, so they get their time segments here.
          SyncTimeSegmentItems(m.FlowMatrix, dataFileTransyt.TimeSegmentManager.NumberOfTimeSegments)
       Next
       For Each m As AssignmentMatrix In dataFileTransyt.TransytData.Network.AssignmentMatrices.AssignmentMatrixs
-         Global.Utilities.ListSynchronizer(Of AssignmentFlowMatrix, FlowElement).SynchronizeStringPairs(FlowAllocation.ReservedPlaceholder.GetFlowHeaders(m), m.FlowMatrix, m.FlowMatrix.Flowelements, AddressOf AssignmentMatrixFlowMatrixFlowelementConstructor, AddressOf AssignmentMatrixFlowMatrixFlowelementKeyGetter)
+         Global.Utilities.ListSynchronizer(Of AssignmentFlowMatrix, FlowElement).SynchronizeStringPairs(FlowAllocation.MatrixHeadings.GetFlowHeaders(m), m.FlowMatrix, m.FlowMatrix.Flowelements, AddressOf AssignmentMatrixFlowMatrixFlowelementConstructor, AddressOf AssignmentMatrixFlowMatrixFlowelementKeyGetter)
       Next
       For Each cs As ControllerStream In dataFileTransyt.TransytData.Network.ControllerStreams.ControllerStreams
          Global.Utilities.ListSynchronizer(Of IgPhaseRecord, IGelement).SynchronizeStringPairs((From phase In cs.Phases.Phases Select phase.UniqueID.Value).ToList(), cs.IntergreenMatrix, cs.IntergreenMatrix.IGelements, AddressOf IGtableElementConstructor, AddressOf IGtableKeyGetter)

@@ -14,7 +14,7 @@ Public Class ValidatorODLocalMatrix
     Private Shared Function doesAMatrixHaveResultantFlows(ByVal od As ODMatrix, ByVal dataFileTransyt As DataFileNS.DataFileTransyt) As Boolean
         Dim matrixResultantFlowDetector As TRANSYT.Utilities.MatrixResultantFlowsHelper
         matrixResultantFlowDetector = New TRANSYT.Utilities.MatrixResultantFlowsHelper(dataFileTransyt)
-        matrixResultantFlowDetector.DetectNonInternalMatrices(od, FlowAllocation.ReservedPlaceholder.IsLocal(od))
+        matrixResultantFlowDetector.DetectNonInternalMatrices(od, FlowAllocation.MatrixHeadings.IsLocal(od))
         Return matrixResultantFlowDetector.AMatrixHasResultantFlows
     End Function
 
@@ -84,7 +84,7 @@ Public Class ValidatorODLocalMatrix
     ''' </summary>
     Public Shared Sub Validate(ByVal listOfFailures As ValidationIssueCollector, ByVal dataFileTransyt As DataFileNS.DataFileTransyt)
         For Each od As ODMatrix In dataFileTransyt.TransytData.Network.ODMatrices.ODMatrixs
-            If Not FlowAllocation.ReservedPlaceholder.IsLocal(od) Then Continue For
+            If Not FlowAllocation.MatrixHeadings.IsLocal(od) Then Continue For
             If Not doesAMatrixHaveResultantFlows(od, dataFileTransyt) Then Continue For
             Dim matrixName As String = CType(od, IUniquelyIdentified).UniqueID.Value
             For Each path As ODMatrixPathsPath In od.Paths.Paths

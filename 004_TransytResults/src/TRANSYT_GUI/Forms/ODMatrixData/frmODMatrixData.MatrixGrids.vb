@@ -455,7 +455,7 @@ Partial Public Class frmODMatrixData
             ' Rebuilt first so that tabControlFlows.SelectedTab below is one of the current tabs.
             RebuildFlowTabs()
 
-            Dim streams As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
+            Dim streams As List(Of String) = MatrixHeadings.GetMatrixFlowHeaders(matrix)
             ' Rows and columns use this one sorted list, so the grid is square. Row i is origin i
             ' and column i is destination i.
             streams.Sort(AppState.Comparer)
@@ -557,7 +557,7 @@ Partial Public Class frmODMatrixData
 
             ' Built and sorted the same way as the input flows, so both grids list locations in
             ' the same order.
-            Dim nodes As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
+            Dim nodes As List(Of String) = MatrixHeadings.GetMatrixFlowHeaders(matrix)
             nodes.Sort(AppState.Comparer)
 
             Dim allFlowContainers As Dictionary(Of String, Dictionary(Of String, Object))

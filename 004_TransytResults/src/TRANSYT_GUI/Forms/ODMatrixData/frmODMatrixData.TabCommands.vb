@@ -82,7 +82,7 @@ Partial Public Class frmODMatrixData
 
          Me.RebuildFlowTabs()
 
-         Dim indices As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
+         Dim indices As List(Of String) = MatrixHeadings.GetMatrixFlowHeaders(matrix)
          ' Rows and columns both come from this single sorted list, so the grid stays square and
          ' in the same order on both axes.
          indices.Sort(AppState.Comparer)
@@ -151,7 +151,7 @@ Partial Public Class frmODMatrixData
 
          Me.RebuildFlowTabs()
 
-         Dim indices As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
+         Dim indices As List(Of String) = MatrixHeadings.GetMatrixFlowHeaders(matrix)
          indices.Sort(AppState.Comparer)
 
          ' Get Flows
@@ -416,14 +416,14 @@ Partial Public Class frmODMatrixData
     End Sub
 
     Private Sub PopulateZoneDropDowns(ByVal matrix As ODMatrix)
-        Dim destinations As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
+        Dim destinations As List(Of String) = MatrixHeadings.GetMatrixFlowHeaders(matrix)
         destinations.Sort(AppState.Comparer)
         ' "All" is inserted after sorting so it always stays at index 0.
         destinations.Insert(0, Translator.Translate("All"))
         ' Each dropdown gets its own list. Two controls bound to the same list object share one
         ' CurrencyManager, so selecting in one would move the other.
         drpDestination.DataSource = destinations
-        Dim sources As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
+        Dim sources As List(Of String) = MatrixHeadings.GetMatrixFlowHeaders(matrix)
         sources.Sort(AppState.Comparer)
         sources.Insert(0, Translator.Translate("All"))
         drpSource.DataSource = sources

@@ -3,7 +3,7 @@ Namespace FlowAllocation
     ''' Declares the FlowAllocation namespace that AssignedPath imports, and gives the column
     ''' headings of the flow matrices and the locations the OD matrix screen lists.
     ''' </summary>
-    Friend Class ReservedPlaceholder
+    Friend Class MatrixHeadings
 
         ''' <summary>
         ''' The location IDs of a local OD matrix, in its order: the rows and columns of its flows.
