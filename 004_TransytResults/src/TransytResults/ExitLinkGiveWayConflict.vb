@@ -344,63 +344,63 @@ Namespace TransytResults
         ''' </summary>
         Public Sub WriteXml(node As Xml.XmlNode) Implements Core.IModelObject.WriteXml
 
-            Dim xmlNode1 As Xml.XmlNode
+            Dim childNode As Xml.XmlNode
 
             ' Index is read from an attribute, but every other member is read from a child element
             ' of the same name.
-            xmlNode1 = node.SelectSingleNode("@Index")
-            If (Not (xmlNode1 Is Nothing)) Then
-                _AttIndex.LoadFromXml(xmlNode1)
+            childNode = node.SelectSingleNode("@Index")
+            If (Not (childNode Is Nothing)) Then
+                _AttIndex.LoadFromXml(childNode)
             End If
-            xmlNode1 = node.SelectSingleNode("Description")
-            If (Not (xmlNode1 Is Nothing)) Then
-                _Description.ReadXml(xmlNode1)
+            childNode = node.SelectSingleNode("Description")
+            If (Not (childNode Is Nothing)) Then
+                _Description.ReadXml(childNode)
             End If
-            xmlNode1 = node.SelectSingleNode("ControllingType")
-            If (Not (xmlNode1 Is Nothing)) Then
+            childNode = node.SelectSingleNode("ControllingType")
+            If (Not (childNode Is Nothing)) Then
                 ' ControllingType, UpstreamSignalsVisible and AnalysisSetDataGroup read through
                 ' ReadXml, while the other members use LoadFromXml.
-                _ControllingType.LoadFromXml(xmlNode1)
+                _ControllingType.LoadFromXml(childNode)
             End If
-            xmlNode1 = node.SelectSingleNode("ControllingLink")
-            If (Not (xmlNode1 Is Nothing)) Then
-                _ControllingLink.ReadXml(xmlNode1)
+            childNode = node.SelectSingleNode("ControllingLink")
+            If (Not (childNode Is Nothing)) Then
+                _ControllingLink.ReadXml(childNode)
             End If
-            xmlNode1 = node.SelectSingleNode("ControllingTrafficStream")
-            If (Not (xmlNode1 Is Nothing)) Then
-                _ControllingTrafficStream.ReadXml(xmlNode1)
+            childNode = node.SelectSingleNode("ControllingTrafficStream")
+            If (Not (childNode Is Nothing)) Then
+                _ControllingTrafficStream.ReadXml(childNode)
             End If
-            xmlNode1 = node.SelectSingleNode("ControllingFromTrafficStream")
-            If (Not (xmlNode1 Is Nothing)) Then
-                _ControllingFromTrafficStream.ReadXml(xmlNode1)
+            childNode = node.SelectSingleNode("ControllingFromTrafficStream")
+            If (Not (childNode Is Nothing)) Then
+                _ControllingFromTrafficStream.ReadXml(childNode)
             End If
-            xmlNode1 = node.SelectSingleNode("ControllingToTrafficStream")
-            If (Not (xmlNode1 Is Nothing)) Then
-                _ControllingToTrafficStream.ReadXml(xmlNode1)
+            childNode = node.SelectSingleNode("ControllingToTrafficStream")
+            If (Not (childNode Is Nothing)) Then
+                _ControllingToTrafficStream.ReadXml(childNode)
             End If
-            xmlNode1 = node.SelectSingleNode("PercentageOpposing")
-            If (Not (xmlNode1 Is Nothing)) Then
-                _PercentageOpposing.LoadFromXml(xmlNode1)
+            childNode = node.SelectSingleNode("PercentageOpposing")
+            If (Not (childNode Is Nothing)) Then
+                _PercentageOpposing.LoadFromXml(childNode)
             End If
-            xmlNode1 = node.SelectSingleNode("SlopeCoefficient")
-            If (Not (xmlNode1 Is Nothing)) Then
-                _SlopeCoefficient.LoadFromXml(xmlNode1)
+            childNode = node.SelectSingleNode("SlopeCoefficient")
+            If (Not (childNode Is Nothing)) Then
+                _SlopeCoefficient.LoadFromXml(childNode)
             End If
-            xmlNode1 = node.SelectSingleNode("UpstreamSignalsVisible")
-            If (Not (xmlNode1 Is Nothing)) Then
-                _UpstreamSignalsVisible.ReadXml(xmlNode1)
+            childNode = node.SelectSingleNode("UpstreamSignalsVisible")
+            If (Not (childNode Is Nothing)) Then
+                _UpstreamSignalsVisible.ReadXml(childNode)
             End If
-            xmlNode1 = node.SelectSingleNode("ConflictShift")
-            If (Not (xmlNode1 Is Nothing)) Then
-                _ConflictShift.LoadFromXml(xmlNode1)
+            childNode = node.SelectSingleNode("ConflictShift")
+            If (Not (childNode Is Nothing)) Then
+                _ConflictShift.LoadFromXml(childNode)
             End If
-            xmlNode1 = node.SelectSingleNode("ConflictDuration")
-            If (Not (xmlNode1 Is Nothing)) Then
-                _ConflictDuration.LoadFromXml(xmlNode1)
+            childNode = node.SelectSingleNode("ConflictDuration")
+            If (Not (childNode Is Nothing)) Then
+                _ConflictDuration.LoadFromXml(childNode)
             End If
-            xmlNode1 = node.SelectSingleNode("AnalysisSetDataGroup")
-            If (Not (xmlNode1 Is Nothing)) Then
-                _AnalysisSetDataGroup.ReadXml(xmlNode1)
+            childNode = node.SelectSingleNode("AnalysisSetDataGroup")
+            If (Not (childNode Is Nothing)) Then
+                _AnalysisSetDataGroup.ReadXml(childNode)
             End If
 
         End Sub

@@ -848,225 +848,225 @@ Public Class FeederPathSegmentModellingAdvanced
 
 
         'Get the Children of xmlNode_In
-        Dim xmlNode1 As System.Xml.XmlNode
+        Dim normalDispersalTypeNode As System.Xml.XmlNode
 
         ' SelectSingleNode with a bare name matches only a direct child element of that name. If
         ' it appears more than once, only the first is loaded. Elements may come in any order.
-        xmlNode1 = xmlNode_In.SelectSingleNode("NormalDispersalType")
+        normalDispersalTypeNode = xmlNode_In.SelectSingleNode("NormalDispersalType")
 
-        If Not (xmlNode1 Is Nothing) Then
-            _NormalDispersalType.LoadFromXml(xmlNode1)
+        If Not (normalDispersalTypeNode Is Nothing) Then
+            _NormalDispersalType.LoadFromXml(normalDispersalTypeNode)
         End If
 
-        Dim xmlNode2 As System.Xml.XmlNode
+        Dim normalDispersalCoefficientNode As System.Xml.XmlNode
 
-        xmlNode2 = xmlNode_In.SelectSingleNode("NormalDispersalCoefficient")
+        normalDispersalCoefficientNode = xmlNode_In.SelectSingleNode("NormalDispersalCoefficient")
 
-        If Not (xmlNode2 Is Nothing) Then
-            _NormalDispersalCoefficient.LoadFromXml(xmlNode2)
+        If Not (normalDispersalCoefficientNode Is Nothing) Then
+            _NormalDispersalCoefficient.LoadFromXml(normalDispersalCoefficientNode)
         End If
 
-        Dim xmlNode3 As System.Xml.XmlNode
+        Dim normalTravelTimeCoefficientNode As System.Xml.XmlNode
 
-        xmlNode3 = xmlNode_In.SelectSingleNode("NormalTravelTimeCoefficient")
+        normalTravelTimeCoefficientNode = xmlNode_In.SelectSingleNode("NormalTravelTimeCoefficient")
 
-        If Not (xmlNode3 Is Nothing) Then
-            _NormalTravelTimeCoefficient.LoadFromXml(xmlNode3)
+        If Not (normalTravelTimeCoefficientNode Is Nothing) Then
+            _NormalTravelTimeCoefficient.LoadFromXml(normalTravelTimeCoefficientNode)
         End If
 
-        Dim xmlNode4 As System.Xml.XmlNode
+        Dim busDispersalTypeNode As System.Xml.XmlNode
 
-        xmlNode4 = xmlNode_In.SelectSingleNode("BusDispersalType")
+        busDispersalTypeNode = xmlNode_In.SelectSingleNode("BusDispersalType")
 
-        If Not (xmlNode4 Is Nothing) Then
-            _BusDispersalType.LoadFromXml(xmlNode4)
+        If Not (busDispersalTypeNode Is Nothing) Then
+            _BusDispersalType.LoadFromXml(busDispersalTypeNode)
         End If
 
-        Dim xmlNode5 As System.Xml.XmlNode
+        Dim busDispersionCoefficient1Node As System.Xml.XmlNode
 
-        xmlNode5 = xmlNode_In.SelectSingleNode("BusDispersionCoefficient1")
+        busDispersionCoefficient1Node = xmlNode_In.SelectSingleNode("BusDispersionCoefficient1")
 
-        If Not (xmlNode5 Is Nothing) Then
-            _BusDispersionCoefficient1.LoadFromXml(xmlNode5)
+        If Not (busDispersionCoefficient1Node Is Nothing) Then
+            _BusDispersionCoefficient1.LoadFromXml(busDispersionCoefficient1Node)
         End If
 
-        Dim xmlNode6 As System.Xml.XmlNode
+        Dim busDispersionCoefficient2Node As System.Xml.XmlNode
 
-        xmlNode6 = xmlNode_In.SelectSingleNode("BusDispersionCoefficient2")
+        busDispersionCoefficient2Node = xmlNode_In.SelectSingleNode("BusDispersionCoefficient2")
 
-        If Not (xmlNode6 Is Nothing) Then
-            _BusDispersionCoefficient2.LoadFromXml(xmlNode6)
+        If Not (busDispersionCoefficient2Node Is Nothing) Then
+            _BusDispersionCoefficient2.LoadFromXml(busDispersionCoefficient2Node)
         End If
 
-        Dim xmlNode7 As System.Xml.XmlNode
+        Dim busTravelTimeCoefficient1Node As System.Xml.XmlNode
 
-        xmlNode7 = xmlNode_In.SelectSingleNode("BusTravelTimeCoefficient1")
+        busTravelTimeCoefficient1Node = xmlNode_In.SelectSingleNode("BusTravelTimeCoefficient1")
 
-        If Not (xmlNode7 Is Nothing) Then
-            _BusTravelTimeCoefficient1.LoadFromXml(xmlNode7)
+        If Not (busTravelTimeCoefficient1Node Is Nothing) Then
+            _BusTravelTimeCoefficient1.LoadFromXml(busTravelTimeCoefficient1Node)
         End If
 
-        Dim xmlNode8 As System.Xml.XmlNode
+        Dim busTravelTimeCoefficient2Node As System.Xml.XmlNode
 
-        xmlNode8 = xmlNode_In.SelectSingleNode("BusTravelTimeCoefficient2")
+        busTravelTimeCoefficient2Node = xmlNode_In.SelectSingleNode("BusTravelTimeCoefficient2")
 
-        If Not (xmlNode8 Is Nothing) Then
-            _BusTravelTimeCoefficient2.LoadFromXml(xmlNode8)
+        If Not (busTravelTimeCoefficient2Node Is Nothing) Then
+            _BusTravelTimeCoefficient2.LoadFromXml(busTravelTimeCoefficient2Node)
         End If
 
-        Dim xmlNode9 As System.Xml.XmlNode
+        Dim tramDispersalTypeNode As System.Xml.XmlNode
 
-        xmlNode9 = xmlNode_In.SelectSingleNode("TramDispersalType")
+        tramDispersalTypeNode = xmlNode_In.SelectSingleNode("TramDispersalType")
 
-        If Not (xmlNode9 Is Nothing) Then
-            _TramDispersalType.LoadFromXml(xmlNode9)
+        If Not (tramDispersalTypeNode Is Nothing) Then
+            _TramDispersalType.LoadFromXml(tramDispersalTypeNode)
         End If
 
-        Dim xmlNode10 As System.Xml.XmlNode
+        Dim tramDispersionCoefficient1Node As System.Xml.XmlNode
 
-        xmlNode10 = xmlNode_In.SelectSingleNode("TramDispersionCoefficient1")
+        tramDispersionCoefficient1Node = xmlNode_In.SelectSingleNode("TramDispersionCoefficient1")
 
-        If Not (xmlNode10 Is Nothing) Then
-            _TramDispersionCoefficient1.LoadFromXml(xmlNode10)
+        If Not (tramDispersionCoefficient1Node Is Nothing) Then
+            _TramDispersionCoefficient1.LoadFromXml(tramDispersionCoefficient1Node)
         End If
 
-        Dim xmlNode11 As System.Xml.XmlNode
+        Dim tramDispersionCoefficient2Node As System.Xml.XmlNode
 
-        xmlNode11 = xmlNode_In.SelectSingleNode("TramDispersionCoefficient2")
+        tramDispersionCoefficient2Node = xmlNode_In.SelectSingleNode("TramDispersionCoefficient2")
 
-        If Not (xmlNode11 Is Nothing) Then
-            _TramDispersionCoefficient2.LoadFromXml(xmlNode11)
+        If Not (tramDispersionCoefficient2Node Is Nothing) Then
+            _TramDispersionCoefficient2.LoadFromXml(tramDispersionCoefficient2Node)
         End If
 
-        Dim xmlNode12 As System.Xml.XmlNode
+        Dim tramTravelTimeCoefficient1Node As System.Xml.XmlNode
 
-        xmlNode12 = xmlNode_In.SelectSingleNode("TramTravelTimeCoefficient1")
+        tramTravelTimeCoefficient1Node = xmlNode_In.SelectSingleNode("TramTravelTimeCoefficient1")
 
-        If Not (xmlNode12 Is Nothing) Then
-            _TramTravelTimeCoefficient1.LoadFromXml(xmlNode12)
+        If Not (tramTravelTimeCoefficient1Node Is Nothing) Then
+            _TramTravelTimeCoefficient1.LoadFromXml(tramTravelTimeCoefficient1Node)
         End If
 
-        Dim xmlNode13 As System.Xml.XmlNode
+        Dim tramTravelTimeCoefficient2Node As System.Xml.XmlNode
 
-        xmlNode13 = xmlNode_In.SelectSingleNode("TramTravelTimeCoefficient2")
+        tramTravelTimeCoefficient2Node = xmlNode_In.SelectSingleNode("TramTravelTimeCoefficient2")
 
-        If Not (xmlNode13 Is Nothing) Then
-            _TramTravelTimeCoefficient2.LoadFromXml(xmlNode13)
+        If Not (tramTravelTimeCoefficient2Node Is Nothing) Then
+            _TramTravelTimeCoefficient2.LoadFromXml(tramTravelTimeCoefficient2Node)
         End If
 
-        Dim xmlNode14 As System.Xml.XmlNode
+        Dim useBusNetworkDefaultAccelerationNode As System.Xml.XmlNode
 
-        xmlNode14 = xmlNode_In.SelectSingleNode("UseBusNetworkDefaultAcceleration")
+        useBusNetworkDefaultAccelerationNode = xmlNode_In.SelectSingleNode("UseBusNetworkDefaultAcceleration")
 
-        If Not (xmlNode14 Is Nothing) Then
+        If Not (useBusNetworkDefaultAccelerationNode Is Nothing) Then
             ' The Boolean items, InitialQueue, CycleTimeControllerStream and both data groups load
             ' through ReadXml; the rest load through LoadFromXml. Each must stay paired with the
             ' writer call used for the same field in WriteText.
-            _UseBusNetworkDefaultAcceleration.ReadXml(xmlNode14)
+            _UseBusNetworkDefaultAcceleration.ReadXml(useBusNetworkDefaultAccelerationNode)
         End If
 
-        Dim xmlNode15 As System.Xml.XmlNode
+        Dim busAccelerationNode As System.Xml.XmlNode
 
-        xmlNode15 = xmlNode_In.SelectSingleNode("BusAcceleration")
+        busAccelerationNode = xmlNode_In.SelectSingleNode("BusAcceleration")
 
-        If Not (xmlNode15 Is Nothing) Then
-            _BusAcceleration.LoadFromXml(xmlNode15)
+        If Not (busAccelerationNode Is Nothing) Then
+            _BusAcceleration.LoadFromXml(busAccelerationNode)
         End If
 
-        Dim xmlNode16 As System.Xml.XmlNode
+        Dim useTramNetworkDefaultAccelerationNode As System.Xml.XmlNode
 
-        xmlNode16 = xmlNode_In.SelectSingleNode("UseTramNetworkDefaultAcceleration")
+        useTramNetworkDefaultAccelerationNode = xmlNode_In.SelectSingleNode("UseTramNetworkDefaultAcceleration")
 
-        If Not (xmlNode16 Is Nothing) Then
-            _UseTramNetworkDefaultAcceleration.ReadXml(xmlNode16)
+        If Not (useTramNetworkDefaultAccelerationNode Is Nothing) Then
+            _UseTramNetworkDefaultAcceleration.ReadXml(useTramNetworkDefaultAccelerationNode)
         End If
 
-        Dim xmlNode17 As System.Xml.XmlNode
+        Dim tramAccelerationNode As System.Xml.XmlNode
 
-        xmlNode17 = xmlNode_In.SelectSingleNode("TramAcceleration")
+        tramAccelerationNode = xmlNode_In.SelectSingleNode("TramAcceleration")
 
-        If Not (xmlNode17 Is Nothing) Then
-            _TramAcceleration.LoadFromXml(xmlNode17)
+        If Not (tramAccelerationNode Is Nothing) Then
+            _TramAcceleration.LoadFromXml(tramAccelerationNode)
         End If
 
-        Dim xmlNode18 As System.Xml.XmlNode
+        Dim initialQueueNode As System.Xml.XmlNode
 
-        xmlNode18 = xmlNode_In.SelectSingleNode("InitialQueue")
+        initialQueueNode = xmlNode_In.SelectSingleNode("InitialQueue")
 
-        If Not (xmlNode18 Is Nothing) Then
-            _InitialQueue.LoadFromXml(xmlNode18)
+        If Not (initialQueueNode Is Nothing) Then
+            _InitialQueue.LoadFromXml(initialQueueNode)
         End If
 
-        Dim xmlNode19 As System.Xml.XmlNode
+        Dim typeOfVehicleInServiceNode As System.Xml.XmlNode
 
-        xmlNode19 = xmlNode_In.SelectSingleNode("TypeOfVehicleInService")
+        typeOfVehicleInServiceNode = xmlNode_In.SelectSingleNode("TypeOfVehicleInService")
 
-        If Not (xmlNode19 Is Nothing) Then
-            _TypeOfVehicleInService.LoadFromXml(xmlNode19)
+        If Not (typeOfVehicleInServiceNode Is Nothing) Then
+            _TypeOfVehicleInService.LoadFromXml(typeOfVehicleInServiceNode)
         End If
 
-        Dim xmlNode20 As System.Xml.XmlNode
+        Dim vehicleInServiceNode As System.Xml.XmlNode
 
-        xmlNode20 = xmlNode_In.SelectSingleNode("VehicleInService")
+        vehicleInServiceNode = xmlNode_In.SelectSingleNode("VehicleInService")
 
-        If Not (xmlNode20 Is Nothing) Then
-            _VehicleInService.LoadFromXml(xmlNode20)
+        If Not (vehicleInServiceNode Is Nothing) Then
+            _VehicleInService.LoadFromXml(vehicleInServiceNode)
         End If
 
-        Dim xmlNode21 As System.Xml.XmlNode
+        Dim typeOfRandomParameterNode As System.Xml.XmlNode
 
-        xmlNode21 = xmlNode_In.SelectSingleNode("TypeOfRandomParameter")
+        typeOfRandomParameterNode = xmlNode_In.SelectSingleNode("TypeOfRandomParameter")
 
-        If Not (xmlNode21 Is Nothing) Then
-            _TypeOfRandomParameter.LoadFromXml(xmlNode21)
+        If Not (typeOfRandomParameterNode Is Nothing) Then
+            _TypeOfRandomParameter.LoadFromXml(typeOfRandomParameterNode)
         End If
 
-        Dim xmlNode22 As System.Xml.XmlNode
+        Dim randomParameterNode As System.Xml.XmlNode
 
-        xmlNode22 = xmlNode_In.SelectSingleNode("RandomParameter")
+        randomParameterNode = xmlNode_In.SelectSingleNode("RandomParameter")
 
-        If Not (xmlNode22 Is Nothing) Then
-            _RandomParameter.LoadFromXml(xmlNode22)
+        If Not (randomParameterNode Is Nothing) Then
+            _RandomParameter.LoadFromXml(randomParameterNode)
         End If
 
-        Dim xmlNode23 As System.Xml.XmlNode
+        Dim autoCycleTimeNode As System.Xml.XmlNode
 
-        xmlNode23 = xmlNode_In.SelectSingleNode("AutoCycleTime")
+        autoCycleTimeNode = xmlNode_In.SelectSingleNode("AutoCycleTime")
 
-        If Not (xmlNode23 Is Nothing) Then
-            _AutoCycleTime.ReadXml(xmlNode23)
+        If Not (autoCycleTimeNode Is Nothing) Then
+            _AutoCycleTime.ReadXml(autoCycleTimeNode)
         End If
 
-        Dim xmlNode24 As System.Xml.XmlNode
+        Dim cycleTimeControllerStreamNode As System.Xml.XmlNode
 
-        xmlNode24 = xmlNode_In.SelectSingleNode("CycleTimeControllerStream")
+        cycleTimeControllerStreamNode = xmlNode_In.SelectSingleNode("CycleTimeControllerStream")
 
-        If Not (xmlNode24 Is Nothing) Then
-            _CycleTimeControllerStream.ReadXml(xmlNode24)
+        If Not (cycleTimeControllerStreamNode Is Nothing) Then
+            _CycleTimeControllerStream.ReadXml(cycleTimeControllerStreamNode)
         End If
 
-        Dim xmlNode25 As System.Xml.XmlNode
+        Dim cycleTimeNode As System.Xml.XmlNode
 
-        xmlNode25 = xmlNode_In.SelectSingleNode("CycleTime")
+        cycleTimeNode = xmlNode_In.SelectSingleNode("CycleTime")
 
-        If Not (xmlNode25 Is Nothing) Then
-            _CycleTime.LoadFromXml(xmlNode25)
+        If Not (cycleTimeNode Is Nothing) Then
+            _CycleTime.LoadFromXml(cycleTimeNode)
         End If
 
-        Dim xmlNode26 As System.Xml.XmlNode
+        Dim analysisSetDataGroupNode As System.Xml.XmlNode
 
-        xmlNode26 = xmlNode_In.SelectSingleNode("AnalysisSetDataGroup")
+        analysisSetDataGroupNode = xmlNode_In.SelectSingleNode("AnalysisSetDataGroup")
 
-        If Not (xmlNode26 Is Nothing) Then
-            _AnalysisSetDataGroup.ReadXml(xmlNode26)
+        If Not (analysisSetDataGroupNode Is Nothing) Then
+            _AnalysisSetDataGroup.ReadXml(analysisSetDataGroupNode)
         End If
 
-        Dim xmlNode27 As System.Xml.XmlNode
+        Dim demandSetDataGroupNode As System.Xml.XmlNode
 
-        xmlNode27 = xmlNode_In.SelectSingleNode("DemandSetDataGroup")
+        demandSetDataGroupNode = xmlNode_In.SelectSingleNode("DemandSetDataGroup")
 
-        If Not (xmlNode27 Is Nothing) Then
-            _DemandSetDataGroup.ReadXml(xmlNode27)
+        If Not (demandSetDataGroupNode Is Nothing) Then
+            _DemandSetDataGroup.ReadXml(demandSetDataGroupNode)
         End If
     End Sub
 

@@ -192,29 +192,29 @@ Public Class NetworkOptionsSection
     ''' The names match the property names, not the type names.
     ''' </summary>
     Public Sub WriteXml(node As XmlNode) Implements Core.IModelObject.WriteXml
-        Dim xmlNode1 As XmlNode = node.SelectSingleNode("NetworkTimings")
-        If xmlNode1 IsNot Nothing Then
-            _NetworkTimings.WriteXml(xmlNode1)
+        Dim networkTimingsNode As XmlNode = node.SelectSingleNode("NetworkTimings")
+        If networkTimingsNode IsNot Nothing Then
+            _NetworkTimings.WriteXml(networkTimingsNode)
         End If
-        Dim xmlNode2 As XmlNode = node.SelectSingleNode("SignalsOptions")
-        If xmlNode2 IsNot Nothing Then
-            _SignalsOptions.WriteXml(xmlNode2)
+        Dim signalsOptionsNode As XmlNode = node.SelectSingleNode("SignalsOptions")
+        If signalsOptionsNode IsNot Nothing Then
+            _SignalsOptions.WriteXml(signalsOptionsNode)
         End If
-        Dim xmlNode3 As XmlNode = node.SelectSingleNode("TrafficOptions")
-        If xmlNode3 IsNot Nothing Then
-            _TrafficOptions.WriteXml(xmlNode3)
+        Dim trafficOptionsNode As XmlNode = node.SelectSingleNode("TrafficOptions")
+        If trafficOptionsNode IsNot Nothing Then
+            _TrafficOptions.WriteXml(trafficOptionsNode)
         End If
-        Dim xmlNode4 As XmlNode = node.SelectSingleNode("OptimisationOptions")
-        If xmlNode4 IsNot Nothing Then
-            _OptimisationOptions.WriteXml(xmlNode4)
+        Dim optimisationOptionsNode As XmlNode = node.SelectSingleNode("OptimisationOptions")
+        If optimisationOptionsNode IsNot Nothing Then
+            _OptimisationOptions.WriteXml(optimisationOptionsNode)
         End If
-        Dim xmlNode5 As XmlNode = node.SelectSingleNode("Economics")
-        If xmlNode5 IsNot Nothing Then
-            _Economics.WriteXml(xmlNode5)
+        Dim economicsNode As XmlNode = node.SelectSingleNode("Economics")
+        If economicsNode IsNot Nothing Then
+            _Economics.WriteXml(economicsNode)
         End If
-        Dim xmlNode6 As XmlNode = node.SelectSingleNode("FuelConsumption")
-        If xmlNode6 IsNot Nothing Then
-            _FuelConsumption.WriteXml(xmlNode6)
+        Dim fuelConsumptionNode As XmlNode = node.SelectSingleNode("FuelConsumption")
+        If fuelConsumptionNode IsNot Nothing Then
+            _FuelConsumption.WriteXml(fuelConsumptionNode)
         End If
     End Sub
 

@@ -194,34 +194,34 @@ Namespace TransytResults
             Me._ECoefficientMode.CopyFrom(sourceGroup._ECoefficientMode)
         End Sub
 
-        Public Sub WriteXml(ByVal xmlNode1 As Xml.XmlNode) Implements Core.IModelObject.WriteXml
+        Public Sub WriteXml(ByVal node As Xml.XmlNode) Implements Core.IModelObject.WriteXml
             ' Reads values in from the child elements A to E and ECoefficientMode of the given
             ' node. A missing child leaves that field at its current value, so a partial node
             ' overwrites only what it contains.
-            Dim xmlNode2 As Xml.XmlNode
-            xmlNode2 = xmlNode1.SelectSingleNode("A")
-            If xmlNode2 IsNot Nothing Then
-                Me._A.LoadFromXml(xmlNode2)
+            Dim childNode As Xml.XmlNode
+            childNode = node.SelectSingleNode("A")
+            If childNode IsNot Nothing Then
+                Me._A.LoadFromXml(childNode)
             End If
-            xmlNode2 = xmlNode1.SelectSingleNode("B")
-            If xmlNode2 IsNot Nothing Then
-                Me._B.LoadFromXml(xmlNode2)
+            childNode = node.SelectSingleNode("B")
+            If childNode IsNot Nothing Then
+                Me._B.LoadFromXml(childNode)
             End If
-            xmlNode2 = xmlNode1.SelectSingleNode("C")
-            If xmlNode2 IsNot Nothing Then
-                Me._C.LoadFromXml(xmlNode2)
+            childNode = node.SelectSingleNode("C")
+            If childNode IsNot Nothing Then
+                Me._C.LoadFromXml(childNode)
             End If
-            xmlNode2 = xmlNode1.SelectSingleNode("D")
-            If xmlNode2 IsNot Nothing Then
-                Me._D.LoadFromXml(xmlNode2)
+            childNode = node.SelectSingleNode("D")
+            If childNode IsNot Nothing Then
+                Me._D.LoadFromXml(childNode)
             End If
-            xmlNode2 = xmlNode1.SelectSingleNode("E")
-            If xmlNode2 IsNot Nothing Then
-                Me._E.LoadFromXml(xmlNode2)
+            childNode = node.SelectSingleNode("E")
+            If childNode IsNot Nothing Then
+                Me._E.LoadFromXml(childNode)
             End If
-            xmlNode2 = xmlNode1.SelectSingleNode("ECoefficientMode")
-            If xmlNode2 IsNot Nothing Then
-                Me._ECoefficientMode.LoadFromXml(xmlNode2)
+            childNode = node.SelectSingleNode("ECoefficientMode")
+            If childNode IsNot Nothing Then
+                Me._ECoefficientMode.LoadFromXml(childNode)
             End If
         End Sub
 
@@ -230,50 +230,50 @@ Namespace TransytResults
             ' OGV2 element.
             If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
                 streamWriter.WriteLine("<OGV2>")
-                Dim string1 As String
+                Dim xmlValue As String
                 ' An empty value becomes a self-closing element, so all six child tags are always
                 ' present inside OGV2. They are written on one line between the opening and
                 ' closing lines.
-                string1 = _A.ToXmlValue()
-                If string1 = "" Then
+                xmlValue = _A.ToXmlValue()
+                If xmlValue = "" Then
                     streamWriter.Write("<A/>")
                 Else
-                    streamWriter.Write("<A>" & string1 & "</A>")
+                    streamWriter.Write("<A>" & xmlValue & "</A>")
                 End If
 
-                string1 = _B.ToXmlValue()
-                If string1 = "" Then
+                xmlValue = _B.ToXmlValue()
+                If xmlValue = "" Then
                     streamWriter.Write("<B/>")
                 Else
-                    streamWriter.Write("<B>" & string1 & "</B>")
+                    streamWriter.Write("<B>" & xmlValue & "</B>")
                 End If
 
-                string1 = _C.ToXmlValue()
-                If string1 = "" Then
+                xmlValue = _C.ToXmlValue()
+                If xmlValue = "" Then
                     streamWriter.Write("<C/>")
                 Else
-                    streamWriter.Write("<C>" & string1 & "</C>")
+                    streamWriter.Write("<C>" & xmlValue & "</C>")
                 End If
 
-                string1 = _D.ToXmlValue()
-                If string1 = "" Then
+                xmlValue = _D.ToXmlValue()
+                If xmlValue = "" Then
                     streamWriter.Write("<D/>")
                 Else
-                    streamWriter.Write("<D>" & string1 & "</D>")
+                    streamWriter.Write("<D>" & xmlValue & "</D>")
                 End If
 
-                string1 = _E.ToXmlValue()
-                If string1 = "" Then
+                xmlValue = _E.ToXmlValue()
+                If xmlValue = "" Then
                     streamWriter.Write("<E/>")
                 Else
-                    streamWriter.Write("<E>" & string1 & "</E>")
+                    streamWriter.Write("<E>" & xmlValue & "</E>")
                 End If
 
-                string1 = CType(_ECoefficientMode, DataTypes.StringNodeBase).SaveToXml()
-                If string1 = "" Then
+                xmlValue = CType(_ECoefficientMode, DataTypes.StringNodeBase).SaveToXml()
+                If xmlValue = "" Then
                     streamWriter.Write("<ECoefficientMode/>")
                 Else
-                    streamWriter.Write("<ECoefficientMode>" & string1 & "</ECoefficientMode>")
+                    streamWriter.Write("<ECoefficientMode>" & xmlValue & "</ECoefficientMode>")
                 End If
                 streamWriter.WriteLine("</OGV2>")
             End If

@@ -308,26 +308,26 @@ Namespace TransytResults
             Dim xmlNode As System.Xml.XmlNode = sourceNode.SelectSingleNode("Description")
             If xmlNode IsNot Nothing Then _Description.ReadXml(xmlNode)
 
-            Dim xmlNode2 As System.Xml.XmlNode = sourceNode.SelectSingleNode("ControllingType")
-            If xmlNode2 IsNot Nothing Then _ControllingType.LoadFromXml(xmlNode2)
+            Dim controllingTypeNode As System.Xml.XmlNode = sourceNode.SelectSingleNode("ControllingType")
+            If controllingTypeNode IsNot Nothing Then _ControllingType.LoadFromXml(controllingTypeNode)
 
-            Dim xmlNode3 As System.Xml.XmlNode = sourceNode.SelectSingleNode("ControllingLink")
-            If xmlNode3 IsNot Nothing Then _ControllingLink.ReadXml(xmlNode3)
+            Dim controllingLinkNode As System.Xml.XmlNode = sourceNode.SelectSingleNode("ControllingLink")
+            If controllingLinkNode IsNot Nothing Then _ControllingLink.ReadXml(controllingLinkNode)
 
-            Dim xmlNode4 As System.Xml.XmlNode = sourceNode.SelectSingleNode("ControllingTrafficStream")
-            If xmlNode4 IsNot Nothing Then _ControllingTrafficStream.ReadXml(xmlNode4)
+            Dim controllingTrafficStreamNode As System.Xml.XmlNode = sourceNode.SelectSingleNode("ControllingTrafficStream")
+            If controllingTrafficStreamNode IsNot Nothing Then _ControllingTrafficStream.ReadXml(controllingTrafficStreamNode)
 
-            Dim xmlNode5 As System.Xml.XmlNode = sourceNode.SelectSingleNode("PedestrianTrafficDirection")
-            If xmlNode5 IsNot Nothing Then _PedestrianTrafficDirection.LoadFromXml(xmlNode5)
+            Dim pedestrianTrafficDirectionNode As System.Xml.XmlNode = sourceNode.SelectSingleNode("PedestrianTrafficDirection")
+            If pedestrianTrafficDirectionNode IsNot Nothing Then _PedestrianTrafficDirection.LoadFromXml(pedestrianTrafficDirectionNode)
 
-            Dim xmlNode6 As System.Xml.XmlNode = sourceNode.SelectSingleNode("VehicleSaturationFlow")
-            If xmlNode6 IsNot Nothing Then _VehicleSaturationFlow.LoadFromXml(xmlNode6)
+            Dim vehicleSaturationFlowNode As System.Xml.XmlNode = sourceNode.SelectSingleNode("VehicleSaturationFlow")
+            If vehicleSaturationFlowNode IsNot Nothing Then _VehicleSaturationFlow.LoadFromXml(vehicleSaturationFlowNode)
 
-            Dim xmlNode7 As System.Xml.XmlNode = sourceNode.SelectSingleNode("VehicleClearanceTime")
-            If xmlNode7 IsNot Nothing Then _VehicleClearanceTime.LoadFromXml(xmlNode7)
+            Dim vehicleClearanceTimeNode As System.Xml.XmlNode = sourceNode.SelectSingleNode("VehicleClearanceTime")
+            If vehicleClearanceTimeNode IsNot Nothing Then _VehicleClearanceTime.LoadFromXml(vehicleClearanceTimeNode)
 
-            Dim xmlNode8 As System.Xml.XmlNode = sourceNode.SelectSingleNode("AnalysisSetDataGroup")
-            If xmlNode8 IsNot Nothing Then _AnalysisSetDataGroup.ReadXml(xmlNode8)
+            Dim analysisSetDataGroupNode As System.Xml.XmlNode = sourceNode.SelectSingleNode("AnalysisSetDataGroup")
+            If analysisSetDataGroupNode IsNot Nothing Then _AnalysisSetDataGroup.ReadXml(analysisSetDataGroupNode)
 
         End Sub
 

@@ -619,77 +619,77 @@ Public Class TramFlowsAndSignals
         ' Despite its name, this reads values out of the XML node into the items; WriteText is the
         ' writer. Each element is looked up as a direct child by the same name WriteText writes,
         ' so the two stay in step only while those names match.
-        Dim xmlnode1 As XmlNode = node.SelectSingleNode("CalculatedFlowEnteringLTS")
+        Dim calculatedFlowEnteringLTSNode As XmlNode = node.SelectSingleNode("CalculatedFlowEnteringLTS")
         ' A missing element leaves that item's current value as it is rather than clearing it, so
         ' reading a partial node over a filled object mixes old and new values.
-        If Not xmlnode1 Is Nothing Then
-            _CalculatedFlowEnteringLTS.LoadFromXml(xmlnode1)
+        If Not calculatedFlowEnteringLTSNode Is Nothing Then
+            _CalculatedFlowEnteringLTS.LoadFromXml(calculatedFlowEnteringLTSNode)
         End If
-        Dim xmlnode2 As XmlNode = node.SelectSingleNode("CalculatedFlowOutOfLTS")
-        If Not xmlnode2 Is Nothing Then
-            _CalculatedFlowOutOfLTS.LoadFromXml(xmlnode2)
+        Dim calculatedFlowOutOfLTSNode As XmlNode = node.SelectSingleNode("CalculatedFlowOutOfLTS")
+        If Not calculatedFlowOutOfLTSNode Is Nothing Then
+            _CalculatedFlowOutOfLTS.LoadFromXml(calculatedFlowOutOfLTSNode)
         End If
-        Dim xmlnode3 As XmlNode = node.SelectSingleNode("FlowDiscrepancy")
-        If Not xmlnode3 Is Nothing Then
-            _FlowDiscrepancy.LoadFromXml(xmlnode3)
+        Dim flowDiscrepancyNode As XmlNode = node.SelectSingleNode("FlowDiscrepancy")
+        If Not flowDiscrepancyNode Is Nothing Then
+            _FlowDiscrepancy.LoadFromXml(flowDiscrepancyNode)
         End If
-        Dim xmlnode4 As XmlNode = node.SelectSingleNode("AdjustedFlowWarning")
-        If Not xmlnode4 Is Nothing Then
+        Dim adjustedFlowWarningNode As XmlNode = node.SelectSingleNode("AdjustedFlowWarning")
+        If Not adjustedFlowWarningNode Is Nothing Then
             ' The two flag items are read with ReadXml, while every other item uses LoadFromXml;
             ' the call must follow the item's type.
-            _AdjustedFlowWarning.ReadXml(xmlnode4)
+            _AdjustedFlowWarning.ReadXml(adjustedFlowWarningNode)
         End If
-        Dim xmlnode5 As XmlNode = node.SelectSingleNode("CalculatedSatFlow")
-        If Not xmlnode5 Is Nothing Then
-            _CalculatedSatFlow.LoadFromXml(xmlnode5)
+        Dim calculatedSatFlowNode As XmlNode = node.SelectSingleNode("CalculatedSatFlow")
+        If Not calculatedSatFlowNode Is Nothing Then
+            _CalculatedSatFlow.LoadFromXml(calculatedSatFlowNode)
         End If
-        Dim xmlnode6 As XmlNode = node.SelectSingleNode("CalculatedCapacity")
-        If Not xmlnode6 Is Nothing Then
-            _CalculatedCapacity.LoadFromXml(xmlnode6)
+        Dim calculatedCapacityNode As XmlNode = node.SelectSingleNode("CalculatedCapacity")
+        If Not calculatedCapacityNode Is Nothing Then
+            _CalculatedCapacity.LoadFromXml(calculatedCapacityNode)
         End If
-        Dim xmlnode7 As XmlNode = node.SelectSingleNode("DegreeOfSaturation")
-        If Not xmlnode7 Is Nothing Then
-            _DegreeOfSaturation.LoadFromXml(xmlnode7)
+        Dim degreeOfSaturationNode As XmlNode = node.SelectSingleNode("DegreeOfSaturation")
+        If Not degreeOfSaturationNode Is Nothing Then
+            _DegreeOfSaturation.LoadFromXml(degreeOfSaturationNode)
         End If
-        Dim xmlnode8 As XmlNode = node.SelectSingleNode("DOSThresholdExceeded")
-        If Not xmlnode8 Is Nothing Then
-            _DOSThresholdExceeded.ReadXml(xmlnode8)
+        Dim dosThresholdExceededNode As XmlNode = node.SelectSingleNode("DOSThresholdExceeded")
+        If Not dosThresholdExceededNode Is Nothing Then
+            _DOSThresholdExceeded.ReadXml(dosThresholdExceededNode)
         End If
-        Dim xmlnode9 As XmlNode = node.SelectSingleNode("PracticalReserveCapacity")
-        If Not xmlnode9 Is Nothing Then
-            _PracticalReserveCapacity.LoadFromXml(xmlnode9)
+        Dim practicalReserveCapacityNode As XmlNode = node.SelectSingleNode("PracticalReserveCapacity")
+        If Not practicalReserveCapacityNode Is Nothing Then
+            _PracticalReserveCapacity.LoadFromXml(practicalReserveCapacityNode)
         End If
-        Dim xmlnode10 As XmlNode = node.SelectSingleNode("MeanModulusOfError")
-        If Not xmlnode10 Is Nothing Then
-            _MeanModulusOfError.LoadFromXml(xmlnode10)
+        Dim meanModulusOfErrorNode As XmlNode = node.SelectSingleNode("MeanModulusOfError")
+        If Not meanModulusOfErrorNode Is Nothing Then
+            _MeanModulusOfError.LoadFromXml(meanModulusOfErrorNode)
         End If
-        Dim xmlnode11 As XmlNode = node.SelectSingleNode("FlowOnRed")
-        If Not xmlnode11 Is Nothing Then
-            _FlowOnRed.LoadFromXml(xmlnode11)
+        Dim flowOnRedNode As XmlNode = node.SelectSingleNode("FlowOnRed")
+        If Not flowOnRedNode Is Nothing Then
+            _FlowOnRed.LoadFromXml(flowOnRedNode)
         End If
-        Dim xmlnode12 As XmlNode = node.SelectSingleNode("FlowDuringGreen")
-        If Not xmlnode12 Is Nothing Then
-            _FlowDuringGreen.LoadFromXml(xmlnode12)
+        Dim flowDuringGreenNode As XmlNode = node.SelectSingleNode("FlowDuringGreen")
+        If Not flowDuringGreenNode Is Nothing Then
+            _FlowDuringGreen.LoadFromXml(flowDuringGreenNode)
         End If
-        Dim xmlnode13 As XmlNode = node.SelectSingleNode("FlowDuringAfterGreen")
-        If Not xmlnode13 Is Nothing Then
-            _FlowDuringAfterGreen.LoadFromXml(xmlnode13)
+        Dim flowDuringAfterGreenNode As XmlNode = node.SelectSingleNode("FlowDuringAfterGreen")
+        If Not flowDuringAfterGreenNode Is Nothing Then
+            _FlowDuringAfterGreen.LoadFromXml(flowDuringAfterGreenNode)
         End If
-        Dim xmlnode14 As XmlNode = node.SelectSingleNode("FlowDuringGapAccepting")
-        If Not xmlnode14 Is Nothing Then
-            _FlowDuringGapAccepting.LoadFromXml(xmlnode14)
+        Dim flowDuringGapAcceptingNode As XmlNode = node.SelectSingleNode("FlowDuringGapAccepting")
+        If Not flowDuringGapAcceptingNode Is Nothing Then
+            _FlowDuringGapAccepting.LoadFromXml(flowDuringGapAcceptingNode)
         End If
-        Dim xmlnode15 As XmlNode = node.SelectSingleNode("FlowDuringBeforeGreen")
-        If Not xmlnode15 Is Nothing Then
-            _FlowDuringBeforeGreen.LoadFromXml(xmlnode15)
+        Dim flowDuringBeforeGreenNode As XmlNode = node.SelectSingleNode("FlowDuringBeforeGreen")
+        If Not flowDuringBeforeGreenNode Is Nothing Then
+            _FlowDuringBeforeGreen.LoadFromXml(flowDuringBeforeGreenNode)
         End If
-        Dim xmlnode16 As XmlNode = node.SelectSingleNode("ActualGreen")
-        If Not xmlnode16 Is Nothing Then
-            _ActualGreen.LoadFromXml(xmlnode16)
+        Dim actualGreenNode As XmlNode = node.SelectSingleNode("ActualGreen")
+        If Not actualGreenNode Is Nothing Then
+            _ActualGreen.LoadFromXml(actualGreenNode)
         End If
-        Dim xmlnode17 As XmlNode = node.SelectSingleNode("EffectiveGreen")
-        If Not xmlnode17 Is Nothing Then
-            _EffectiveGreen.LoadFromXml(xmlnode17)
+        Dim effectiveGreenNode As XmlNode = node.SelectSingleNode("EffectiveGreen")
+        If Not effectiveGreenNode Is Nothing Then
+            _EffectiveGreen.LoadFromXml(effectiveGreenNode)
         End If
     End Sub
     '## Entity ReadData End
