@@ -122,7 +122,7 @@ Friend Class DiagramPainter
     Private Sub DrawPhaseLabels(ByVal g As Graphics)
         Dim font As Font = GetLabelFont()
         Dim point As Point
-        Dim point2 As Point
+        Dim namePoint As Point
         Dim stringFormat As StringFormat = New StringFormat()
         stringFormat.Alignment = StringAlignment.Far
         stringFormat.LineAlignment = StringAlignment.Center
@@ -135,11 +135,11 @@ Friend Class DiagramPainter
             For Each item In record._hits
                 point.Y = GetPhaseY(item)
                 point.X = Bounds.Left - 2
-                point2.Y = GetPhaseY(item)
-                point2.X = Bounds.Right + 2
+                namePoint.Y = GetPhaseY(item)
+                namePoint.X = Bounds.Right + 2
                 g.DrawString(record._phaseId, font, Brushes.Black, point, stringFormat)
                 ' The right-hand label is drawn only for rows with a name.
-                If record._names(item) <> "" Then g.DrawString(record._names(item), font, Brushes.Black, point2, sF)
+                If record._names(item) <> "" Then g.DrawString(record._names(item), font, Brushes.Black, namePoint, sF)
             Next
         Next
 
@@ -399,15 +399,15 @@ Friend Class DiagramPainter
         End If
 
         Dim brush As Brush = New SolidBrush(DefaultBrushColor)
-        Dim brush2 As Brush = New SolidBrush(GreenPeriodColor)
-        Dim brush3 As Brush = New SolidBrush(EffectiveGreenColor)
-        Dim brush4 As Brush = GetPhaseTypeBrush(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Dummy)
+        Dim blackoutBrush As Brush = New SolidBrush(GreenPeriodColor)
+        Dim effectiveGreenBrush As Brush = New SolidBrush(EffectiveGreenColor)
+        Dim dummyBrush As Brush = GetPhaseTypeBrush(MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Dummy)
         Dim hatchBrush As HatchBrush = New HatchBrush(HatchStyle.Percent60, Color.FromArgb(190, 190, 255), Color.Transparent)
         Dim font As Font = New Font("Arial", 7.0!, FontStyle.Regular)
         Dim font2 As Font = New Font("Arial", 9.0!, FontStyle.Bold)
-        Dim font3 As Font = New Font("Arial", 12.0!, FontStyle.Bold)
-        Dim font4 As Font = New Font("Arial", 9.0!, FontStyle.Bold)
-        Dim font5 As Font = New Font("Arial", 7.0!, FontStyle.Regular)
+        Dim stageLabelFont As Font = New Font("Arial", 12.0!, FontStyle.Bold)
+        Dim delayLabelFont As Font = New Font("Arial", 9.0!, FontStyle.Bold)
+        Dim timingLabelFont As Font = New Font("Arial", 7.0!, FontStyle.Regular)
         Dim sF As StringFormat = New StringFormat(StringFormatFlags.NoClip)
         Dim fillBrush As Brush = Brushes.Black
         ' First pass paints green and effective green bars. Stages, blackouts, ambers, delays and
@@ -429,9 +429,9 @@ Friend Class DiagramPainter
                 End If
 
                 If pick._tag = "Eff" Then
-                    g.FillRegion(CType(IIf(isDummy, hatchBrush, brush3), Brush), pick._region)
+                    g.FillRegion(CType(IIf(isDummy, hatchBrush, effectiveGreenBrush), Brush), pick._region)
                 Else
-                    g.FillRegion(CType(IIf(isDummy, brush4, brush), Brush), pick._region)
+                    g.FillRegion(CType(IIf(isDummy, dummyBrush, brush), Brush), pick._region)
                     If ShowMinimumMarkers Then
                         Dim period As PhaseGreenPeriod = CType(pick._objectRef, PhaseGreenPeriod)
                         Dim periodBounds As RectangleF = pick._region.GetBounds(g)
@@ -457,7 +457,7 @@ Friend Class DiagramPainter
         For Each pick In Regions
             If Not TypeOf pick._objectRef Is GuiResultantStage OrElse pick._region.IsEmpty(g) Then Continue For
             Dim stage As GuiResultantStage = CType(pick._objectRef, GuiResultantStage)
-            Dim brush5 As Brush
+            Dim stageBrush As Brush
             Dim startColor As Color
             Dim endColor As Color
             If stage.IsBaseStage Then
@@ -467,17 +467,17 @@ Friend Class DiagramPainter
                 ' hatch, so the phase bars stay visible underneath.
                 endColor = Color.FromArgb(36, 255, 255, 255)
                 If UseSolidBaseFill Then
-                    brush5 = New SolidBrush(Color.FromArgb(50, App.FileLoading.ColorPalette.BlendColors(startColor, endColor, 0.5)))
+                    stageBrush = New SolidBrush(Color.FromArgb(50, App.FileLoading.ColorPalette.BlendColors(startColor, endColor, 0.5)))
                 Else
-                    brush5 = New LinearGradientBrush(Rectangle.Truncate(pick._region.GetBounds(g)), startColor, endColor, LinearGradientMode.Horizontal)
+                    stageBrush = New LinearGradientBrush(Rectangle.Truncate(pick._region.GetBounds(g)), startColor, endColor, LinearGradientMode.Horizontal)
                 End If
             Else
                 startColor = Color.FromArgb(0, 50, 50, 50)
                 endColor = Color.FromArgb(255, 255, 255, 255)
-                brush5 = New HatchBrush(HatchStyle.Percent50, endColor, startColor)
+                stageBrush = New HatchBrush(HatchStyle.Percent50, endColor, startColor)
             End If
 
-            g.FillRegion(brush5, pick._region)
+            g.FillRegion(stageBrush, pick._region)
             Dim stageRect As Rectangle = Rectangle.Truncate(pick._region.GetBounds(g))
             Dim isStartPiece As Boolean = False
             ' isStartPiece is true only for the piece whose left edge is the stage's real start. The
@@ -490,7 +490,7 @@ Friend Class DiagramPainter
             If Math.Abs(GetCycleTimeAtX(stageRect.X + stageRect.Width) Mod Controller.Cycletime - stage.EndTime) < 0.5R Then isEndPiece = True
             stageRect.Offset(3, 3)
             Dim libraryStageID As String = stage.LibraryStageID
-            g.DrawString(libraryStageID, font3, Brushes.Black, stageRect, New StringFormat(StringFormatFlags.NoClip))
+            g.DrawString(libraryStageID, stageLabelFont, Brushes.Black, stageRect, New StringFormat(StringFormatFlags.NoClip))
             If ShowStageIndex Then
                 Dim indexRect As Rectangle = New Rectangle(stageRect.Location, stageRect.Size)
                 indexRect.Offset(3 + 10 * libraryStageID.Length, 0)
@@ -502,17 +502,17 @@ Friend Class DiagramPainter
                 Dim startLabel As String = stage.StartTime.ToString()
                 Dim endLabel As String = stage.EndTime.ToString()
                 Dim lengthLabel As String = String.Format("({0})", stage.Length.ToString())
-                Dim sizeF As SizeF = g.MeasureString(startLabel, font5, stageRect.Location, sF)
-                Dim sizeF2 As SizeF = g.MeasureString(lengthLabel, font5, stageRect.Location, sF)
-                Dim sizeF3 As SizeF = g.MeasureString(endLabel, font5, stageRect.Location, sF)
+                Dim sizeF As SizeF = g.MeasureString(startLabel, timingLabelFont, stageRect.Location, sF)
+                Dim lengthLabelSize As SizeF = g.MeasureString(lengthLabel, timingLabelFont, stageRect.Location, sF)
+                Dim endLabelSize As SizeF = g.MeasureString(endLabel, timingLabelFont, stageRect.Location, sF)
                 ' The timing labels sit just above the stage's top edge, which was offset 3 px
                 ' down just above.
-                Dim labelY As Integer = CInt(stageRect.Y - 3 - sizeF2.Height / 2.0F)
-                If isStartPiece Then App.FileLoading.ColorPalette.DrawLabel(g, startLabel, font5, fillBrush, stageRect.X, stageRect.X, labelY)
-                If isEndPiece Then App.FileLoading.ColorPalette.DrawLabel(g, endLabel, font5, fillBrush, stageRect.X + stageRect.Width, stageRect.X + stageRect.Width, labelY)
+                Dim labelY As Integer = CInt(stageRect.Y - 3 - lengthLabelSize.Height / 2.0F)
+                If isStartPiece Then App.FileLoading.ColorPalette.DrawLabel(g, startLabel, timingLabelFont, fillBrush, stageRect.X, stageRect.X, labelY)
+                If isEndPiece Then App.FileLoading.ColorPalette.DrawLabel(g, endLabel, timingLabelFont, fillBrush, stageRect.X + stageRect.Width, stageRect.X + stageRect.Width, labelY)
                 ' The length label is drawn only when the piece is wider than half the length
                 ' label plus half the end label plus 5 px.
-                If stageRect.Width - (sizeF2.Width / 2.0F + sizeF3.Width / 2.0F + 5.0F) > 0 Then
+                If stageRect.Width - (lengthLabelSize.Width / 2.0F + endLabelSize.Width / 2.0F + 5.0F) > 0 Then
                     Dim pieceStart As Double = GetCycleTimeAtX(stageRect.X)
                     Dim pieceEnd As Double = GetCycleTimeAtX(stageRect.X + stageRect.Width)
                     ' Unwraps both the piece's time range and the stage's time range so their
@@ -528,7 +528,7 @@ Friend Class DiagramPainter
                     ' so the label goes at its left edge. This keeps the length label to one
                     ' piece.
                     Dim midFraction As Double = ((stageStart + (stageEnd - stageStart) / 2.0R) Mod Controller.Cycletime - pieceStart) / (pieceEnd - pieceStart)
-                    If midFraction >= 0 And midFraction < 1 Then App.FileLoading.ColorPalette.DrawLabel(g, lengthLabel, font5, fillBrush, CInt(Math.Round(stageRect.X + stageRect.Width * midFraction)), CInt(Math.Round(stageRect.X + stageRect.Width * midFraction)), labelY)
+                    If midFraction >= 0 And midFraction < 1 Then App.FileLoading.ColorPalette.DrawLabel(g, lengthLabel, timingLabelFont, fillBrush, CInt(Math.Round(stageRect.X + stageRect.Width * midFraction)), CInt(Math.Round(stageRect.X + stageRect.Width * midFraction)), labelY)
                 End If
             End If
 
@@ -541,8 +541,8 @@ Friend Class DiagramPainter
                 g.DrawLine(New Pen(Color.Red, 2.0!), pick._region.GetBounds(g).Right, pick._region.GetBounds(g).Top, pick._region.GetBounds(g).Right, pick._region.GetBounds(g).Top + pick._region.GetBounds(g).Height)
                 g.TranslateTransform(rightEdgeX, midY)
                 g.RotateTransform(90.0F)
-                g.TranslateTransform(-g.MeasureString(String.Format(Translator.Translate("Banned Stage Change {0} -> {1}"), stage.LibraryStageID, stage.FindNextStage(Controller.ResultantStages).LibraryStageID), font3).Width / 2.0F, -g.MeasureString("Banned", font3).Height)
-                g.DrawString(String.Format(Translator.Translate("Banned Stage Change {0} -> {1}"), stage.LibraryStageID, stage.FindNextStage(Controller.ResultantStages).LibraryStageID), font3, Brushes.Red, 0.0F, 0.0F)
+                g.TranslateTransform(-g.MeasureString(String.Format(Translator.Translate("Banned Stage Change {0} -> {1}"), stage.LibraryStageID, stage.FindNextStage(Controller.ResultantStages).LibraryStageID), stageLabelFont).Width / 2.0F, -g.MeasureString("Banned", stageLabelFont).Height)
+                g.DrawString(String.Format(Translator.Translate("Banned Stage Change {0} -> {1}"), stage.LibraryStageID, stage.FindNextStage(Controller.ResultantStages).LibraryStageID), stageLabelFont, Brushes.Red, 0.0F, 0.0F)
                 g.ResetTransform()
             End If
 
@@ -550,36 +550,36 @@ Friend Class DiagramPainter
             ' message. Dummy stages get a different message from other stages.
             If Not stage.LibraryStageExistsInFile Then
                 If stage.LibraryStage.Dummy Then
-                    Dim font6 As Font = New Font("Arial", 12.0!, FontStyle.Bold)
+                    Dim messageFont As Font = New Font("Arial", 12.0!, FontStyle.Bold)
                     Dim stringFormat As StringFormat = New StringFormat()
                     stringFormat.Alignment = StringAlignment.Center
                     stringFormat.LineAlignment = StringAlignment.Center
                     stringFormat.FormatFlags = StringFormatFlags.NoClip
-                    Dim rectangle3 As Rectangle = Rectangle.Truncate(pick._region.GetBounds(g))
+                    Dim panelRect As Rectangle = Rectangle.Truncate(pick._region.GetBounds(g))
                     Dim solidBrush As SolidBrush = New SolidBrush(Color.FromArgb(200, 255, 255, 255))
-                    g.FillRectangle(solidBrush, rectangle3)
-                    g.DrawString(String.Format(Translator.Translate("Missing Library Stage{0}{0}Please remove this Library Stage from the sequence or create the Library Stage"), vbCrLf), font6, Brushes.Red, rectangle3, stringFormat)
+                    g.FillRectangle(solidBrush, panelRect)
+                    g.DrawString(String.Format(Translator.Translate("Missing Library Stage{0}{0}Please remove this Library Stage from the sequence or create the Library Stage"), vbCrLf), messageFont, Brushes.Red, panelRect, stringFormat)
                     solidBrush.Dispose()
-                    font6.Dispose()
+                    messageFont.Dispose()
                 Else
-                    Dim font7 As Font = New Font("Arial", 12.0!, FontStyle.Bold)
-                    Dim stringFormat2 As StringFormat = New StringFormat()
-                    stringFormat2.Alignment = StringAlignment.Center
-                    stringFormat2.LineAlignment = StringAlignment.Center
-                    stringFormat2.FormatFlags = StringFormatFlags.NoClip
-                    Dim rectangle4 As Rectangle = Rectangle.Truncate(pick._region.GetBounds(g))
-                    Dim solidBrush2 As SolidBrush = New SolidBrush(Color.FromArgb(200, 255, 255, 255))
-                    g.FillRectangle(solidBrush2, rectangle4)
-                    g.DrawString(String.Format(Translator.Translate("New Library Stage{0}{0}auto-generated."), vbCrLf), font7, Brushes.Red, rectangle4, stringFormat2)
-                    solidBrush2.Dispose()
-                    font7.Dispose()
+                    Dim messageFont As Font = New Font("Arial", 12.0!, FontStyle.Bold)
+                    Dim messageFormat As StringFormat = New StringFormat()
+                    messageFormat.Alignment = StringAlignment.Center
+                    messageFormat.LineAlignment = StringAlignment.Center
+                    messageFormat.FormatFlags = StringFormatFlags.NoClip
+                    Dim panelRect As Rectangle = Rectangle.Truncate(pick._region.GetBounds(g))
+                    Dim panelBrush As SolidBrush = New SolidBrush(Color.FromArgb(200, 255, 255, 255))
+                    g.FillRectangle(panelBrush, panelRect)
+                    g.DrawString(String.Format(Translator.Translate("New Library Stage{0}{0}auto-generated."), vbCrLf), messageFont, Brushes.Red, panelRect, messageFormat)
+                    panelBrush.Dispose()
+                    messageFont.Dispose()
                 End If
             End If
         Next
 
         ' Blackout periods are filled with GreenPeriodColor.
         For Each pick In Regions
-            If TypeOf pick._objectRef Is GreenPeriodTag Then g.FillRegion(brush2, pick._region)
+            If TypeOf pick._objectRef Is GreenPeriodTag Then g.FillRegion(blackoutBrush, pick._region)
         Next
 
         For Each pick In Regions
@@ -601,24 +601,24 @@ Friend Class DiagramPainter
             End If
         Next
 
-        Dim solidBrush3 As SolidBrush = New SolidBrush(Color.FromArgb(150, 100, 100, 100))
+        Dim losingDelayBrush As SolidBrush = New SolidBrush(Color.FromArgb(150, 100, 100, 100))
         For Each pick In Regions
             ' Losing delays get a grey overlay with the length centred on it.
             If Not TypeOf pick._objectRef Is LosingDelay Then Continue For
-            g.FillRegion(solidBrush3, pick._region)
+            g.FillRegion(losingDelayBrush, pick._region)
             If _showTimingLabels Then
                 Dim bounds2 As RectangleF = pick._region.GetBounds(g)
                 Dim centreX As Single = bounds2.Left + bounds2.Width / 2.0F
                 Dim midY As Single = pick._region.GetBounds(g).Top + pick._region.GetBounds(g).Height / 2.0F
                 g.TranslateTransform(centreX, midY)
                 Dim lengthLabel As String = String.Format("{0}", CType(pick._objectRef, LosingDelay).Length)
-                g.TranslateTransform(-g.MeasureString(lengthLabel, font4).Width / 2.0F, -g.MeasureString(lengthLabel, font4).Height / 2.0F)
-                g.DrawString(lengthLabel, font4, Brushes.Black, 0.0F, 0.0F)
+                g.TranslateTransform(-g.MeasureString(lengthLabel, delayLabelFont).Width / 2.0F, -g.MeasureString(lengthLabel, delayLabelFont).Height / 2.0F)
+                g.DrawString(lengthLabel, delayLabelFont, Brushes.Black, 0.0F, 0.0F)
                 g.ResetTransform()
             End If
         Next
 
-        solidBrush3.Dispose()
+        losingDelayBrush.Dispose()
         Dim pen As Pen = New Pen(Color.DarkGreen, 2.0!)
         For Each pick In Regions
             ' Gaining delays are a dashed line through the centre of their band. The label shows
@@ -640,25 +640,25 @@ Friend Class DiagramPainter
                         lengthLabel = String.Format("{0}", CType(pick._objectRef, GainingDelay).LengthAbsolute)
                 End Select
 
-                g.TranslateTransform(-g.MeasureString(lengthLabel, font4).Width / 2.0F, -g.MeasureString(lengthLabel, font4).Height)
-                g.DrawString(lengthLabel, font4, Brushes.Black, 0.0F, 0.0F)
+                g.TranslateTransform(-g.MeasureString(lengthLabel, delayLabelFont).Width / 2.0F, -g.MeasureString(lengthLabel, delayLabelFont).Height)
+                g.DrawString(lengthLabel, delayLabelFont, Brushes.Black, 0.0F, 0.0F)
                 g.ResetTransform()
             End If
         Next
 
         pen.Dispose()
         If ShowGapHatch Then
-            Dim brush6 As Brush = New HatchBrush(HatchStyle.LightUpwardDiagonal, Color.Black, Color.Transparent)
+            Dim gapHatchBrush As Brush = New HatchBrush(HatchStyle.LightUpwardDiagonal, Color.Black, Color.Transparent)
             For Each resultantStage In Controller.ResultantStages
                 Dim nextStage As GuiResultantStage = resultantStage.FindNextStage(Controller.ResultantStages)
                 ' Stages that meet with no gap have no interstage to hatch.
                 If resultantStage.EndTime = nextStage.StartTime Then Continue For
                 For Each region In GetTimeRegions(resultantStage.EndTime, nextStage.StartTime, Bounds.Top, Bounds.Bottom)
-                    g.FillRegion(brush6, region)
+                    g.FillRegion(gapHatchBrush, region)
                 Next
             Next
 
-            brush6.Dispose()
+            gapHatchBrush.Dispose()
         End If
 
         If ShowGapLabels Then
@@ -672,34 +672,34 @@ Friend Class DiagramPainter
                     Dim labelY As Single = 32.0F
                     Dim rectF As RectangleF = New RectangleF(gapCentreX + 5.0F, labelY, 0.0F, 0.0F)
                     rectF = RectangleF.Inflate(rectF, 15.0F, 10.0F)
-                    g.DrawString("(" & CStr(nextStage.StartTime - resultantStage.EndTime) & ")", font5, Brushes.Black, rectF)
+                    g.DrawString("(" & CStr(nextStage.StartTime - resultantStage.EndTime) & ")", timingLabelFont, Brushes.Black, rectF)
                 End If
             Next
         End If
 
         If ShowMinimumHatch Then
-            Dim brush7 As Brush = New HatchBrush(HatchStyle.LightDownwardDiagonal, Color.Black, Color.Transparent)
+            Dim minimumHatchBrush As Brush = New HatchBrush(HatchStyle.LightDownwardDiagonal, Color.Black, Color.Transparent)
             For Each resultantStage In Controller.ResultantStages
                 Dim intermediateGuiResultantStage As GuiResultantStage = resultantStage
 
                 ' Hatches the stage's minimum run from its start time.
                 For Each region In GetTimeRegions(intermediateGuiResultantStage.StartTime, intermediateGuiResultantStage.StartTime + intermediateGuiResultantStage.StageMinimum, Bounds.Top, Bounds.Bottom)
-                    g.FillRegion(brush7, region)
+                    g.FillRegion(minimumHatchBrush, region)
                 Next
             Next
 
-            brush7.Dispose()
+            minimumHatchBrush.Dispose()
         End If
 
         font.Dispose()
         font2.Dispose()
-        font3.Dispose()
-        font4.Dispose()
-        font5.Dispose()
-        brush2.Dispose()
+        stageLabelFont.Dispose()
+        delayLabelFont.Dispose()
+        timingLabelFont.Dispose()
+        blackoutBrush.Dispose()
         brush.Dispose()
-        brush3.Dispose()
-        brush4.Dispose()
+        effectiveGreenBrush.Dispose()
+        dummyBrush.Dispose()
         hatchBrush.Dispose()
     End Sub
 
@@ -752,7 +752,7 @@ Friend Class DiagramPainter
 
     Private Sub DrawIntergreens(ByVal g As Graphics)
         Dim pen As Pen = New Pen(Color.Green, 1.0!)
-        Dim pen2 As Pen = New Pen(Color.Red, 1.0!)
+        Dim issuePen As Pen = New Pen(Color.Red, 1.0!)
         Dim fillBrush As Brush = Brushes.Green
         Dim fillBrush2 As Brush = Brushes.Red
         Dim font As Font = New Font("Arial", 8.0!)
@@ -802,7 +802,7 @@ Friend Class DiagramPainter
                                     If Not hasIssue Then
                                         g.DrawLine(pen, regionBounds.Location, point)
                                     Else
-                                        g.DrawLine(pen2, regionBounds.Location, point)
+                                        g.DrawLine(issuePen, regionBounds.Location, point)
                                     End If
                                 Next
                             Next
@@ -1107,8 +1107,8 @@ Friend Class DiagramPainter
         Dim list As List(Of PickRegion) = New List(Of PickRegion)()
         Dim enumerable As IEnumerable(Of Double) = GetPhaseOffsets(period.Phase)
         For Each item In enumerable
-            Dim enumerable2 As IEnumerable(Of Region) = GetTimeRegions(period.StartTime, period.EndTime, GetRowTop(item), GetRowBottom(item))
-            For Each region In enumerable2
+            Dim greenRegions As IEnumerable(Of Region) = GetTimeRegions(period.StartTime, period.EndTime, GetRowTop(item), GetRowBottom(item))
+            For Each region In greenRegions
                 list.Add(New PickRegion(region, period, ""))
             Next
 
@@ -1122,8 +1122,8 @@ Friend Class DiagramPainter
                     ' of the half-row. That is the strip GetRowTop leaves free when
                     ' ShowEffectiveGreen is set.
                     Dim halfRow As Double = Bounds.Height / CDbl(VisiblePhaseCount) / 2.0R
-                    Dim enumerable3 As IEnumerable(Of Region) = GetTimeRegions(effectiveStart, effectiveEnd, CInt(Math.Round(item - halfRow / 2.0R)), CInt(Math.Round(item - halfRow / 6.0R)))
-                    For Each region2 In enumerable3
+                    Dim effectiveRegions As IEnumerable(Of Region) = GetTimeRegions(effectiveStart, effectiveEnd, CInt(Math.Round(item - halfRow / 2.0R)), CInt(Math.Round(item - halfRow / 6.0R)))
+                    For Each region2 In effectiveRegions
                         list.Add(New PickRegion(region2, period, "Eff"))
                     Next
 
@@ -1131,8 +1131,8 @@ Friend Class DiagramPainter
                     Dim halfRow As Double = Bounds.Height / CDbl(VisiblePhaseCount) / 2.0R
                     ' Covers 0 to Cycletime. Both ends map to the same X, so the zero width goes
                     ' through the wrap path and fills the whole row.
-                    Dim enumerable4 As IEnumerable(Of Region) = GetTimeRegions(0, Controller.Cycletime, CInt(Math.Round(item - halfRow / 2.0R)), CInt(Math.Round(item - halfRow / 6.0R)))
-                    For Each region3 In enumerable4
+                    Dim effectiveRegions As IEnumerable(Of Region) = GetTimeRegions(0, Controller.Cycletime, CInt(Math.Round(item - halfRow / 2.0R)), CInt(Math.Round(item - halfRow / 6.0R)))
+                    For Each region3 In effectiveRegions
                         list.Add(New PickRegion(region3, period, "Eff"))
                     Next
             End Select
