@@ -46,24 +46,24 @@ Friend Class CycleTimeReferenceValidator
         Next
 
         ' A give-way link's cycle time must match that of each conflict's controlling item.
-        For Each link2 As Link In dataFile.TransytData.Network.Links.Links
-            If link2.IsGiveWay.Value Then
-                For Each conflict As TransytResults.IConflict In link2.GiveWayData.Conflicts
-                    CheckConflictCycleTime(issues, dataFile, conflict, link2)
+        For Each currentLink As Link In dataFile.TransytData.Network.Links.Links
+            If currentLink.IsGiveWay.Value Then
+                For Each conflict As TransytResults.IConflict In currentLink.GiveWayData.Conflicts
+                    CheckConflictCycleTime(issues, dataFile, conflict, currentLink)
                 Next
             End If
         Next
 
-        For Each arm2 As Arm In dataFile.TransytData.Network.Arms.Arms
-            For Each trafficStream2 As TrafficStream In arm2.TrafficStreams.TrafficStreams
-                If trafficStream2.IsGiveWay.Value Then
+        For Each currentArm As Arm In dataFile.TransytData.Network.Arms.Arms
+            For Each stream As TrafficStream In currentArm.TrafficStreams.TrafficStreams
+                If stream.IsGiveWay.Value Then
                     ' Any opposed-traffic type other than these two throws, which aborts
                     ' validation of the whole file.
-                    Select Case trafficStream2.GiveWayData.OpposedTraffic.Value
+                    Select Case stream.GiveWayData.OpposedTraffic.Value
                         Case TRANSYTDataModel.TRANSYTData.MetaEnumerationGiveWayDataMovementType.MetaEnumGiveWayDataMovementType.Movement
-                            CheckMovementConflicts(issues, dataFile, trafficStream2)
+                            CheckMovementConflicts(issues, dataFile, stream)
                         Case TRANSYTDataModel.TRANSYTData.MetaEnumerationGiveWayDataMovementType.MetaEnumGiveWayDataMovementType.AllTraffic
-                            CheckAllMovementsConflicts(issues, dataFile, trafficStream2)
+                            CheckAllMovementsConflicts(issues, dataFile, stream)
                         Case Else
                             Throw New NotImplementedException("Unknown Movement Type")
                     End Select
@@ -71,23 +71,23 @@ Friend Class CycleTimeReferenceValidator
             Next
         Next
 
-        For Each link3 As Link In dataFile.TransytData.Network.Links.Links
-            If link3.IsSignalControlled.Value Then
-                Dim linkStream As ControllerStream = link3.ControllerStreamObj
+        For Each currentLink As Link In dataFile.TransytData.Network.Links.Links
+            If currentLink.IsSignalControlled.Value Then
+                Dim linkStream As ControllerStream = currentLink.ControllerStreamObj
                 ' Items with no controller stream object are skipped here, so only resolved pairs
                 ' are compared.
-                If linkStream IsNot Nothing AndAlso link3.Modelling.Advanced.CycleTime.Value <> linkStream.CycleTime.Value Then
-                    issues.AddIssue(dataFile, ViewMode.Error2, String.Format(Localisation.Translator.Translate("Link Modelling"), New Object(-1) {}), String.Format(Localisation.Translator.Translate("Link {0}, is running cycle time {1} but its Controller Stream is running cycle time {2}."), link3.UniqueID.Value, link3.Modelling.Advanced.CycleTime.Value, linkStream.CycleTime.Value), "", link3.Modelling.Advanced)
+                If linkStream IsNot Nothing AndAlso currentLink.Modelling.Advanced.CycleTime.Value <> linkStream.CycleTime.Value Then
+                    issues.AddIssue(dataFile, ViewMode.Error2, String.Format(Localisation.Translator.Translate("Link Modelling"), New Object(-1) {}), String.Format(Localisation.Translator.Translate("Link {0}, is running cycle time {1} but its Controller Stream is running cycle time {2}."), currentLink.UniqueID.Value, currentLink.Modelling.Advanced.CycleTime.Value, linkStream.CycleTime.Value), "", currentLink.Modelling.Advanced)
                 End If
             End If
         Next
 
-        For Each arm3 As Arm In dataFile.TransytData.Network.Arms.Arms
-            For Each trafficStream3 As TrafficStream In arm3.TrafficStreams.TrafficStreams
-                If trafficStream3.IsSignalControlled.Value Then
-                    Dim controllerStreamObj As ControllerStream = trafficStream3.ControllerStreamObj
-                    If controllerStreamObj IsNot Nothing AndAlso trafficStream3.Modelling.Advanced.CycleTime.Value <> controllerStreamObj.CycleTime.Value Then
-                        issues.AddIssue(dataFile, ViewMode.Error2, String.Format(Localisation.Translator.Translate("TrafficStream Modelling"), New Object(-1) {}), String.Format(Localisation.Translator.Translate("TrafficStream {0}, is running cycle time {1} but its Controller Stream is running cycle time {2}."), trafficStream3.DisplayID.ToString(), trafficStream3.Modelling.Advanced.CycleTime.Value, controllerStreamObj.CycleTime.Value), "", trafficStream3.Modelling.Advanced)
+        For Each currentArm As Arm In dataFile.TransytData.Network.Arms.Arms
+            For Each stream As TrafficStream In currentArm.TrafficStreams.TrafficStreams
+                If stream.IsSignalControlled.Value Then
+                    Dim controllerStreamObj As ControllerStream = stream.ControllerStreamObj
+                    If controllerStreamObj IsNot Nothing AndAlso stream.Modelling.Advanced.CycleTime.Value <> controllerStreamObj.CycleTime.Value Then
+                        issues.AddIssue(dataFile, ViewMode.Error2, String.Format(Localisation.Translator.Translate("TrafficStream Modelling"), New Object(-1) {}), String.Format(Localisation.Translator.Translate("TrafficStream {0}, is running cycle time {1} but its Controller Stream is running cycle time {2}."), stream.DisplayID.ToString(), stream.Modelling.Advanced.CycleTime.Value, controllerStreamObj.CycleTime.Value), "", stream.Modelling.Advanced)
                     End If
                 End If
             Next
