@@ -321,57 +321,57 @@ Public Class NetconDisplayLists
         ' Symbol points are laid out in sevenths of the radius, with x and y scaled and z
         ' untouched. For example, with radius 2, (-6, -7) becomes (-12/7, -2), or about (-1.714,
         ' -2.0).
-        Dim vector1 As New Framework.GenericClasses.Geometry.Vector3D(-6, -7, 0)
-        vector1 = vector1 / 7
-        vector1 = vector1 * scalingFactor
-        Dim vector2 As New Framework.GenericClasses.Geometry.Vector3D(-6, 7, 0)
-        vector2 = vector2 / 7
-        vector2 = vector2 * scalingFactor
-        Dim vector3 As New Framework.GenericClasses.Geometry.Vector3D(-1, 9, 0)
-        vector3 = vector3 / 7
-        vector3 = vector3 * scalingFactor
-        Dim vector4 As New Framework.GenericClasses.Geometry.Vector3D(10, 9, 0)
-        vector4 = vector4 / 7
-        vector4 = vector4 * scalingFactor
-        Dim vector5 As New Framework.GenericClasses.Geometry.Vector3D(10, -4, 0)
-        vector5 = vector5 / 7
-        vector5 = vector5 * scalingFactor
+        Dim boxBottomLeft As New Framework.GenericClasses.Geometry.Vector3D(-6, -7, 0)
+        boxBottomLeft = boxBottomLeft / 7
+        boxBottomLeft = boxBottomLeft * scalingFactor
+        Dim boxTopLeft As New Framework.GenericClasses.Geometry.Vector3D(-6, 7, 0)
+        boxTopLeft = boxTopLeft / 7
+        boxTopLeft = boxTopLeft * scalingFactor
+        Dim slantTop As New Framework.GenericClasses.Geometry.Vector3D(-1, 9, 0)
+        slantTop = slantTop / 7
+        slantTop = slantTop * scalingFactor
+        Dim outerTopRight As New Framework.GenericClasses.Geometry.Vector3D(10, 9, 0)
+        outerTopRight = outerTopRight / 7
+        outerTopRight = outerTopRight * scalingFactor
+        Dim outerBottomRight As New Framework.GenericClasses.Geometry.Vector3D(10, -4, 0)
+        outerBottomRight = outerBottomRight / 7
+        outerBottomRight = outerBottomRight * scalingFactor
 
-        ' These mirror vector1 and vector2 across the y axis. They bound the right side of the
+        ' These mirror boxBottomLeft and boxTopLeft across the y axis. They bound the right side of the
         ' lower box and are shared by all three outlines.
-        Dim vector1Proper As New Framework.GenericClasses.Geometry.Vector3D(6, -7, 0)
-        vector1Proper = vector1Proper / 7
-        vector1Proper = vector1Proper * scalingFactor
-        Dim vector2Proper As New Framework.GenericClasses.Geometry.Vector3D(6, 7, 0)
-        vector2Proper = vector2Proper / 7
-        vector2Proper = vector2Proper * scalingFactor
+        Dim boxBottomRight As New Framework.GenericClasses.Geometry.Vector3D(6, -7, 0)
+        boxBottomRight = boxBottomRight / 7
+        boxBottomRight = boxBottomRight * scalingFactor
+        Dim boxTopRight As New Framework.GenericClasses.Geometry.Vector3D(6, 7, 0)
+        boxTopRight = boxTopRight / 7
+        boxTopRight = boxTopRight * scalingFactor
 
         pen.ApplyGlColorWithAlpha(1)
 
         ' Lower box spanning x = -6..6 and y = -7..7, in sevenths.
         GL.GLBegin(GL.GL_LINE_LOOP)
-        GL.GLVertex2d(vector1.x, vector1.y)
-        GL.GLVertex2d(vector2.x, vector2.y)
-        GL.GLVertex2d(vector2Proper.x, vector2Proper.y)
-        GL.GLVertex2d(vector1Proper.x, vector1Proper.y)
+        GL.GLVertex2d(boxBottomLeft.x, boxBottomLeft.y)
+        GL.GLVertex2d(boxTopLeft.x, boxTopLeft.y)
+        GL.GLVertex2d(boxTopRight.x, boxTopRight.y)
+        GL.GLVertex2d(boxBottomRight.x, boxBottomRight.y)
         GL.GLEnd()
 
         ' Upper-left panel. It shares the lower box's top edge and rises to y = 9 on a slant from
         ' x = -6 to x = -1.
         GL.GLBegin(GL.GL_LINE_LOOP)
-        GL.GLVertex2d(vector2.x, vector2.y)
-        GL.GLVertex2d(vector3.x, vector3.y)
-        GL.GLVertex2d(vector4.x, vector4.y)
-        GL.GLVertex2d(vector2Proper.x, vector2Proper.y)
+        GL.GLVertex2d(boxTopLeft.x, boxTopLeft.y)
+        GL.GLVertex2d(slantTop.x, slantTop.y)
+        GL.GLVertex2d(outerTopRight.x, outerTopRight.y)
+        GL.GLVertex2d(boxTopRight.x, boxTopRight.y)
         GL.GLEnd()
 
         ' Right panel. It shares the lower box's right edge and extends out to x = 10, from y = -4
         ' up to y = 9.
         GL.GLBegin(GL.GL_LINE_LOOP)
-        GL.GLVertex2d(vector4.x, vector4.y)
-        GL.GLVertex2d(vector2Proper.x, vector2Proper.y)
-        GL.GLVertex2d(vector1Proper.x, vector1Proper.y)
-        GL.GLVertex2d(vector5.x, vector5.y)
+        GL.GLVertex2d(outerTopRight.x, outerTopRight.y)
+        GL.GLVertex2d(boxTopRight.x, boxTopRight.y)
+        GL.GLVertex2d(boxBottomRight.x, boxBottomRight.y)
+        GL.GLVertex2d(outerBottomRight.x, outerBottomRight.y)
         GL.GLEnd()
 
         GL.GLPopMatrix()
