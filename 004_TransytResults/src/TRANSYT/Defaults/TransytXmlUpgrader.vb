@@ -23,11 +23,11 @@ Friend Class TransytXmlUpgrader
             Next
         End If
 
-        For Each xmlNode2 As XmlNode In node.SelectNodes("//LaneStoplineTextMode")
+        For Each textModeNode As XmlNode In node.SelectNodes("//LaneStoplineTextMode")
             ' Runs for every version. Renamed values no longer match, so a second pass changes
             ' nothing.
-            If xmlNode2.InnerText = "Phase" Then
-                xmlNode2.InnerText = "SignalPhase"
+            If textModeNode.InnerText = "Phase" Then
+                textModeNode.InnerText = "SignalPhase"
             End If
         Next
 
@@ -40,31 +40,31 @@ Friend Class TransytXmlUpgrader
             Dim versionMinor As Integer = splitVersion(2)
 
             If CInt(splitVersion(0)) < 14 Or (CInt(splitVersion(0)) = 14 And versionMajor = 0 And versionMinor < 3) Then
-                For Each xmlNode2 As XmlNode In node.SelectNodes("//TRANSYTNetwork/Arms/Arm")
-                    Dim netconNode As XmlNode = xmlNode2.SelectSingleNode("NetCon")
+                For Each armNode As XmlNode In node.SelectNodes("//TRANSYTNetwork/Arms/Arm")
+                    Dim netconNode As XmlNode = armNode.SelectSingleNode("NetCon")
 
                     ' Each lane's NetCon movements are overwritten with the arm's own values.
-                    For Each xmlNode3 As XmlNode In xmlNode2.SelectNodes("TrafficStreams/TrafficStream/Lanes/Lane/NetCon")
-                        xmlNode3.SelectSingleNode("LeftUserMovement").InnerText = netconNode.SelectSingleNode("LeftUserMovement").InnerText
-                        xmlNode3.SelectSingleNode("AheadUserMovement").InnerText = netconNode.SelectSingleNode("AheadUserMovement").InnerText
-                        xmlNode3.SelectSingleNode("RightUserMovement").InnerText = netconNode.SelectSingleNode("RightUserMovement").InnerText
+                    For Each laneNetconNode As XmlNode In armNode.SelectNodes("TrafficStreams/TrafficStream/Lanes/Lane/NetCon")
+                        laneNetconNode.SelectSingleNode("LeftUserMovement").InnerText = netconNode.SelectSingleNode("LeftUserMovement").InnerText
+                        laneNetconNode.SelectSingleNode("AheadUserMovement").InnerText = netconNode.SelectSingleNode("AheadUserMovement").InnerText
+                        laneNetconNode.SelectSingleNode("RightUserMovement").InnerText = netconNode.SelectSingleNode("RightUserMovement").InnerText
                     Next
                 Next
             End If
         End If
 
-        For Each xmlNode2 As XmlNode In node.SelectNodes("//ControllerStreams/ControllerStream/Phases/Phase")
+        For Each phaseNode As XmlNode In node.SelectNodes("//ControllerStreams/ControllerStream/Phases/Phase")
             ' Only the exact text "0" is replaced.
-            If xmlNode2.SelectSingleNode("AmberTime").InnerText = "0" Then
-                xmlNode2.SelectSingleNode("AmberTime").InnerText = "3"
+            If phaseNode.SelectSingleNode("AmberTime").InnerText = "0" Then
+                phaseNode.SelectSingleNode("AmberTime").InnerText = "3"
             End If
         Next
 
         If version.StartsWith("14.0.") Then
             ' Only the first match is changed, and a missing node is skipped.
-            Dim node2 As XmlNode = node.SelectSingleNode("*/Netcon/Settings/Arms/Arm_Width")
-            If node2 IsNot Nothing Then
-                node2.InnerText = XmlHelpers.UtilXmlIO.WriteInteger(6)
+            Dim armWidthNode As XmlNode = node.SelectSingleNode("*/Netcon/Settings/Arms/Arm_Width")
+            If armWidthNode IsNot Nothing Then
+                armWidthNode.InnerText = XmlHelpers.UtilXmlIO.WriteInteger(6)
             End If
         End If
     End Sub
