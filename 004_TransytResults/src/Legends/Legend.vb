@@ -54,10 +54,10 @@ Public Class Legend
         Dim strNames As String = ""
         strNames = name
         If makeUnique Then
-            Dim int1 As Integer = 0
+            Dim suffix As Integer = 0
             Do While Me.NameExists(strNames) 'if name already exists, add a number to the end to make it unique
-                int1 = int1 + 1
-                strNames = name & " " & int1
+                suffix = suffix + 1
+                strNames = name & " " & suffix
             Loop
         End If
         _items.Add(New LegendItem(strNames, itemColour))
@@ -90,56 +90,56 @@ Public Class Legend
     ''' pixels in.
     ''' </summary>
     Public Sub Draw(left As Double, top As Double, gfx As Graphics, family As FontFamily)
-        Dim format1 As New StringFormat
+        Dim textFormat As New StringFormat
         Dim textRect As New RectangleF
-        Dim rectangle1 As New Rectangle
-        Dim font1 As New Font(family, _font.Size, _font.Style, _font.Unit, _font.GdiCharSet)
+        Dim boxRect As New Rectangle
+        Dim legendFont As New Font(family, _font.Size, _font.Style, _font.Unit, _font.GdiCharSet)
 
-        format1.Alignment = StringAlignment.Near
-        format1.LineAlignment = StringAlignment.Center
-        rectangle1.X = CInt(left)
-        rectangle1.Y = CInt(top)
-        rectangle1.Width = CInt(MeasureWidth(gfx, family))
-        rectangle1.Height = CInt(MeasureHeight(gfx, family))
-        textRect.X = rectangle1.X + 13
-        textRect.Y = rectangle1.Y + 5
-        textRect.Width = rectangle1.Width
+        textFormat.Alignment = StringAlignment.Near
+        textFormat.LineAlignment = StringAlignment.Center
+        boxRect.X = CInt(left)
+        boxRect.Y = CInt(top)
+        boxRect.Width = CInt(MeasureWidth(gfx, family))
+        boxRect.Height = CInt(MeasureHeight(gfx, family))
+        textRect.X = boxRect.X + 13
+        textRect.Y = boxRect.Y + 5
+        textRect.Width = boxRect.Width
         textRect.Height = 13
 
         ' Lets a name wider than the box still draw in full instead of being cut at the text
         ' rectangle.
-        format1.FormatFlags = StringFormatFlags.NoClip
+        textFormat.FormatFlags = StringFormatFlags.NoClip
 
 
         For Each item As LegendItem In Items
             'draw a coloured square in the boxes
             Dim solidBrush As New SolidBrush(item.Colour.GetColor)
             ' Places the 6x6 swatch near the middle of the current 13-pixel row.
-            Dim rect As New RectangleF(rectangle1.X + 5, textRect.Y + textRect.Height / 2 - 4, 6, 6)
+            Dim rect As New RectangleF(boxRect.X + 5, textRect.Y + textRect.Height / 2 - 4, 6, 6)
             gfx.FillRectangle(solidBrush, rect)
 
             'add the text
-            gfx.DrawString(item.Name, font1, Brushes.Black, textRect, format1)
+            gfx.DrawString(item.Name, legendFont, Brushes.Black, textRect, textFormat)
             textRect.Y = textRect.Y + 13
             solidBrush.Dispose()
         Next
 
-        gfx.DrawRectangle(Pens.Black, rectangle1)
-        font1.Dispose()
+        gfx.DrawRectangle(Pens.Black, boxRect)
+        legendFont.Dispose()
         ' Stored after drawing so callers can find where the legend landed.
         _x = left
         _y = top
-        _width = rectangle1.Width
-        _height = rectangle1.Height
+        _width = boxRect.Width
+        _height = boxRect.Height
     End Sub
 
     Private Function MeasureTextWidth(gfx As Graphics, family As FontFamily) As Double
         Dim val As Double = 0
-        Dim font1 As New Font(family, _font.Size, _font.Style, _font.Unit, _font.GdiCharSet)
+        Dim legendFont As New Font(family, _font.Size, _font.Style, _font.Unit, _font.GdiCharSet)
         For Each item As LegendItem In Items
-            val = Math.Max(gfx.MeasureString(item.Name, font1).Width, val)
+            val = Math.Max(gfx.MeasureString(item.Name, legendFont).Width, val)
         Next
-        font1.Dispose()
+        legendFont.Dispose()
         Return val
     End Function
 
@@ -149,11 +149,11 @@ Public Class Legend
     ''' </summary>
     Private Function MeasureTextHeight(gfx As Graphics, family As FontFamily) As Double
         Dim val As Double = 0
-        Dim font1 As New Font(family, _font.Size, _font.Style, _font.Unit, _font.GdiCharSet)
+        Dim legendFont As New Font(family, _font.Size, _font.Style, _font.Unit, _font.GdiCharSet)
         For Each item As LegendItem In Items
-            val = Math.Max(gfx.MeasureString(item.Name, font1).Height, val) + 13
+            val = Math.Max(gfx.MeasureString(item.Name, legendFont).Height, val) + 13
         Next
-        font1.Dispose()
+        legendFont.Dispose()
         Return val - 3
     End Function
 
