@@ -64,24 +64,24 @@ Namespace FrameworkGui.Reports.ReportWriters
 
     End Class
 
-    Public Shared Sub WriteItem(ByVal dataset As ReportContext, ByVal reportRunSetItem1 As ReportRunSetItem, ByVal d As IModelObject)
+    Public Shared Sub WriteItem(ByVal dataset As ReportContext, ByVal runSetItem As ReportRunSetItem, ByVal d As IModelObject)
       '-----------------------------------------------------------------------------------------------------------------------
       'Writes out the data, has a header consisting of the column names
       'This is probably the most useful function for writing arbitrary data
       '
       'Collect fields for analysis
       Dim lDataNodes As IEnumerable(Of IModelObject) = DataModelUtilities.UtilDataModelExploring.GetChildObjects(d)
-      WriteItems(dataset, reportRunSetItem1, lDataNodes)
+      WriteItems(dataset, runSetItem, lDataNodes)
 
     End Sub
 
-    Public Shared Sub WriteItems(ByVal dataset As ReportContext, ByVal reportRunSetItem1 As ReportRunSetItem, ByVal lDataNodes As IEnumerable(Of IModelObject))
+    Public Shared Sub WriteItems(ByVal dataset As ReportContext, ByVal runSetItem As ReportRunSetItem, ByVal lDataNodes As IEnumerable(Of IModelObject))
       '-----------------------------------------------------------------------------------------------------------------------
       'Writes out the data, has a header consisting of the column names
       'This is probably the most useful function for writing arbitrary data
       '
       'Collect fields for analysis
-      Dim pDataFile As Framework.DataFileNS.DataFile = reportRunSetItem1.MasterFile.DataFile
+      Dim pDataFile As Framework.DataFileNS.DataFile = runSetItem.MasterFile.DataFile
 
       For Each d As IModelObject In lDataNodes
 
@@ -90,19 +90,19 @@ Namespace FrameworkGui.Reports.ReportWriters
           ' or none is skipped.
           If DataModelUtilities.UtilDataModelExploring.GetValueProperties(d).Count > 1 Then
             ' All column lists are Nothing, so the columns are built from the node's schema.
-            WriteNode(dataset, reportRunSetItem1, "", d, Nothing, Nothing, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False)
+            WriteNode(dataset, runSetItem, "", d, Nothing, Nothing, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False)
 
           End If
         End If
       Next
     End Sub
 
-    Public Shared Sub WriteNode(ByVal dataset As ReportContext, ByVal reportRunSetItem1 As ReportRunSetItem, ByVal caption As String, ByVal d As IModelObject, ByVal dataSortOrder As IComparer(Of IModelObject), ByVal dataColumnsA As List(Of GridColumn), ByVal dataColumnsB As List(Of GridColumn), ByVal dataColumnsC As List(Of GridColumn), ByVal includeEverything As Boolean, ByVal useComplexConstantSuppression As Boolean, Optional ByVal columnSplitLength As Integer = 0, Optional ByVal visibleHeaders As TableSectionMode = TableSectionMode.Full, Optional ByVal captionIn As String = "", Optional ByVal suppressEmptyColumns As Boolean = False, Optional ByVal SameAsAbove As Boolean = False)
+    Public Shared Sub WriteNode(ByVal dataset As ReportContext, ByVal runSetItem As ReportRunSetItem, ByVal caption As String, ByVal d As IModelObject, ByVal dataSortOrder As IComparer(Of IModelObject), ByVal dataColumnsA As List(Of GridColumn), ByVal dataColumnsB As List(Of GridColumn), ByVal dataColumnsC As List(Of GridColumn), ByVal includeEverything As Boolean, ByVal useComplexConstantSuppression As Boolean, Optional ByVal columnSplitLength As Integer = 0, Optional ByVal visibleHeaders As TableSectionMode = TableSectionMode.Full, Optional ByVal captionIn As String = "", Optional ByVal suppressEmptyColumns As Boolean = False, Optional ByVal SameAsAbove As Boolean = False)
       '-----------------------------------------------------------------------------------------------------------------------
       'Writes out the data, has a header consisting of the column names
       'This is probably the most useful function for writing arbitrary data
       '
-      WriteGrid(dataset, reportRunSetItem1, caption, New List(Of IModelObject)({d}), dataSortOrder, dataColumnsA, dataColumnsB,
+      WriteGrid(dataset, runSetItem, caption, New List(Of IModelObject)({d}), dataSortOrder, dataColumnsA, dataColumnsB,
                                   dataColumnsC, includeEverything, useComplexConstantSuppression, columnSplitLength, visibleHeaders, captionIn, suppressEmptyColumns, SameAsAbove, False, False, "")
 
 
@@ -113,10 +113,10 @@ Namespace FrameworkGui.Reports.ReportWriters
     ''' schema of the first row. Nothing is written when there are no rows, no B columns, no non-key
     ''' columns left, or no visible rows.
     ''' </summary>
-    Public Shared Sub WriteGrid(ByVal dataset As ReportContext, ByVal reportRunSetItem1 As ReportRunSetItem, ByVal caption As String, ByVal allFieldsToAnalyse As IEnumerable(Of IModelObject), ByVal dataSortOrder As IComparer(Of IModelObject), ByVal dataColumnsA As List(Of GridColumn), ByVal dataColumnsB As List(Of GridColumn), ByVal dataColumnsC As List(Of GridColumn), ByVal includeEverything As Boolean, ByVal useComplexConstantSuppression As Boolean, Optional ByVal columnSplitLength As Integer = 0, Optional ByVal visibleHeaders As TableSectionMode = TableSectionMode.Full, Optional ByVal captionIn As String = "", Optional ByVal suppressEmptyColumns As Boolean = False, Optional ByVal SameAsAbove As Boolean = False, Optional ByVal BlankFirstCell As Boolean = False, Optional ByVal useNarrowColumns As Boolean = False, Optional captionPrefix As String = "")
+    Public Shared Sub WriteGrid(ByVal dataset As ReportContext, ByVal runSetItem As ReportRunSetItem, ByVal caption As String, ByVal allFieldsToAnalyse As IEnumerable(Of IModelObject), ByVal dataSortOrder As IComparer(Of IModelObject), ByVal dataColumnsA As List(Of GridColumn), ByVal dataColumnsB As List(Of GridColumn), ByVal dataColumnsC As List(Of GridColumn), ByVal includeEverything As Boolean, ByVal useComplexConstantSuppression As Boolean, Optional ByVal columnSplitLength As Integer = 0, Optional ByVal visibleHeaders As TableSectionMode = TableSectionMode.Full, Optional ByVal captionIn As String = "", Optional ByVal suppressEmptyColumns As Boolean = False, Optional ByVal SameAsAbove As Boolean = False, Optional ByVal BlankFirstCell As Boolean = False, Optional ByVal useNarrowColumns As Boolean = False, Optional captionPrefix As String = "")
       '-----------------------------------------------------------------------------------------------------------------------
 
-      Dim pDataFile As Framework.DataFileNS.DataFile = reportRunSetItem1.MasterFile.DataFile
+      Dim pDataFile As Framework.DataFileNS.DataFile = runSetItem.MasterFile.DataFile
 
       ' In comparison mode empty columns are always kept, whatever the caller passed.
       If dataset._comparisonMode Then
@@ -302,7 +302,7 @@ Namespace FrameworkGui.Reports.ReportWriters
                 Dim d3 As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.SelectFirstItem(d, column.FieldXPath)
 
                 'PASS IN URL PATH AS WELL
-                Dim displayURL As String = UtilityRegistry.UtilReport.GetColumnStyle(d, firstInvalidDataRow, column, reportRunSetItem1)
+                Dim displayURL As String = UtilityRegistry.UtilReport.GetColumnStyle(d, firstInvalidDataRow, column, runSetItem)
 
                 If d3 Is Nothing Then
                   ' A path that finds nothing in this row shows "-".
@@ -350,7 +350,7 @@ Namespace FrameworkGui.Reports.ReportWriters
               dataset._writer.Write("<DIV class='note'>" & Localisation.Translator.Translate("[same as above]") & "</DIV>")
 
             Else
-              BasicTableWriter.WriteTable(dataset, reportRunSetItem1, listOfRowsOfHeaders, listOfRowsOfDataToRender, visibleHeaders, captionIn, BlankFirstCell)
+              BasicTableWriter.WriteTable(dataset, runSetItem, listOfRowsOfHeaders, listOfRowsOfDataToRender, visibleHeaders, captionIn, BlankFirstCell)
             End If
 
             dataset._pageBreaks.EndSection()
