@@ -49,20 +49,20 @@ Public Class frmCopyPasteAll
             Do While Not (stringReader.ReadLine() Is Nothing)
                 screenLineCount += 1
             Loop
-            Dim stringReader1 As IO.StringReader = New IO.StringReader(savedClipboard)
+            Dim clipboardReader As IO.StringReader = New IO.StringReader(savedClipboard)
             Try
                 ' Blocks are matched to demand sets by position, not by the "DEMAND SET:" name, so
                 ' the sets must come in the same order as when copied.
                 For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(_dataFile.Data.DemandSets.DemandSet, Nothing)
                     Dim blockText As String = ""
-                    stringReader1.ReadLine()
-                    stringReader1.ReadLine()
+                    clipboardReader.ReadLine()
+                    clipboardReader.ReadLine()
                     For lineNumber As Integer = 1 To screenLineCount
-                        blockText = blockText & stringReader1.ReadLine() & vbCrLf
+                        blockText = blockText & clipboardReader.ReadLine() & vbCrLf
                     Next
-                    stringReader1.ReadLine()
-                    stringReader1.ReadLine()
-                    stringReader1.ReadLine()
+                    clipboardReader.ReadLine()
+                    clipboardReader.ReadLine()
+                    clipboardReader.ReadLine()
                     If blockText = "" Then
                         MsgBox(Localisation.Translator.Translate("Some or all data cannot be pasted because the number of rows is unexpected.  Make sure that the format of data being pasted is in exactly the same format as data originally copied from the screen."), MsgBoxStyle.Exclamation, Nothing)
                         Exit For
@@ -167,19 +167,19 @@ Public Class frmCopyPasteAll
             Do While Not (stringReader.ReadLine() Is Nothing)
                 screenLineCount += 1
             Loop
-            Dim stringReader1 As IO.StringReader = New IO.StringReader(savedClipboard)
+            Dim clipboardReader As IO.StringReader = New IO.StringReader(savedClipboard)
             Try
                 Dim numberOfTimeSegments As Integer = _dataFile.TimeSegmentManager.NumberOfTimeSegments
                 For i As Integer = 1 To numberOfTimeSegments
                     Dim blockText As String = ""
-                    stringReader1.ReadLine()
-                    stringReader1.ReadLine()
+                    clipboardReader.ReadLine()
+                    clipboardReader.ReadLine()
                     For lineNumber As Integer = 1 To screenLineCount
-                        blockText = blockText & stringReader1.ReadLine() & vbCrLf
+                        blockText = blockText & clipboardReader.ReadLine() & vbCrLf
                     Next
-                    stringReader1.ReadLine()
-                    stringReader1.ReadLine()
-                    stringReader1.ReadLine()
+                    clipboardReader.ReadLine()
+                    clipboardReader.ReadLine()
+                    clipboardReader.ReadLine()
                     If blockText = "" Then
                         MsgBox(Localisation.Translator.Translate("Some or all data cannot be pasted because the number of rows is unexpected.  Make sure that the format of data being pasted is in exactly the same format as data originally copied from the screen."), MsgBoxStyle.Exclamation, Nothing)
                         Exit For
@@ -295,27 +295,27 @@ Public Class frmCopyPasteAll
                     Loop
                     itemLineCounts.Add(lineCount)
                 Next
-                Dim stringReader2 As IO.StringReader = New IO.StringReader(clipboardText)
+                Dim clipboardReader As IO.StringReader = New IO.StringReader(clipboardText)
                 ' Skip the row of demand set headers and the two blank rows written under it.
-                stringReader2.ReadLine()
-                stringReader2.ReadLine()
-                stringReader2.ReadLine()
+                clipboardReader.ReadLine()
+                clipboardReader.ReadLine()
+                clipboardReader.ReadLine()
                 Dim timeSegment As Integer = 1
                 Do
                     Dim setRows As Dictionary(Of Integer, String) = New Dictionary(Of Integer, String)()
                     ' Each segment block starts with its name line and a blank line.
-                    stringReader2.ReadLine()
-                    stringReader2.ReadLine()
+                    clipboardReader.ReadLine()
+                    clipboardReader.ReadLine()
 
                     For i As Integer = 0 To Me._activeForm.NumberOfItemsForCopyPaste - 1
                         If (Me._activeForm.FormDataHasDescription) Then
-                            stringReader2.ReadLine()
-                            stringReader2.ReadLine()
+                            clipboardReader.ReadLine()
+                            clipboardReader.ReadLine()
                         End If
 
                         Dim itemLineCount As Integer = itemLineCounts(i)
                         For j As Integer = 1 To itemLineCount
-                            Dim clipboardRow As String = stringReader2.ReadLine()
+                            Dim clipboardRow As String = clipboardReader.ReadLine()
 
                             ' Running out of clipboard lines is the only way out of this loop. A
                             ' segment cut short here is dropped, because pasting only happens
@@ -351,9 +351,9 @@ Public Class frmCopyPasteAll
                             Next
                         Next
                     Next
-                    stringReader2.ReadLine()
-                    stringReader2.ReadLine()
-                    stringReader2.ReadLine()
+                    clipboardReader.ReadLine()
+                    clipboardReader.ReadLine()
+                    clipboardReader.ReadLine()
                     For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(_dataFile.Data.DemandSets.DemandSet, Nothing)
                         _dataFile.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
                         _dataFile.RaiseRefresh(False, Me)
