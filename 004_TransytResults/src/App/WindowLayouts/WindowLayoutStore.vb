@@ -24,9 +24,9 @@ Friend Class WindowLayoutStore
 	Public ReadOnly Property Layouts() As ICollection(Of WindowLayout)
 		Get
 			Dim result As New List(Of WindowLayout)
-			For Each xmlNode2 As XmlNode In layoutsDocument.SelectNodes("Layouts/Layout")
-				Dim innerText As String = xmlNode2.SelectSingleNode("Name").InnerText
-				Dim node As XmlNode = xmlNode2.SelectSingleNode("Default")
+			For Each layoutNode As XmlNode In layoutsDocument.SelectNodes("Layouts/Layout")
+				Dim innerText As String = layoutNode.SelectSingleNode("Name").InnerText
+				Dim node As XmlNode = layoutNode.SelectSingleNode("Default")
 				Dim flag As Boolean = XmlHelpers.UtilXmlIO.ReadBoolean(node)
 				result.Add(New WindowLayout(innerText, flag))
 			Next
@@ -68,8 +68,8 @@ Friend Class WindowLayoutStore
 		If xmlNode.SelectSingleNode("Default").InnerText = "true" Then
 			xmlNode.SelectSingleNode("Default").InnerText = "false"
 		Else
-			For Each xmlNode2 As XmlNode In layoutsDocument.SelectNodes("Layouts/Layout[Default='true']")
-				xmlNode2.SelectSingleNode("Default").InnerText = "false"
+			For Each defaultLayoutNode As XmlNode In layoutsDocument.SelectNodes("Layouts/Layout[Default='true']")
+				defaultLayoutNode.SelectSingleNode("Default").InnerText = "false"
 			Next
 			xmlNode.SelectSingleNode("Default").InnerText = "true"
 		End If
@@ -127,11 +127,11 @@ Friend Class WindowLayoutStore
 			Throw New Exception(String.Format(Translator.Translate("Invalid Layout name ""{0}"", ensure it is not longer than {1} characters and is longer than 0 after special characters are removed."), newName, 50))
 		End If
 		Dim xmlNode As XmlNode = layoutsDocument.SelectSingleNode(String.Format("Layouts/Layout[Name='{0}']", oldName))
-		Dim xmlNode2 As XmlNode = layoutsDocument.SelectSingleNode(String.Format("Layouts/Layout[Name='{0}']", newName))
+		Dim existingNode As XmlNode = layoutsDocument.SelectSingleNode(String.Format("Layouts/Layout[Name='{0}']", newName))
 		If xmlNode Is Nothing Then
 			Throw New Exception(Translator.Translate("Missing Window Layout"))
 		End If
-		If Not xmlNode2 Is Nothing Then
+		If Not existingNode Is Nothing Then
 			Throw New Exception(Translator.Translate("Duplicate Layout Name"))
 		End If
 		xmlNode.SelectSingleNode("Name").InnerText = newName
