@@ -71,8 +71,8 @@ Public Class NormalHighlighter
             If Not keptItems.Contains(viewArm) Then dimmedItems.Add(viewArm)
             For Each viewStream As ViewObjectTrafficStream In viewArm.TrafficStreams
                 If Not keptItems.Contains(viewStream) Then dimmedItems.Add(viewStream)
-                For Each viewObjectConnectedStream2 As ViewObjectConnectedStream In viewStream.Upstreams.Values()
-                    If Not keptItems.Contains(viewObjectConnectedStream2) Then dimmedItems.Add(viewObjectConnectedStream2)
+                For Each upstream As ViewObjectConnectedStream In viewStream.Upstreams.Values()
+                    If Not keptItems.Contains(upstream) Then dimmedItems.Add(upstream)
                 Next
             Next
         Next
@@ -98,11 +98,11 @@ Public Class NormalHighlighter
             End If
         Next
 
-        For Each viewObjectLocalMatrix2 As ViewObjectLocalMatrix In isolatedView.OdMatrices
+        For Each odMatrix As ViewObjectLocalMatrix In isolatedView.OdMatrices
             ' A matrix is dimmed only when none of its locations is kept. An empty matrix is
             ' always dimmed, since the flag stays True.
             Dim flag As Boolean = True
-            For Each locationEntry As KeyValuePair(Of String, ViewObjectLocalLocation) In viewObjectLocalMatrix2.locations
+            For Each locationEntry As KeyValuePair(Of String, ViewObjectLocalLocation) In odMatrix.locations
                 If Not keptItems.Contains(locationEntry.Value) Then
                     dimmedItems.Add(locationEntry.Value)
                 Else
@@ -110,7 +110,7 @@ Public Class NormalHighlighter
                 End If
             Next
 
-            If flag Then dimmedItems.Add(viewObjectLocalMatrix2)
+            If flag Then dimmedItems.Add(odMatrix)
         Next
 
         Return dimmedItems
