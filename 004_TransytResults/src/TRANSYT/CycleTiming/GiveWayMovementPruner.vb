@@ -48,12 +48,12 @@ Friend Class GiveWayMovementPruner
             End If
         Next
 
-        For Each movement1 As Movement In lst.Values
-            stream.GiveWayData.Movements.Remove(movement1)
+        For Each unmatchedMovement As Movement In lst.Values
+            stream.GiveWayData.Movements.Remove(unmatchedMovement)
         Next
 
-        For Each movement2 As Movement In movements
-            stream.GiveWayData.Movements.Remove(movement2)
+        For Each duplicateMovement As Movement In movements
+            stream.GiveWayData.Movements.Remove(duplicateMovement)
         Next
 
         For Each trafficStreamId As String In strs
