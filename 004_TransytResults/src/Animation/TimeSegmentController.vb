@@ -80,13 +80,13 @@ Public Class TimeSegmentController
         If timesegment = 0 Then
             Return Translator.Translate("Summary")
         End If
-        Dim dateTime1 As DateTime = startTime.AddMinutes(segmentLength.minute * (timesegment - 1))
-        Dim dateTime2 As DateTime = startTime.AddMinutes(segmentLength.minute * (timesegment - 0))
+        Dim segmentStart As DateTime = startTime.AddMinutes(segmentLength.minute * (timesegment - 1))
+        Dim segmentEnd As DateTime = startTime.AddMinutes(segmentLength.minute * (timesegment - 0))
 
         If drawInStep Then
-            Return String.Format(Translator.Translate("{0:HH:mm} - {1:HH:mm}"), dateTime1, dateTime2)
+            Return String.Format(Translator.Translate("{0:HH:mm} - {1:HH:mm}"), segmentStart, segmentEnd)
         Else
-            Return String.Format(Translator.Translate("{0:HH:mm}-{1:HH:mm}"), dateTime1, dateTime2)
+            Return String.Format(Translator.Translate("{0:HH:mm}-{1:HH:mm}"), segmentStart, segmentEnd)
         End If
     End Function
 
