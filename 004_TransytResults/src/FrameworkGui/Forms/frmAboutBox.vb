@@ -235,19 +235,19 @@ Partial Friend Class frmAboutBox
         ' (517,256) and (0,256).
         Dim objSizeF As SizeF = New SizeF(diameter + diameter, _
                       diameter + diameter)
-        Dim rectangleF2 As RectangleF = New RectangleF(rectangleF.Location, _
+        Dim cornerRect As RectangleF = New RectangleF(rectangleF.Location, _
                                                        objSizeF)
         Dim obj_GraphicsPath As GraphicsPath = New GraphicsPath
         obj_GraphicsPath.StartFigure()
         ' Arcs are added clockwise from the top-left corner, starting at 180 degrees. CloseFigure
         ' then joins the last arc back to the first.
-        obj_GraphicsPath.AddArc(rectangleF2, 180, 90)
-        rectangleF2.X = rectangleF.Right - objSizeF.Width
-        obj_GraphicsPath.AddArc(rectangleF2, 270, 90)
-        rectangleF2.Y = rectangleF.Bottom - objSizeF.Height
-        obj_GraphicsPath.AddArc(rectangleF2, 0, 90)
-        rectangleF2.X = rectangleF.Left
-        obj_GraphicsPath.AddArc(rectangleF2, 90, 90)
+        obj_GraphicsPath.AddArc(cornerRect, 180, 90)
+        cornerRect.X = rectangleF.Right - objSizeF.Width
+        obj_GraphicsPath.AddArc(cornerRect, 270, 90)
+        cornerRect.Y = rectangleF.Bottom - objSizeF.Height
+        obj_GraphicsPath.AddArc(cornerRect, 0, 90)
+        cornerRect.X = rectangleF.Left
+        obj_GraphicsPath.AddArc(cornerRect, 90, 90)
         obj_GraphicsPath.CloseFigure()
         Return New Region(obj_GraphicsPath)
     End Function

@@ -234,10 +234,10 @@ Namespace FrameworkGui.Reports
 
             writer.Write("</html>")
 
-            For Each keyValuePair2 As KeyValuePair(Of ReportGeneration.EnumReportImageFormat, System.IO.TextWriter) In writer.GetTextWriters()
-                Dim body As HtmlBuffer = New HtmlBuffer(keyValuePair2.Value.ToString)
-                keyValuePair2.Value.Close()
-                Dim text As String = Me.GetReportFullPath(keyValuePair2.Key)
+            For Each formatWriter As KeyValuePair(Of ReportGeneration.EnumReportImageFormat, System.IO.TextWriter) In writer.GetTextWriters()
+                Dim body As HtmlBuffer = New HtmlBuffer(formatWriter.Value.ToString)
+                formatWriter.Value.Close()
+                Dim text As String = Me.GetReportFullPath(formatWriter.Key)
                 context._fileHelper.RegisterFile(text)
 
                 ' let interface have loads of time to write so

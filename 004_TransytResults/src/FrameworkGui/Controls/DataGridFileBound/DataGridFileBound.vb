@@ -175,8 +175,8 @@ Partial Public Class DataGridFileBound
     Private Sub ShowRowContextMenu(ByVal node As IModelObject, ByVal mouseArgs As MouseEventArgs)
         Dim toolStripItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_Add")
         Dim addNewItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_AddNew")
-        Dim toolStripItem2 As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_Del")
-        Me.ConfigureRowMenuItems(node, toolStripItem, addNewItem, toolStripItem2)
+        Dim deleteItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_Del")
+        Me.ConfigureRowMenuItems(node, toolStripItem, addNewItem, deleteItem)
 
         Me._contextMenuRowHeader.Show(CType(Me._datagridview, Windows.Forms.Control), mouseArgs.X, mouseArgs.Y)
 

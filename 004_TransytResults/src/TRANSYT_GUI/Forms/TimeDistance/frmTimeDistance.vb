@@ -523,9 +523,9 @@ Public Class frmTimeDistance
         Dim rectangle As Rectangle
         rectangle = e.MarginBounds
 
-        Dim rectangle2 As Rectangle = e.MarginBounds
+        Dim printArea As Rectangle = e.MarginBounds
         ' The graph is drawn within the margins, as a picture.
-        App.FileLoading.PrintHelper.DrawAsPicture(e.Graphics, rectangle2, AddressOf Me.ctlGraph.RenderToArea)
+        App.FileLoading.PrintHelper.DrawAsPicture(e.Graphics, printArea, AddressOf Me.ctlGraph.RenderToArea)
 
     End Sub
 
