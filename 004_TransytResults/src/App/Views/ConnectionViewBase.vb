@@ -118,11 +118,11 @@ Friend MustInherit Class ConnectionViewBase
             If (Not (endPos = Me.cachedEndPosition)) Then Me.UpdateCollisionBounds()
 
             Dim bendWidth1 As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.LocationConnectorWidth.Value
-            Dim colour1 As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.LocationConnectorColour.Value
+            Dim connectorColour As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.LocationConnectorColour.Value
             If (Me.HasState(1)) Then
-                colour1 = colour1.BlendWithWhite()
+                connectorColour = connectorColour.BlendWithWhite()
             End If
-            colour1.ApplyGlColorWithAlpha(1)
+            connectorColour.ApplyGlColorWithAlpha(1)
 
             Dim down As Vector3D = (endPos - startPos).Cross(New Vector3D(0, 0, 1)).Normalized()
             ' The band is bendWidth1 wide, centred on the line with half the width on each side.

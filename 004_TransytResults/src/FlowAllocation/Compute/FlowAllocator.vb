@@ -43,8 +43,8 @@ Namespace FlowAllocation.Compute
             For Each location As AllocationNetwork.Location In locations
                 ' A duplicate location makes Add throw an ArgumentException.
                 dictionary.Add(location, New Dictionary(Of AllocationNetwork.Location, List(Of IPathAllocation)))
-                For Each location2 As AllocationNetwork.Location In locations
-                    dictionary(location).Add(location2, New List(Of IPathAllocation))
+                For Each otherLocation As AllocationNetwork.Location In locations
+                    dictionary(location).Add(otherLocation, New List(Of IPathAllocation))
                 Next
             Next
 
