@@ -143,7 +143,7 @@ Friend Class frmNetconFlythroughs
     ''' <summary>
     ''' This handles the Pause button. It toggles pause in both recording and playback.
     ''' </summary>
-    Private Sub cmdStopRecording_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPause.Click
+    Private Sub cmdPause_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPause.Click
         Me.Paused = Not (Me.Paused)
         Me.RefreshControls()
     End Sub
