@@ -53,6 +53,19 @@ Public Class ReportTests
         End Using
     End Function
 
+    ''' <summary>
+    ''' The summary's Data Errors and Warnings table shows an error's problem text as its words: a traffic
+    ''' stream naming a controller stream with an ampersand in its name reads so on the page, not as markup.
+    ''' </summary>
+    <Fact> Public Sub ReportDataErrorsTableShowsTheProblemTextAsWords()
+        RunNetwork.Load()
+        Dim file As New DataFileTransyt(True)
+        file.TransytData.Network.GetAllTrafficStreams().First().Signals.ControllerStream.Value = "A&B"
+        file.TransytData.Options.Reporting.ReportSections.ReportSummary.Value = True
+
+        Assert.Contains("Controller Stream A&amp;B is missing.", WriteReport(file))
+    End Sub
+
     ''' <summary>A new file's report with the reporting options as they start: its signals section holds no table.</summary>
     <Fact> Public Sub ReportOfNewFileWithTheStartingOptionsIsWritten()
         RunNetwork.Load()

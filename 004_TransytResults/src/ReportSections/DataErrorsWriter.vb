@@ -37,7 +37,7 @@ Friend Class DataErrorsWriter
       sReturn &= "<td>" & validationIssue.Severity & "</td>"
       sReturn &= "<td style='text-align:left'>" & DataErrorsWriter.WriteButWalkCorrect(validationIssue.Area) & "</td>"
       sReturn &= "<td style='text-align:left'>" & DataErrorsWriter.WriteButWalkCorrect(validationIssue.Item) & "</td>"
-      sReturn &= "<td style='text-align:left'>" & validationIssue.Problem & "</td>"
+      sReturn &= "<td style='text-align:left'>" & App.Base.UtilityRegistry.UtilReport.XmlEscape(validationIssue.Problem) & "</td>"
       sReturn &= "</tr>"
     Next
 
