@@ -34,4 +34,25 @@ Public Class CompareReportTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' A compare report against two files, the first refused by validation (a stream naming a controller stream it
+    ''' lacks) and the last fine, says the compare file could not be run and writes no results for the set.
+    ''' </summary>
+    <Fact> Public Sub CompareReportWithAnEarlierCompareFileRefusedSaysSo()
+        RunNetwork.Load()
+        Dim basis As New DataFileTransyt(True)
+        Dim refused As New DataFileTransyt(True)
+        refused.TransytData.Network.GetAllTrafficStreams().First().Signals.ControllerStream.Value = "9"
+        basis.TransytData.Options.Reporting.ReportSections.ReportOutput.NetworkResultSummary.Value = True
+        Dim group As New ComparisonGroup(New ComparisonFile(basis, Drawing.Color.DarkBlue, Nothing, Nothing), New List(Of ComparisonFile) From {New ComparisonFile(refused, Drawing.Color.Red, Nothing, Nothing), New ComparisonFile(New DataFileTransyt(True), Drawing.Color.Green, Nothing, Nothing)})
+        Dim report As FrameworkGui.Reports.Report = Global.App.Base.UtilityRegistry.UtilReport.CreateReport(basis)
+        report.ProcessDataFile(basis)
+        Assert.True(report.CreateReportFolder(basis))
+        Using runSet As RunSetBuilder = RunSetBuilder.BuildRunSets(group, False, Global.App.Base.UtilityRegistry.UtilReport.GetScope() = Global.App.Base.ReportProviderBase.ReportScope.Unscoped)
+            Assert.True(report.RunWithProgress(runSet, False).Succeeded)
+        End Using
+
+        Assert.Contains("Unable to run analysis set for compare data file.", IO.File.ReadAllText(report.GetReportFullPath(report.GetImageFormat(basis))))
+    End Sub
+
 End Class

@@ -404,7 +404,7 @@ Namespace FrameworkGui.Reports
 
                 For Each comparison As FileSetPair In reportRunSet.CompareFiles
                     comparison.SwitchToSets()
-                    BlnOK2 = ValidateDataFile(comparison.DataFile)
+                    BlnOK2 = BlnOK2 And ValidateDataFile(comparison.DataFile)
                     If BlnOK2 AndAlso UtilityRegistry.UtilReport.NeedsResultsRefresh(runSet, comparison.DataFile) Then
                         writer.Start(String.Format("Running comparison set '{0}', '{1}'", reportRunSet.MasterFile.AnalysisSet.Name.Value, reportRunSet.MasterFile.DemandSet.Name.Value), False)
                         BlnOK2 = BlnOK2 And comparison.DataFile.Runner.Execute(True, ModelRunner.RunMode.Background, False, writer, True)
@@ -463,7 +463,7 @@ Namespace FrameworkGui.Reports
             For Each comparison As FileSetPair In reportRunSet.CompareFiles
                 writer.Start("Running model for comparison file(s)", False)
                 comparison.SwitchToSets()
-                BlnOK2 = ValidateDataFile(comparison.DataFile)
+                BlnOK2 = BlnOK2 And ValidateDataFile(comparison.DataFile)
                 If BlnOK2 AndAlso UtilityRegistry.UtilReport.NeedsResultsRefresh(runSet, comparison.DataFile) Then
                     comparison.DataFile.RefreshSystem(True, Me, False)
                     BlnOK2 = BlnOK2 And comparison.DataFile.Runner.Execute(True, ModelRunner.RunMode.Background, False, writer, True)
