@@ -1,6 +1,7 @@
 Imports TRANSYT.DataFileNS
 Imports ReportOutput
 Imports App.RunSets
+Imports FrameworkGui.Reports.ReportWriters
 
 Public Class ReportTests
 
@@ -64,6 +65,21 @@ Public Class ReportTests
         file.TransytData.Options.Reporting.ReportSections.ReportSummary.Value = True
 
         Assert.Contains("Controller Stream A&amp;B is missing.", WriteReport(file))
+    End Sub
+
+    ''' <summary>A table written in two parts, opened with its headings and then finished with its body, holds its heading row once.</summary>
+    <Fact> Public Sub ReportTableWrittenInTwoPartsHoldsItsHeadingRowOnce()
+        RunNetwork.Load()
+        Dim context As New ReportContext(New OpenReport().CreateWriter().CloneEmpty(), New TimeSegmentOptions(True, True), New ReportFileTracker(IO.Path.GetTempPath(), IO.Path.Combine(IO.Path.GetTempPath(), "test_")), False)
+        Dim rows = Function(text As String, type As BasicTableWriter.CellItemBase.CellItemType) New List(Of List(Of BasicTableWriter.CellItemBase)) From {New List(Of BasicTableWriter.CellItemBase) From {New BasicTableWriter.BasicTableCellItemText(text, type)}}
+        Dim headings = rows("Stream", BasicTableWriter.CellItemBase.CellItemType.ColumnTitle)
+
+        BasicTableWriter.WriteTable(context, Nothing, headings, rows("1", BasicTableWriter.CellItemBase.CellItemType.Standard), BasicTableWriter.TableSectionMode.HeaderOpen)
+        BasicTableWriter.WriteTable(context, Nothing, headings, rows("2", BasicTableWriter.CellItemBase.CellItemType.Standard), BasicTableWriter.TableSectionMode.BodyClose)
+
+        Dim html As String = context._writer.GetTextWriters().Values.First().ToString()
+        Assert.Equal(1, Text.RegularExpressions.Regex.Matches(html, ">Stream</td>").Count)
+        Assert.EndsWith(">2</td></tr></table>", html)
     End Sub
 
     ''' <summary>A new file's report with the reporting options as they start: its signals section holds no table.</summary>

@@ -9,7 +9,7 @@ Namespace FrameworkGui.Reports.ReportWriters
 				If tableHeader <> "" Then writer._writer.Write(tableHeader)
 			End If
 
-			If (writeTableType = TableSectionMode.HeaderOpen) Or (writeTableType = TableSectionMode.Full) Or (writeTableType = TableSectionMode.HeaderRows) Or (writeTableType = TableSectionMode.BodyClose) Then
+			If (writeTableType = TableSectionMode.HeaderOpen) Or (writeTableType = TableSectionMode.Full) Or (writeTableType = TableSectionMode.HeaderRows) Then
 				For Each row In multiRunColumnHeadings
 					writer._writer.Write("<tr>")
 					WriteRow(writer, runSetItem, row, True, includeRunGuid)
