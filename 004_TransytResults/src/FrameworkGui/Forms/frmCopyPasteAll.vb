@@ -58,7 +58,7 @@ Public Class frmCopyPasteAll
                     clipboardReader.ReadLine()
                     clipboardReader.ReadLine()
                     For lineNumber As Integer = 1 To screenLineCount
-                        blockText = blockText & clipboardReader.ReadLine() & vbCrLf
+                        If clipboardReader.Peek() <> -1 Then blockText = blockText & clipboardReader.ReadLine() & vbCrLf
                     Next
                     clipboardReader.ReadLine()
                     clipboardReader.ReadLine()
@@ -175,7 +175,7 @@ Public Class frmCopyPasteAll
                     clipboardReader.ReadLine()
                     clipboardReader.ReadLine()
                     For lineNumber As Integer = 1 To screenLineCount
-                        blockText = blockText & clipboardReader.ReadLine() & vbCrLf
+                        If clipboardReader.Peek() <> -1 Then blockText = blockText & clipboardReader.ReadLine() & vbCrLf
                     Next
                     clipboardReader.ReadLine()
                     clipboardReader.ReadLine()
