@@ -49,6 +49,27 @@ Public Class OdEntryFlowTests
     End Sub
 
     ''' <summary>
+    ''' A path that carries no flow in the segment (its calculated flows cleared after the run)
+    ''' averages to its length, which its normal, bus and tram traffic each see, not that length once
+    ''' per vehicle type.
+    ''' </summary>
+    <Fact>
+    Public Sub APathWithNoFlowAveragesToItsLength()
+        ProgramServices.Start()
+        Dim file As New DataFileTransyt(True)
+        TypeAndRun(file, 300, 20, 10)
+        Dim matrix As ODMatrix = file.TransytData.Network.ODMatrices.ODMatrixs.Single()
+        Dim path As ODMatrixPathsPath = matrix.Paths.Paths.First()
+        For Each vehicleType In App.TransytHelpers.VehicleTypeHelper.AllVehicleTypes()
+            path.FlowsAndResultss(1).SetCalculatedFlow(vehicleType, Cpdm.Units.FlowRate.Zero)
+        Next
+
+        Dim length As Double = FlareCalculation.PathAverages.SumDistance(1, file(1), path, TRANSYTDataModel.Utilities.VehicleType.Kind0)
+        Assert.True(length > 0)
+        Assert.Equal(length, FlareCalculation.PathAverages.GetAverageDistance(1, file(1), matrix, path, Nothing).metre, 3)
+    End Sub
+
+    ''' <summary>
     ''' With the network's vehicle-in-service type Automatic, the allocation counts the vehicles of
     ''' an unsignalled, unrestricted give-way stream as in service, and those of a signalled one not.
     ''' </summary>

@@ -91,8 +91,8 @@ Friend Class PathAverages
 
     ''' <summary>
     ''' Uses the same weighting as GetAverageJourneyTime. With zero total flow it returns the plain
-    ''' sum of the per-type distances instead of 0; for example, two types each seeing 500 m give
-    ''' 1000 m.
+    ''' mean of the per-type distances of the types whose links are found instead of 0; for
+    ''' example, two types each seeing 500 m give 500 m.
     ''' </summary>
     Public Shared Function GetAverageDistance(ByVal timeSegmentIndex As Integer, ByVal network As INetwork, ByVal odMatrix As Datamodel.ODMatrix, _
                                                AimsunPath As Datamodel.ODMatrixPathsPath, _
@@ -101,6 +101,7 @@ Friend Class PathAverages
         Dim SEGsum As Double = 0
         Dim PCUHoursum As Double = 0
         Dim sum As Double = 0
+        Dim typesWithLinks As Integer = 0
 
         'SUMPRODUCT(pcuhourmatrix, distancematrix) / SUMPRODUCT(pcuhourmatrix, number(true))
 
@@ -111,6 +112,7 @@ Friend Class PathAverages
             Distance = SumDistance(timeSegmentIndex, network, AimsunPath, VehicleType)
             SEGsum += Distance * PathPcuHour
             sum += Distance
+            If Distance > 0 Then typesWithLinks += 1
             PCUHoursum += PathPcuHour
         Next
 
@@ -118,7 +120,7 @@ Friend Class PathAverages
         If Not PCUHoursum = 0 Then
             meanstops = New UnitDistance(SEGsum / PCUHoursum, Phase.Metre)
         Else
-            meanstops = New UnitDistance(sum, Phase.Metre)
+            meanstops = New UnitDistance(sum / Math.Max(typesWithLinks, 1), Phase.Metre)
         End If
 
         Return meanstops
