@@ -81,7 +81,7 @@ Public Class PdmFlareController
             Else
                 For Each innerFlare As VbFlareInternal In flare.Downstreams
                     If innerFlare.IsBlockedWithDemand(previous) Then blocked = True
-                    If (flare.IsQueueEmpty(previous)) Then
+                    If (innerFlare.IsQueueEmpty(previous)) Then
                         empty = True
                     End If
                 Next
