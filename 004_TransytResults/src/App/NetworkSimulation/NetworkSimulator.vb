@@ -774,12 +774,14 @@ Public Class NetworkSimulator
                     stopline.InitializeRun()
                     If stopline.InputData._isGiveway Then
                         For Each link As StoplineBase In stopline.links
-                            For Each conflict As GivewayConflict In link.GivewayData.Conflicts
-                                If conflict.GivewayLink.StoplineVbmixed.InputData._modelType <> SideKind.Mixed Then
-                                    conflict.GivewayLink.StoplineVbmixed.InitializeRun()
-                                End If
+                            If link.GivewayData IsNot Nothing Then
+                                For Each conflict As GivewayConflict In link.GivewayData.Conflicts
+                                    If conflict.GivewayLink.StoplineVbmixed.InputData._modelType <> SideKind.Mixed Then
+                                        conflict.GivewayLink.StoplineVbmixed.InitializeRun()
+                                    End If
 
-                            Next
+                                Next
+                            End If
                         Next
                     End If
                 End If
