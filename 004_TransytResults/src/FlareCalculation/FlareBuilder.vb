@@ -192,7 +192,7 @@ Friend Class FlareBuilder
                             Throw New InvalidOperationException("A stopline timesegment result cannot be both a PDM and a CTM result item")
                         End If
                     ElseIf (Not thisCtmStoplineTimeSegment Is Nothing) Then
-                        If Not Stopline Is lead Then
+                        If Stopline Is lead Then
                             ' Also overwritten at each qualifying step; the last assignment wins.
                             practicalReserveCapacity = thisCtmStoplineTimeSegment.AmountOfEffectiveGreen.second
                         End If
