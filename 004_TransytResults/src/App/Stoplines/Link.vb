@@ -543,15 +543,16 @@ Namespace App.CellTransmission
         End Sub
 
         ''' <summary>
-        ''' Timestep 0 yields Occupancy.Zero only while NumberOfCyclesSimulated is 0. Later
-        ''' cycles read the stored cell queue.
+        ''' Reads the cell queue stored at the timestep before, wrapped so timestep 0 reads the
+        ''' cycle's last step. Timestep 0 yields Occupancy.Zero only while NumberOfCyclesSimulated
+        ''' is 0.
         ''' </summary>
         Public Function GetCellQueue(ByVal timestep As Integer, ByVal cell As Integer) As Occupancy
-            ModuloWrapper.WrapIntoRange((timestep - 1), Me._network.InputData.TimeSteps)
+            Dim previous As Integer = ModuloWrapper.WrapIntoRange((timestep - 1), Me._network.InputData.TimeSteps)
             If ((timestep = CInt(0)) And (Me._network.NumberOfCyclesSimulated = 0)) Then
                 Return Occupancy.Zero
             End If
-            Return New Occupancy(Me._cellStates(timestep)._cells(cell).ResultQueue)
+            Return New Occupancy(Me._cellStates(previous)._cells(cell).ResultQueue)
         End Function
 
         ''' <summary>
