@@ -600,6 +600,43 @@ Public Class DiagramWindowTests
         IO.File.Delete(path)
     End Sub
 
+    <Fact>
+    Public Sub BackdropDraggedInBackdropModeRefreshesTheFileOnRelease()
+        Dim data = _window.Diagram.NetconDataTransyt
+        Dim modify = Global.Utilities.DataModelUtilities.UtilDataModelModification
+        ' As the options window's Add button adds one, around the centre of the view.
+        Dim background = modify.CreateChildNode(Of TransytResults.NetconBackground)(_window.File.TransytData.Netcon.Backgrounds)
+        Using picture As New Drawing.Bitmap(2, 2), stream As New IO.MemoryStream()
+            picture.Save(stream, Drawing.Imaging.ImageFormat.Png)
+            background.Image.Value = Convert.ToBase64String(stream.ToArray())
+        End Using
+        background.Description.Value = "backdrop-drag-test"
+        Dim centre = data.Camera.Position - data.Camera.LookAt * (data.Camera.Position.z / data.Camera.LookAt.z)
+        background.Start.Value = New Framework.GenericClasses.Geometry.Vector3D(centre.x - 5000, centre.y - 5000, 0)
+        background.[End].Value = New Framework.GenericClasses.Geometry.Vector3D(centre.x + 5000, centre.y + 5000, 0)
+        modify.AttachNode(_window.File, background, True)
+        _window.File.DiagramDataTransyt.NotifyChanged(True, Nothing)
+        _window.Diagram.OpenGlControl.Render()
+        data.NetconModes.CurrentMode = data.NetconModes.GetMode("BACKDROP_SELECTION")
+        Dim start As Double = background.Start.Value.x
+        Dim refreshes As Integer = 0
+        Dim counter As Global.Framework.DataFileNS.DataFile.RefreshFileDataEndHandler = Sub(hard, sender) refreshes += 1
+
+        ' A press on the backdrop, a drag with the left button held, then the release.
+        Dim surface As System.Windows.Forms.Control = _window.Diagram.OpenGlControl.Controls.OfType(Of Panel)().First()
+        For Each mouse In {Tuple.Create("OnMouseDown", 300), Tuple.Create("OnMouseMove", 310), Tuple.Create("OnMouseMove", 340)}
+            GetType(System.Windows.Forms.Control).GetMethod(mouse.Item1, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(surface, {New MouseEventArgs(MouseButtons.Left, 1, mouse.Item2, 300, 0)})
+        Next
+        AddHandler _window.File.RefreshFileDataEnd, counter
+        GetType(System.Windows.Forms.Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(surface, {New MouseEventArgs(MouseButtons.Left, 1, 340, 300, 0)})
+        RemoveHandler _window.File.RefreshFileDataEnd, counter
+
+        data.NetconModes.CurrentMode = data.NetconModes.GetMode("SELECTION")
+        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNode(_window.File, background, True)
+        Assert.NotEqual(start, background.Start.Value.x)
+        Assert.Equal(1, refreshes)
+    End Sub
+
     Private Shared Function ExportSvg(ByVal diagram As frmNetcon) As String
         Dim path As String = IO.Path.GetTempFileName()
         Try

@@ -228,6 +228,7 @@ Namespace App.Netcon
                     ' Moves during the drag are only applied. This is the one place where they are
                     ' committed.
                     MoveRequest.CommitMoves(changeList)
+                    isTimerRunning = True
                 End If
                 Me._isDragging = False
 
