@@ -601,6 +601,27 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
+    Public Sub ThreeDModelWrittenWithDecimalPointsLoadsTheSameInACommaCulture()
+        Dim path As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(path,
+            "<COLLADA xmlns='http://www.collada.org/2005/11/COLLADASchema' version='1.4.1'>" &
+            "<library_effects><effect id='fx'><profile_COMMON><technique sid='c'><lambert><diffuse><color>1 0.5 0 1</color></diffuse></lambert></technique></profile_COMMON></effect></library_effects>" &
+            "<library_materials><material id='red'><instance_effect url='#fx'/></material></library_materials>" &
+            "<library_geometries><geometry id='g'><mesh><source id='p'><float_array id='pa' count='9'>0 0 0 10.5 0 0 0 10 5</float_array>" &
+            "<technique_common><accessor source='#pa' count='3' stride='3'/></technique_common></source>" &
+            "<vertices id='v'><input semantic='POSITION' source='#p'/></vertices>" &
+            "<triangles count='1' material='red'><input semantic='VERTEX' source='#v' offset='0'/><p>0 1 2</p></triangles></mesh></geometry></library_geometries>" &
+            "<library_visual_scenes><visual_scene id='s'><node id='n'><matrix>1 0 0 0.25 0 1 0 0 0 0 1 0 0 0 0 1</matrix><instance_geometry url='#g'/></node></visual_scene></library_visual_scenes></COLLADA>")
+        Try
+            ' The furthest corner along x, as the file gives it: 10.5 moved by 0.25.
+            Dim furthest As String = InCommaCulture(Function() DiagramRendering.ColladaSceneLoader.LoadTriangles(New IO.FileInfo(path)).Select(Function(t) Math.Max(t.Vertex1.x, Math.Max(t.Vertex2.x, t.Vertex3.x))).Single().ToString(Globalization.CultureInfo.InvariantCulture))
+            Assert.Equal("10.75", furthest)
+        Finally
+            IO.File.Delete(path)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub BackdropDraggedInBackdropModeRefreshesTheFileOnRelease()
         Dim data = _window.Diagram.NetconDataTransyt
         Dim modify = Global.Utilities.DataModelUtilities.UtilDataModelModification

@@ -1,6 +1,7 @@
 Option Explicit On
 
 Imports Framework.GenericClasses.Geometry
+Imports System.Globalization
 Imports System.Xml
 Imports App.Graphics
 Imports App.Utilities
@@ -93,7 +94,7 @@ Namespace DiagramRendering
                             Dim colourComponents() As String = colourNode.InnerText.Split(" "c)
                             ' Needs four space-separated components (red, green, blue, alpha);
                             ' fewer throws.
-                            effectColour = New Colour(CDbl(colourComponents(0)), CDbl(colourComponents(1)), CDbl(colourComponents(2)), CDbl(colourComponents(3)), Colour.ColourSpace.OpenGl)
+                            effectColour = New Colour(Double.Parse(colourComponents(0), CultureInfo.InvariantCulture), Double.Parse(colourComponents(1), CultureInfo.InvariantCulture), Double.Parse(colourComponents(2), CultureInfo.InvariantCulture), Double.Parse(colourComponents(3), CultureInfo.InvariantCulture), Colour.ColourSpace.OpenGl)
                         End If
 
                         Dim transparentNode As XmlNode = surfaceNode.SelectSingleNode("ns1:transparent", nsmgr)
@@ -167,10 +168,10 @@ Namespace DiagramRendering
                 ' The text lists 16 values; they are passed transposed, so each row of arguments
                 ' takes one column of the text, e.g. elements 0, 4, 8, 12.
                 Dim matrix As Matrix4 = New Matrix4( _
-                                                    CDbl(components(0)), CDbl(components(4)), CDbl(components(8)), CDbl(components(12)), _
-                                                    CDbl(components(1)), CDbl(components(5)), CDbl(components(9)), CDbl(components(13)), _
-                                                    CDbl(components(2)), CDbl(components(6)), CDbl(components(10)), CDbl(components(14)), _
-                                                    CDbl(components(3)), CDbl(components(7)), CDbl(components(11)), CDbl(components(15)) _
+                                                    Double.Parse(components(0), CultureInfo.InvariantCulture), Double.Parse(components(4), CultureInfo.InvariantCulture), Double.Parse(components(8), CultureInfo.InvariantCulture), Double.Parse(components(12), CultureInfo.InvariantCulture), _
+                                                    Double.Parse(components(1), CultureInfo.InvariantCulture), Double.Parse(components(5), CultureInfo.InvariantCulture), Double.Parse(components(9), CultureInfo.InvariantCulture), Double.Parse(components(13), CultureInfo.InvariantCulture), _
+                                                    Double.Parse(components(2), CultureInfo.InvariantCulture), Double.Parse(components(6), CultureInfo.InvariantCulture), Double.Parse(components(10), CultureInfo.InvariantCulture), Double.Parse(components(14), CultureInfo.InvariantCulture), _
+                                                    Double.Parse(components(3), CultureInfo.InvariantCulture), Double.Parse(components(7), CultureInfo.InvariantCulture), Double.Parse(components(11), CultureInfo.InvariantCulture), Double.Parse(components(15), CultureInfo.InvariantCulture) _
                                                 )
                 ' Inherited transform first, node's matrix second. Swapping the arguments changes
                 ' the result whenever the matrices do not commute.
@@ -225,15 +226,15 @@ Namespace DiagramRendering
                     For j As Integer = 0 To vertexValues.Count - 1 Step stride
                         Select Case stride
                             Case 3
-                                Dim x As Double = CDbl(vertexValues(j + 0))
-                                Dim y As Double = CDbl(vertexValues(j + 1))
-                                Dim z As Double = CDbl(vertexValues(j + 2))
+                                Dim x As Double = Double.Parse(vertexValues(j + 0), CultureInfo.InvariantCulture)
+                                Dim y As Double = Double.Parse(vertexValues(j + 1), CultureInfo.InvariantCulture)
+                                Dim z As Double = Double.Parse(vertexValues(j + 2), CultureInfo.InvariantCulture)
                                 Dim vertex As Vector3D = New Vector3D(x, y, z)
 
                                 idToVertices.Item(sourceId).Add(i, vertex)
                             Case 2
-                                Dim s As Double = CDbl(vertexValues(j + 0))
-                                Dim t As Double = CDbl(vertexValues(j + 1))
+                                Dim s As Double = Double.Parse(vertexValues(j + 0), CultureInfo.InvariantCulture)
+                                Dim t As Double = Double.Parse(vertexValues(j + 1), CultureInfo.InvariantCulture)
                                 ' Texture coordinates keep z at 0.
                                 Dim coords As Vector3D = New Vector3D(s, t, 0)
 
