@@ -206,6 +206,9 @@ Friend Class CrossroadLinks
         Me.LinkCA = dataFile.TransytData.Network.FindLink(xCrossroad.EntryCA.Value)
         Me.LinkCB = dataFile.TransytData.Network.FindLink(xCrossroad.EntryCB.Value)
         Me.LinkCD = dataFile.TransytData.Network.FindLink(xCrossroad.EntryCD.Value)
+        Me.LinkDA = dataFile.TransytData.Network.FindLink(xCrossroad.EntryDA.Value)
+        Me.LinkDB = dataFile.TransytData.Network.FindLink(xCrossroad.EntryDB.Value)
+        Me.LinkDC = dataFile.TransytData.Network.FindLink(xCrossroad.EntryDC.Value)
 
         ' As with the streams, restrictions run after all lookups and clear links across arms
         ' cumulatively.
