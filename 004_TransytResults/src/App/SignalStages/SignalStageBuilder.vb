@@ -36,9 +36,9 @@ Namespace App.SignalStages
         Phs.Add(cur, phase.UniqueID.Value)
         For Each otherPhase As SignalPhase In phases.Phases
           Dim val As IGelement = controllerStream.IntergreenMatrix.FromToElement(phase.UniqueID.Value, otherPhase.UniqueID.Value)
-          ' True only for an intergreen of exactly -1, meaning no intergreen for that ordered
-          ' pair.
-          conmat(cur, col) = (val.Value.Value = -1)
+          ' True only for an intergreen of exactly -1, or no entry (counted as -1, as in
+          ' UpdateControllerStages), meaning no intergreen for that ordered pair.
+          conmat(cur, col) = (val Is Nothing OrElse val.Value.Value = -1)
           col += 1
         Next
         cur += 1
