@@ -25,26 +25,28 @@ Public Class VissimLinkTests
 
     ''' <summary>
     ''' Imports the network through the connected import (the controller choice accepted as it
-    ''' opens, every fixed-time controller ticked).
+    ''' opens, every fixed-time controller ticked, or those of the cycle time chosen).
     ''' </summary>
-    Private Shared Function ImportSample(networkFile As String) As DataFileTransyt
+    Private Shared Function ImportSample(networkFile As String, Optional chosenCycleTime As Integer = 0) As DataFileTransyt
         ProgramServices.Start()
         Dim dataFile As New DataFileTransyt(False)
         Dim connector As New VissimConnector
         connector.ConnectAndLoadNetwork(networkFile)
         connector.EnableDataCollection()
-        Import(dataFile, connector, New Dictionary(Of String, TRANSYTDataModel.TRANSYTData.ControllerStream))
+        Import(dataFile, connector, New Dictionary(Of String, TRANSYTDataModel.TRANSYTData.ControllerStream), chosenCycleTime)
         Return dataFile
     End Function
 
     ''' <summary>
     ''' The connected import into a file, given the file's streams to reuse (a reconnect's resync).
     ''' </summary>
-    Private Shared Sub Import(dataFile As DataFileTransyt, connector As VissimConnector, existing As Dictionary(Of String, TRANSYTDataModel.TRANSYTData.ControllerStream))
+    Private Shared Sub Import(dataFile As DataFileTransyt, connector As VissimConnector, existing As Dictionary(Of String, TRANSYTDataModel.TRANSYTData.ControllerStream), Optional chosenCycleTime As Integer = 0)
         Dim accept As New Timer With {.Interval = 100}
         AddHandler accept.Tick, Sub()
                                     For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                        If form.GetType().Name = "VissimCycletimeSelect" Then DirectCast(form.Controls.Find("cmdOK", True).Single(), Button).PerformClick()
+                                        If form.GetType().Name <> "VissimCycletimeSelect" Then Continue For
+                                        If chosenCycleTime > 0 Then DirectCast(form.Controls.Find("drpCycleTime", True).Single(), ComboBox).SelectedItem = chosenCycleTime
+                                        DirectCast(form.Controls.Find("cmdOK", True).Single(), Button).PerformClick()
                                     Next
                                 End Sub
         accept.Start()
@@ -102,14 +104,12 @@ Public Class VissimLinkTests
     End Sub
 
     ''' <summary>
-    ''' With a second controller (a copy of the first in a signal file of its own) whose stream is
-    ''' given a 90 s cycle, each controller's signal file gets its own stream's cycle time.
+    ''' Adds a second controller to the network, a copy of the first in a signal file of its own
+    ''' running the given cycle (the first runs 60 s).
     ''' </summary>
-    <Fact>
-    Public Sub EachControllerIsWrittenWithItsOwnStreamsCycleTime()
-        Dim networkFile As String = CopySample()
+    Private Shared Sub AddSecondController(networkFile As String, cycleTimeMs As Integer)
         Dim folder As String = IO.Path.GetDirectoryName(networkFile)
-        IO.File.WriteAllText(IO.Path.Combine(folder, "Second.sig"), IO.File.ReadAllText(IO.Path.Combine(folder, "Junction.sig")).Replace("<sc id=""1"">", "<sc id=""2"">"))
+        IO.File.WriteAllText(IO.Path.Combine(folder, "Second.sig"), IO.File.ReadAllText(IO.Path.Combine(folder, "Junction.sig")).Replace("<sc id=""1"">", "<sc id=""2"">").Replace("cycletime=""60000""", "cycletime=""" & cycleTimeMs & """"))
         Dim network As New Xml.XmlDocument
         network.Load(networkFile)
         Dim second As Xml.XmlElement = DirectCast(network.SelectSingleNode("/network/signalControllers/signalController").CloneNode(True), Xml.XmlElement)
@@ -118,7 +118,17 @@ Public Class VissimLinkTests
         second.SetAttribute("SupplyFile2", "Second.sig")
         network.SelectSingleNode("/network/signalControllers").AppendChild(second)
         network.Save(networkFile)
+    End Sub
 
+    ''' <summary>
+    ''' With a second controller whose stream is given a 90 s cycle, each controller's signal file
+    ''' gets its own stream's cycle time.
+    ''' </summary>
+    <Fact>
+    Public Sub EachControllerIsWrittenWithItsOwnStreamsCycleTime()
+        Dim networkFile As String = CopySample()
+        Dim folder As String = IO.Path.GetDirectoryName(networkFile)
+        AddSecondController(networkFile, 60000)
         Dim dataFile As DataFileTransyt = ImportSample(networkFile)
         dataFile.TransytData.Network.ControllerStreams.ControllerStreams.Single(Function(stream) stream.UniqueID.Value = "2").CycleTime.Value = 90
         GetType(VissimConnector).Assembly.GetType("App.VissimIntegration.VissimImporter").GetMethod("ExportSignalsNoCatch", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {dataFile})
@@ -126,6 +136,20 @@ Public Class VissimLinkTests
         reader.ConnectAndLoadNetwork(networkFile)
         Assert.Equal({60000, 90000}, reader.GetFixedTimeSignalPlans().OrderBy(Function(controller) controller.Id).Select(Function(controller) controller.CycleTime).ToArray())
         IO.Directory.Delete(folder, True)
+    End Sub
+
+    ''' <summary>
+    ''' Choosing the second controller's 90 s cycle in the controller choice gives the network
+    ''' that cycle time, not the first controller's 60 s.
+    ''' </summary>
+    <Fact>
+    Public Sub TheChosenControllersCycleTimeBecomesTheNetworkCycleTime()
+        Dim networkFile As String = CopySample()
+        AddSecondController(networkFile, 90000)
+        Dim network = ImportSample(networkFile, 90).TransytData.Network
+        Assert.Equal("2", network.ControllerStreams.ControllerStreams.Single().UniqueID.Value)
+        Assert.Equal(90, network.NetworkOptions.NetworkTimings.NetworkCycleTime.Value)
+        IO.Directory.Delete(IO.Path.GetDirectoryName(networkFile), True)
     End Sub
 
     <Fact>

@@ -174,7 +174,7 @@ Friend Class VissimImporter
 
             If x = DialogResult.OK Then
                 connector.SelectedControllers = form.SelectedControllers
-                cycleTime = connector.GetFixedTimeControllerIds().FirstOrDefault()
+                cycleTime = utcs.First(Function(controller) form.SelectedControllers.Contains(controller.Id)).ResultantCycleTime
             Else
                 Throw New Exception(Translator.Translate("Import Abort !"))
             End If
