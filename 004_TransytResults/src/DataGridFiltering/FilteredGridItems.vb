@@ -136,6 +136,11 @@ Public Class FilteredGridItems
             filterList = UtilityRegistry.UtilDataGrid.GetSelectedItems(CurrentDataFile, _filter.AppSpecificMode, _filterItems)
         End If
 
+        If Me._filter.FilterMode = DisplayStyle.Dotted AndAlso Me._filter.QueryBuilderXpath <> "" Then
+            ' The query builder's matches are found from the file's root.
+            filterList.AddRange(DataModelUtilities.UtilDataModelXPathHelper.SelectNodes(CurrentDataFile.Data, _filter.QueryBuilderXpath))
+        End If
+
         returnList = New List(Of IModelObject)
         If Me._filter.FilterMode <> DisplayStyle.Dotted Then
             ' Every active item is tested against every filter node. An empty filter list, such as
