@@ -14,9 +14,9 @@ Public Class GridFilterTests
     ''' On the starter network's traffic streams (one on each of four arms), a query builder filter
     ''' keeps the stream of the arm its XPath picks out.
     ''' </summary>
-    <Theory>
-    <InlineData("1")>
-    Public Sub AQueryBuilderFilterKeepsTheRowsUnderTheArmItsXPathPicks(armId As String)
+    <Fact>
+    Public Sub AQueryBuilderFilterKeepsTheRowsUnderTheArmItsXPathPicks()
+        Dim armId As String = "1"
         Dim file As New DataFileTransyt(True)
         Dim items As New DataGridFiltering.FilteredGridItems(file)
         items.AddDataNodes(items, file.TransytData.Network.GetAllTrafficStreams().Cast(Of Core.IModelObject)().ToList(), True)
