@@ -66,6 +66,21 @@ Public Class LaneSimulationTests
     End Sub
 
     <Fact>
+    Public Sub MeanStopsPerPcuOfAQuarterHourSegmentAreItsStopsOverThePcuLeavingInIt()
+        ProgramServices.Start()
+        Dim file As New DataFileTransyt(True)
+        DirectCast(file.AnalysisSetManager.CurrentDataSet, TRANSYTDataModel.TRANSYTData.AnalysisSet).UseEntryLaneSimulation.Value = True
+        file.TransytData.Network.NetworkOptions.NetworkTimings.TimeSegmentLength.Value = 15
+
+        For Each entry In Simulate(file, 600)
+            ' In percent: the segment's stops over the PCU leaving at its flow rate in 0.25 h.
+            Dim pcuLeaving = entry.FlowsAndSignals.CalculatedFlowOutOfLTS.Value.hour * 0.25
+            Assert.True(entry.StopsAndDelays.TotalStops.Value > 0)
+            Assert.Equal(100.0 * entry.StopsAndDelays.TotalStops.Value / pcuLeaving, entry.StopsAndDelays.MeanStopsPerPCU.Value, 6)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub NetworkWithoutStreamsIsRefusedWithTheSimulationsMessage()
         Dim network As New Network(New List(Of TrafficStream), New List(Of OdMatrixLocation), New List(Of SignalsController), New List(Of Crossing))
         Dim options As New SimulationOptions(New Duration(1, Kind.Seconds), 42, SimulationOptions.StopCriteriaType.Queue, 1, New Duration(60, Kind.Seconds), 5,

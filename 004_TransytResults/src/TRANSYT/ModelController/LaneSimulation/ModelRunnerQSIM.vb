@@ -372,7 +372,7 @@ Partial Public Class ModelRunnerQSIM
 
         ' Zero outgoing flow would divide by zero, so mean stops per PCU is reported as 0.
         If timesegmentResult.rollingThroughput.pcu.hour > 0.0 Then
-            Dim meanStopsPerPcu As Double = timesegmentResult.RollingStops / timesegmentResult.rollingThroughput.pcu.hour * 100.0
+            Dim meanStopsPerPcu As Double = stopsPerHour / timesegmentResult.rollingThroughput.pcu.hour * 100.0
             iltsResults.StopsAndDelays.MeanStopsPerPCU.Value = meanStopsPerPcu
         Else
             iltsResults.StopsAndDelays.MeanStopsPerPCU.Value = 0.0
