@@ -651,7 +651,7 @@ Namespace NetworkModel
             Dim result = freeSpeed
             If stationaryTime.second > 0 AndAlso distance.metre < accelerationDistance.metre Then
                 Dim second = ComputeBrakingTime(distance, acceleration).second
-                result = New Speed(acceleration * second, SpeedUnit.KilometresPerHour)
+                result = New Speed(3.6 * acceleration * second, SpeedUnit.KilometresPerHour)
             End If
 
             Return result
