@@ -98,6 +98,20 @@ Public Class FileImportTests
         Assert.True(network.FindLink("102").Netcon.AheadUserMovement.Value)
     End Sub
 
+    <Fact> Public Sub Transyt7FStageCardWithoutStageLinkCardsLeavesTheOtherControllersImported()
+        ' Node 2 has a stage card but no cards 21-27.
+        Dim lines As New List(Of String)(IO.File.ReadAllLines(TestFilePath("t7f-two-links.tin")))
+        lines.Insert(4, "   12    2    5    1   30   30    3")
+        Dim filePath As String = IO.Path.Combine(IO.Path.GetTempPath(), "t7f-node-without-links.tin")
+        IO.File.WriteAllLines(filePath, lines)
+
+        Dim imported = WithoutDialogues(Function() New Global.TransytImport.TransytImporter().LoadDataFile(filePath, True))
+        Dim network As Network = DirectCast(imported, DataFileTransyt).TransytData.Network
+
+        Assert.NotNull(network.GetControllerStream("2"))
+        Assert.Equal(New String() {"32", "2"}, network.GetControllerStream("1").getStageSequenceObjByID("1").StageEnds.ValueCsv.ToArray())
+    End Sub
+
     <Fact> Public Sub Transyt12CardFileGivesSignalledLinksSourcesAndStages()
         Dim network As Network = OpenByExtension("t12-two-links.dat")
 

@@ -331,12 +331,15 @@ Namespace TransytImport
         ''' Runs once, after every card has been read, because it consumes the per-controller
         ''' dictionaries filled by cards 11–17, 21–27 and 29. Each stream is looked up by its
         ''' UniqueID in _controllerPhases, _controllerStages, _stagePhases, _stageOrder,
-        ''' _stageStartTimes and _stageRedTimes with the indexer. A stream missing from any of these
-        ''' throws, and that exception is not caught inside ReadFromTransyt.
+        ''' _stageStartTimes and _stageRedTimes with the indexer. A stream missing from
+        ''' _controllerPhases (no cards 21–27 for its node) is left as its card 11–17 made it; one
+        ''' missing from any of the others throws, and that exception is not caught inside
+        ''' ReadFromTransyt.
         ''' </summary>
         Private Sub BuildControllerStreams()
             For Each controllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream In _dataFile.TransytData.Network.ControllerStreams.ControllerStreams
                 Dim controllerKey As String = controllerStream.UniqueID.Value
+                If Not _controllerPhases.ContainsKey(controllerKey) Then Continue For
 
                 'we need to start by modeling the green stages and the clearances.
                 controllerStream.Phases.Phases.Clear()
