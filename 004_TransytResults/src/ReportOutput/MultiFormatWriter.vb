@@ -27,7 +27,7 @@ Public Class MultiFormatWriter
   End Sub
 
   Overloads Function SelectWriters(ParamArray formats As FrameworkGui.Reports.ReportGeneration.EnumReportImageFormat()) As Dictionary(Of ReportGeneration.EnumReportImageFormat, FormatWriter)
-    If formats.Count = 0 Then
+    If formats.Count = 0 AndAlso _formatWriters.Count > 0 Then
       Return SelectWriters(_formatWriters.Keys.ToArray)
     Else
       Dim ret As New Dictionary(Of ReportGeneration.EnumReportImageFormat, FormatWriter)
