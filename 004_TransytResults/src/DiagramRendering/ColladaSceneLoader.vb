@@ -1,7 +1,7 @@
 Option Explicit On
 
 Imports Framework.GenericClasses.Geometry
-Imports System.Globalization
+Imports App.Serialization
 Imports System.Xml
 Imports App.Graphics
 Imports App.Utilities
@@ -94,7 +94,7 @@ Namespace DiagramRendering
                             Dim colourComponents() As String = colourNode.InnerText.Split(" "c)
                             ' Needs four space-separated components (red, green, blue, alpha);
                             ' fewer throws.
-                            effectColour = New Colour(Double.Parse(colourComponents(0), CultureInfo.InvariantCulture), Double.Parse(colourComponents(1), CultureInfo.InvariantCulture), Double.Parse(colourComponents(2), CultureInfo.InvariantCulture), Double.Parse(colourComponents(3), CultureInfo.InvariantCulture), Colour.ColourSpace.OpenGl)
+                            effectColour = New Colour(UtilXmlIO.ParseDouble(colourComponents(0)), UtilXmlIO.ParseDouble(colourComponents(1)), UtilXmlIO.ParseDouble(colourComponents(2)), UtilXmlIO.ParseDouble(colourComponents(3)), Colour.ColourSpace.OpenGl)
                         End If
 
                         Dim transparentNode As XmlNode = surfaceNode.SelectSingleNode("ns1:transparent", nsmgr)
@@ -168,10 +168,10 @@ Namespace DiagramRendering
                 ' The text lists 16 values; they are passed transposed, so each row of arguments
                 ' takes one column of the text, e.g. elements 0, 4, 8, 12.
                 Dim matrix As Matrix4 = New Matrix4( _
-                                                    Double.Parse(components(0), CultureInfo.InvariantCulture), Double.Parse(components(4), CultureInfo.InvariantCulture), Double.Parse(components(8), CultureInfo.InvariantCulture), Double.Parse(components(12), CultureInfo.InvariantCulture), _
-                                                    Double.Parse(components(1), CultureInfo.InvariantCulture), Double.Parse(components(5), CultureInfo.InvariantCulture), Double.Parse(components(9), CultureInfo.InvariantCulture), Double.Parse(components(13), CultureInfo.InvariantCulture), _
-                                                    Double.Parse(components(2), CultureInfo.InvariantCulture), Double.Parse(components(6), CultureInfo.InvariantCulture), Double.Parse(components(10), CultureInfo.InvariantCulture), Double.Parse(components(14), CultureInfo.InvariantCulture), _
-                                                    Double.Parse(components(3), CultureInfo.InvariantCulture), Double.Parse(components(7), CultureInfo.InvariantCulture), Double.Parse(components(11), CultureInfo.InvariantCulture), Double.Parse(components(15), CultureInfo.InvariantCulture) _
+                                                    UtilXmlIO.ParseDouble(components(0)), UtilXmlIO.ParseDouble(components(4)), UtilXmlIO.ParseDouble(components(8)), UtilXmlIO.ParseDouble(components(12)), _
+                                                    UtilXmlIO.ParseDouble(components(1)), UtilXmlIO.ParseDouble(components(5)), UtilXmlIO.ParseDouble(components(9)), UtilXmlIO.ParseDouble(components(13)), _
+                                                    UtilXmlIO.ParseDouble(components(2)), UtilXmlIO.ParseDouble(components(6)), UtilXmlIO.ParseDouble(components(10)), UtilXmlIO.ParseDouble(components(14)), _
+                                                    UtilXmlIO.ParseDouble(components(3)), UtilXmlIO.ParseDouble(components(7)), UtilXmlIO.ParseDouble(components(11)), UtilXmlIO.ParseDouble(components(15)) _
                                                 )
                 ' Inherited transform first, node's matrix second. Swapping the arguments changes
                 ' the result whenever the matrices do not commute.
@@ -226,15 +226,15 @@ Namespace DiagramRendering
                     For j As Integer = 0 To vertexValues.Count - 1 Step stride
                         Select Case stride
                             Case 3
-                                Dim x As Double = Double.Parse(vertexValues(j + 0), CultureInfo.InvariantCulture)
-                                Dim y As Double = Double.Parse(vertexValues(j + 1), CultureInfo.InvariantCulture)
-                                Dim z As Double = Double.Parse(vertexValues(j + 2), CultureInfo.InvariantCulture)
+                                Dim x As Double = UtilXmlIO.ParseDouble(vertexValues(j + 0))
+                                Dim y As Double = UtilXmlIO.ParseDouble(vertexValues(j + 1))
+                                Dim z As Double = UtilXmlIO.ParseDouble(vertexValues(j + 2))
                                 Dim vertex As Vector3D = New Vector3D(x, y, z)
 
                                 idToVertices.Item(sourceId).Add(i, vertex)
                             Case 2
-                                Dim s As Double = Double.Parse(vertexValues(j + 0), CultureInfo.InvariantCulture)
-                                Dim t As Double = Double.Parse(vertexValues(j + 1), CultureInfo.InvariantCulture)
+                                Dim s As Double = UtilXmlIO.ParseDouble(vertexValues(j + 0))
+                                Dim t As Double = UtilXmlIO.ParseDouble(vertexValues(j + 1))
                                 ' Texture coordinates keep z at 0.
                                 Dim coords As Vector3D = New Vector3D(s, t, 0)
 
