@@ -674,4 +674,12 @@ Public Class DataScreenTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub FieldLabelShowsTheColourItIsGiven()
+        Using field As New FrameworkGui.Controls.XmlFields.XMLTextbox
+            field.ControlForeColor = Drawing.Color.DarkBlue
+            Assert.Equal(Drawing.Color.DarkBlue, field._label.ForeColor)
+        End Using
+    End Sub
+
 End Class

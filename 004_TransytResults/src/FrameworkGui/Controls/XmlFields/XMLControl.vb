@@ -29,7 +29,7 @@ Friend Class XMLControl
     Private _compactFont As New Font("Tahoma", 7)
     Protected _fontSizeMode As FontSizeMode = FontSizeMode.Standard
     Protected _isFontBold As Boolean = True
-    Protected _foreColour As Color = Color.DarkBlue
+    Protected _foreColour As Color = Color.Black
     Protected _backColour As Color = Color.Transparent
     Public ReadOnly Property IsReadOnly() As Boolean
         Get
@@ -260,7 +260,6 @@ Friend Class XMLControl
     End Sub
 
     Private Sub ApplyColours()
-        _foreColour = Color.Black
         _label.ForeColor = _foreColour
         MyBase.BackColor = System.Drawing.Color.Transparent
         _label.BackColor = System.Drawing.Color.Transparent
