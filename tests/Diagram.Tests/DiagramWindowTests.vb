@@ -658,6 +658,15 @@ Public Class DiagramWindowTests
         Assert.Equal(1, refreshes)
     End Sub
 
+    <Fact>
+    Public Sub DisposedModeButtonHidesItsItemAndTakesItsModesOff()
+        Dim item As New ToolStripButton
+        Dim button As New App.Modes.ModeButton(Nothing, item)
+        button.Dispose()
+        Assert.False(item.Available)
+        Assert.Null(item.Tag)
+    End Sub
+
     Private Shared Function ExportSvg(ByVal diagram As frmNetcon) As String
         Dim path As String = IO.Path.GetTempFileName()
         Try

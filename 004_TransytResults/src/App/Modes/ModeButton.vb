@@ -150,11 +150,11 @@ Public Class ModeButton
     ''' ButtonClicked.
     ''' </summary>
     Public Sub Dispose()
+        Tag = Nothing
+        Visible = False
         _control = Nothing
         _tspitem = Nothing
         _mnuitem = Nothing
-        Tag = Nothing
-        Visible = False
     End Sub
     Private _tooltip As String = "" ':Used to hold tooltip(s)
     ''' <summary>
