@@ -667,6 +667,17 @@ Public Class DiagramWindowTests
         Assert.Null(item.Tag)
     End Sub
 
+    <Fact>
+    Public Sub ToolTipKeepsTheToolInfoItsModifierChanges()
+        Using owner As New System.Windows.Forms.Control, tip As New FrameworkGui.Controls.ToolTipWrapper(owner)
+            tip.ModifyToolInfo(Function(info)
+                                   info.Text2 = "Queue"
+                                   Return info
+                               End Function)
+            Assert.Equal("Queue", tip.Text)
+        End Using
+    End Sub
+
     Private Shared Function ExportSvg(ByVal diagram As frmNetcon) As String
         Dim path As String = IO.Path.GetTempFileName()
         Try

@@ -21,10 +21,10 @@ Friend Class ToolTipWrapper
     Private Const TTF_TRACK As Integer = 32
     Private Const TTF_ABSOLUTE As Integer = 128
     ''' <summary>
-    ''' Reads the control's current tool data into info, passes it to modify, then writes info back
-    ''' through the same buffer.
+    ''' Reads the control's current tool data into info, passes it to modify, then writes the info
+    ''' that modify returns back through the same buffer.
     ''' </summary>
-    Friend Sub ModifyToolInfo(ByVal modify As Action(Of ToolInfo))
+    Friend Sub ModifyToolInfo(ByVal modify As Func(Of ToolInfo, ToolInfo))
         Dim ptr As IntPtr = IntPtr.Zero
         Try
             ' Allocate the memory on the unmanaged heap
@@ -36,7 +36,7 @@ Friend Class ToolTipWrapper
             ' Convert the unmanaged memory back to a managed struct
             Me.info = DirectCast(Marshal.PtrToStructure(ptr, GetType(ToolInfo)), ToolInfo)
             ' Invoke the caller specified action on the structure
-            modify(Me.info)
+            Me.info = modify(Me.info)
             ' Copy the managed structure to unmanaged memory of the unmanaged heap
             Marshal.StructureToPtr(Of ToolInfo)(Me.info, ptr, False)
             ' Set the new tooltip information into the control
