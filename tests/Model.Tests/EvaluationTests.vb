@@ -78,6 +78,23 @@ Public Class OptimisationTests
         Assert.True(optimised < poor)
     End Sub
 
+    <Fact>
+    Public Sub AShiftedOffsetEvaluatedWithAnAccuracyReachesTheNextJunctionAsAFreshEvaluationDoes()
+        ' As the hill climb evaluates a shift with an OUT profile accuracy: the second evaluation
+        ' simulates the changed junction and what its changed out-flow reaches.
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        TwoJunctions.SetDemand(file, 600, 1800)
+        TRANSYT.Model.TrafficStreams.ConvertTrafficStreamsToPathSegments.BuildPathSegments(file)
+        Dim plan = Global.SignalControl.TransytModelBuilder.BuildNetwork(file.TransytData)
+        Dim runs = PerformanceCalculation.OptimisationRunner.BuildModelRuns(file, plan, False)
+        runs.ComputeTotalFlow(0.05, False)
+        plan.ControllerStreams.Values.First().ShiftStages(20)
+
+        Dim shifted As Double = runs.ComputeTotalFlow(0.05, False)
+
+        Assert.Equal(PerformanceCalculation.OptimisationRunner.BuildModelRuns(file, plan, False).ComputeTotalFlow(0.05, False), shifted, 6)
+    End Sub
+
 End Class
 
 Public Class RefusedRunTests

@@ -867,11 +867,11 @@ Public Class NetworkSimulator
 
                             Dim difference As Double = Math.Abs(link._currentState._inFlow - link._currentState._previousInFlow)
 
-                            ' Tests the relative change against the tolerance and bounds the
-                            ' absolute change by 0.1 / (tolerance × 100). For tolerance 0.01 that
-                            ' bound is 0.1. With a zero previous value, any change gives +Infinity
-                            ' and passes, and no change gives NaN and fails.
-                            If difference / link._currentState._previousInFlow > tolerance And difference < 0.1 / (tolerance * 100) Then unsettled = True
+                            ' Both the relative change (against the tolerance) and the absolute
+                            ' change (against 0.1 / (tolerance × 100), 0.1 for tolerance 0.01) must
+                            ' exceed their bounds. With a zero previous value, any change gives
+                            ' +Infinity and passes the relative test, and no change gives NaN and fails.
+                            If difference / link._currentState._previousInFlow > tolerance And difference > 0.1 / (tolerance * 100) Then unsettled = True
                         Next
 
                         If unsettled AndAlso tracker.PropagateDownstream(stopline) Then resimulate = True
