@@ -31,4 +31,23 @@ Public Class CtmTests
         Assert.True(compared > 0)
     End Sub
 
+    <Fact>
+    Public Sub AFlareWhoseOtherStoplinesCarryNoFlowIsStillWorkedOut()
+        ' The two junctions with no demand: a stream's stopline heading a flare of two others.
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        TwoJunctions.SetDemand(file, 0, 1800)
+        TRANSYT.Model.TrafficStreams.ConvertTrafficStreamsToPathSegments.BuildPathSegments(file)
+        Dim runs = PerformanceCalculation.OptimisationRunner.BuildModelRuns(file, Global.SignalControl.TransytModelBuilder.BuildNetwork(file.TransytData), False)
+        runs.ComputeTotalFlow(0.0, False)
+        Dim simulator = DirectCast(runs(1), Global.App.NetworkSimulation.NetworkGroup).networks.First()
+        Dim stoplines = simulator.InputData.stoplines.Where(Function(stopline) Global.App.TransytHelpers.ArmTrafficStreamId.HasSeparator(stopline._id)).ToList()
+        Dim flare As New Global.NetworkModel.StoplineNode(stoplines(0), New List(Of Global.NetworkModel.StoplineNode) From {
+            New Global.NetworkModel.StoplineNode(stoplines(1), New List(Of Global.NetworkModel.StoplineNode)()),
+            New Global.NetworkModel.StoplineNode(stoplines(2), New List(Of Global.NetworkModel.StoplineNode)())})
+
+        FlareCalculation.FlareBuilder.BuildFlare(simulator, flare, file.TransytData, 1)
+        Dim stream = Global.App.TransytHelpers.ArmTrafficStreamId.GetTrafficStream(file.TransytData, New Global.App.TransytHelpers.ArmTrafficStreamId(stoplines(0)._id))
+        Assert.True(stream.GetResultAt(1).Flare.FlarePresent.Value)
+    End Sub
+
 End Class

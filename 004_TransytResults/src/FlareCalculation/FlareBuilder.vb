@@ -143,8 +143,8 @@ Friend Class FlareBuilder
         commencingStoplines.Remove(governingStopline)
 
         ' The lead is the remaining stopline with the largest outflow summed over all timesteps;
-        ' ties keep the earlier one. If every remaining stopline has zero outflow, lead stays
-        ' Nothing and the later reads of lead throw.
+        ' ties keep the earlier one, so if every remaining stopline has zero outflow the first is
+        ' the lead.
         Dim downstreamOtherQqEntryFlow As UnitFlowPCU = UnitFlowPCU.Zero
         Dim lead As IStopline = Nothing
         For Each stopline As IStopline In commencingStoplines
@@ -152,7 +152,7 @@ Friend Class FlareBuilder
             For ts As Integer = 0 To network.InputData.TimeSteps - 1
                 downstream_qq_entry_flow = UnitFlowPCU.Add(downstream_qq_entry_flow, stopline.results.Timesteps(ts).OutFlow)
             Next
-            If UnitFlowPCU.IsGreaterThan(downstream_qq_entry_flow, downstreamOtherQqEntryFlow) Then
+            If lead Is Nothing OrElse UnitFlowPCU.IsGreaterThan(downstream_qq_entry_flow, downstreamOtherQqEntryFlow) Then
                 downstreamOtherQqEntryFlow = downstream_qq_entry_flow
                 lead = stopline
             End If
