@@ -678,6 +678,24 @@ Public Class DiagramWindowTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TimingWheelKnobDraggedInwardAboveTheWheelShrinksItNoLowerThanItsResetScale()
+        Dim wheel = _window.Diagram.NetconDataTransyt.ViewWorldTransyt.ControllerStreams.First().TimingWheel
+        Dim knob = DirectCast(GetType(Global.App.Views.TimingWheelView).GetField("timingWheelResizeBend", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(wheel), Global.App.Views.TimingWheelBendHandle)
+        ' A left-button pointer a height straight above the wheel's centre.
+        Dim above = Function(height As Double)
+                        Dim input As New Global.ArrowStyling.PickInput()
+                        GetType(Global.ArrowStyling.PickInput).GetField("_button", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(input, MouseButtons.Left)
+                        GetType(Global.ArrowStyling.PickInput).GetField("_intersectPoint", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(input, wheel.timingwheel.position.RawValue + New Framework.GenericClasses.Geometry.Vector3D(0, height, 0))
+                        Return input
+                    End Function
+        ' At scale 20 the knob stands 13.8 + 1.25 x 20 = 38.8 above the centre; it is dragged to 15 above.
+        wheel.TimingWheelScale = 20
+        knob.TimingWheelBend.position = above(38.8).IntersectPoint
+        knob.OnDrag(above(38.8), above(15))
+        Assert.Equal(1.0, wheel.TimingWheelScale)
+    End Sub
+
     Private Shared Function ExportSvg(ByVal diagram As frmNetcon) As String
         Dim path As String = IO.Path.GetTempFileName()
         Try

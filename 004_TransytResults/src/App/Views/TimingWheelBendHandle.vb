@@ -95,10 +95,10 @@ Friend Class TimingWheelBendHandle
             Me.TimingWheelBend.position = Me.ParentTimingWheel.timingwheel.position.RawValue + New Framework.GenericClasses.Geometry.Vector3D(0, 1, 0) * (ParentTimingWheel.TimingWheelDefaultOuterRadiusSize + 0.8)
             Me.ParentTimingWheel.TimingWheelScale = 1.0
         Else
-            ' The wheel shrinks when the pointer is nearer the centre than the knob, and grows
-            ' otherwise.
+            ' The wheel shrinks when the pointer is nearer the centre than the knob, no lower than
+            ' the reset scale 1.0, and grows otherwise.
             If (currentOffset.Length() > mouseOffset.Length()) Then
-                Me.ParentTimingWheel.TimingWheelScale -= dragDelta.Length()
+                Me.ParentTimingWheel.TimingWheelScale = Math.Max(1.0, Me.ParentTimingWheel.TimingWheelScale - dragDelta.Length())
             Else
                 Me.ParentTimingWheel.TimingWheelScale += dragDelta.Length()
             End If
