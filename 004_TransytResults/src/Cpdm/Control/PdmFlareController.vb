@@ -790,7 +790,7 @@ Public Class PdmFlareController
         End If
         Me.CurrentStep.PotentialFlow = 0.0
         Dim released As Double = 0.0
-        If (((ModuloWrapper.WrapIntoRange(Clock.CurrentTimestep - Me.InForceStartTime, _network.InputData.TimeSteps) > Me._queueDischargeTime) Or (Me._resetIndex = 0)) And (Me.ScaleFactor > 0.9999)) Then
+        If (((ModuloWrapper.WrapIntoRange(Clock.CurrentTimestep - Me.InForceStartTime, _network.InputData.TimeSteps) > Me._queueDischargeTime) Or (Me._accumulatedQueue = 0.0)) And (Me.ScaleFactor > 0.9999)) Then
             For Each controller As GivewayController In Me.LinksPdm
                 Dim state As TimestepFlowState = controller.CurrentState
                 Dim demand As Double = state.Values((Clock.CurrentTimestep))
