@@ -419,7 +419,7 @@ Public Class BendArrowRenderer
         If points.Count >= 2 Then
             Dim lastIndex As Integer = points.Count - 2
             For i As Integer = 0 To lastIndex
-                BendArrowRenderer.DrawThickSegment(colour, points(i), points(i + 1), 3.0, camera)
+                BendArrowRenderer.DrawThickSegment(colour, points(i), points(i + 1), width, camera)
             Next
         End If
     End Sub
