@@ -30,4 +30,33 @@ Partial Public Class DiagramWindowTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ValueComparisonOverlayColoursAStreamByItsResultInTheTimeSegmentShown()
+        Dim file As New DataFileTransyt(True)
+        file.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = 2
+        file.RaiseRefresh(True, Nothing)
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Try
+            Assert.True(file.Runner.ExecuteGuarded(False, Global.Animation.ModelRunner.RunMode.Background, False))
+            _window.MainWindow.cmdNetcon.PerformClick()
+            Application.DoEvents()
+            Dim diagram = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of TRANSYTNetcon.Netcon.frmNetcon)().Single()
+            Dim stream = file.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
+
+            ' The Value comparison overlay on the streams' degree of saturation, its path relative to
+            ' the stream as picked in segment 1, then segment 2 shown.
+            diagram.NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = TransytResults.OverlayBoxOption.OverlayBoxType.ValueComparison
+            diagram.NetconDataTransyt.GraphicsOptionsTransyt.FlowVariable = "Results[@TimeSegment='1']/VehicleSummary/DegreeOfSaturation"
+            file.TimeSegmentManager.SetCurrentTimeSegment(2)
+
+            Dim colour = TRANSYTNetcon.Netcon.ViewDataNS.CellOverlayRenderer.GetOverlayColour(diagram.NetconDataTransyt, stream)
+            Dim root = diagram.NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxRootColour.Value
+            Assert.NotNull(colour)
+            Assert.Equal({root.RedGdi, root.GreenGdi, root.BlueGdi}, {colour.RedGdi, colour.GreenGdi, colour.BlueGdi})
+        Finally
+            Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
+            Global.App.Common.AppState.FileManager.SetCurrentFile(_window.File, True, True)
+        End Try
+    End Sub
+
 End Class

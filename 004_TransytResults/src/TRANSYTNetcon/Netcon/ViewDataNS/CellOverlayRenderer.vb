@@ -1580,7 +1580,7 @@ Partial Public Class CellOverlayRenderer
                 Dim columnColour As Colour = Nothing
 
                 Dim ident3 As String = netconView.GraphicsOptionsTransyt.FlowVariable
-                Dim Fooxdatamodelbar As IXmlTextSerializable = UtilDataModelXPathHelper.SelectNode(modelObject, ident3)
+                Dim Fooxdatamodelbar As IXmlTextSerializable = UtilDataModelXPathHelper.SelectValue(modelObject, ident3)
                 ' Paths under Lanes/ are treated as not found and get the Error2 colour.
                 If ident3.StartsWith("Lanes/") = True Then Fooxdatamodelbar = Nothing
                 If Fooxdatamodelbar Is Nothing Then
@@ -1591,9 +1591,9 @@ Partial Public Class CellOverlayRenderer
                     Dim StreamIndex As String = UtilDataModelXPathHelper.GetXPath(Fooxdatamodelbar)
                     ' The time-segment path is tried first so the value matches the current time
                     ' segment; the plain node path is the fallback.
-                    Dim timeSegmentPath As String = netconView.DataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(ident3)
+                    Dim timeSegmentPath As String = netconView.DataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(StreamIndex)
                     If timeSegmentPath Is Nothing Then timeSegmentPath = StreamIndex
-                    Fooxdatamodelbar = UtilDataModelXPathHelper.SelectNode(netconView.DataFile.Data, timeSegmentPath)
+                    Fooxdatamodelbar = UtilDataModelXPathHelper.SelectValue(netconView.DataFile.Data, timeSegmentPath)
                     If Fooxdatamodelbar IsNot Nothing Then
                         columnColour = GetValueColour(netconView, UtilDataModelIO.GetDouble(Fooxdatamodelbar))
                     End If
