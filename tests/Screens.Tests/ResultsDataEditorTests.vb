@@ -102,4 +102,20 @@ Partial Public Class ResultsDataEditorTests
         App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
     End Sub
 
+    <Fact>
+    Public Sub TrafficStreamResultsWithAnArmWithoutStreamsSelectedShowNothing()
+        Dim file As DataFileTransyt = NewCurrentFile()
+        Dim windows = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows
+        Dim arm = Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.Arm)(file, file.TransytData.Network.Arms, True)
+        Utilities.DataModelUtilities.UtilDataModelModification.RemoveNode(file, arm.TrafficStreams.TrafficStreams.Single(), True)
+        file.SelectedItems.SetActiveDataNode(Nothing, arm)
+        Dim editors As Integer = windows.OfType(Of FrameworkGui.Forms.frmDataEditor)().Count()
+
+        ProgramServices.MainWindow().cmdResultsTrafficStream.PerformClick()
+        Application.DoEvents()
+
+        Assert.Equal(editors, windows.OfType(Of FrameworkGui.Forms.frmDataEditor)().Count())
+        App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
+    End Sub
+
 End Class

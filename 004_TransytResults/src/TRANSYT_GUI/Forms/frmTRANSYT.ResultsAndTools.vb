@@ -219,8 +219,8 @@ Partial Public Class frmTRANSYT
             Case SummaryLevel.Zero
 
                 ' Fallback chain: the selected stream, then the first stream of the selected arm,
-                ' then the first stream of the network's first arm. First() requires that arm to
-                ' hold at least one stream.
+                ' then the first stream of the network's first arm. An arm without streams shows
+                ' nothing.
                 Dim ts As TRANSYTDataModel.TRANSYTData.TrafficStream = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.TrafficStream)(ds)
 
                 If ts Is Nothing Then
@@ -229,7 +229,7 @@ Partial Public Class frmTRANSYT
                         arm = file.TransytData.Network.Arms.Arms.FirstOrDefault()
                     End If
                     If arm IsNot Nothing Then
-                        ts = arm.TrafficStreams.TrafficStreams.First()
+                        ts = arm.TrafficStreams.TrafficStreams.FirstOrDefault()
                     End If
                 End If
 
