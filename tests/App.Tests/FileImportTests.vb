@@ -144,6 +144,21 @@ Public Class FileImportTests
         Assert.Equal(New String() {"30", "0"}, controller.getStageSequenceObjByID("1").StageEnds.ValueCsv.ToArray())
     End Sub
 
+    <Fact> Public Sub Transyt7SetCardFileStopWeightingIsPricedAtTheFilesDelayValue()
+        ' Card 1, columns 16-20: a stop weighs as 36 s of delay.
+        Dim lines As New List(Of String)(IO.File.ReadAllLines(TestFilePath("t7set-two-links.in")))
+        lines(1) = lines(1).Substring(0, 15) & "   36" & lines(1).Substring(20)
+        Dim filePath As String = IO.Path.Combine(IO.Path.GetTempPath(), "t7set-stop-weighting.in")
+        IO.File.WriteAllLines(filePath, lines)
+
+        Dim imported = WithoutDialogues(Function() New Global.TransytImport.Transyt12CardImporter().LoadDataFile(filePath, True))
+        Dim economics = DirectCast(imported, DataFileTransyt).TransytData.Network.NetworkOptions.Economics
+
+        Dim delayValue As Double = New DataFileTransyt(False).TransytData.Network.NetworkOptions.Economics.VehicleMonetaryValueOfDelay.Value
+        Assert.Equal(delayValue, economics.VehicleMonetaryValueOfDelay.Value)
+        Assert.Equal(delayValue, economics.VehicleMonetaryValueOfStops.Value, 6)
+    End Sub
+
     <Fact> Public Sub Transyt12LayoutFileBesideTheCardFilePlacesTheStopLineNodes()
         ' The layout file is read only in an interactive import.
         Dim imported = WithoutDialogues(Function() New Global.TransytImport.Transyt12CardImporter().LoadDataFile(TestFilePath("t12-two-links.dat"), False))

@@ -596,6 +596,8 @@ Namespace TransytImport
 
             settings.CruiseTimeValue = _importSettings.GetIntField(71, 5)
 
+            ' The card gives no delay value, so stops are priced at the file's own delay value.
+            settings.VehicleDelayValue = _dataFile.TransytData.Network.NetworkOptions.Economics.VehicleMonetaryValueOfDelay.Value
             Dim field As Integer = _importSettings.GetIntField(16, 5)
             settings.VehicleStopValue = field * settings.VehicleDelayValue / 36
 
