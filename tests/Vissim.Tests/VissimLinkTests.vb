@@ -231,4 +231,19 @@ Public Class VissimLinkTests
         IO.Directory.Delete(IO.Path.GetDirectoryName(networkFile), True)
     End Sub
 
+    ''' <summary>
+    ''' A simulator before version 7 writes its results to files; a run (not a discovery) takes a
+    ''' queue counter field that is not a number as no queue.
+    ''' </summary>
+    <Fact>
+    Public Sub AQueueLengthFieldThatIsNotANumberAddsNoQueueToTheAverage()
+        Dim filePath As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllLines(filePath, {"$QUEUECOUNTEREVALUATION:QUEUECOUNTER;QLEN;QLENMAX;QSTOPS", "1;4;10;2", "2;n/a;8;3"})
+
+        Dim results = New VissimFileResultReader(Nothing).GetMessagesC(False, filePath)
+
+        Assert.Equal(2.0, results("QLEN").Value, 6)
+        IO.File.Delete(filePath)
+    End Sub
+
 End Class

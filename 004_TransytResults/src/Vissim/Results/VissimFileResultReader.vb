@@ -91,6 +91,8 @@ Friend Class VissimFileResultReader
                     If (Not results.ContainsKey(key)) Then
                         results.Add(key, New ResultValue(key, item))
                     End If
+                    ' A field that is not a number reads as -1 here and adds nothing to the totals.
+                    If item = -1 Then Continue For
 
                     ' "qlen" also matches "qlenmax", so QLENMAX columns are excluded here and
                     ' totalled in the next branch.
