@@ -43,10 +43,13 @@ Partial Public Class DiagramWindowTests
             Dim diagram = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of TRANSYTNetcon.Netcon.frmNetcon)().Single()
             Dim stream = file.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
 
-            ' The Value comparison overlay on the streams' degree of saturation, its path relative to
-            ' the stream as picked in segment 1, then segment 2 shown.
-            diagram.NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = TransytResults.OverlayBoxOption.OverlayBoxType.ValueComparison
-            diagram.NetconDataTransyt.GraphicsOptionsTransyt.FlowVariable = "Results[@TimeSegment='1']/VehicleSummary/DegreeOfSaturation"
+            ' The stream's degree of saturation picked in segment 1, then the Value comparison overlay
+            ' chosen: its path is taken relative to the stream and its range from the streams' values.
+            Dim picked = "Results[@TimeSegment='1']/VehicleSummary/DegreeOfSaturation"
+            file.SelectedItems.SetActiveDataField(Me, CType(Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(stream, picked), Core.IDataItem))
+            diagram.cmdValueComparisonTool.PerformClick()
+            Assert.Equal(picked, diagram.NetconDataTransyt.GraphicsOptionsTransyt.FlowVariable)
+            Assert.True(diagram.NetconDataTransyt.GraphicsOptionsTransyt.MaxFlow >= diagram.NetconDataTransyt.GraphicsOptionsTransyt.MinFlow)
             file.TimeSegmentManager.SetCurrentTimeSegment(2)
 
             Dim colour = TRANSYTNetcon.Netcon.ViewDataNS.CellOverlayRenderer.GetOverlayColour(diagram.NetconDataTransyt, stream)

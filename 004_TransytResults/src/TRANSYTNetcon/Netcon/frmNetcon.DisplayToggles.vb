@@ -504,10 +504,10 @@ Partial Public Class frmNetcon
                 Dim objectArray = New List(Of IXmlTextSerializable)()
                 ' The same relative path is looked up under links, traffic streams, pedestrian
                 ' crossings and roundabout arms, so the range spans all four element types.
-                objectArray.AddRange(DataModelUtilities.UtilDataModelXPathHelper.SelectItems(dataFile.Data, "*/TRANSYTNetwork/Links/Link/" + path2))
-                objectArray.AddRange(DataModelUtilities.UtilDataModelXPathHelper.SelectItems(dataFile.Data, "*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/" + path2))
-                objectArray.AddRange(DataModelUtilities.UtilDataModelXPathHelper.SelectItems(dataFile.Data, "*/TRANSYTNetwork/PedestrianCrossings/PedestrianCrossing/" + path2))
-                objectArray.AddRange(DataModelUtilities.UtilDataModelXPathHelper.SelectItems(dataFile.Data, "*/RoundaboutNetwork/Roundabout/Arms/Arm/" + path2))
+                objectArray.AddRange(DataModelUtilities.UtilDataModelXPathHelper.SelectValues(dataFile.Data, "*/TRANSYTNetwork/Links/Link/" + path2))
+                objectArray.AddRange(DataModelUtilities.UtilDataModelXPathHelper.SelectValues(dataFile.Data, "*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/" + path2))
+                objectArray.AddRange(DataModelUtilities.UtilDataModelXPathHelper.SelectValues(dataFile.Data, "*/TRANSYTNetwork/PedestrianCrossings/PedestrianCrossing/" + path2))
+                objectArray.AddRange(DataModelUtilities.UtilDataModelXPathHelper.SelectValues(dataFile.Data, "*/RoundaboutNetwork/Roundabout/Arms/Arm/" + path2))
                 ' The names are inverted here. min starts at the bottom and tracks the running
                 ' maximum through Math.Max, while max starts at the top and tracks the running
                 ' minimum through Math.Min. For readings 2.5 and 7.12345 the loop ends with min =
