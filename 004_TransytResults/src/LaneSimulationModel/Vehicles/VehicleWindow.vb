@@ -343,7 +343,7 @@ Namespace LaneSimulationModel.Vehicles
             'Don't amend paused flows as they are frozen.
             If pause.IsPaused Then Return
 
-            ' Removals that end before the path's current start time leave the queue unchanged.
+            ' Removals of vehicles added before the path's current start time leave the queue unchanged.
             ' RemovePath empties the queue when it moves the start time.
             If Duration.IsBefore(requestIn._timeOfGeneration, pause.StartTime) Then Exit Sub
 
