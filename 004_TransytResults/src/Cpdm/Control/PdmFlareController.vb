@@ -699,11 +699,11 @@ Public Class PdmFlareController
     End Function
 
     ''' <summary>
-    ''' Integer result. 12! = 479001600 is the largest that fits, and VB's default overflow checking
-    ''' throws for n of 13 or more.
+    ''' Double result, so counts of 13 or more (whose factorial passes the Integer range) do not
+    ''' overflow.
     ''' </summary>
-    Public Function Factorial(ByVal n As Integer) As Integer
-        Dim product As Integer = 1
+    Public Function Factorial(ByVal n As Integer) As Double
+        Dim product As Double = 1
         For factor As Integer = 1 To n
             product = (product * factor)
         Next
