@@ -422,11 +422,10 @@ Public Class PdmFlareController
             shortest = ordered(0)
             middle = ordered(1)
             largest = ordered(2)
-            ' After reordering, the counts are reloaded from ComputeOffset without the PcuFactor
-            ' division applied above.
-            shortCount = CPDMFlare.ComputeOffset(shortest)
-            middleCount = CPDMFlare.ComputeOffset(middle)
-            largeCount = CPDMFlare.ComputeOffset(largest)
+            ' After reordering, the counts are reloaded from ComputeOffset in vehicles, as above.
+            shortCount = CInt(CPDMFlare.ComputeOffset(shortest) / shortest.InputData.PcuFactor)
+            middleCount = CInt(CPDMFlare.ComputeOffset(middle) / middle.InputData.PcuFactor)
+            largeCount = CInt(CPDMFlare.ComputeOffset(largest) / largest.InputData.PcuFactor)
         End If
         Dim rateShort As Double = shortest.CurrentState.CarryOverDelay / _network.InputData.TimestepLength.second
         Dim rateMiddle As Double = middle.CurrentState.CarryOverDelay / _network.InputData.TimestepLength.second
