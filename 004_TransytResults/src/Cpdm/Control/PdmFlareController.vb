@@ -469,21 +469,21 @@ Public Class PdmFlareController
                         ' reaching firstCount, then adds j joint arrivals weighted by the cached
                         ' power table. Row i + firstCount stays within the table only while 2 *
                         ' firstCount is no more than the two raw offsets combined.
-                        accumulator += Math.Pow(rateShort, i) / Factorial(i) * Math.Pow(rateLarge, firstCount) / Factorial(firstCount) * rateLarge * Math.Pow(rateShort + rateLarge, j) / Factorial(j) * table(i + firstCount, j)
-                        accumulator += Math.Pow(rateLarge, i) / Factorial(i) * Math.Pow(rateShort, firstCount) / Factorial(firstCount) * rateShort * Math.Pow(rateShort + rateLarge, j) / Factorial(j) * table(i + firstCount, j)
+                        accumulator += Math.Pow(rateShort, i) / Factorial(i) * Math.Pow(rateMiddle, firstCount) / Factorial(firstCount) * rateMiddle * Math.Pow(rateShort + rateMiddle, j) / Factorial(j) * table(i + firstCount, j)
+                        accumulator += Math.Pow(rateMiddle, i) / Factorial(i) * Math.Pow(rateShort, firstCount) / Factorial(firstCount) * rateShort * Math.Pow(rateShort + rateMiddle, j) / Factorial(j) * table(i + firstCount, j)
                     Next
                 Next
                 For j As Integer = 0 To secondCount
-                    accumulator += Math.Pow(rateLarge, secondCount) / Factorial(firstCount) * (Math.Pow(rateShort, firstCount) / Factorial(firstCount)) * (rateShort + rateLarge) * table(2 * firstCount, j) * (Math.Pow(rateShort + rateLarge, j) / Factorial(j))
+                    accumulator += Math.Pow(rateMiddle, secondCount) / Factorial(firstCount) * (Math.Pow(rateShort, firstCount) / Factorial(firstCount)) * (rateShort + rateMiddle) * table(2 * firstCount, j) * (Math.Pow(rateShort + rateMiddle, j) / Factorial(j))
                 Next
                 Dim bothClear As Double = 0.0
                 For i As Integer = 0 To firstCount
                     For j As Integer = 0 To firstCount
-                        bothClear += Math.Pow(rateShort * elapsed, i) * Math.Pow(rateLarge * elapsed, j) / (Factorial(i) * Factorial(j))
+                        bothClear += Math.Pow(rateShort * elapsed, i) * Math.Pow(rateMiddle * elapsed, j) / (Factorial(i) * Factorial(j))
                     Next
                 Next
-                accumulator *= Math.Exp(-(rateShort + rateLarge) * elapsed)
-                accumulator += bothClear * Math.Exp(-rateShort * elapsed) * Math.Exp(-rateLarge * elapsed)
+                accumulator *= Math.Exp(-(rateShort + rateMiddle) * elapsed)
+                accumulator += bothClear * Math.Exp(-rateShort * elapsed) * Math.Exp(-rateMiddle * elapsed)
                 Dim largestElapsed As Integer = Clock.CurrentTime - largest.CurrentState.RecordedTime
                 Dim largestProbability As Double = 0.0
                 Dim term As Double = 0.0
@@ -491,7 +491,7 @@ Public Class PdmFlareController
                 ' when it has go flow.
                 If (largest.CurrentFlow.ResultGoFlow < 0.00001) Then
                     For k As Integer = 0 To largeCount
-                        term = Math.Pow(largestElapsed * rateMiddle, CDbl(k))
+                        term = Math.Pow(largestElapsed * rateLarge, CDbl(k))
                         If (k > 1) Then
                             For divisor As Integer = 1 To k
                                 term /= divisor
@@ -499,7 +499,7 @@ Public Class PdmFlareController
                         End If
                         largestProbability += term
                     Next
-                    largestProbability *= Math.Exp(-largestElapsed * rateMiddle)
+                    largestProbability *= Math.Exp(-largestElapsed * rateLarge)
                 Else
                     largestProbability = 1.0
                 End If
