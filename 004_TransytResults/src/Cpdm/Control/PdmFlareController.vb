@@ -573,7 +573,7 @@ Public Class PdmFlareController
                 sum = 0.0
                 If (limitMiddle > 0) Then
                     For k As Integer = 0 To limitMiddle
-                        Dim term As Double = Math.Pow(elapsedMiddle * rateLarge, CDbl(k))
+                        Dim term As Double = Math.Pow(elapsedMiddle * rateMiddle, CDbl(k))
                         If (k > 1) Then
                             For divisor As Integer = 2 To k
                                 term /= divisor
@@ -588,7 +588,7 @@ Public Class PdmFlareController
                 sum = 0.0
                 If (limitLarge > 0) Then
                     For k As Integer = 0 To limitLarge
-                        Dim term As Double = Math.Pow(elapsedLarge * rateMiddle, CDbl(k))
+                        Dim term As Double = Math.Pow(elapsedLarge * rateLarge, CDbl(k))
                         If (k > 1) Then
                             For divisor As Integer = 2 To k
                                 term /= divisor
@@ -600,7 +600,7 @@ Public Class PdmFlareController
                     sum = 1.0
                 End If
                 product *= sum
-                product *= Math.Exp(-elapsedShort * rateShort - elapsedMiddle * rateLarge - elapsedLarge * rateMiddle)
+                product *= Math.Exp(-elapsedShort * rateShort - elapsedMiddle * rateMiddle - elapsedLarge * rateLarge)
                 If (pass = 1) Then
                     probability1 = product
                 ElseIf (pass = 2) Then
