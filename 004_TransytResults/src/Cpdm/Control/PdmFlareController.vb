@@ -619,21 +619,21 @@ Public Class PdmFlareController
             Dim downstream As StoplineBase = source.DownstreamLink
             Dim downstreamStopline As IStopline = downstream.Stopline
             Dim sourceFlow As Flow.UnitFlowPCU = New Flow.UnitFlowPCU(source.DownstreamSignal.CurrentState.LinkFlows(source), Kind.Seconds)
-            If (downstreamStopline.Equals(CPDMFlare.ShortestStopline)) Then
+            If (downstreamStopline.Equals(shortest)) Then
                 flowShort = Flow.UnitFlowPCU.Add(flowShort, sourceFlow)
-            ElseIf (downstreamStopline.Equals(CPDMFlare.MiddleStopline)) Then
+            ElseIf (downstreamStopline.Equals(middle)) Then
                 flowMiddle = Flow.UnitFlowPCU.Add(flowMiddle, sourceFlow)
-            ElseIf (downstreamStopline.Equals(CPDMFlare.LargestStopline)) Then
+            ElseIf (downstreamStopline.Equals(largest)) Then
                 flowLarge = Flow.UnitFlowPCU.Add(flowLarge, sourceFlow)
             End If
             ' A source's flow is counted against its own downstream stopline and again against any
             ' of the three stoplines reached one link further on.
             For Each nextSource As LinkSourceBase In downstream.DownstreamSources
-                If (nextSource.DownstreamLink.Stopline.Equals(CPDMFlare.ShortestStopline)) Then
+                If (nextSource.DownstreamLink.Stopline.Equals(shortest)) Then
                     flowShort = Flow.UnitFlowPCU.Add(flowShort, sourceFlow)
-                ElseIf (nextSource.DownstreamLink.Stopline.Equals(CPDMFlare.MiddleStopline)) Then
+                ElseIf (nextSource.DownstreamLink.Stopline.Equals(middle)) Then
                     flowMiddle = Flow.UnitFlowPCU.Add(flowMiddle, sourceFlow)
-                ElseIf (nextSource.DownstreamLink.Stopline.Equals(CPDMFlare.LargestStopline)) Then
+                ElseIf (nextSource.DownstreamLink.Stopline.Equals(largest)) Then
                     flowLarge = Flow.UnitFlowPCU.Add(flowLarge, sourceFlow)
                 End If
             Next
