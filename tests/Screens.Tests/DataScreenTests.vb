@@ -682,4 +682,12 @@ Public Class DataScreenTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub FieldShowsTheBackColourItIsGiven()
+        Using field As New FrameworkGui.Controls.XmlFields.XMLTextbox
+            field.ControlBackColor = Drawing.Color.LightYellow
+            Assert.Equal(Drawing.Color.LightYellow, field.BackColor)
+        End Using
+    End Sub
+
 End Class

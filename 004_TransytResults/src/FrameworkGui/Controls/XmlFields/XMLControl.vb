@@ -261,7 +261,7 @@ Friend Class XMLControl
 
     Private Sub ApplyColours()
         _label.ForeColor = _foreColour
-        MyBase.BackColor = System.Drawing.Color.Transparent
+        MyBase.BackColor = _backColour
         _label.BackColor = System.Drawing.Color.Transparent
 
         If _validator IsNot Nothing AndAlso _validator.DataItem.Schema.SchemaNode.Attributes("b:todo") IsNot Nothing Then
