@@ -696,6 +696,46 @@ Public Class DiagramWindowTests
         Assert.Equal(1.0, wheel.TimingWheelScale)
     End Sub
 
+    ''' <summary>Two cells of a traffic overlay, only the second occupied and all of it queued: read mirrored, the one box shown is all queue.</summary>
+    Private Shared ReadOnly SecondCellQueued As New Global.App.Views.FlowSample(New Global.App.Views.FlowSeries(New List(Of Double) From {0, 0}), New Global.App.Views.FlowSeries(New List(Of Double) From {0, 400}), New Global.App.Views.FlowSeries(New List(Of Double) From {0, 400}), 0)
+
+    <Fact>
+    Public Sub TrafficBoxDrawnAgainstTheFlowTakesTheColourOfItsCell()
+        Dim segment = _window.Diagram.NetconDataTransyt.ViewWorldTransyt.Arms.First().line.Segments.First()
+        Dim colour = FirstFillColour(Sub()
+                                         OpenGL.GL.GLTranslated(100 - segment.VertexStart.x, 100 - segment.VertexStart.y, -segment.VertexStart.z)
+                                         TRANSYTNetcon.Netcon.ViewDataNS.CellOverlayRenderer.DrawOverlayCellsReversed(_window.Diagram.NetconDataTransyt, Global.TransytResults.LinkDisplayOption.LinkDisplayMode.Traffic, segment, SecondCellQueued, 1, False, False, False)
+                                     End Sub)
+        Assert.Equal({1.0, 0.0, 0.0}, colour)
+    End Sub
+
+    ''' <summary>The red, green and blue of the first filled shape a drawing gives in GL feedback, in pixels on a 200 by 200 control.</summary>
+    Private Shared Function FirstFillColour(ByVal draw As Action) As Double()
+        Using form As New Form()
+            Dim control As New InteractionEvents.OpenGLControl()
+            control.Dock = DockStyle.Fill
+            form.ClientSize = New Drawing.Size(200, 200)
+            form.Controls.Add(control)
+            form.Show()
+            Application.DoEvents()
+            AddHandler control.GLRenderSceneEvent, Sub()
+                                                       control.BeginOrtho2D()
+                                                       draw()
+                                                       control.EndOrtho2D()
+                                                   End Sub
+            control.AllowContextCreation = True
+            control.FeedbackMode = True
+            Assert.True(control.RenderFrame(True))
+            control.FeedbackMode = False
+            ' A polygon token, its vertex count, then each vertex's x, y, z, red, green, blue...
+            Dim feedback = control.FeedbackBuffer
+            Assert.Equal(OpenGL.GL.gl_POLYGON_TOKEN, CInt(feedback.Buffer(0)))
+            Dim colour = {CDbl(feedback.Buffer(5)), CDbl(feedback.Buffer(6)), CDbl(feedback.Buffer(7))}
+            control.Dispose()
+            Return colour
+        End Using
+    End Function
+
     Private Shared Function ExportSvg(ByVal diagram As frmNetcon) As String
         Dim path As String = IO.Path.GetTempFileName()
         Try

@@ -491,10 +491,10 @@ Partial Public Class CellOverlayRenderer
                             Dim InputFlow As Double = 0
                             Dim OutputFlow As Double = 0
                             If Cell.OccupancyData.Values.Count > 0 Then
-                                InputFlow = Cell.OccupancyData.Values(cellat)
+                                InputFlow = Cell.OccupancyData.Values(If(ShowInFlowDirection, cellat, EndCellInputIndex - cellat))
                             End If
                             If Cell.QueueData.Values.Count > 0 Then
-                                OutputFlow = Cell.QueueData.Values(cellat)
+                                OutputFlow = Cell.QueueData.Values(If(ShowInFlowDirection, cellat, EndCellInputIndex - cellat))
                             End If
                             Dim FractionOfQueue As Double = OutputFlow / InputFlow
                             If InputFlow = 0 Then
