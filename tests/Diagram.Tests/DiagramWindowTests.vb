@@ -709,6 +709,13 @@ Public Class DiagramWindowTests
         Assert.Equal({1.0, 0.0, 0.0}, colour)
     End Sub
 
+    <Fact>
+    Public Sub TrafficBoxOnAReversedCurveTakesTheColourOfItsCell()
+        Dim ends = Tuple.Create(New Framework.GenericClasses.Geometry.Vector3D(20, 100, 0), New Framework.GenericClasses.Geometry.Vector3D(180, 100, 0))
+        Dim colour = FirstFillColour(Sub() TRANSYTNetcon.Netcon.ViewDataNS.CellOverlayRenderer.DrawOverlayCellsOnCurve(_window.Diagram.NetconDataTransyt, Global.TransytResults.LinkDisplayOption.LinkDisplayMode.Traffic, ends, SecondCellQueued, 1, False, True, False, False))
+        Assert.Equal({1.0, 0.0, 0.0}, colour)
+    End Sub
+
     ''' <summary>The red, green and blue of the first filled shape a drawing gives in GL feedback, in pixels on a 200 by 200 control.</summary>
     Private Shared Function FirstFillColour(ByVal draw As Action) As Double()
         Using form As New Form()

@@ -637,10 +637,10 @@ Partial Public Class CellOverlayRenderer
                             Dim InputFlow As Double = 0
                             Dim OutputFlow As Double = 0
                             If Cell.OccupancyData.Values.Count > 0 Then
-                                InputFlow = Cell.OccupancyData.Values(cellat)
+                                InputFlow = Cell.OccupancyData.Values(If(ReverseCells, EndCellInputIndex - cellat, cellat))
                             End If
                             If Cell.QueueData.Values.Count > 0 Then
-                                OutputFlow = Cell.QueueData.Values(cellat)
+                                OutputFlow = Cell.QueueData.Values(If(ReverseCells, EndCellInputIndex - cellat, cellat))
                             End If
                             Dim FractionOfQueue As Double = OutputFlow / InputFlow
                             If InputFlow = 0 Then
