@@ -599,7 +599,7 @@ Public Class PedestrianCrossingView
     Private Sub _line_BendRecalculateCollisionModel(elem As DiagramRendering.NetconBend, sphere As BoundingCircle) Handles _line.BendRecalculateCollisionModel
         sphere.sphereCenter = elem.Bend.Position.Value
         sphere.Radius = NetconData.GraphicsOptions.ControlPointRadius
-        ' Bend picking is turned off while bend handles are shown and on while they are hidden.
+        ' Bend picking is turned on while bend handles are shown and off while they are hidden.
         elem.CollisionObject.IsDisabled = Not NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value
     End Sub
 
