@@ -61,4 +61,10 @@ Public Class NetworkTotalsTests
         Assert.Equal(fuelTimesFlow / segments.Sum(Function(r) r.FlowsAndSignals.CalculatedFlowEnteringLTS.Value.hour), CType(summary.FuelConsumption.FuelEconomyTotal, DataTypes.DoubleField).Value, 6)
     End Sub
 
+    <Fact>
+    Public Sub AnAverageWeighedByAValueThatTotalsZeroOverTheLinksIsZero()
+        Dim links As New List(Of App.Stopline.Timesteps.IStoplineResults) From {Nothing, Nothing}
+        Assert.Equal(0.0, TransytModel.TrafficModel.Results.Utilities.ResultsAggregator.AggregateResults(links, Function(l) 5.0, FlareCalculation.Shape.Average, Function(l) 0.0))
+    End Sub
+
 End Class

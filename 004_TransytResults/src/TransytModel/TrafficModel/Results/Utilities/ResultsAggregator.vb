@@ -145,11 +145,16 @@ Namespace TransytModel.TrafficModel.Results.Utilities
                         Dim fractionalWeight As Double = 1.0
                         For Each repeatGetValue In repeatsGetValue
                             fractionalWeight *= CDbl(repeatGetValue(link)) / fractionalWeights(repeatGetValue)
+                            ' As in Sum, a zero total gives the link no weight rather than NaN.
+                            If (fractionalWeights(repeatGetValue) = 0) Then
+                                fractionalWeight = 0
+                            End If
                         Next
                         totalValue += CDbl(getValue(link)) * fractionalWeight
                     Next
                     ' The divisor is the link count when no repeats are given; with repeats the
-                    ' weights already sum to one. An empty collection gives 0 / 0, which is NaN.
+                    ' weights already sum to one (to zero when a repeat's total is zero, giving 0).
+                    ' An empty collection gives 0 / 0, which is NaN.
                     aggregationValue = If(repeatsGetValue.Length = 0, totalValue / results.Count, totalValue)
             End Select
             Return aggregationValue
