@@ -729,7 +729,7 @@ Namespace PerformanceCalculation
             For Each maximumMapping As PhaseMapping In phasesByTransytId.Values
                 line = Space(80)
                 Mid(line, 5, 1) = "1"
-                Mid(line, 10, 1) = Format(maximumMapping.PhaseIndex, "0")
+                Mid(line, 9, 2) = Format(maximumMapping.PhaseIndex, "00")
                 Mid(line, 16, 5) = Format(maximumMapping.xphase.MaximumGreen.Value, "00000")
                 text = text & vbCrLf & line
             Next
