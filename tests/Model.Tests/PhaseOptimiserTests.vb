@@ -29,4 +29,14 @@ Public Class PhaseOptimiserTests
         Assert.NotEqual(before, controller.StageSequences.StageSequences.First().StageEnds.ValueCsv)
     End Sub
 
+    <Fact>
+    Public Sub ThreeConflictingPhasesGiveTheSequenceOfTheirStagesInBothOrders()
+        Dim compatible(3, 3) As Boolean
+        For phase = 1 To 3
+            compatible(phase, phase) = True
+        Next
+        Dim result = New App.SignalStages.SignalStageBuilder().GenerateSequences(New List(Of String) From {"A", "B", "C"}, compatible, 30)
+        Assert.Equal({"3,1,2", "2,1,3"}, result.Sequences2.Select(Function(s) String.Join(",", s)))
+    End Sub
+
 End Class

@@ -131,7 +131,7 @@ Namespace App.SignalStages
         Throw New Exception(finder.GetStatusMessage())
       End If
 
-      For seqno As Long = 1 To finder.TotalSequencesGenerated
+      For seqno As Long = 1 To finder.NumberOfDistinctSequences
         Dim stagesInSequence(0) As String
         Dim j As Integer = 0
         ' Reading stops at the first value <= 0, or after NumberOfStages entries, whichever
