@@ -159,6 +159,20 @@ Public Class FileImportTests
         Assert.Equal(delayValue, economics.VehicleMonetaryValueOfStops.Value, 6)
     End Sub
 
+    <Fact> Public Sub Transyt7SetCardFileWithAControllerWithoutAStageCardImportsTheOthersStages()
+        ' Card 10 names controller 2, which no older stage card (11 to 18, 21 to 23) gives stages.
+        Dim lines As New List(Of String)(IO.File.ReadAllLines(TestFilePath("t7set-two-links.in")))
+        lines.Insert(3, "   10    2        10    8")
+        Dim filePath As String = IO.Path.Combine(IO.Path.GetTempPath(), "t7set-card-10.in")
+        IO.File.WriteAllLines(filePath, lines)
+
+        Dim imported = WithoutDialogues(Function() New Global.TransytImport.Transyt12CardImporter().LoadDataFile(filePath, True))
+        Dim network As Network = DirectCast(imported, DataFileTransyt).TransytData.Network
+
+        Assert.NotNull(network.GetControllerStream("2"))
+        Assert.Equal(New Integer() {9, 4}, network.GetControllerStream("1").StageLibrary.LibraryStages.Select(Function(s) CInt(s.UserStageMinimum.Value)).ToArray())
+    End Sub
+
     <Fact> Public Sub Transyt12LayoutFileBesideTheCardFilePlacesTheStopLineNodes()
         ' The layout file is read only in an interactive import.
         Dim imported = WithoutDialogues(Function() New Global.TransytImport.Transyt12CardImporter().LoadDataFile(TestFilePath("t12-two-links.dat"), False))

@@ -445,6 +445,8 @@ Namespace TransytImport
 
                     ' Lists in _rawStageMinimums grow by one entry per stage on each older stage
                     ' card, so stage indexes line up with the first card read for the controller.
+                    ' A controller with no older stage card keeps the minimums it was given.
+                    If Not _rawStageMinimums.ContainsKey(signalController.SignalControllerId) Then Continue For
                     Dim stageMinimums As IList(Of Integer) = _rawStageMinimums(signalController.SignalControllerId)
 
                     For Each baseStage As ResultantStage In stream.Stages.Stages
