@@ -166,10 +166,10 @@ Public Class AimsunLinkTests
 
     ''' <summary>
     ''' Runs an importer job as the Tools menu runs it behind its licence check: the confirmation
-    ''' answered OK, the question whether to import the timings Yes, and in the selection window the
-    ''' morning plan with every controller ("All").
+    ''' answered OK, the question whether to import the timings Yes (or the answer given), and in the
+    ''' selection window the morning plan with every controller ("All").
     ''' </summary>
-    Private Function AnsweringTheImportWindows(Of T)(job As Func(Of T)) As T
+    Private Function AnsweringTheImportWindows(Of T)(job As Func(Of T), Optional timings As String = "Yes") As T
         ProgramServices.Start()
         Dim old_port As Integer = AppGlobals.GlobalSettings.settings.Port_number
         AppGlobals.GlobalSettings.settings.Port_number = _port
@@ -177,7 +177,7 @@ Public Class AimsunLinkTests
         AddHandler answer.Tick, Sub()
                                     For Each form As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().ToList()
                                         If form.GetType().Name = "MessageBoxForm" AndAlso {"TRANSYT-Aimsun", "Import Signal Timings"}.Contains(form.Text) Then
-                                            form.Controls.OfType(Of System.Windows.Forms.Button)().Single(Function(b) b.Text = "OK" OrElse b.Text = "Yes").PerformClick()
+                                            form.Controls.OfType(Of System.Windows.Forms.Button)().Single(Function(b) b.Text = "OK" OrElse b.Text = timings).PerformClick()
                                         ElseIf TypeOf form Is Aimsun.AimsunExperimentSelect Then
                                             DirectCast(form.Controls.Find("comboCycletimes", True).Single(), System.Windows.Forms.ComboBox).SelectedIndex = 1
                                             DirectCast(form.Controls.Find("btnOK", True).Single(), System.Windows.Forms.Button).PerformClick()
@@ -243,6 +243,24 @@ Public Class AimsunLinkTests
         Assert.Equal("kept", highStreet.Description.Value)
         Assert.Equal(2, highStreet.Phases.Phases.Count)
         dataFile.AimsunConnector.Disconnect()
+    End Sub
+
+    ''' <summary>
+    ''' A reconnect with the timings declined takes a new signal group's timings at its own junction
+    ''' only: junction 102, after 101 in the plan, keeps the minimum green set in the file.
+    ''' </summary>
+    <Fact>
+    Public Sub TheReconnectWithoutTimingsKeepsTheNextJunctionsMinimumGreen()
+        Dim dataFile = AnsweringTheImportWindows(AddressOf Aimsun.AimsunImporter.Connect)
+        Dim streams = dataFile.TransytData.Network.ControllerStreams.ControllerStreams
+        streams.Single(Function(s) s.UniqueID.Value = "101").Phases.Phases.Single(Function(p) p.UniqueID.Value = "2").UniqueID.Value = "9"
+        streams.Single(Function(s) s.UniqueID.Value = "102").Phases.Phases.Single(Function(p) p.UniqueID.Value = "1").MinimumGreen.Value = 7
+        AnsweringTheImportWindows(Function()
+                                      Aimsun.AimsunImporter.ReconnectAimsun(dataFile)
+                                      Return True
+                                  End Function, "No")
+        dataFile.AimsunConnector.Disconnect()
+        Assert.Equal(7, streams.Single(Function(s) s.UniqueID.Value = "102").Phases.Phases.Single(Function(p) p.UniqueID.Value = "1").MinimumGreen.Value)
     End Sub
 
 End Class

@@ -316,6 +316,8 @@ Friend Class AimsunImporter
                     controllerStream.CycleTime.Value = transyt_aimsun_signals.cycletime
                 End If
 
+                ' The user's choice, unless this node has a new signal group (see below).
+                Dim bImportNodeSignals As Boolean = bImportSignals
                 Dim dctPhases As New Dictionary(Of String, TRANSYTData.SignalPhase)
 
                 For Each sp In controllerStream.Phases.Phases
@@ -340,10 +342,9 @@ Friend Class AimsunImporter
                         signalPhase = dctPhases(spID)
                     Else
                         signalPhase = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTData.SignalPhase)(controllerStream.Phases)
-                        ' A signal group with no matching phase forces timing import even when the
-                        ' user declined it. The flag then stays True for every remaining node and
-                        ' signal set in this import.
-                        bImportSignals = True
+                        ' A signal group with no matching phase forces timing import for this node
+                        ' even when the user declined it. Later nodes keep the user's choice.
+                        bImportNodeSignals = True
                     End If
 
                     DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTData.SignalPhase)(dataFileTransyt, signalPhase, True, False, False, True)
@@ -352,7 +353,7 @@ Friend Class AimsunImporter
                     signalPhase.Name.Value = transyt_aimsun_signal_group.name
                 Next
 
-                If bImportSignals Then
+                If bImportNodeSignals Then
                     Dim sgcpc As New SignalControllerModel(dataFileTransyt, controllerStream)
                     sgcpc.ApplyFirstStageSequence()
 
