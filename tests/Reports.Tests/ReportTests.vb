@@ -83,6 +83,19 @@ Public Class ReportTests
     End Sub
 
     ''' <summary>A new file's report with the reporting options as they start: its signals section holds no table.</summary>
+    ''' <summary>A report beside a file whose folder holds a temp.txt of the user's keeps that file.</summary>
+    <Fact> Public Sub ReportFolderBesideTheFileKeepsTheUsersTempTxt()
+        RunNetwork.Load()
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "ReportTests" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(folder)
+        IO.File.WriteAllText(IO.Path.Combine(folder, "temp.txt"), "kept")
+        Dim file As New DataFileTransyt(True)
+        file.FileName.FileName = IO.Path.Combine(folder, "net.t16")
+
+        Assert.True(Global.App.Base.UtilityRegistry.UtilReport.CreateReport(file).CreateReportFolder(file))
+        Assert.Equal("kept", IO.File.ReadAllText(IO.Path.Combine(folder, "temp.txt")))
+    End Sub
+
     <Fact> Public Sub ReportOfNewFileWithTheStartingOptionsIsWritten()
         RunNetwork.Load()
         Dim file As New DataFileTransyt(True)

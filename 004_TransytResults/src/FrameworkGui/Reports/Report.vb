@@ -305,8 +305,8 @@ Namespace FrameworkGui.Reports
                 rootDirectory = My.Computer.FileSystem.GetParentPath(dataFile.FileName.FileName)
             End If
 
-            'test if we can create a file there.
-            Dim tempFilename As String = IO.Path.Combine(rootDirectory, "temp.txt")
+            'test if we can create a file there (under a random name, so no file of the user's is touched).
+            Dim tempFilename As String = IO.Path.Combine(rootDirectory, IO.Path.GetRandomFileName())
             Try
                 My.Computer.FileSystem.OpenTextFileWriter(tempFilename, True).Close()
                 My.Computer.FileSystem.DeleteFile(tempFilename)
