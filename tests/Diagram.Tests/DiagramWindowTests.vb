@@ -718,29 +718,10 @@ Public Class DiagramWindowTests
 
     ''' <summary>The red, green and blue of the first filled shape a drawing gives in GL feedback, in pixels on a 200 by 200 control.</summary>
     Private Shared Function FirstFillColour(ByVal draw As Action) As Double()
-        Using form As New Form()
-            Dim control As New InteractionEvents.OpenGLControl()
-            control.Dock = DockStyle.Fill
-            form.ClientSize = New Drawing.Size(200, 200)
-            form.Controls.Add(control)
-            form.Show()
-            Application.DoEvents()
-            AddHandler control.GLRenderSceneEvent, Sub()
-                                                       control.BeginOrtho2D()
-                                                       draw()
-                                                       control.EndOrtho2D()
-                                                   End Sub
-            control.AllowContextCreation = True
-            control.FeedbackMode = True
-            Assert.True(control.RenderFrame(True))
-            control.FeedbackMode = False
-            ' A polygon token, its vertex count, then each vertex's x, y, z, red, green, blue...
-            Dim feedback = control.FeedbackBuffer
-            Assert.Equal(OpenGL.GL.gl_POLYGON_TOKEN, CInt(feedback.Buffer(0)))
-            Dim colour = {CDbl(feedback.Buffer(5)), CDbl(feedback.Buffer(6)), CDbl(feedback.Buffer(7))}
-            control.Dispose()
-            Return colour
-        End Using
+        ' A polygon token, its vertex count, then each vertex's x, y, z, red, green, blue...
+        Dim feedback = GLControlTests.FeedbackOf(draw)
+        Assert.Equal(OpenGL.GL.gl_POLYGON_TOKEN, CInt(feedback.Buffer(0)))
+        Return {CDbl(feedback.Buffer(5)), CDbl(feedback.Buffer(6)), CDbl(feedback.Buffer(7))}
     End Function
 
     Private Shared Function ExportSvg(ByVal diagram As frmNetcon) As String

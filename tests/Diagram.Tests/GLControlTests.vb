@@ -50,6 +50,32 @@ Public Class GLControlTests
     Public Sub PolylineIsDrawnAsWideAsAsked()
         Dim camera As New Global.Flythrough.PerspectiveCamera(Nothing)
         camera.Position = New Framework.GenericClasses.Geometry.Vector3D(0, 0, 1000)
+        ' A line at y 50 one wide and a line at y 100 two wide.
+        Dim feedback As IAudioBuffer = FeedbackOf(
+            Sub()
+                For Each line In {Tuple.Create(50.0, 1.0), Tuple.Create(100.0, 2.0)}
+                    Dim points As New List(Of Framework.GenericClasses.Geometry.Vector3D) From {New Framework.GenericClasses.Geometry.Vector3D(10, line.Item1, 0), New Framework.GenericClasses.Geometry.Vector3D(110, line.Item1, 0)}
+                    Global.DiagramRendering.BendArrowRenderer.DrawPolyline(New Global.App.Utilities.Colour(Drawing.Color.Red), points, line.Item2, camera)
+                Next
+            End Sub)
+
+        ' Polygon tokens, each with its vertex count and 11 values a vertex, the y second.
+        Dim ys As New List(Of Double)
+        Dim index As Integer = 0
+        Do While index < feedback.BufferCount
+            Dim count As Integer = CInt(feedback.Buffer(index + 1))
+            For vertex As Integer = 0 To count - 1
+                ys.Add(feedback.Buffer(index + 2 + vertex * 11 + 1))
+            Next
+            index += 2 + count * 11
+        Loop
+        Dim spread = Function(y As Double) ys.Where(Function(drawn) Math.Abs(drawn - y) < 20).Max(Function(drawn) Math.Abs(drawn - y))
+        Assert.True(spread(50) > 0)
+        Assert.Equal(2 * spread(50), spread(100), 3)
+    End Sub
+
+    ''' <summary>What a drawing gives in GL feedback on a 200 by 200 control, in pixels.</summary>
+    Friend Shared Function FeedbackOf(ByVal draw As Action) As IAudioBuffer
         Using form As New Form()
             Dim control As New OpenGLControl()
             control.Dock = DockStyle.Fill
@@ -57,37 +83,20 @@ Public Class GLControlTests
             form.Controls.Add(control)
             form.Show()
             Application.DoEvents()
-            ' A line at y 50 one wide and a line at y 100 two wide.
             AddHandler control.GLRenderSceneEvent,
                 Sub()
                     control.BeginOrtho2D()
-                    For Each line In {Tuple.Create(50.0, 1.0), Tuple.Create(100.0, 2.0)}
-                        Dim points As New List(Of Framework.GenericClasses.Geometry.Vector3D) From {New Framework.GenericClasses.Geometry.Vector3D(10, line.Item1, 0), New Framework.GenericClasses.Geometry.Vector3D(110, line.Item1, 0)}
-                        Global.DiagramRendering.BendArrowRenderer.DrawPolyline(New Global.App.Utilities.Colour(Drawing.Color.Red), points, line.Item2, camera)
-                    Next
+                    draw()
                     control.EndOrtho2D()
                 End Sub
             control.AllowContextCreation = True
             control.FeedbackMode = True
             Assert.True(control.RenderFrame(True))
             control.FeedbackMode = False
-
-            ' Polygon tokens, each with its vertex count and 11 values a vertex, the y second.
             Dim feedback As IAudioBuffer = control.FeedbackBuffer
-            Dim ys As New List(Of Double)
-            Dim index As Integer = 0
-            Do While index < feedback.BufferCount
-                Dim count As Integer = CInt(feedback.Buffer(index + 1))
-                For vertex As Integer = 0 To count - 1
-                    ys.Add(feedback.Buffer(index + 2 + vertex * 11 + 1))
-                Next
-                index += 2 + count * 11
-            Loop
-            Dim spread = Function(y As Double) ys.Where(Function(drawn) Math.Abs(drawn - y) < 20).Max(Function(drawn) Math.Abs(drawn - y))
-            Assert.True(spread(50) > 0)
-            Assert.Equal(2 * spread(50), spread(100), 3)
             control.Dispose()
+            Return feedback
         End Using
-    End Sub
+    End Function
 
 End Class
