@@ -82,7 +82,6 @@ Public Class ReportTests
         Assert.EndsWith(">2</td></tr></table>", html)
     End Sub
 
-    ''' <summary>A new file's report with the reporting options as they start: its signals section holds no table.</summary>
     ''' <summary>A report beside a file whose folder holds a temp.txt of the user's keeps that file.</summary>
     <Fact> Public Sub ReportFolderBesideTheFileKeepsTheUsersTempTxt()
         RunNetwork.Load()
@@ -96,6 +95,7 @@ Public Class ReportTests
         Assert.Equal("kept", IO.File.ReadAllText(IO.Path.Combine(folder, "temp.txt")))
     End Sub
 
+    ''' <summary>A new file's report with the reporting options as they start: its signals section holds no table.</summary>
     <Fact> Public Sub ReportOfNewFileWithTheStartingOptionsIsWritten()
         RunNetwork.Load()
         Dim file As New DataFileTransyt(True)
